@@ -1,0 +1,20 @@
+Imports SOLRITO.Contracts
+Imports SellaVia.Common
+
+
+''' <summary>
+''' The IInputAssignment Interface treats all Transfer Procedures.
+''' </summary>
+''' <remarks></remarks>
+Friend Interface IInputAssignment
+  Inherits IView, IRefresh
+
+#Region "Methods"
+
+  ''' <summary>
+  ''' It takes no arguments, so implementers read the input from their own state.
+  ''' </summary>
+  Sub Assignment()
+
+#End Region ' Methods
+End Interface

@@ -1,0 +1,10 @@
+namespace SOLRITO.Perimeter.Contracs
+{
+    /// <summary>
+    /// Positive is the default value for a new EdgeModel.
+    /// </summary>
+    public enum EMathDirection
+    {
+        Positive, Negative
+    }
+}

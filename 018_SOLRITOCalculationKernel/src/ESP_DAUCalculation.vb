@@ -1,0 +1,45 @@
+Imports SOLRITO.Contracts
+
+''' <summary>
+''' This overrides only Get_erfls_Dyn, always True, and BladeColumnRequest, which is empty. All
+''' else is inherited unchanged.
+''' </summary>
+Public Class ESP_DAUCalculation
+    Inherits DesignCodeMethodBase
+
+#Region "Declarations"
+
+#End Region
+
+#Region "Properties"
+    ''' <summary>
+    ''' Gets a value indicating whether [ERFLSDyn].
+    ''' </summary>
+    ''' <value><c>true</c> if [ERFLSDyn]; otherwise, <c>false</c>.</value>
+    Protected Overrides Function Get_erfls_Dyn() As Boolean
+        Return True
+    End Function
+#End Region
+
+#Region "Methods"
+
+    ''' <summary>
+    ''' Bestimmung von alpha_KD am Stützenrand
+    ''' </summary>
+    Public Overrides Sub BladeColumnRequest()
+
+    End Sub
+
+
+#End Region
+
+#Region "Construction"
+    Public Sub New(ByVal serviceContainer As IApplicationService, ByVal calculationKernelService As CalculationKernelServices)
+        MyBase.New(serviceContainer, calculationKernelService)
+
+    End Sub
+
+#End Region
+
+
+End Class

@@ -1,0 +1,11 @@
+using SOLRITO.Contracts.Geometry;
+
+namespace SOLRITO.Geometry
+{
+    internal class ColumnPlanGeometry : IColumnPlanGeometry
+    {
+        public ColumnPlanGeometry() {}
+
+        public IPolygon Contour { get; set; }
+    }
+}

@@ -1,0 +1,34 @@
+using SOLRITO.Contracts.Geometry;
+using SellaVia.Math;
+namespace SOLRITO.Geometry
+{
+    /// <summary>
+    /// 支撑起点策略
+    /// </summary>
+    internal class EndSupportHDBSStrategy : HDBSSupportBaseStrategy
+    {
+        public EndSupportHDBSStrategy(ISlabSupportGeometryModel geometryModel) : base(geometryModel)
+        { }
+
+        /// <summary>
+        /// Rectangle centred on the origin: SupportDepth across X and SlabWidth along Y. Returns
+        /// null when there is no model.
+        /// </summary>
+        protected override IColumnPlanGeometry CreateGeometry()
+        {
+            var supportGeo = new ColumnPlanGeometry();
+            if (m_GeometryModel == null) { return null; }
+            double x = m_GeometryModel.SupportDepth / 2;
+            double y = m_GeometryModel.SlabWidth / 2;
+            var shp = new Polygon();
+            shp.Points.Add(new Vector2D(0 - x, 0 - y));
+            shp.Points.Add(new Vector2D(x     , 0 - y));
+            shp.Points.Add(new Vector2D(x     , y));
+            shp.Points.Add(new Vector2D(0 - x, y));
+            supportGeo.Contour = shp;
+            return supportGeo;
+        }
+
+
+    }
+}

@@ -1,0 +1,12 @@
+using SOLRITO.OrderList.ViewModel;
+
+namespace SOLRITO.OrderList
+{
+    /// <summary>
+    /// Refreshes the states of a tree view item.
+    /// </summary>
+    interface IItemStateManager
+    {
+        void RefreshItemStates(TreeViewItemViewModel item);
+    }
+}

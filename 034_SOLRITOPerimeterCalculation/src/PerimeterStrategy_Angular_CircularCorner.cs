@@ -1,0 +1,15 @@
+using SellaVia.Math;
+using SolritoZ.Contracts;
+
+namespace SOLRITO.Perimeter.Calculation
+{
+    /// <summary>
+    /// Uses the rectangular corner behaviour unchanged.
+    /// </summary>
+    internal class PerimeterStrategy_Angular_CircularCorner : PerimeterStrategy_Angular_RectangularCorner
+    {
+        public PerimeterStrategy_Angular_CircularCorner()
+        {
+        }
+    }
+}

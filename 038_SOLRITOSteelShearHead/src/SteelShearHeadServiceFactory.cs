@@ -1,0 +1,21 @@
+using SOLRITO.Contracts;
+using SellaVia.Common;
+using SellaVia.Measurement;
+
+namespace SOLRITO.SteelShearHead
+{
+    public class SteelShearHeadServiceFactory : IServiceFactory
+    {
+        #region IServiceFactory Members
+
+        /// <summary>
+        /// Each call returns a new SteelShearHeadService; no instance is shared between callers.
+        /// </summary>
+        public IService CreateService()
+        {
+            return new SteelShearHeadService();
+        }
+
+        #endregion
+    }
+}

@@ -1,0 +1,32 @@
+using System.Windows;
+using SellaVia.WPF.Controlls;
+using SOLRITO.Contracts;
+using SOLRITO.Project;
+using SOLRITO.Windows.Controls;
+using SOLRITO.Windows.Pages.Start;
+using SellaVia.WPF.Containers;
+
+namespace SOLRITO.Windows.Factories
+{
+    public class InfoAreaViewFactory : IViewAreaWPF
+    {
+        public System.Windows.FrameworkElement MainControl
+        {
+            get
+            {
+                return infoPage;
+            }
+        }
+        /// <summary>
+        /// Created once with the factory, so MainControl returns the same page instance on every
+        /// call.
+        /// </summary>
+        InfoAreaPage infoPage = new InfoAreaPage();
+
+        #region コンストラクタ
+        public InfoAreaViewFactory()
+        {
+        }
+        #endregion
+    }
+}

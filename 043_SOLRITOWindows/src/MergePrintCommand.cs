@@ -1,0 +1,63 @@
+using System;
+using System.Windows.Input;
+using SOLRITO.Contracts;
+
+namespace SOLRITO.Windows
+{
+    /// <summary>
+    /// Print counterpart of MergePreviewCommand. It passes false to Show where preview passes true.
+    /// </summary>
+    internal class MergePrintCommand : ICommand
+    {
+        private IMergedPrintingService m_mergedPrintingService;
+
+        public event EventHandler CanExecuteChanged;
+
+        public MergePrintCommand()
+        {
+        }
+
+        public MergePrintCommand(IMergedPrintingService mergedPrintingService) 
+            : this()
+        {
+            MergedPrintingService = mergedPrintingService;
+        }
+
+        public IMergedPrintingService MergedPrintingService
+        {
+            get
+            {
+                return m_mergedPrintingService;
+            }
+            set
+            {
+                // Raises CanExecuteChanged only when the reference actually changes, so bound
+                // buttons re-query only then.
+                if (value != MergedPrintingService)
+                {
+                    m_mergedPrintingService = value;
+                    fireCanExecuteChanged();
+                }
+            }
+        }
+
+        public bool CanExecute(object parameter)
+        {
+            return MergedPrintingService != null;
+        }
+
+        public void Execute(object parameter)
+        {
+            // Assumes CanExecute has passed. With no service set, this call throws.
+            MergedPrintingService.Show(false, parameter);
+        }
+
+        private void fireCanExecuteChanged()
+        {
+            if (CanExecuteChanged != null)
+            {
+                CanExecuteChanged(this, EventArgs.Empty);
+            }
+        }
+    }
+}

@@ -1,0 +1,23 @@
+using SOLRITO.ViewModel;
+using HDB.WPF;
+using SellaVia.Measurement;
+using SellaVia.WPF;
+
+namespace SOLRITO.Windows
+{
+    /// <summary>
+    /// StaticLoadsInputPage.xaml 的交互逻辑
+    /// </summary>
+    public partial class StaticLoadsInputPage : InputPageBase
+    {
+        /// <summary>
+        /// Same order as the other input pages: view model to base, then XAML, then DoUpdate.
+        /// </summary>
+        public StaticLoadsInputPage()
+            : base(new StaticLoadsViewModel())
+        {
+            InitializeComponent();
+            DoUpdate();
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace HdbZ.Contracts
+{
+    /// <summary>
+    /// Builds an arrangement from a model.
+    /// </summary>
+    public interface IHDBZArrangementStrategy
+    {
+        IHDBZArrangement GetArrangement(IArrangementModel model);
+    }
+}

@@ -1,0 +1,44 @@
+using System;
+using System.ComponentModel.Composition;
+using SOLRITO.Contracts;
+using SOLRITO.Project;
+using SOLRITO.Contracts.Position;
+using SOLRITO.Contracts.Position.Common;
+using SOLRITO.Contracts.EntityFramework;
+
+namespace SOLRITO.DependencyRules.NomCu
+{
+  #region Message Provider
+
+  /// <summary>
+  /// Exported under its own type so the rule can import it and toggle its visibility.
+  /// </summary>
+  [Export]
+  [Export("ExtensionPoints.DependencyRules.MessageProviders", typeof(IValidationMessageProvider))]
+  class SetNomCuOnSlabTypeChangeMessageProvider : AbstractValidationMessageProvider
+  {
+    public SetNomCuOnSlabTypeChangeMessageProvider()
+      : base()
+    {
+    }
+
+    public override IValidationMessage Message
+    {
+      get
+      {
+        // Builds a new message on every read. The text is hardcoded to "35 mm" and must match the
+        // value the rule writes.
+        return new ValidationMessage()
+        {
+          ID = 1001,
+          Text = String.Format(global::SOLRITO.DependencyRules.NomCu.Properties.Resources.LowerConcreteCoverIncreasedFormat, "35 mm"),
+          Type = EValidationType.Information,
+          PropertyName = "Slab.cu",
+          DepencyProperty = String.Empty
+        };
+      }
+    }
+  }
+  #endregion
+
+}
