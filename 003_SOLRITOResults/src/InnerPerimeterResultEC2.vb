@@ -1,4 +1,4 @@
-Imports FentaVan.Extensions
+Imports ASFrame.Extensions
 Imports SOLRITO.Contracts.Calculation.Perimeter
 Imports SOLRITO.Contracts.EnumDictionary
 Imports SellaVia.Measurement

@@ -1,7 +1,7 @@
 Imports SOLRITO.Contracts.Calculation
 Imports SOLRITO.Contracts
 Imports SellaVia.Measurement
-Imports FentaVan.Extensions
+Imports ASFrame.Extensions
 
 ''' <summary>
 ''' Holds the DIN load-increase values V, M, e, lcx, lcy and lc as unit-tagged quantities. This

@@ -1,7 +1,7 @@
 Imports SOLRITO.Contracts.Calculation
 Imports SOLRITO.Contracts
 Imports SellaVia.Measurement
-Imports FentaVan.Extensions
+Imports ASFrame.Extensions
 
 ''' <summary>
 ''' Holds the EC2 load-increase values W1x, W1y, kx and ky. The W values are stored with their

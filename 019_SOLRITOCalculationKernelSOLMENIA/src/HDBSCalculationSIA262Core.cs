@@ -2,7 +2,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Text.RegularExpressions;
 
-using ASFrame.Extensions.Collections.Generic;
+using ASFrame.Extensions;
 
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.HDBS;

@@ -1,4 +1,4 @@
-Imports ASFrame.PrintingTable
+Imports ASFrame.Printing.Table
 Imports SOLRITO.Contracts
 Imports SOLRITO.Contracts.HDBS
 Imports SOLRITO.Results

@@ -4,7 +4,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows;
 using System.Windows.Media.Media3D;
-using FentaVan.Extensions;
+using ASFrame.Extensions;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;

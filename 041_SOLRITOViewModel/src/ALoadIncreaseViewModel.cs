@@ -1,4 +1,4 @@
-using FentaVan.Windows.Controls;
+using ASFrame.WPF.Controls;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
 using SellaVia.Math;

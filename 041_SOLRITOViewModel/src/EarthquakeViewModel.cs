@@ -1,4 +1,4 @@
-using FentaVan.WPF.Controls;
+using ASFrame.WPF.Controls;
 using SOLRITO.Contracts;
 using SellaVia.Measurement;
 using SOLRITO.ViewModel.Ressource;

@@ -1,6 +1,6 @@
-using FentaVan.Extensions;
-using FentaVan.Formula;
-using FentaVan.Windows.ViewModels;
+using ASFrame.Extensions;
+using ASFrame.Formula;
+using ASFrame.Windows.ViewModels;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
 using SellaVia.Math;

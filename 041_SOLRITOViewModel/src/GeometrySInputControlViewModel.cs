@@ -8,7 +8,7 @@ using SOLRITO.Contracts.HDBS;
 using SOLRITO.ViewModel.Ressource;
 using SOLRITO.ViewModel;
 using SellaVia.Measurement;
-using ASFrame.Formula.Core;
+using ASFrame.Formula;
 
 namespace SOLRITO.ViewModel
 {

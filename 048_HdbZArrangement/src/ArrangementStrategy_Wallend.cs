@@ -1,6 +1,6 @@
 using System.Collections.Generic;
 using System.Linq;
-using ASFrame.Extensions.System;
+using ASFrame.Extensions;
 using SOLRITO.Contracts;
 using SOLRITO.Perimeter.Contracs;
 using HdbZ.Contracts;

@@ -1,4 +1,4 @@
-Imports FentaVan.Extensions
+Imports ASFrame.Extensions
 Imports SOLRITO.Contracts
 Imports SOLRITO.Contracts.HDBS
 Imports SellaVia.Math

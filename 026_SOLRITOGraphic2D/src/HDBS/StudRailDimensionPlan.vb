@@ -1,4 +1,4 @@
-Imports FentaVan.Extensions
+Imports ASFrame.Extensions
 Imports SellaVia.Measurement
 Imports SellaVia.ViewGraphic
 Namespace HDBS

@@ -5,7 +5,7 @@ namespace SOLRITO.Graphic3D.HDBS
     using System.Windows.Controls;
     using System.Windows.Media;
     using System.Windows.Media.Media3D;
-    using FentaVan.Extensions;
+    using ASFrame.Extensions;
     using Hardcodet.Util.Dependencies;
     using SOLRITO.Contracts;
     using SOLRITO.Contracts.HDBS;

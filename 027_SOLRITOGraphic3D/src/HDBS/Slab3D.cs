@@ -5,7 +5,7 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Media;
 using System.Windows.Media.Media3D;
-using FentaVan.Extensions;
+using ASFrame.Extensions;
 using Pririra.Graphic3D;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.HDBS;

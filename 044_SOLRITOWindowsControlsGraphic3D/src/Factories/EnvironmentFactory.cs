@@ -1,5 +1,5 @@
-using FentaVan.Bindings.Storage;
-using FentaVan.Extensions;
+using ASFrame.Bindings.Storage;
+using ASFrame.Extensions;
 using devDept.Eyeshot;
 using SOLRITO.Contracts;
 using SOLRITO.Windows.Controls.Graphic3D.Controller;

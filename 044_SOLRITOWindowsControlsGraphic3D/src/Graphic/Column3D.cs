@@ -1,4 +1,4 @@
-using FentaVan.Extensions;
+using ASFrame.Extensions;
 using devDept.Eyeshot.Entities;
 using devDept.Geometry;
 using SOLRITO.Contracts;

@@ -1,0 +1,57 @@
+// Stand-in for Petzold.Media3D: MeshGeneratorBase, a Freezable that rebuilds its MeshGeometry3D when a property changes.
+using System.Windows;
+using System.Windows.Media;
+using System.Windows.Media.Animation;
+using System.Windows.Media.Media3D;
+
+namespace Petzold.Media3D
+{
+    public abstract class MeshGeneratorBase : Animatable
+    {
+        private static readonly DependencyPropertyKey GeometryKey =
+            DependencyProperty.RegisterReadOnly("Geometry", typeof(MeshGeometry3D), typeof(MeshGeneratorBase),
+                new PropertyMetadata(new MeshGeometry3D()));
+
+        public static readonly DependencyProperty GeometryProperty = GeometryKey.DependencyProperty;
+
+        protected MeshGeneratorBase()
+        {
+            Geometry = new MeshGeometry3D();
+        }
+
+        public MeshGeometry3D Geometry
+        {
+            get => (MeshGeometry3D)GetValue(GeometryProperty);
+            protected set => SetValue(GeometryKey, value);
+        }
+
+        protected static void PropertyChanged(DependencyObject obj, DependencyPropertyChangedEventArgs args)
+        {
+            (obj as MeshGeneratorBase).PropertyChanged(args);
+        }
+
+        /// <summary>Detaches the mesh's collections, lets Triangulate fill them and attaches them again.</summary>
+        protected virtual void PropertyChanged(DependencyPropertyChangedEventArgs args)
+        {
+            MeshGeometry3D mesh = Geometry;
+            Point3DCollection vertices = mesh.Positions;
+            Vector3DCollection normals = mesh.Normals;
+            Int32Collection indices = mesh.TriangleIndices;
+            PointCollection textures = mesh.TextureCoordinates;
+            mesh.Positions = null;
+            mesh.Normals = null;
+            mesh.TriangleIndices = null;
+            mesh.TextureCoordinates = null;
+
+            Triangulate(args, vertices, normals, indices, textures);
+
+            mesh.TextureCoordinates = textures;
+            mesh.TriangleIndices = indices;
+            mesh.Normals = normals;
+            mesh.Positions = vertices;
+        }
+
+        protected abstract void Triangulate(DependencyPropertyChangedEventArgs args, Point3DCollection vertices,
+            Vector3DCollection normals, Int32Collection indices, PointCollection textures);
+    }
+}
