@@ -991,7 +991,7 @@ Partial Public Class InputAssignment
         End If
     End Sub
 
-    Public Sub ModelPropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
+    Public Sub ModelPropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Implements IInputAssignment.ModelPropertyChanged
 
         ' Unit cases above 100 are ignored here. Values up to 100 stay within the CByte parse of
         ' Fall.

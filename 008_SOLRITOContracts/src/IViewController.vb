@@ -1,9 +1,6 @@
-''' <summary>
-''' Same simple name as the inherited SellaVia.Common.IViewController; qualify it where both
-''' namespaces are imported.
-''' </summary>
 Public Interface IViewController
-    Inherits SellaVia.Common.IViewController
+    Inherits SellaVia.Common.IController
+    Inherits SellaVia.Common.IWorkPlace
     Inherits IService
 
     Event PositionChangeDialogRequested As EventHandler(Of PositionChangeEventArgs)

@@ -36,7 +36,7 @@ Public Class Column
         _b.Value(Linear.cm) = 30
     End Sub
 
-    Public Event PropertyChanged As PropertyChangedEventHandler
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements IModel.PropertyChanged
 
     Protected Sub OnPropertyChanged(ByVal info As String)
         ' Assigning a property removes it from the base class's missing list. The event name

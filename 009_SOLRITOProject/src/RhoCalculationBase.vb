@@ -76,9 +76,9 @@ Public MustInherit Class RhoCalculationBase
         Return Math.Round(m_RohY, 3)
     End Function
 
-    Public MustOverride Function GetXMLValues() As String Implements SellaVia.Common.IXMLValues.GetXMLValues
+    Public MustOverride Function GetXMLValues() As String Implements SellaVia.Data.IDataXMLValues.GetXMLValues
 
-    Public MustOverride Sub SetXMLValues(xmlNode As System.Xml.XmlNode) Implements SellaVia.Common.IXMLValues.SetXMLValues
+    Public MustOverride Sub SetXMLValues(xmlNode As System.Xml.XmlNode) Implements SellaVia.Data.IDataXMLValues.SetXMLValues
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 

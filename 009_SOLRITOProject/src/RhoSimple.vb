@@ -56,7 +56,7 @@ Public Class rhoSimple
     Protected Sub OnPropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs)
         RaiseEvent PropertyChanged(sender, e)
     End Sub
-    Public Function GetXMLValues() As String Implements Common.IXMLValues.GetXMLValues
+    Public Function GetXMLValues() As String Implements SellaVia.Data.IDataXMLValues.GetXMLValues
         Dim XMLString As String = ""
         ' Values are written with Double.ToString, so they use the current culture's number
         ' format.
@@ -71,7 +71,7 @@ Public Class rhoSimple
     ''' ratios keep their current values. Fields are set directly, so no PropertyChanged is
     ''' raised.
     ''' </summary>
-    Public Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode) Implements Common.IXMLValues.SetXMLValues
+    Public Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode) Implements SellaVia.Data.IDataXMLValues.SetXMLValues
         xmlNode = xmlNode.SelectSingleNode("Reinf_rho")
         If xmlNode IsNot Nothing Then
             _rho = SellaVia.XML.GetAttributes(Of Double)(xmlNode.SelectSingleNode("Rho"), "value", 1.0)

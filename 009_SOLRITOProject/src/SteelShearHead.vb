@@ -261,7 +261,7 @@ Imports SellaVia.Measurement
     ''' Keeps the event's subscribers out of binary serialization of this object.
     ''' </summary>
     <NonSerialized()>
-    Public Event PropertyChanged As PropertyChangedEventHandler
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements IModel.PropertyChanged
     Protected Sub OnPropertyChanged(ByVal info As String)
         ' Event names take the form "SteelShearHead.<property>".
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(String.Format("{0}.{1}", Me.GetType().Name, info)))

@@ -105,7 +105,7 @@ Public Class LoadIncreaseService
     Private m_viewController As IViewController = Nothing
     Protected position As HDBPosition = Nothing
 
-    Private Sub OnApplicationServiceLoadFinished(ByVal sender As IApplicationService) Implements IService.OnApplicationServiceLoadFinished
+    Private Sub OnApplicationServiceLoadFinished(ByVal sender As IApplicationService) Implements SOLRITO.Contracts.IService.OnApplicationServiceLoadFinished
         ' The sender must also implement IServiceProvider, otherwise CType throws here.
         Me.ViewController = CType(sender, IServiceProvider).GetService(Of IViewController)()
         Me.m_providerPool = New LoadIncreaseProviderPool(sender)

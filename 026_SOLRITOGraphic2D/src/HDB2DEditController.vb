@@ -18,7 +18,7 @@ Public Class HDB2DEditController : Implements SellaVia.ViewGraphic.IEditControll
     Private _HasError As Boolean = False
     Private _Message As String = String.Empty
     Private _UnitSymbol As String = String.Empty
-    Private _ViewController As SellaVia.Common.IViewController
+    Private _ViewController As SOLRITO.Contracts.IViewController
     Private _locPosition As SOLRITO.Project.HDBPosition
     Private _locAppMeasureUnit As AppMeasureUnit
 
@@ -58,7 +58,7 @@ Public Class HDB2DEditController : Implements SellaVia.ViewGraphic.IEditControll
     ''' it set.
     ''' </summary>
     Public Sub New()
-        _ViewController = ApplicationServices.GetInstance().GetService(GetType(SellaVia.Common.IViewController))
+        _ViewController = ApplicationServices.GetInstance().GetService(GetType(SOLRITO.Contracts.IViewController))
         _ViewController.Attach(Me)
         _locAppMeasureUnit = ASFrame.Extensions.ServiceContainerExtensions.GetService(Of AppMeasureUnit)(ApplicationServices.GetInstance())
     End Sub
@@ -75,13 +75,13 @@ Public Class HDB2DEditController : Implements SellaVia.ViewGraphic.IEditControll
         Return _Value
     End Function
 
-    Public ReadOnly Property HasError As Boolean Implements SellaVia.Common.IView.HasError
+    Public ReadOnly Property HasError As Boolean Implements SellaVia.ViewGraphic.IEditController.HasError
         Get
             Return _HasError
         End Get
     End Property
 
-    Public ReadOnly Property Message As String Implements SellaVia.Common.IView.Message
+    Public ReadOnly Property Message As String Implements SellaVia.ViewGraphic.IEditController.Message
         Get
             Return _Message
         End Get
@@ -235,7 +235,7 @@ Public Class HDB2DEditController : Implements SellaVia.ViewGraphic.IEditControll
 
     End Sub
 
-    Public Sub ModelPropertyChanged(sender As Object, e As PropertyChangedEventArgs)
+    Public Sub ModelPropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements SellaVia.Common.IView.ModelPropertyChanged
         Select Case e.PropertyName
             ' Only this notification replaces the position. Edits started after it target the
             ' new model.

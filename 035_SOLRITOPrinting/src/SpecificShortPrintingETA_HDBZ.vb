@@ -59,7 +59,7 @@ Public Class SpecificShortPrintingETA_HDBZ
 
     Public Overrides Sub PrintHeader(ByVal g As Graphics, ByVal Page As Integer)
 
-        DesignCode = CType(DesignCodeService, IDesignCodeService).Code
+        DesignCode = CType(DesignCodeService, SellaVia.Common.IDesignCodeService).Code
 
         ' Requires an entry assembly that carries an AssemblyDescriptionAttribute. Without
         ' one, indexing the first attribute throws.

@@ -3,6 +3,7 @@ namespace SOLRITO.Project.Update
     using ASFrame.Extensions;
     using SOLRITO.Contracts;
     using SellaVia.Common;
+    using IDesignCodeService = SOLRITO.Contracts.IDesignCodeService;
     using SellaVia.Data;
     using SellaVia.Data.Update;
     using System;

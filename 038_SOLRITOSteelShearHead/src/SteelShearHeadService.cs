@@ -10,6 +10,7 @@ using System.Globalization;
 using System.Threading;
 using ASFrame.Extensions;
 using SellaVia.Common;
+using IService = SOLRITO.Contracts.IService;
 using SellaVia.Measurement;
 using SOLRITO.Contracts.Calculation;
 using SellaVia.Measurement.Helpers;

@@ -1,5 +1,6 @@
 using SOLRITO.Contracts;
 using SellaVia.Common;
+using IService = SellaVia.Common.IService;
 using SellaVia.Measurement;
 
 namespace SOLRITO.SteelShearHead

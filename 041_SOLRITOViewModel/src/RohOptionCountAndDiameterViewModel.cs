@@ -1,6 +1,7 @@
 using System.Collections.ObjectModel;
 using ASFrame.Formula;
 using SellaVia.Common;
+using IDesignCodeService = SOLRITO.Contracts.IDesignCodeService;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
 using SellaVia.Measurement;

@@ -26,7 +26,7 @@ namespace SOLRITO.Windows
 
             // The view controller service must also implement IWorkPlace. Otherwise nothing is
             // subscribed and the input frame never follows workspace changes.
-            this.workPlaceManager = ApplicationServices.GetInstance().GetService(typeof(SellaVia.Common.IViewController)) as IWorkPlace;
+            this.workPlaceManager = ApplicationServices.GetInstance().GetService(typeof(SOLRITO.Contracts.IViewController)) as IWorkPlace;
 
             if (this.workPlaceManager != null)
             {

@@ -2,6 +2,7 @@ namespace SOLRITO.Project.Update.Services
 {
     using SOLRITO.Contracts;
     using SellaVia.Common;
+    using IService = SellaVia.Common.IService;
     using SellaVia.Data;
     using SOLRITO.Project.Update;
     using SellaVia.Data.Update;

@@ -42,12 +42,12 @@ namespace SOLRITO.Windows.Commands
         /// <summary>
         /// 帳票印字コマンド
         /// </summary>
-        public static readonly ICommand cmdMergePrint;
+        public static readonly System.Windows.Input.ICommand cmdMergePrint;
 
         /// <summary>
         /// 帳票発行プレビューコマンド
         /// </summary>
-        public static readonly ICommand cmdMergePreview;
+        public static readonly System.Windows.Input.ICommand cmdMergePreview;
 
         #region Constructor
         /// <summary>

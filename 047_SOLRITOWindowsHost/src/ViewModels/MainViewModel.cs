@@ -2,6 +2,7 @@ namespace SOLRITO.Windows.Host.ViewModels
 {
     using ASFrame.IO;
     using SellaVia.Common;
+    using IDesignCodeService = SOLRITO.Contracts.IDesignCodeService;
     using SellaVia.Data;
     using SellaVia.Update.WpfDialog;
     using SOLRITO.Contracts;

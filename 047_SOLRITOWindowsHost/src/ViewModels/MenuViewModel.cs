@@ -1028,12 +1028,12 @@ namespace SOLRITO.Windows.Host.ViewModels
 			get { return GeneralRessource.CAD.Replace(" ", ""); }
 		}
 
-		public ICommand AllPlanSave
+		public System.Windows.Input.ICommand AllPlanSave
 		{
 			get { return allPlanService.Save; }
 		}
 
-		public ICommand AllPlanView3D
+		public System.Windows.Input.ICommand AllPlanView3D
 		{
 			get { return allPlanService.View3D; }
 		}

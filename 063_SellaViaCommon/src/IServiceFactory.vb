@@ -1,0 +1,3 @@
+Public Interface IServiceFactory
+    Function CreateService() As IService
+End Interface
