@@ -56,13 +56,13 @@ namespace SOLRITO.Graphic3D {
 				return;
 
 			// Materialize properties
-			var H = (double)profile.H.Get(LinearUnit);
-			var B = (double)profile.B.Get(LinearUnit);
-			var S = (double)profile.S.Get(LinearUnit);
-			var T = (double)profile.T.Get(LinearUnit);
-			var R1 = (double)profile.R1.Get(LinearUnit);
-			var R2 = (double)profile.R2.Get(LinearUnit);
-			var H1 = (double)profile.H1.Get(LinearUnit);
+			var H = (double)profile.H.get_Value(LinearUnit);
+			var B = (double)profile.B.get_Value(LinearUnit);
+			var S = (double)profile.S.get_Value(LinearUnit);
+			var T = (double)profile.T.get_Value(LinearUnit);
+			var R1 = (double)profile.R1.get_Value(LinearUnit);
+			var R2 = (double)profile.R2.get_Value(LinearUnit);
+			var H1 = (double)profile.H1.get_Value(LinearUnit);
 
 			var length = Length;
 
@@ -135,8 +135,8 @@ namespace SOLRITO.Graphic3D {
 			var degree = Math.PI / 180;
 
 			// Materialize properties
-			var B = (double)profile.B.Get(LinearUnit);
-			var R2 = (double)profile.R2.Get(LinearUnit);
+			var B = (double)profile.B.get_Value(LinearUnit);
+			var R2 = (double)profile.R2.get_Value(LinearUnit);
 
 			var alfaD = (Math.Atan(profile.Alfa / 100) / degree);
 			tipCenterPoint = new Point3D(x, B / 2 - R2, z);
@@ -180,7 +180,7 @@ namespace SOLRITO.Graphic3D {
 			var degree = Math.PI / 180;
 
 			// Materialize properties
-			var R1 = (double)profile.R1.Get(LinearUnit);
+			var R1 = (double)profile.R1.get_Value(LinearUnit);
 
 			var alfaD = (Math.Atan(profile.Alfa / 100) / degree);
 
@@ -232,8 +232,8 @@ namespace SOLRITO.Graphic3D {
 			var degree = Math.PI / 180;
 
 			// Materialize properties
-			var B = (double)profile.B.Get(LinearUnit);
-			var R2 = (double)profile.R2.Get(LinearUnit);
+			var B = (double)profile.B.get_Value(LinearUnit);
+			var R2 = (double)profile.R2.get_Value(LinearUnit);
 
 			var alfaD = (Math.Atan(profile.Alfa / 100) / degree);
 			tipCenterPoint = new Point3D(x, B / 2 - R2, z);
@@ -279,7 +279,7 @@ namespace SOLRITO.Graphic3D {
 			var degree = Math.PI / 180;
 
 			// Materialize properties
-			var R1 = (double)profile.R1.Get(LinearUnit);
+			var R1 = (double)profile.R1.get_Value(LinearUnit);
 
 			var alfaD = (Math.Atan(profile.Alfa / 100) / degree);
 
@@ -314,13 +314,13 @@ namespace SOLRITO.Graphic3D {
 		/// </summary>
 		void triangulateStack(int stack, SteelShearHeadUProfile profile, Point3DCollection vertices, Vector3DCollection normals, Int32Collection indices, PointCollection textures) {
 			// Materialize properties
-			var H = (double)profile.H.Get(LinearUnit);
-			var B = (double)profile.B.Get(LinearUnit);
-			var S = (double)profile.S.Get(LinearUnit);
-			var T = (double)profile.T.Get(LinearUnit);
-			var R1 = (double)profile.R1.Get(LinearUnit);
-			var R2 = (double)profile.R2.Get(LinearUnit);
-			var H1 = (double)profile.H1.Get(LinearUnit);
+			var H = (double)profile.H.get_Value(LinearUnit);
+			var B = (double)profile.B.get_Value(LinearUnit);
+			var S = (double)profile.S.get_Value(LinearUnit);
+			var T = (double)profile.T.get_Value(LinearUnit);
+			var R1 = (double)profile.R1.get_Value(LinearUnit);
+			var R2 = (double)profile.R2.get_Value(LinearUnit);
+			var H1 = (double)profile.H1.get_Value(LinearUnit);
 
 			var length = Length;
 			var degree = Math.PI / 180;

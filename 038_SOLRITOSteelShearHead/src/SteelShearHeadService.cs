@@ -13,7 +13,6 @@ using SellaVia.Common;
 using IService = SOLRITO.Contracts.IService;
 using SellaVia.Measurement;
 using SOLRITO.Contracts.Calculation;
-using SellaVia.Measurement.Helpers;
 
 namespace SOLRITO.SteelShearHead
 {

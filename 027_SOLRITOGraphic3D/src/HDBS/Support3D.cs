@@ -144,7 +144,7 @@ namespace SOLRITO.Graphic3D.HDBS
         protected Vector3D getBoxSize(IPositionHDBS position)
         {
             var T = position.Geometry.Support.T.get_Value(this.LinearUnit);
-            var L = Length.Create(30,Linear.cm).get_Value(this.LinearUnit);
+            var L = Linear.Create(30,Linear.cm).get_Value(this.LinearUnit);
             var B = position.Geometry.Slab.Beff.get_Value(this.LinearUnit);
             return new Vector3D(T, L, B);
         }

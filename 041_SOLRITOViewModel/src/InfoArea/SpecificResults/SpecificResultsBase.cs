@@ -7,7 +7,6 @@ using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using System.Text;
 using HDBAPI;
-using SellaVia.Measurement.Units.SurfaceNonLSI;
 using SOLRITO.Contracts;
 using SellaVia.Measurement;
 using SellaVia.Globalization;
