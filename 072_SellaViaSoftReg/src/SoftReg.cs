@@ -53,12 +53,4 @@ namespace SellaVia.SoftReg
         /// <summary>The registration answer stored for the program; this program never writes one.</summary>
         private string StoredAnswer => Setting.GetValue<string>("Registration", ProgramID, string.Empty) ?? string.Empty;
     }
-
-    /// <summary>Stand-in for the maker's registration server: there is none here, so every registration is refused.</summary>
-    internal static class RegistrationServer
-    {
-        public static bool Confirm(string programID, string answer) => false;
-
-        public static int RemainingDays(string programID, string answer) => 0;
-    }
 }
