@@ -222,7 +222,11 @@ ByVal lpFileSystemNameBuffer As String, ByVal nFileSystemNameSize As Integer) As
         If Len(Drive) < 2 Then Drive = Drive & ":"
         If Len(Drive) < 3 Then Drive = Drive & "\"
         MyDrive = Left$(Drive, 3)
-        GetVolumeInformation(MyDrive, VolName, Len(VolName), SerialNo, MaxLen, SysFlags, MySerial, Len(MySerial))
+        Try
+            GetVolumeInformation(MyDrive, VolName, Len(VolName), SerialNo, MaxLen, SysFlags, MySerial, Len(MySerial))
+        Catch ex As DllNotFoundException
+            ' Without kernel32 (Mono on Linux) the drive has no serial: SerialNo stays 0.
+        End Try
         ' The API writes a null-terminated name into the space-filled buffer. Everything from the
         ' first null on is cut off.
         If InStr(VolName, vbNullChar) > 0 Then VolName = Left(VolName, InStr(VolName, vbNullChar) - 1)

@@ -11,11 +11,10 @@ Public NotInheritable Class cXML_Serializer
     Private Shared _MessageBoxCaption As String = String.Format("Dalnono - {0} {1}", Application.ProductName, Application.ProductVersion)
 
     ''' <summary>
-    ''' Returns Nothing for an empty file name or for content that cannot be deserialised, and
-    ''' callers cast the result to T. A missing file throws from the FileStream constructor, outside
-    ''' the Try.
+    ''' Returns Nothing for an empty file name or for content that cannot be deserialised. A
+    ''' missing file throws from the FileStream constructor, outside the Try.
     ''' </summary>
-    Public Shared Function XMLDeSerialize(Of T)(ByVal FileName As String) As Object
+    Public Shared Function XMLDeSerialize(Of T)(ByVal FileName As String) As T
         If String.IsNullOrEmpty(FileName) Then Return Nothing
 
         Dim _Value As Object = Nothing
@@ -27,7 +26,7 @@ Public NotInheritable Class cXML_Serializer
         Finally
             myFileStream.Close()
         End Try
-        Return _Value
+        Return DirectCast(_Value, T)
     End Function
 
     Public Shared Sub XMLSerialize(ByVal Obj As Object, ByVal FileName As String)
