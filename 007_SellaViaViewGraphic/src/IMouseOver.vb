@@ -1,8 +1,10 @@
 Imports System.Windows.Forms
 
 Public Interface IMouseOver
+    Inherits IHightLighting
     Function MouseOver(ByVal e As MouseEventArgs) As Boolean
-    Sub SetHightLighting(ByVal g As System.Drawing.Graphics, ByVal hightLighting As Boolean)
+    Property allowMouseOver() As Boolean
+    Property ID() As String
     ''' <summary>
     ''' Tag is typed Object, so readers must cast it to the expected type.
     ''' </summary>

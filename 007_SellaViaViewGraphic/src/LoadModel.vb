@@ -94,7 +94,7 @@ Public Class LineloadBase3D
         plg.LineWidth = Me.mLineWidth
 
         'n = 2 + At less one line
-        Dim n As Integer = Math.Max(Math.Round(Math.Sqrt((endPoint.X - startPoint.X) ^ 2 +
+        Dim n As Integer = System.Math.Max(System.Math.Round(System.Math.Sqrt((endPoint.X - startPoint.X) ^ 2 +
                                               (endPoint.Y - startPoint.Y) ^ 2) / 0.2) - 1, 0)
         ' Hatch spacing is about 0.2 units, and the two end edges of the polygon count as
         ' lines. For example, a member 1.0 long gives Round(5) - 1 = 4 inner lines at
@@ -114,7 +114,7 @@ Public Class LineloadBase3D
         '般號距離
         Dim arrowL As Double = 0.15 * height
         '角度
-        Dim angle As Double = Math.Atan2((endPoint.Y - startPoint.Y), (endPoint.X - startPoint.X)) * 180 / Math.PI
+        Dim angle As Double = System.Math.Atan2((endPoint.Y - startPoint.Y), (endPoint.X - startPoint.X)) * 180 / System.Math.PI
         If ArrowHeadAtStart Then
             Dim ah As New ArrowHead
             Me.Add(ah)
@@ -146,8 +146,8 @@ Public Class LineloadBase3D
     ''' <remarks></remarks>
     Friend Overridable Overloads Sub SetValueMoment(m As Double, ByVal startPoint As PointF, ByVal endPoint As PointF,
                                   ByVal height As Double)
-        Dim lLength As Double = Math.Sqrt((endPoint.X - startPoint.X) ^ 2 + (endPoint.Y - startPoint.Y) ^ 2)
-        Dim aTheta As Double = Math.Atan2((endPoint.Y - startPoint.Y), (endPoint.X - startPoint.X)) * (180% / 3.14159265358979)
+        Dim lLength As Double = System.Math.Sqrt((endPoint.X - startPoint.X) ^ 2 + (endPoint.Y - startPoint.Y) ^ 2)
+        Dim aTheta As Double = System.Math.Atan2((endPoint.Y - startPoint.Y), (endPoint.X - startPoint.X)) * (180% / 3.14159265358979)
 
         Dim plg As New vp_Polygon
         Me.Add(plg)
@@ -158,12 +158,12 @@ Public Class LineloadBase3D
         plg.SetPoint(3, startPoint.X, startPoint.Y, height)
         plg.LineColor = Me.mLineColor
         plg.LineWidth = Me.mLineWidth
-        plg.DriveXYZ(plg.ItemAsVertex(0), 0, 0, aTheta)
+        plg.DriveXYZ(plg.Point(0), 0, 0, aTheta)
 
         'n = 2 + At less one line
         Dim arrowL As Double = 0.25 * height
 
-        Dim n As Integer = Math.Max(lLength / 0.2 - 1, 0)
+        Dim n As Integer = System.Math.Max(lLength / 0.2 - 1, 0)
         ' The Double-to-Integer conversion rounds to nearest, with halves to even. For
         ' example, lLength 1.0 gives n = 4 arrow pairs spaced x = 0.2 apart.
         Dim r As Single = 1 / (n + 1)
@@ -193,8 +193,8 @@ Public Class LineloadBase3D
                 ah1.Move(arrowL, 0)
             End If
 
-            ah.DriveXYZ(plg.ItemAsVertex(0), 0, 0, aTheta)
-            ah1.DriveXYZ(plg.ItemAsVertex(0), 0, 0, aTheta)
+            ah.DriveXYZ(plg.Point(0), 0, 0, aTheta)
+            ah1.DriveXYZ(plg.Point(0), 0, 0, aTheta)
         Next
         If Me.DXFLayer.Length > 0 Then
             For i As Integer = 0 To Me.List.Count - 1
@@ -226,7 +226,7 @@ Public Class LineLoad
             ' The symbol height is proportional to the load's magnitude, and the sign does not
             ' change it. For example, height 1, q = -5 and maxLoadValue 10 give 0.5. A zero
             ' maximum means no scaling, which avoids dividing by zero.
-            mHeight = height * Math.Abs(q / maxLoadValue)
+            mHeight = height * System.Math.Abs(q / maxLoadValue)
         End If
 
         ' For any other LoadType nothing but the label is drawn.
@@ -333,7 +333,7 @@ Public Class DistributedLoad
         If maxLoadValue = 0 Then
             mHeight = height
         Else
-            mHeight = height * Math.Abs(q / maxLoadValue)
+            mHeight = height * System.Math.Abs(q / maxLoadValue)
         End If
 
         ' This clears old children so a new outline replaces the previous one.
@@ -454,7 +454,7 @@ Public Class PointLoad3D
         If maxLoadValue = 0 Then
             mHeight = height
         Else
-            mHeight = height * Math.Abs(loadValue / maxLoadValue)
+            mHeight = height * System.Math.Abs(loadValue / maxLoadValue)
         End If
 
         '已有舊資料先清除

@@ -14,9 +14,9 @@ Public Class MeasureDistance
     Private _SnapRadius As Integer = 5
     ''' <summary>
     ''' The cursor is read from an embedded resource, and the resource name must match the manifest
-    ''' name exactly.
+    ''' name exactly. It is made on the first Start, so a picture drawn without a screen needs none.
     ''' </summary>
-    Private _MeasureCursor As Cursor = New Cursor(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("SellaVia.ViewGraphic.MeasureCursor.cur"))
+    Private _MeasureCursor As Cursor
     Private _BufferCursor As Cursor
     Private _PointType As EPointType = EPointType.EndPoint
     Public Event Started As IMeasureDistance.StartedEventHandler Implements IMeasureDistance.Started
@@ -64,6 +64,7 @@ Public Class MeasureDistance
             AddHandler _Parent.Viewport.Cover.KeyDown, AddressOf Cover_KeyDown
             Clear()
             _BufferCursor = _Parent.Viewport.Cover.Cursor
+            If _MeasureCursor Is Nothing Then _MeasureCursor = New Cursor(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("SellaVia.ViewGraphic.MeasureCursor.cur"))
             _Parent.Viewport.Cover.Cursor = _MeasureCursor
             OnStarted()
         End If
@@ -81,10 +82,10 @@ Public Class MeasureDistance
     Private Sub Cover_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' A right click aborts at any stage. The first pick needs the left button, but the second
         ' pick accepts any button except right.
-        If e.Button = Windows.Forms.MouseButtons.Right Then
+        If e.Button = System.Windows.Forms.MouseButtons.Right Then
             AbortMeasure()
         ElseIf StartPoint Is Nothing Then
-            If e.Button = Windows.Forms.MouseButtons.Left Then
+            If e.Button = System.Windows.Forms.MouseButtons.Left Then
                 _StartPoint = GetPoint(e)
             End If
         Else
@@ -144,7 +145,7 @@ Public Class MeasureDistance
     ''' children. Distances are compared in screen pixels (XDraw/YDraw). The strict "&lt;" means
     ''' that on a tie the first candidate found is kept.
     ''' </summary>
-    Private Sub SearchPoint(ByVal comp As Common.IComposite(Of vp_ViewBase))
+    Private Sub SearchPoint(ByVal comp As vp_ViewBase)
         If comp Is Nothing OrElse comp.List Is Nothing Then Return
         Dim dist As Double = 0
         For i As Integer = 0 To comp.List.Count - 1

@@ -186,7 +186,7 @@ Public NotInheritable Class vp_Arc
         If EndAngle < StartAngle Then StartAngle = StartAngle - 360
 
         With Viewport
-            DXFFormat.Obj.DXFARC(DXFLayer, Me.DXFColor, .LConv(mMPoint.X), .LConv(mMPoint.Y), .LConv(mMPoint.Y), .LConv(_Radius), StartAngle, EndAngle)
+            DXFFormat.Obj.DXFARC(DXFLayer, Me.DXFColor, .LConv(mMPoint.X), .LConv(mMPoint.Y), .LConv(mMPoint.Z), .LConv(_Radius), StartAngle, EndAngle)
         End With
 
 

@@ -60,7 +60,7 @@ Public Class vp_Arrow
         End If
 
         Me._DLText.SetValue(Me.Line(0).EndPoint.X, Me.Line(0).EndPoint.Y, sTextShow, Me.Viewport.Font)
-        Me._DLText.Angle = -Angle * Math.PI / 180.0
+        Me._DLText.Angle = -Angle * System.Math.PI / 180.0
 
         ' For a negative length the arrow is turned 180° about its start, shifted back by TL and
         ' then turned by Angle about its end point instead of its start. Each call reads Line(0)

@@ -324,10 +324,10 @@ Public Class vp_Dimensional_Line
         TextPunkt.Y = PTemp(13).Y
 
         procSet = Viewport.TextPortrayal
-        ' A per-object setting overrides the viewport default unless it is UseDefault. The
+        ' A per-object setting overrides the viewport default unless it is ViewPort. The
         ' CType converts by numeric value, so both enums must give the same members the same
         ' numbers.
-        If (mTextPortrayal <> eTextPortrayal.UseDefault) Then
+        If (mTextPortrayal <> eTextPortrayal.ViewPort) Then
             procSet = CType(mTextPortrayal, vp_Viewport.eTextPortrayal)
         End If
 
@@ -392,8 +392,8 @@ Public Class vp_Dimensional_Line
         Dim _TextSize As SizeF
         Dim isRotated As Boolean = False
 
-        _VPunktA = Viewport.TransformPoint(Linie(0).StartPoint)
-        _VPunktE = Viewport.TransformPoint(Linie(0).EndPoint)
+        Viewport.TransformPoint(Linie(0).StartPoint)
+        Viewport.TransformPoint(Linie(0).EndPoint)
 
         _TextSize = mDLText.MeasureString(objG)
         ' Auto-rotation applies only to centred text that is wider than tall and wider than
@@ -790,7 +790,7 @@ Public Class vp_DimensionalAngle
 
         Dim procSet As vp_Viewport.eTextPortrayal
         procSet = Viewport.TextPortrayal
-        If (mTextPortrayal <> eTextPortrayal.UseDefault) Then
+        If (mTextPortrayal <> eTextPortrayal.ViewPort) Then
             procSet = CType(mTextPortrayal, vp_Viewport.eTextPortrayal)
         End If
 
@@ -1102,7 +1102,7 @@ Public Class vp_ArcMoment
     End Sub
 
     ''' <summary>liefert oder setzt die zugeordneten Tag-Daten</summary>
-    Public Shadows Property Tag As Object
+    Public Shadows Property Tag As Object Implements IEditable.Tag
         Get
             Return MyBase.Tag
         End Get

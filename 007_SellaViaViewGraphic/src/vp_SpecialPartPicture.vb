@@ -660,7 +660,7 @@ Public Class vp_TrapezoidalLoad
             For i = 0 To anzHead
                 ' The right end uses the signed lenght, while xPos steps by the absolute
                 ' spacing.
-                yValue = HelpFunction.Interpolation(x0, ValueLeft, x0 + lenght, ValueRight, xPos)
+                yValue = SellaVia.Math.MathPlus.Interpolation(x0, ValueLeft, x0 + lenght, ValueRight, xPos)
                 ' The sign of the interpolated value flips the arrow head so that it opens
                 ' toward the load side. A sign of 0 flattens both head lines onto y0.
                 signY = System.Math.Sign(yValue)

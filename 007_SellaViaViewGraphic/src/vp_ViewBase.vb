@@ -617,7 +617,7 @@ Public Class vp_Text
     Private Sub OnFontSize(ByVal Sender As Object, ByVal deltaSize As Single)
         ' A delta near zero resets to the base size. Otherwise the change is applied only if the
         ' size stays above 0 and at most 72, e.g. 70 + 4 is ignored.
-        If Math.Abs(deltaSize) < 0.001 Then
+        If System.Math.Abs(deltaSize) < 0.001 Then
             Me._Font = New Font(Me._Font.Name, Me.Viewport.BaseFontSize, Me._Font.Style)
         ElseIf Me._Font.Size + deltaSize > 0 And Me._Font.Size + deltaSize <= 72 Then
             Me._Font = New Font(Me._Font.Name, Me._Font.Size + deltaSize, Me._Font.Style)

@@ -1200,33 +1200,33 @@ Public Class vp_Viewport
     Private _MouseOverList As New System.Collections.Generic.List(Of IMouseOver)
     Private _CurrentMouseOverObject As IMouseOver = Nothing
 
-    Public Sub Attach(ByVal observer As SellaVia.Common.IMouseOverObserver) Implements SellaVia.Common.IMouseOverHandler.Attach
+    Public Sub Attach(ByVal observer As IMouseOverObserver) Implements IMouseOverHandler.Attach
         AddHandler MouseOverChanged, AddressOf observer.MouseOverChanged
     End Sub
 
-    Public Sub Detach(ByVal observer As SellaVia.Common.IMouseOverObserver) Implements SellaVia.Common.IMouseOverHandler.Detach
+    Public Sub Detach(ByVal observer As IMouseOverObserver) Implements IMouseOverHandler.Detach
         RemoveHandler MouseOverChanged, AddressOf observer.MouseOverChanged
     End Sub
 
-    Public Event MouseOverChanged As SellaVia.Common.IMouseOverHandler.MouseOverChangedEventHandler Implements SellaVia.Common.IMouseOverHandler.MouseOverChanged
+    Public Event MouseOverChanged As IMouseOverHandler.MouseOverChangedEventHandler Implements IMouseOverHandler.MouseOverChanged
 
     ''' <summary>
     ''' Duplicates are ignored.
     ''' </summary>
-    Public Sub Add(ByVal mouseOver As SellaVia.Common.IMouseOver) Implements SellaVia.Common.IMouseOverHandler.Add
+    Public Sub Add(ByVal mouseOver As IMouseOver) Implements IMouseOverHandler.Add
         If Not _MouseOverList.Contains(mouseOver) Then
             _MouseOverList.Add(mouseOver)
         End If
     End Sub
 
-    Public Sub Remove(ByVal mouseOver As SellaVia.Common.IMouseOver) Implements SellaVia.Common.IMouseOverHandler.Remove
+    Public Sub Remove(ByVal mouseOver As IMouseOver) Implements IMouseOverHandler.Remove
         If _MouseOverList.Contains(mouseOver) Then
             _MouseOverList.Remove(mouseOver)
         End If
     End Sub
 
-    Private Sub OnMouseOverChanged(ByVal mouseOver As SellaVia.Common.IMouseOver)
-        RaiseEvent MouseOverChanged(Me, New SellaVia.Common.MouseOverEventArgs(mouseOver))
+    Private Sub OnMouseOverChanged(ByVal mouseOver As IMouseOver)
+        RaiseEvent MouseOverChanged(Me, New MouseOverEventArgs(mouseOver))
     End Sub
 #End Region
 
@@ -1243,42 +1243,42 @@ Public Class vp_Viewport
     ''' <summary>
     ''' Duplicates are ignored.
     ''' </summary>
-    Public Sub MouseClickAdd(ByVal mouseClick As SellaVia.Common.IMouseClick)
+    Public Sub MouseClickAdd(ByVal mouseClick As IMouseClick)
         If Not _MouseClickList.Contains(mouseClick) Then
             _MouseClickList.Add(mouseClick)
         End If
     End Sub
 
-    Private Sub IMouseClickHandler_Add(ByVal mouseClick As SellaVia.Common.IMouseClick) Implements SellaVia.Common.IMouseClickHandler.Add
+    Private Sub IMouseClickHandler_Add(ByVal mouseClick As IMouseClick) Implements IMouseClickHandler.Add
         MouseClickAdd(mouseClick)
     End Sub
 
-    Public Sub MouseClickAttach(ByVal observer As SellaVia.Common.IMouseClickObserver)
+    Public Sub MouseClickAttach(ByVal observer As IMouseClickObserver)
         AddHandler MouseClick, AddressOf observer.MouseClick
     End Sub
 
-    Private Sub IMouseClickHandler_Attach(ByVal observer As SellaVia.Common.IMouseClickObserver) Implements SellaVia.Common.IMouseClickHandler.Attach
+    Private Sub IMouseClickHandler_Attach(ByVal observer As IMouseClickObserver) Implements IMouseClickHandler.Attach
         MouseClickAttach(observer)
     End Sub
 
-    Public Sub MouseClickDetach(ByVal observer As SellaVia.Common.IMouseClickObserver)
+    Public Sub MouseClickDetach(ByVal observer As IMouseClickObserver)
         RemoveHandler MouseClick, AddressOf observer.MouseClick
     End Sub
 
-    Private Sub IMouseClickHandler_Detach(ByVal observer As SellaVia.Common.IMouseClickObserver) Implements SellaVia.Common.IMouseClickHandler.Detach
+    Private Sub IMouseClickHandler_Detach(ByVal observer As IMouseClickObserver) Implements IMouseClickHandler.Detach
         MouseClickDetach(observer)
     End Sub
 
-    Public Event MouseClick As SellaVia.Common.IMouseClickHandler.MouseClickEventHandler Implements SellaVia.Common.IMouseClickHandler.MouseClick
-    Public Event DoEdit As SellaVia.Common.IMouseClickHandler.DoEditEventHandler Implements SellaVia.Common.IMouseClickHandler.DoEdit
+    Public Event MouseClick As IMouseClickHandler.MouseClickEventHandler Implements IMouseClickHandler.MouseClick
+    Public Event DoEdit As IMouseClickHandler.DoEditEventHandler Implements IMouseClickHandler.DoEdit
 
-    Public Sub MouseClickRemove(ByVal mouseClick As SellaVia.Common.IMouseClick)
+    Public Sub MouseClickRemove(ByVal mouseClick As IMouseClick)
         If _MouseClickList.Contains(mouseClick) Then
             _MouseClickList.Remove(mouseClick)
         End If
     End Sub
 
-    Private Sub IMouseClickHandler_Remove(ByVal mouseClick As SellaVia.Common.IMouseClick) Implements SellaVia.Common.IMouseClickHandler.Remove
+    Private Sub IMouseClickHandler_Remove(ByVal mouseClick As IMouseClick) Implements IMouseClickHandler.Remove
         MouseClickRemove(mouseClick)
     End Sub
 
@@ -1305,41 +1305,41 @@ Public Class vp_Viewport
     ''' <summary>
     ''' Duplicates are ignored.
     ''' </summary>
-    Public Sub MouseDragAdd(ByVal dragable As SellaVia.Common.IDragable)
+    Public Sub MouseDragAdd(ByVal dragable As IDragable)
         If Not _MouseDragList.Contains(dragable) Then
             _MouseDragList.Add(dragable)
         End If
     End Sub
 
-    Private Sub IDragHandler_Add(ByVal dragable As SellaVia.Common.IDragable) Implements SellaVia.Common.IDragHandler.Add
+    Private Sub IDragHandler_Add(ByVal dragable As IDragable) Implements IDragHandler.Add
         MouseDragAdd(dragable)
     End Sub
 
-    Public Sub MouseDragAttach(ByVal dragable As SellaVia.Common.IDragable)
+    Public Sub MouseDragAttach(ByVal dragable As IDragable)
         AddHandler MouseDrag, AddressOf dragable.OnMouseMove
     End Sub
 
-    Private Sub IDragHandler_Attach(ByVal dragable As SellaVia.Common.IDragable) Implements SellaVia.Common.IDragHandler.Attach
+    Private Sub IDragHandler_Attach(ByVal dragable As IDragable) Implements IDragHandler.Attach
         MouseDragAttach(dragable)
     End Sub
 
-    Public Sub MouseDragDetach(ByVal dragable As SellaVia.Common.IDragable)
+    Public Sub MouseDragDetach(ByVal dragable As IDragable)
         RemoveHandler MouseDrag, AddressOf dragable.OnMouseMove
     End Sub
 
-    Private Sub IDragHandler_Detach(ByVal dragable As SellaVia.Common.IDragable) Implements SellaVia.Common.IDragHandler.Detach
+    Private Sub IDragHandler_Detach(ByVal dragable As IDragable) Implements IDragHandler.Detach
         MouseDragDetach(dragable)
     End Sub
 
-    Public Event MouseDrag As SellaVia.Common.IDragHandler.MouseDragEventHandler Implements SellaVia.Common.IDragHandler.MouseDrag
+    Public Event MouseDrag As IDragHandler.MouseDragEventHandler Implements IDragHandler.MouseDrag
 
-    Public Sub MouseDragRemove(ByVal dragable As SellaVia.Common.IDragable)
+    Public Sub MouseDragRemove(ByVal dragable As IDragable)
         If _MouseDragList.Contains(dragable) Then
             _MouseDragList.Remove(dragable)
         End If
     End Sub
 
-    Private Sub IDragHandler_Remove(ByVal dragable As SellaVia.Common.IDragable) Implements SellaVia.Common.IDragHandler.Remove
+    Private Sub IDragHandler_Remove(ByVal dragable As IDragable) Implements IDragHandler.Remove
         MouseDragRemove(dragable)
     End Sub
 

@@ -1,0 +1,73 @@
+Imports System.IO
+Imports SellaVia.ViewGraphic
+Imports Xunit
+
+Public Class ViewGraphicTests
+
+    Private Shared Function NewPicture(bitmap As Drawing.Bitmap) As vp_Picture
+        Dim viewport As New vp_Viewport
+        viewport.SetPictureControls(bitmap)
+        Return New vp_Picture(viewport) With {.BackColor = Drawing.Color.White}
+    End Function
+
+    <Fact>
+    Public Sub DrawingIsRenderedToTheBitmap()
+        Dim bitmap As New Drawing.Bitmap(200, 100)
+        Dim picture As vp_Picture = NewPicture(bitmap)
+        Dim rectangle As New vp_RectangleP(picture.Viewport)
+        picture.Add(rectangle)
+        rectangle.SetValue(0, 0, 10, 5)
+        rectangle.FillColor = Drawing.Color.Red
+
+        picture.Viewport.SetMargin(10, 10)
+        picture.Reset()
+        picture.Viewport.Size(0, 0, 200, 100, True)
+
+        Dim bitmapFile As String = Path.Combine(Path.GetTempPath(), "viewgraphic.png")
+        bitmap.Save(bitmapFile, Drawing.Imaging.ImageFormat.Png)
+        Using readBack As New Drawing.Bitmap(bitmapFile)
+            Assert.Equal(Drawing.Color.Red.ToArgb, readBack.GetPixel(100, 50).ToArgb)
+            Assert.Equal(Drawing.Color.White.ToArgb, readBack.GetPixel(3, 3).ToArgb)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DXFExportWritesTablesBeforeEntitiesAndTheArcAtItsHeight()
+        Dim picture As vp_Picture = NewPicture(New Drawing.Bitmap(10, 10))
+        Dim line As New vp_Line(picture.Viewport)
+        picture.Add(line)
+        line.SetValue(0, 0, 10, 5)
+        Dim arc As New vp_Arc(picture.Viewport)
+        picture.Add(arc)
+        arc.SetValue(1, 2, 3, 4, 0, 90)
+        picture.Reset()
+
+        Dim dxfFile As String = Path.GetTempFileName()
+        picture.DXF(dxfFile)
+        Dim lines As List(Of String) = File.ReadAllLines(dxfFile).Select(Function(l) l.Trim).ToList
+        File.Delete(dxfFile)
+
+        Assert.True(lines.IndexOf("TABLES") < lines.IndexOf("ENTITIES"))
+        Assert.Contains(picture.Viewport.DXFLayer, lines.Skip(lines.IndexOf("LAYER")))
+        Assert.Equal({"10", "0.0", "20", "0.0", "30", "0.0", "11", "10.0", "21", "5.0"}, lines.Skip(lines.IndexOf("LINE") + 5).Take(10))
+        ' Centre x, y and height z, radius, start and end angle.
+        Assert.Equal({"10", "1.0", "20", "2.0", "30", "3.0", "40", "4.0", "50", "0.0", "51", "90.0"}, lines.Skip(lines.IndexOf("ARC") + 5).Take(12))
+        Assert.Equal("EOF", lines.Last)
+    End Sub
+
+    <Fact>
+    Public Sub ArcExtentsTakeTheQuadrantPointsOnTheArcOnly()
+        Dim picture As vp_Picture = NewPicture(New Drawing.Bitmap(10, 10))
+        Dim arc As New vp_Arc(picture.Viewport)
+        picture.Add(arc)
+        arc.SetValue(0, 0, 0, 2, 10, 260)
+        picture.Reset()
+
+        ' 90 and 180 degrees lie on the arc, 0 and 270 do not.
+        Assert.Equal(2, picture.Viewport.Max.Y, 3)
+        Assert.Equal(-2, picture.Viewport.Min.X, 3)
+        Assert.Equal(2 * System.Math.Cos(System.Math.PI / 18), picture.Viewport.Max.X, 3)
+        Assert.Equal(-2 * System.Math.Sin(System.Math.PI * 80 / 180), picture.Viewport.Min.Y, 3)
+    End Sub
+
+End Class
