@@ -236,7 +236,7 @@ Public Class InnerPerimeterResultEC2
         End Get
     End Property
 
-    Public ReadOnly Property PerimeterType As PerimeterType Implements IPerimeterResultBase(Of PerimeterType).PerimeterType
+    Public ReadOnly Property PerimeterType As PerimeterType Implements IInnerPerimeterResultEC2(Of PerimeterType).PerimeterType
         Get
             Return m_perimeterType
         End Get

@@ -187,7 +187,7 @@ Public Class ETACalculationResult
     End Sub
 
     Private m_HDBArt As HDBArt
-    ReadOnly Property HDBArt As HDBArt Implements ICalculationDefaultTypeResult.HDBArt
+    ReadOnly Property HDBArt As HDBArt Implements IETAResult(Of PerimeterType, QdynBasis).HDBArt
         Get
             Return m_HDBArt
         End Get
@@ -467,20 +467,20 @@ Public Class ETACalculationResult
     End Property
 
     Private m_IsDynamicsCalculated As Boolean
-    ReadOnly Property IsDynamicsCalculated As Boolean Implements ICalculationDefaultTypeResult.IsDynamicsCalculated
+    ReadOnly Property IsDynamicsCalculated As Boolean Implements IETAResult(Of PerimeterType, QdynBasis).IsDynamicsCalculated
         Get
             Return m_IsDynamicsCalculated
         End Get
     End Property
     Private m_DecisiveReinforcement As EDecisiveCalculation
-    ReadOnly Property DecisiveReinforcement As EDecisiveCalculation Implements ICalculationDefaultTypeResult.DecisiveReinforcement
+    ReadOnly Property DecisiveReinforcement As EDecisiveCalculation Implements IETAResult(Of PerimeterType, QdynBasis).DecisiveReinforcement
         Get
             Return m_DecisiveReinforcement
         End Get
     End Property
 
     Private m_MinRho_NA9_3_1_1 As Double
-    ReadOnly Property MinRho_NA9_3_1_1 As Double Implements ICalculationDefaultTypeResult.MinRho_NA9_3_1_1
+    ReadOnly Property MinRho_NA9_3_1_1 As Double Implements IETAResult(Of PerimeterType, QdynBasis).MinRho_NA9_3_1_1
         Get
             Return m_MinRho_NA9_3_1_1
         End Get

@@ -60,7 +60,7 @@ Public Class ETADCalculationResult
     ''' <summary>
     ''' Error ID of the calculation
     ''' </summary>
-    Public ReadOnly Property ErrorID As Integer Implements IResultsBase.ErrorID
+    Public ReadOnly Property ErrorID As Integer Implements ICalculationErrorResult.ErrorID
         Get
             Return m_ErrorID
         End Get

@@ -57,15 +57,15 @@ Public Class HDBDIN10451BondProofCalculationResult
         m_vEde = kernel.vede.Clone
         m_vRdMax = kernel.vrd_max.Clone
         m_vRdC = kernel.vRd_c.Clone
-        m_vRdSySOLRITO = kernel.vRd_sy_SOLRITO.Clone
+        m_vRdSySOLRITO = kernel.vRd_sy_HDB.Clone
         m_vRdSyMT = kernel.vRd_sy_MT.Clone
         m_vRdSyZT1m = kernel.vRd_sy_ZT_1m.Clone
         m_reqVRdSyZT = kernel.req_vRd_sy_ZT.Clone
         m_reqDistanceZT = kernel.req_Distance_ZT.Clone
-        m_reqExtraVRdSySOLRITO = kernel.req_ExtravRd_sy_SOLRITO.Clone
+        m_reqExtraVRdSySOLRITO = kernel.req_ExtravRd_sy_HDB.Clone
         ' Integer is a value type, so plain assignment is enough here.
-        m_reqExtraSOLRITOAnchorCount = kernel.req_ExtraSOLRITOAnchorCount
-        m_reqSOLRITODiameter = kernel.req_SOLRITODiameter.Clone
+        m_reqExtraSOLRITOAnchorCount = kernel.req_ExtraHDBAnchorCount
+        m_reqSOLRITODiameter = kernel.req_HDBDiameter.Clone
     End Sub
 
 #Region "Properties"
@@ -98,19 +98,19 @@ Public Class HDBDIN10451BondProofCalculationResult
         End Get
     End Property
 
-    Public ReadOnly Property req_ExtraSOLRITOAnchorCount As Integer Implements IBondProofValues.req_ExtraSOLRITOAnchorCount
+    Public ReadOnly Property req_ExtraHDBAnchorCount As Integer Implements IBondProofValues.req_ExtraHDBAnchorCount
         Get
             Return m_reqExtraSOLRITOAnchorCount
         End Get
     End Property
 
-    Public ReadOnly Property req_ExtravRd_sy_SOLRITO As Distributedload Implements IBondProofValues.req_ExtravRd_sy_SOLRITO
+    Public ReadOnly Property req_ExtravRd_sy_HDB As Distributedload Implements IBondProofValues.req_ExtravRd_sy_HDB
         Get
             Return m_reqExtraVRdSySOLRITO
         End Get
     End Property
 
-    Public ReadOnly Property req_SOLRITODiameter As Linear Implements IBondProofValues.req_SOLRITODiameter
+    Public ReadOnly Property req_HDBDiameter As Linear Implements IBondProofValues.req_HDBDiameter
         Get
             Return m_reqSOLRITODiameter
         End Get
@@ -170,7 +170,7 @@ Public Class HDBDIN10451BondProofCalculationResult
         End Get
     End Property
 
-    Public ReadOnly Property vRd_sy_SOLRITO As Distributedload Implements IBondProofValues.vRd_sy_SOLRITO
+    Public ReadOnly Property vRd_sy_HDB As Distributedload Implements IBondProofValues.vRd_sy_HDB
         Get
             Return m_vRdSySOLRITO
         End Get

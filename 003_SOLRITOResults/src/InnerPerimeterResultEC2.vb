@@ -71,7 +71,7 @@ Imports SellaVia.Measurement
 	''' <summary>
 	''' Assigned only in the constructor.
 	''' </summary>
-	Public ReadOnly Property PerimeterType As PerimeterType Implements IPerimeterResultBase(Of PerimeterType).PerimeterType
+	Public ReadOnly Property PerimeterType As PerimeterType Implements IInnerPerimeterResultEC2(Of PerimeterType).PerimeterType
 
 	Public ReadOnly Property aCrit As Double Implements IInnerPerimeterResultBase.ACrit
 		Get

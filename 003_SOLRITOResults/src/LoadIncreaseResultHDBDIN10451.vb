@@ -68,37 +68,37 @@ Imports SellaVia.Measurement
     ''' Each call converts to the unit active at that moment, so results follow unit changes
     ''' without rebuilding the object.
     ''' </summary>
-    Public ReadOnly Property C As Double Implements ILoadIncreaseResults.C
+    Public ReadOnly Property C As Double Implements IHDBDIN10451LoadIncreaseResults.C
         Get
             Return m_c.Value(MeasurementService.MainLinearUnit)
         End Get
     End Property
 
-    Public ReadOnly Property Cx As Double Implements ILoadIncreaseResults.Cx
+    Public ReadOnly Property Cx As Double Implements IHDBDIN10451LoadIncreaseResults.Cx
         Get
             Return m_cx.Value(MeasurementService.MainLinearUnit)
         End Get
     End Property
 
-    Public ReadOnly Property Cy As Double Implements ILoadIncreaseResults.Cy
+    Public ReadOnly Property Cy As Double Implements IHDBDIN10451LoadIncreaseResults.Cy
         Get
             Return m_cy.Value(MeasurementService.MainLinearUnit)
         End Get
     End Property
 
-    Public ReadOnly Property E As Double Implements ILoadIncreaseResults.E
+    Public ReadOnly Property E As Double Implements IHDBDIN10451LoadIncreaseResults.E
         Get
             Return m_e.Value(MeasurementService.MainLinearUnit)
         End Get
     End Property
 
-    Public ReadOnly Property M As Double Implements ILoadIncreaseResults.M
+    Public ReadOnly Property M As Double Implements IHDBDIN10451LoadIncreaseResults.M
         Get
             Return m_m.Value(MeasurementService.PointmomentUnit)
         End Get
     End Property
 
-    Public ReadOnly Property V As Double Implements ILoadIncreaseResults.V
+    Public ReadOnly Property V As Double Implements IHDBDIN10451LoadIncreaseResults.V
         Get
             Return m_v.Value(MeasurementService.PointloadUnit)
         End Get

@@ -84,7 +84,7 @@ Imports SellaVia.Measurement
 		End Get
 	End Property
 
-	Public ReadOnly Property PerimeterType As PerimeterType Implements IPerimeterResultBase(Of PerimeterType).PerimeterType
+	Public ReadOnly Property PerimeterType As PerimeterType Implements IOuterPerimeterResultEC2(Of PerimeterType).PerimeterType
 		Get
 			Return Me.m_perimeterType
 		End Get

@@ -97,7 +97,7 @@ Public NotInheritable Class OuterPerimeterResultHDBDIN10451
 
 #Region "Implementation of IOuterPerimeterResult"
 
-    Public ReadOnly Property PerimeterType As EnumDictionary.PerimeterType Implements Calculation.Perimeter.IPerimeterResult(Of EnumDictionary.PerimeterType).PerimeterType
+    Public ReadOnly Property PerimeterType As EnumDictionary.PerimeterType Implements Calculation.Perimeter.IOuterPerimeterResultHDBDIN10451(Of EnumDictionary.PerimeterType).PerimeterType
         Get
             Return m_perimeterType
         End Get

@@ -43,7 +43,7 @@ Public NotInheritable Class OuterPerimeterResultSWE
 
     End Sub
 
-    Public ReadOnly Property LsAvailable As Double Implements IPerimeterResultBase(Of PerimeterType).LsAvailable
+    Public ReadOnly Property LsAvailable As Double Implements IOuterPerimeterResultSWE(Of PerimeterType).LsAvailable
         Get
             Return m_lsAvailable.Value(MainLinearUnit)
         End Get
@@ -54,7 +54,7 @@ Public NotInheritable Class OuterPerimeterResultSWE
         End Get
     End Property
 
-    Public ReadOnly Property UAvailable As Double Implements IPerimeterResultBase(Of PerimeterType).UAvailable
+    Public ReadOnly Property UAvailable As Double Implements IOuterPerimeterResultSWE(Of PerimeterType).UAvailable
         Get
             Return m_uAvailable.Value(MainLinearUnit)
         End Get
@@ -66,7 +66,7 @@ Public NotInheritable Class OuterPerimeterResultSWE
         End Get
     End Property
 
-    Public ReadOnly Property PerimeterType As PerimeterType Implements IPerimeterResultBase(Of PerimeterType).PerimeterType
+    Public ReadOnly Property PerimeterType As PerimeterType Implements IOuterPerimeterResultSWE(Of PerimeterType).PerimeterType
         Get
             Return m_perimeterType
         End Get

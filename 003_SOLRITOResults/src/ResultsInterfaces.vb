@@ -240,7 +240,7 @@ Public Class DIN10451CalculationResult
     ''' <summary>
     ''' Gets if current calculated result is din 10529.
     ''' </summary>
-    Public ReadOnly Property IsDIN10529 As Boolean Implements Contracts.Calculation.ILoadCapacityResult.IsDIN10529
+    Public ReadOnly Property IsDIN10529 As Boolean Implements Contracts.Calculation.IDIN10451Result(Of Contracts.EnumDictionary.PerimeterType).IsDIN10529
         Get
             Return m_isDIN10529
         End Get

@@ -183,7 +183,7 @@ Public Class SIA2622013CalculationResult
         m_rsY = Linear.Create(kernel.RsY, Linear.mm)
         m_asErf = Surface.Create(kernel.AsErf, Surface.mm2)
         m_fsd = Distributedload.Create(kernel.Fsd, Distributedload.N_mm2)
-        m_fsdHdb = Distributedload.Create(kernel.FsdHdb, Distributedload.N_mm2)
+        m_fsdHdb = Distributedload.Create(kernel.FsdSolrito, Distributedload.N_mm2)
         m_l = kernel.L
         m_lu = kernel.Lu
 
@@ -293,7 +293,7 @@ Public Class SIA2622013CalculationResult
         End Get
     End Property
 
-    Public ReadOnly Property WidthSteelShearHead As Boolean Implements ISIA2622013Result(Of PerimeterType).WidthSteelShearHead
+    Public ReadOnly Property WidthSteelShearHead As Boolean Implements ISIA2622013Result(Of PerimeterType).WidthSteelShearHead, ISteelShearHeadResults.WithSteelShearHead
         Get
             Return m_widthSteelShearHead
         End Get
@@ -377,7 +377,7 @@ Public Class SIA2622013CalculationResult
         End Get
     End Property
 
-    Public ReadOnly Property FsdHdb As Double Implements ISIA2622013Result(Of PerimeterType).FsdHdb
+    Public ReadOnly Property FsdHdb As Double Implements ISIA2622013Result(Of PerimeterType).FsdSolrito
         Get
             Return m_fsdHdb.Value(Distributedload.N_mm2)
         End Get

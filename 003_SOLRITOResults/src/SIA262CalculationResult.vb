@@ -363,7 +363,7 @@ Public Class SIA262CalculationResult
     End Property
 
     Public ReadOnly Property WidthSteelShearHead As Boolean _
-    Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, InnerPerimeterResultSIA262, OuterPerimeterResultSIA262).WidthSteelShearHead
+    Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, InnerPerimeterResultSIA262, OuterPerimeterResultSIA262).WidthSteelShearHead, ISteelShearHeadResults.WithSteelShearHead
         Get
             Return m_widthSteelShearHead
         End Get

@@ -78,7 +78,7 @@ Public Class RequestManagerBase
             Case YesNoRequest.Yes
                 ' The input option is set before the provider is read, so the cast below is
                 ' made after the switch to rho input.
-                Position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.RhoInput
+                Position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
                 Dim rhoXY As rhoSimple = TryCast(Position.Geometry.Slab.RhoProvider, rhoSimple)
                 ' The same ratio is used for both directions.
                 rhoXY.Rho = min_roh_M
@@ -90,7 +90,7 @@ Public Class RequestManagerBase
         Dim erfRoh = request.Params("erf_roh")
         Select Case request.Answer
             Case YesNoRequest.Yes
-                Position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.RhoInput
+                Position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
                 Dim rhoXY As rhoSimple = TryCast(Position.Geometry.Slab.RhoProvider, rhoSimple)
                 rhoXY.Rho = erfRoh
                 rhoXY.RhoY = erfRoh
@@ -144,7 +144,7 @@ Public Class RequestManagerBase
     ''' </summary>
     Protected Overridable Sub SetRhoXY(ByVal requestOption As IRequestOption)
         Dim min_rho_M = requestOption.Params("min_rho_M")
-        Position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.RhoInput
+        Position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
         Dim rhoXY As rhoSimple = TryCast(Position.Geometry.Slab.RhoProvider, rhoSimple)
         rhoXY.Rho = min_rho_M
         rhoXY.RhoY = min_rho_M

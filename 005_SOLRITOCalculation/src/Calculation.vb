@@ -70,7 +70,7 @@ Public Class Calculation
 
                         End If
                     Case Else
-                        If hDBPosition.Arrangement.Art = EnumDictionary.HDBArt.HDBZ Then
+                        If hDBPosition.Arrangement.Art = Contracts.EnumDictionary.HDBArt.HDBZ Then
                             'detach HDB and attach HDBZ
                             If Me.m_calculationStrategyProvider IsNot Me.m_calculationStrategyProviderHDBZ Then
 
@@ -331,7 +331,7 @@ Public Class Calculation
             ' and not while data is being written back. Any answer other than Ok stops the run
             ' before Started.
             If (hDBPosition IsNot Nothing And Not Me.ViewController.IsDataWritingBack) AndAlso Not hDBPosition.IsHDBS AndAlso
-               ((hDBPosition.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Compound Or hDBPosition.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.upstand) And
+               ((hDBPosition.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.Compound Or hDBPosition.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.upstand) And
                hDBPosition.Geometry.OpeningsList.Count > 0) Then
 
                 Dim okCancelParameterRequest As ParameterRequest(Of OkCancelRequest) = New ParameterRequest(Of OkCancelRequest)("OpeningAndSigma0", OkCancelRequest.Ok)

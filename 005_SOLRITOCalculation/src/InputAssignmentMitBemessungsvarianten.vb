@@ -234,7 +234,7 @@ Partial Public Class InputAssignment
         ' One Sigma0 input serves two purposes. For foundation slabs it is the soil pressure with
         ' no live load, and for all other slabs it becomes the live load with zero soil pressure.
         Select Case m_Position.Geometry.Slab.SlabType
-            Case SlabTyp.Fundamentplatte, SlabTyp.Einzelfundament
+            Case SlabTyp.Fundamentplatte, SlabTyp.SingleFoundation
                 SlabParameters.bodenpressung = m_Position.Loads.StaticLoad.Sigma0(Distributedload.N_mm2)
                 SlabParameters.LiveLoad = 0
             Case Else
@@ -338,13 +338,13 @@ Partial Public Class InputAssignment
                     ' load split from SetValues is not redone on this path.
                     Dim dCmeth As DesignCodeMethodBase = GetDesignCodeMethodBase()
                     Select Case (m_Position.Geometry.Slab.SlabType)
-                        Case Contracts.EnumDictionary.SlabTyp.Bodenplatte
+                        Case Contracts.EnumDictionary.SlabTyp.BottomPlate
                             dCmeth.SlabTyp = eSlabTyp.Bodenplatte
                         Case Contracts.EnumDictionary.SlabTyp.Hochbau
                             dCmeth.SlabTyp = eSlabTyp.Hochbau
                         Case Contracts.EnumDictionary.SlabTyp.Fundamentplatte
                             dCmeth.SlabTyp = eSlabTyp.Fundamentplatte
-                        Case Contracts.EnumDictionary.SlabTyp.Einzelfundament
+                        Case Contracts.EnumDictionary.SlabTyp.SingleFoundation
                             dCmeth.SlabTyp = eSlabTyp.Einzelfundament
                     End Select
             End Select
@@ -421,13 +421,13 @@ Partial Public Class InputAssignment
 
 
             Select Case m_Position.Geometry.Slab.SlabType
-                Case Contracts.EnumDictionary.SlabTyp.Bodenplatte
+                Case Contracts.EnumDictionary.SlabTyp.BottomPlate
                     .SlabTyp = eSlabTyp.Bodenplatte
                 Case Contracts.EnumDictionary.SlabTyp.Hochbau
                     .SlabTyp = eSlabTyp.Hochbau
                 Case Contracts.EnumDictionary.SlabTyp.Fundamentplatte
                     .SlabTyp = eSlabTyp.Fundamentplatte
-                Case Contracts.EnumDictionary.SlabTyp.Einzelfundament
+                Case Contracts.EnumDictionary.SlabTyp.SingleFoundation
                     .SlabTyp = eSlabTyp.Einzelfundament
             End Select
 
@@ -739,7 +739,7 @@ Partial Public Class InputAssignment
             SlabParameters.mue_y = m_Position.Geometry.Slab.RhoProvider.GetRohY()
             ' Single foundations take their own plan dimensions. All other slab types use the slab
             ' spans.
-            If m_Position.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.Einzelfundament Then
+            If m_Position.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.SingleFoundation Then
                 .lx = m_Position.Geometry.Slab.SingleFoundationLX(Linear.mm)
                 .ly = m_Position.Geometry.Slab.SingleFoundationLY(Linear.mm)
 
@@ -861,7 +861,7 @@ Partial Public Class InputAssignment
                 .IsReinforcementInsteadSecuring = _matOption.TotalCollapseOption.IsReinforcementInsteadSecuring
             End If
 
-            If m_Position.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.Einzelfundament Then
+            If m_Position.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.SingleFoundation Then
                 .lx_SingleFundation = m_Position.Geometry.Slab.SingleFoundationLX(Linear.mm)
                 .ly_SingleFundation = m_Position.Geometry.Slab.SingleFoundationLY(Linear.mm)
             End If
@@ -897,7 +897,7 @@ Partial Public Class InputAssignment
 
         Dim _calc As ETACalculation = DirectCast(GetDesignCodeMethodBase(), ETACalculation)
         _calc.DesignCode = m_Position.Common.DesignCode
-        If m_Position.Geometry.Slab.SlabType = SlabTyp.Einzelfundament Then
+        If m_Position.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then
             _calc.lx = m_Position.Geometry.Slab.SingleFoundationLX(Linear.mm)
             _calc.ly = m_Position.Geometry.Slab.SingleFoundationLY(Linear.mm)
         End If
@@ -953,9 +953,9 @@ Partial Public Class InputAssignment
 
         ' A switch to a steel shear head is only offered when the element is not already Art09,
         ' the unit case is 1, 5 or 10, and the design code lists Art09.
-        If Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.Art09 And (m_Position.Common.UnitCase = 1 Or m_Position.Common.UnitCase = 5 Or m_Position.Common.UnitCase = 10) Then
+        If Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.Art9 And (m_Position.Common.UnitCase = 1 Or m_Position.Common.UnitCase = 5 Or m_Position.Common.UnitCase = 10) Then
 
-            If Not DesignCode Is Nothing AndAlso DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.Art09) Then
+            If Not DesignCode Is Nothing AndAlso DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.Art9) Then
                 _calc.IsItPossibleToSwitchToSteelShearHead = True
             Else
                 _calc.IsItPossibleToSwitchToSteelShearHead = False
@@ -966,10 +966,10 @@ Partial Public Class InputAssignment
 
         ' A switch to HDBZ needs Art07 in the design code, an element other than Art09 and a
         ' foundation slab type. If no design code is available, both switches are false.
-        If Not DesignCode Is Nothing AndAlso (DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.Art07) _
-            And Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.Art09 _
+        If Not DesignCode Is Nothing AndAlso (DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.Art7) _
+            And Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.Art9 _
             And (m_Position.Geometry.Slab.SlabType = SlabTyp.Fundamentplatte _
-                     Or m_Position.Geometry.Slab.SlabType = SlabTyp.Einzelfundament)) Then
+                     Or m_Position.Geometry.Slab.SlabType = SlabTyp.SingleFoundation)) Then
 
             _calc.IsItPossibleToSwitchToHDBZ = True
         Else

@@ -544,7 +544,7 @@ Public Class LoadIncreaseEC2
             Case "IModel"
                 ' position and the design code are refreshed before Calculation because it reads
                 ' both.
-                position = DirectCast(viewController.Model, SOLRITOPosition)
+                position = DirectCast(viewController.Model, HDBPosition)
                 _designCodeCalculation = GetDesignCodeCalculation()
                 Calculation()
 

@@ -223,7 +223,7 @@ Imports SOLRITO.Project
 
             ' Here u1, xs, ys and W1 all come from the perimeter model built at distance ad;
             ' UnitCase only selects k.
-            Dim perimeter As IPerimeter = PerimeterFactory.CreatePerimeter(_designCodeCalculation.PerimeterModel, ad, False)
+            Dim perimeter As SOLRITO.Perimeter.Contracs.IPerimeter = PerimeterFactory.CreatePerimeter(_designCodeCalculation.PerimeterModel, ad, False)
             Dim ShearDistribution As IPlasticShearStessDistributionValues = PerimeterFactory.CreatePlasticShearStessDistributionValues(perimeter)
             Select Case position.Common.UnitCase
                 Case 1

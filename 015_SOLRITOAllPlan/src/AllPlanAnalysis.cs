@@ -998,11 +998,11 @@ namespace SOLRITO.AllPlan
             // version then comes from this assembly.
             if (Assembly.GetEntryAssembly() != null)
             {
-                outXml.Append("<Version SOLRITO='" + Assembly.GetEntryAssembly().GetName().Version.ToString() + "'/>");
+                outXml.Append("<Version HDB='" + Assembly.GetEntryAssembly().GetName().Version.ToString() + "'/>");
             }
             else
             {
-                outXml.Append("<Version SOLRITO='" + Assembly.GetExecutingAssembly().GetName().Version.ToString() + "'/>");
+                outXml.Append("<Version HDB='" + Assembly.GetExecutingAssembly().GetName().Version.ToString() + "'/>");
             }
 
             outXml.Append("<Project>");

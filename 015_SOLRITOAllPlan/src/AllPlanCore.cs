@@ -49,10 +49,10 @@ namespace SOLRITO.AllPlan
             {
                 // Falls back to the fixed number below when there is no entry assembly, as in some
                 // hosted or test processes.
-                return "<Version SOLRITO=\"" + System.Reflection.Assembly.GetEntryAssembly().GetName().Version.ToString() + "\"/>";
+                return "<Version HDB=\"" + System.Reflection.Assembly.GetEntryAssembly().GetName().Version.ToString() + "\"/>";
             }
 
-            return "<Version SOLRITO=\"10.20.0.0\"/>";
+            return "<Version HDB=\"10.20.0.0\"/>";
         }
         private string GetOutXmlFromLastData(string lastdata)
         {
@@ -67,17 +67,17 @@ namespace SOLRITO.AllPlan
                     XmlNode versionXml = header.SelectSingleNode("Version");
                     if (versionXml != null)
                     {
-                        Match v1 = Regex.Match(versionXml.Attributes["SOLRITO"].Value, @"(?<Major>\d{1,})\.(?<Minor>\d{1,})\.(?<Revision>\d{1,})\.(?<Build>\d{1,})");
+                        Match v1 = Regex.Match(versionXml.Attributes["HDB"]?.Value ?? string.Empty, @"(?<Major>\d{1,})\.(?<Minor>\d{1,})\.(?<Revision>\d{1,})\.(?<Build>\d{1,})");
                         isThereVersion = v1.Success;
                     }
                 }
                 if (!isThereVersion)
                 {
-                    SolritoFileXmlConverter SolritoFFormxml = new SolritoFileXmlConverter();
+                    HdbFileXmlConverter SolritoFFormxml = new HdbFileXmlConverter();
                     SolritoFFormxml.LoadXml(lastdata);
 
                     // Replaces the converter's Version element, whose attribute is named value,
-                    // with one carrying the SOLRITO attribute, so a later load finds the header
+                    // with one carrying the HDB attribute, so a later load finds the header
                     // in the current form.
                     lastdata = Regex.Replace(SolritoFFormxml.OuterXml, @"<HEADER><Version value=""[0-9a-zA-Z.?]*"" */>", "<HEADER>" + Version());
                 }

@@ -116,7 +116,7 @@ namespace SOLRITO.AllPlan
 
 			// Top rails are flipped half a turn about X, so the placement is lowered by the anchor
 			// height to keep the anchor inside the slab.
-			if ( _site.ToString() == EElementPlacing.Top.ToString() ) {
+			if ( _site.ToString() == EElementPlacing.UP.ToString() ) {
 
 
 

@@ -10,10 +10,10 @@ Public Class Anchor
 	Private _dk As Integer = 0
 	Private _ha As Integer = 0
 	Private _Distance As Double = 0
-	Private _type As EnumDictionary.SOLRITOArt
+	Private _type As EnumDictionary.HDBArt
 	Private _hk As Integer = 0
 
-	Public ReadOnly Property Type As EnumDictionary.SOLRITOArt Implements IAnchor.Type
+	Public ReadOnly Property Type As EnumDictionary.HDBArt Implements IAnchor.Type
 		Get
 			Return _type
 		End Get
@@ -68,13 +68,13 @@ Public Class Anchor
 
 	End Sub
 
-	Public Sub New(da As Integer, ha As Integer, distance As Double, type As EnumDictionary.SOLRITOArt)
+	Public Sub New(da As Integer, ha As Integer, distance As Double, type As EnumDictionary.HDBArt)
 		' The head diameter defaults to three times the shaft diameter, e.g. da 12 gives dk
 		' 36.
 		Me.New(da, 3 * da, ha, distance, type)
 	End Sub
 
-	Public Sub New(da As Integer, dk As Integer, ha As Integer, distance As Double, type As EnumDictionary.SOLRITOArt)
+	Public Sub New(da As Integer, dk As Integer, ha As Integer, distance As Double, type As EnumDictionary.HDBArt)
 		_da = da
 		_dk = dk
 		_ha = ha

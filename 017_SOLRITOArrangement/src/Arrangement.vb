@@ -18,7 +18,7 @@ Public Class Arrangement
 
     Private _StudRailList As IRailList = Nothing
     Private _ViewController As IViewController = Nothing
-    Private _Position As SOLRITOPosition = Nothing
+    Private _Position As HDBPosition = Nothing
 #End Region
 
 #End Region
@@ -40,20 +40,20 @@ Public Class Arrangement
     ''' then moves each to its insert point and angle. Results.StudrailType must name a
     ''' SOLRITOArt member, or Enum.Parse throws.
     ''' </summary>
-    Private Function CreateSOLRITO(Results As ICalculationResultsSOLRITO) As Boolean
+    Private Function CreateSOLRITO(Results As ICalculationResultsHDB) As Boolean
 
         If (Results.StudrailPositions Is Nothing OrElse Results.StudrailPositions.PositionList Is Nothing OrElse Results.StudrailPositions.PositionList.Count = 0) Then Return False
 
-        Dim SOLRITOArt As EnumDictionary.SOLRITOArt = CType([Enum].Parse(GetType(EnumDictionary.SOLRITOArt), Results.StudrailType), EnumDictionary.SOLRITOArt)
+        Dim SOLRITOArt As EnumDictionary.HDBArt = CType([Enum].Parse(GetType(EnumDictionary.HDBArt), Results.StudrailType), EnumDictionary.HDBArt)
         Dim studrail As New Studrail
 
         Select Case SOLRITOArt
-            Case EnumDictionary.SOLRITOArt.HDBplus
+            Case EnumDictionary.HDBArt.HDBplus
                 studrail.Create(0, 0, Results, -20)
-            Case EnumDictionary.SOLRITOArt.SOLRITOStarr, _
-                EnumDictionary.SOLRITOArt.SOLRITOLight
+            Case EnumDictionary.HDBArt.SOLRITOStarr, _
+                EnumDictionary.HDBArt.SOLRITOLight
                 studrail.Create(0, 0, Results, -30)
-            Case EnumDictionary.SOLRITOArt.HDBZ
+            Case EnumDictionary.HDBArt.HDBZ
                 studrail.Create(0, 0, Results, -40)
             Case Else
                 studrail.Create(0, 0, Results)
@@ -125,15 +125,15 @@ Public Class Arrangement
         _Position = _ViewController.Model
         If (_Position Is Nothing) Then Return Nothing
 
-        If (TypeOf Results Is ICalculationResultsSOLRITO) Then
-            If (Not CreateSOLRITO(DirectCast(Results, ICalculationResultsSOLRITO))) Then Return Nothing
+        If (TypeOf Results Is ICalculationResultsHDB) Then
+            If (Not CreateSOLRITO(DirectCast(Results, ICalculationResultsHDB))) Then Return Nothing
         ElseIf (TypeOf Results Is ICalculationResultsHDBS) Then
             If (Not CreateHDBS(DirectCast(Results, ICalculationResultsHDBS))) Then Return Nothing
         End If
 
 
         ' The two enum types differ, so they are compared by name.
-        If (String.Equals(_Position.Arrangement.Combinations.Site.ToString(), EElementPlacing.Crosswise.ToString())) Then
+        If (String.Equals(_Position.Arrangement.Combinations.Site.ToString(), ElementPlacing.Crosswise.ToString())) Then
             _StudRailList.Placing = ElementPlacing.Crosswise
         Else
             _StudRailList.Placing = ElementPlacing.Lengthwise

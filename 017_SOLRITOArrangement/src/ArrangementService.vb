@@ -7,7 +7,7 @@ Imports SOLRITO.Contracts
 Imports SellaVia.Common
 Imports SellaVia.Math
 Imports SellaVia.Measurement
-Imports SolritoZ.Contracts
+Imports HdbZ.Contracts
 
 ''' <summary>
 ''' Keeps the rail list of the current position in step with the calculation. It rebuilds the
@@ -26,7 +26,7 @@ Public Class ArrangementService
     Private _Arrangement As IArrangement = Nothing
     Private _MotionCorridors As IMotionCorridors(Of IStudRail)
     Private _DragStudRail As IStudRail = Nothing
-    Private _Position As SOLRITO.Project.SOLRITOPosition = Nothing
+    Private _Position As SOLRITO.Project.HDBPosition = Nothing
     Private _IsFrozen As Boolean = False
 
 
@@ -193,7 +193,7 @@ Public Class ArrangementService
         If (Not _Position Is Nothing) Then
             ' And binds tighter than Or. So this holds for every SOLRITO position, and for
             ' HDBV only when there is no Pririra strategy.
-            If (_Position.Common.Product = EProduct.SOLRITO Or _Position.Common.Product = EProduct.HDBV And _Calculation.PririraCalculationStrategy Is Nothing) Then
+            If (_Position.Common.Product = EProduct.HDB Or _Position.Common.Product = EProduct.HDBV And _Calculation.PririraCalculationStrategy Is Nothing) Then
                 If (_Calculation.Status.OK) Then
                     If (_Position.IsHDBS) Then
                         If (CreateStudRailListHDBS()) Then
@@ -202,7 +202,7 @@ Public Class ArrangementService
                     Else
                         ' Plain arrangements return here and keep whatever rail list the
                         ' position already has.
-                        If (_Position.Arrangement.Art = EnumDictionary.SOLRITOArt.Plain) Then
+                        If (_Position.Arrangement.Art = EnumDictionary.HDBArt.Plain) Then
                             Return
                         End If
                         If (CreateStudRailListSOLRITO()) Then

@@ -54,11 +54,11 @@ Public Class DefaultCreateMotionCorridorsStrategy
 
     If steelShearHead Is Nothing Then
       Select Case m_position.Common.UnitCase
-        Case EHDBUnitCase.Typ_1, EHDBUnitCase.Typ_2, EHDBUnitCase.Typ_3, EHDBUnitCase.Typ_4, EHDBUnitCase.Typ_9, EHDBUnitCase.Typ_10
+        Case EUnitCase.Typ_1, EUnitCase.Typ_2, EUnitCase.Typ_3, EUnitCase.Typ_4, EUnitCase.CRF4, EUnitCase.Typ_10
           CreateRectangleColumnCorridors()
-        Case EHDBUnitCase.Typ_5, EHDBUnitCase.Typ_6, EHDBUnitCase.Typ_7
+        Case EUnitCase.Typ_5, EUnitCase.Typ_6, EUnitCase.Typ_7
           CreateCircleColumnCorridors()
-        Case EHDBUnitCase.Typ_11
+        Case EUnitCase.Typ_11
           CreateOvalColumnCorridors()
       End Select
     Else
@@ -74,11 +74,11 @@ Public Class DefaultCreateMotionCorridorsStrategy
     Dim sx As Double = m_position.Geometry.Column.a(Linear.mm) / 2
     Dim sy As Double = m_position.Geometry.Column.b(Linear.mm) / 2
     ' Typ_9 uses a for both sizes, giving a square.
-    If m_position.Common.UnitCase = EHDBUnitCase.Typ_9 Then
+    If m_position.Common.UnitCase = EUnitCase.CRF4 Then
       sy = sx
     End If
     ' For Typ_10 at a left or right edge, the half sizes are swapped.
-    If m_position.Common.UnitCase = EHDBUnitCase.Typ_10 And (m_position.Geometry.Column.IsEdgeLeft Or m_position.Geometry.Column.IsEdgeRight) Then
+    If m_position.Common.UnitCase = EUnitCase.Typ_10 And (m_position.Geometry.Column.IsEdgeLeft Or m_position.Geometry.Column.IsEdgeRight) Then
       Dim h As Double = sx
       sx = sy
       sy = h

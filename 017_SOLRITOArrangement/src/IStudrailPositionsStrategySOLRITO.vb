@@ -8,14 +8,14 @@ Public Interface IStudrailPositionsStrategySOLRITO
     ''' The three Init overloads share length, diagonal count and rail distance. They differ
     ''' only by arrangement name or fixed count.
     ''' </summary>
-    Sub Init(ByVal position As SOLRITOPosition, ByVal studrailLength As Double, ByVal maxDiagonalsCount As Integer _
+    Sub Init(ByVal position As HDBPosition, ByVal studrailLength As Double, ByVal maxDiagonalsCount As Integer _
              , ByVal maxStudRailDistance As Double)
-    Sub Init(ByVal position As SOLRITOPosition, ByVal arrangementName As String, ByVal studrailLength As Double, ByVal maxDiagonalsCount As Integer _
+    Sub Init(ByVal position As HDBPosition, ByVal arrangementName As String, ByVal studrailLength As Double, ByVal maxDiagonalsCount As Integer _
              , ByVal maxStudRailDistance As Double)
     ''' <summary>
     ''' User defined Arrangement
     ''' </summary>
-    Sub Init(ByVal position As SOLRITOPosition, ByVal fixedCount As Integer, ByVal studrailLength As Double, ByVal maxDiagonalsCount As Integer _
+    Sub Init(ByVal position As HDBPosition, ByVal fixedCount As Integer, ByVal studrailLength As Double, ByVal maxDiagonalsCount As Integer _
              , ByVal maxStudRailDistance As Double)
 
 

@@ -15,7 +15,7 @@ Public MustInherit Class StudrailPositionsStrategySOLRITOBase
 
 #Region "Fields"
 
-       Protected _Position As SOLRITOPosition = Nothing
+       Protected _Position As HDBPosition = Nothing
        Protected _isAuto As Boolean = True
 	Protected _ListOfStudrailPositions As List(Of IStudrailPositions)
 	Protected _fixedCount As Integer
@@ -35,21 +35,21 @@ Public MustInherit Class StudrailPositionsStrategySOLRITOBase
 	Protected MustOverride Sub CreatePositions()
 	Protected MustOverride Sub CreatePositions(steelShearHead As ISSHProperties)
 
-	Public Sub Init(position As SOLRITOPosition, studrailLength As Double, maxDiagonalsCount As Integer, maxStudRailDistance As Double) Implements IStudrailPositionsStrategySOLRITO.Init
+	Public Sub Init(position As HDBPosition, studrailLength As Double, maxDiagonalsCount As Integer, maxStudRailDistance As Double) Implements IStudrailPositionsStrategySOLRITO.Init
 		_Position = position
 		_StudrailLength = studrailLength
 		_maxDiagonalsCount = maxDiagonalsCount
 		_maxStudRailDistance = maxStudRailDistance
 	End Sub
 
-	Public Sub Init(position As SOLRITOPosition, arrangementName As String, studrailLength As Double, maxDiagonalsCount As Integer, maxStudRailDistance As Double) Implements IStudrailPositionsStrategySOLRITO.Init
+	Public Sub Init(position As HDBPosition, arrangementName As String, studrailLength As Double, maxDiagonalsCount As Integer, maxStudRailDistance As Double) Implements IStudrailPositionsStrategySOLRITO.Init
 		Init(position, studrailLength, maxDiagonalsCount, maxStudRailDistance)
 		' An empty name counts as automatic; the "auto" match is case-sensitive and the name
 		' must not be Nothing.
 		_isAuto = arrangementName.Length = 0 Or arrangementName.Contains("auto")
 	End Sub
 
-	Public Sub Init(position As SOLRITOPosition, fixedCount As Integer, studrailLength As Double, maxDiagonalsCount As Integer, maxStudRailDistance As Double) Implements IStudrailPositionsStrategySOLRITO.Init
+	Public Sub Init(position As HDBPosition, fixedCount As Integer, studrailLength As Double, maxDiagonalsCount As Integer, maxStudRailDistance As Double) Implements IStudrailPositionsStrategySOLRITO.Init
 		Init(position, studrailLength, maxDiagonalsCount, maxStudRailDistance)
 		_fixedCount = fixedCount
 	End Sub

@@ -436,69 +436,69 @@ Public Class DIN1045_1Calculation
         End Get
     End Property
 
-    Public ReadOnly Property InnerPerimeterType As PerimeterType Implements IMultiPerimeterResultDIN10451(Of PerimeterType).InnerPerimeterType
+    Public ReadOnly Property InnerPerimeterType As PerimeterType Implements IDIN10451Result(Of PerimeterType).InnerPerimeterType
         Get
             Return m_InnerPerimeterType
         End Get
     End Property
 
-    Public ReadOnly Property Kappa As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).Kappa
+    Public ReadOnly Property Kappa As Double Implements IDIN10451Result(Of PerimeterType).Kappa
         Get
             Return m_kappa
         End Get
     End Property
 
 
-    Public ReadOnly Property OuterPerimeterType As PerimeterType Implements IMultiPerimeterResultDIN10451(Of PerimeterType).OuterPerimeterType
+    Public ReadOnly Property OuterPerimeterType As PerimeterType Implements IDIN10451Result(Of PerimeterType).OuterPerimeterType
         Get
             Return m_OuterPerimeterType
         End Get
     End Property
 
-    Public ReadOnly Property PerimeterType As PerimeterType Implements IMultiPerimeterResultDIN10451(Of PerimeterType).PerimeterType
+    Public ReadOnly Property PerimeterType As PerimeterType Implements IDIN10451Result(Of PerimeterType).PerimeterType
         Get
             Return m_PerimeterType
         End Get
     End Property
 
-    Public ReadOnly Property UCrit As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).UCrit
+    Public ReadOnly Property UCrit As Double Implements IDIN10451Result(Of PerimeterType).UCrit
         Get
             Return m_ucrit
         End Get
     End Property
 
-    Public ReadOnly Property VEdCritM As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).VEdCritM
+    Public ReadOnly Property VEdCritM As Double Implements IDIN10451Result(Of PerimeterType).VEdCritM
         Get
             Return m_vEdcrit_m
         End Get
     End Property
 
-    Public ReadOnly Property VRdCtCrit As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).VRdCtCrit
+    Public ReadOnly Property VRdCtCrit As Double Implements IDIN10451Result(Of PerimeterType).VRdCtCrit
         Get
             Return m_vRd_ct_m
         End Get
     End Property
 
-    Public ReadOnly Property VRdMax As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).VRdMax
+    Public ReadOnly Property VRdMax As Double Implements IDIN10451Result(Of PerimeterType).VRdMax
         Get
             Return m_vRd_max_m
         End Get
     End Property
 
-    Public ReadOnly Property VRdMaxCrit As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).VRdMaxCrit
+    Public ReadOnly Property VRdMaxCrit As Double Implements IDIN10451Result(Of PerimeterType).VRdMaxCrit
         Get
             Return m_vRd_max_m * m_ucrit
         End Get
     End Property
 
 
-    Public ReadOnly Property VRdCt As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).VRdCt
+    Public ReadOnly Property VRdCt As Double Implements IDIN10451Result(Of PerimeterType).VRdCt
         Get
             Return m_VRd_ct
         End Get
     End Property
 
-    Public ReadOnly Property IsLEFVisible As Boolean Implements IMultiPerimeterResultDIN10451(Of PerimeterType).IsLEFVisible
+    Public ReadOnly Property IsLEFVisible As Boolean Implements IDIN10451Result(Of PerimeterType).IsLEFVisible
         Get
             Return beta_From <> eLEF_InputCalculation.LEF_Input AndAlso m_Fall <> 1 AndAlso m_Fall <> 5
         End Get
@@ -511,72 +511,72 @@ Public Class DIN1045_1Calculation
         End Get
     End Property
 
-    Public ReadOnly Property BetaFactor As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).BetaFactor
+    Public ReadOnly Property BetaFactor As Double Implements IDIN10451Result(Of PerimeterType).BetaFactor
         Get
             Return m_BETAfak
         End Get
     End Property
 
 
-    Public ReadOnly Property IsDIN10529 As Boolean Implements IMultiPerimeterResultDIN10451(Of PerimeterType).IsDIN10529
+    Public ReadOnly Property IsDIN10529 As Boolean Implements IDIN10451Result(Of PerimeterType).IsDIN10529
         Get
             Return m_Abs1052_9
         End Get
     End Property
 
 
-    Public ReadOnly Property IsReinforcementRequired As Boolean Implements IMultiPerimeterResultDIN10451(Of PerimeterType).IsReinforcementRequired
+    Public ReadOnly Property IsReinforcementRequired As Boolean Implements IDIN10451Result(Of PerimeterType).IsReinforcementRequired
         Get
             Return m_Is_As_necessary
         End Get
     End Property
 
-    Public ReadOnly Property Asw As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).Asw
+    Public ReadOnly Property Asw As Double Implements IMultiPerimeterResultDIN10451.Asw
         Get
             Return m_Asw(m_perimeterIndex)
         End Get
     End Property
 
-    Public ReadOnly Property IsMinAsw As Boolean Implements IMultiPerimeterResultDIN10451(Of PerimeterType).IsMinAsw
+    Public ReadOnly Property IsMinAsw As Boolean Implements IMultiPerimeterResultDIN10451.IsMinAsw
         Get
             Return m_IsMinAsw(m_perimeterIndex)
         End Get
     End Property
 
 
-    Public ReadOnly Property LsReq As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).LsReq
+    Public ReadOnly Property LsReq As Double Implements IMultiPerimeterResultDIN10451.LsReq
         Get
             Return m_lw(m_perimeterIndex)
         End Get
     End Property
 
-    Public ReadOnly Property U As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).U
+    Public ReadOnly Property U As Double Implements IMultiPerimeterResultDIN10451.U
         Get
             Return m_u(m_perimeterIndex)
         End Get
     End Property
 
-    Public Shadows ReadOnly Property VEd As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).VEd
+    Public Shadows ReadOnly Property VEd As Double Implements IMultiPerimeterResultDIN10451.VEd
         Get
             Return m_vEdi(m_perimeterIndex)
         End Get
     End Property
 
 
-    Public ReadOnly Property VEda As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).VEda
+    Public ReadOnly Property VEda As Double Implements IMultiPerimeterResultDIN10451.VEda
         Get
             Return m_vEdia(m_perimeterIndex)
         End Get
     End Property
 
 
-    Public ReadOnly Property VRdCtA As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).VRdCtA
+    Public ReadOnly Property VRdCtA As Double Implements IMultiPerimeterResultDIN10451.VRdCtA
         Get
             Return m_VRd_ct_a(m_perimeterIndex)
         End Get
     End Property
 
-    Public ReadOnly Property BetaRed As Double Implements IMultiPerimeterResultDIN10451(Of PerimeterType).BetaRed
+    Public ReadOnly Property BetaRed As Double Implements IMultiPerimeterResultDIN10451.BetaRed
         Get
             If m_perimeterIndex <= m_BETA_red_DIN.GetUpperBound(0) Then
                 Return m_BETA_red_DIN(m_perimeterIndex)

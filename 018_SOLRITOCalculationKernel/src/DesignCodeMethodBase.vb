@@ -813,9 +813,9 @@ Public MustInherit Class DesignCodeMethodBase
                     Check_Arrangement()
                 Case "O"
                     Select Case HDBArt
-                        Case Contracts.EnumDictionary.eHDBArt.HDB2er3er
+                        Case Kernel.EnumDictionary.eHDBArt.HDB2er3er
                             ls = 1.5 * m_ld
-                        Case Contracts.EnumDictionary.eHDBArt.HDBcomplete
+                        Case Kernel.EnumDictionary.eHDBArt.HDBcomplete
                             If m_HDBcompleteAs2er3er Then
                                 ls = 1.5 * m_ld
                             Else
@@ -1021,10 +1021,10 @@ Anord_bestimmt:
         '======================================================================
         ' Für die Typenbezeichnung
         Select Case HDBArt
-            Case Contracts.EnumDictionary.eHDBArt.HDB_F
+            Case Kernel.EnumDictionary.eHDBArt.HDB_F
                 m_typ = "HDB-F-" & m_dA & "/"
                 m_typinnen = m_typ & m_ha & "-" & m_nStud & "/"
-            Case Contracts.EnumDictionary.eHDBArt.LANLADEX_31
+            Case Kernel.EnumDictionary.eHDBArt.LANLADEX_31
                 m_typ = "31"
                 ' For these products ha is the height less both covers and 15.
                 m_ha = CInt(m_h - co - cu - 15)
@@ -1038,7 +1038,7 @@ Anord_bestimmt:
                         m_lu = 50
                 End Select
 
-            Case Contracts.EnumDictionary.eHDBArt.LANLADEX_RISS_31
+            Case Kernel.EnumDictionary.eHDBArt.LANLADEX_RISS_31
                 m_ha = CInt(m_h - co - cu - 15)
                 m_typ = "D" & m_dA & "-"
                 m_typinnen = m_typ & Format(m_nStud, "00") & "-" & m_ha & "-"
@@ -1049,7 +1049,7 @@ Anord_bestimmt:
                         m_lu = 60
 
                 End Select
-            Case Contracts.EnumDictionary.eHDBArt.LANLADEX_32
+            Case Kernel.EnumDictionary.eHDBArt.LANLADEX_32
                 m_typ = "32"
                 m_ha = CInt(m_h - co - cu - 15)
                 m_typinnen = m_typ & m_dA & "-" & m_nStud & "-" & m_ha & "-"
@@ -1072,7 +1072,7 @@ Anord_bestimmt:
         If Elementteilung = 1 Then
             'Innen und Außenstreifen
             m_lel1 = 2 * Math.Round(0.5 * m_d) + (m_nStud - 2) * Math.Round(0.75 * m_d)
-            If HDBArt = Contracts.EnumDictionary.eHDBArt.HDBcomplete Or IsLANLADEX3132() Or HDBArt = EnumDictionary.eHDBArt.LANLADEX_RISS_31 Then m_lel1 = m_lel1 + m_lu
+            If HDBArt = Kernel.EnumDictionary.eHDBArt.HDBcomplete Or IsLANLADEX3132() Or HDBArt = EnumDictionary.eHDBArt.LANLADEX_RISS_31 Then m_lel1 = m_lel1 + m_lu
             lz(1) = Math.Round(0.5 * m_d)
             lz(2) = lz(1)
             For k = 3 To m_nStud
@@ -1080,11 +1080,11 @@ Anord_bestimmt:
             Next
             ' For these products the first gap is lengthened, and the total length grows by the
             ' same amount so the two stay consistent.
-            If (HDBArt = Contracts.EnumDictionary.eHDBArt.LANLADEX_31) Or (HDBArt = Contracts.EnumDictionary.eHDBArt.LANLADEX_32) Then
+            If (HDBArt = Kernel.EnumDictionary.eHDBArt.LANLADEX_31) Or (HDBArt = Kernel.EnumDictionary.eHDBArt.LANLADEX_32) Then
                 lz(1) = lz(1) + 30
                 m_lel1 = m_lel1 + 30
             End If
-            If (HDBArt = Contracts.EnumDictionary.eHDBArt.LANLADEX_RISS_31) Then
+            If (HDBArt = Kernel.EnumDictionary.eHDBArt.LANLADEX_RISS_31) Then
                 lz(1) = lz(1) + 20
                 m_lel1 = m_lel1 + 20
             End If
@@ -1107,18 +1107,18 @@ Anord_bestimmt:
         ElseIf Elementteilung = 2 Then                                                                                ' 3er Streifen
 
             m_lel1 = Math.Round(0.35 * m_d) + 2 * Math.Round(0.325 * m_d) + (m_nStud - 3) * Math.Round(0.5 * m_d)
-            If HDBArt = Contracts.EnumDictionary.eHDBArt.HDBcomplete Or IsLANLADEX3132() Or HDBArt = EnumDictionary.eHDBArt.LANLADEX_RISS_31 Then m_lel1 = m_lel1 + m_lu
+            If HDBArt = Kernel.EnumDictionary.eHDBArt.HDBcomplete Or IsLANLADEX3132() Or HDBArt = EnumDictionary.eHDBArt.LANLADEX_RISS_31 Then m_lel1 = m_lel1 + m_lu
             lz(1) = Math.Round(0.35 * m_d)
             lz(2) = Math.Round(0.325 * m_d)
             lz(3) = lz(2)
             For k = 4 To m_nStud
                 lz(k) = Math.Round(0.5 * m_d)
             Next
-            If (HDBArt = Contracts.EnumDictionary.eHDBArt.LANLADEX_31) Or (HDBArt = Contracts.EnumDictionary.eHDBArt.LANLADEX_32) Then
+            If (HDBArt = Kernel.EnumDictionary.eHDBArt.LANLADEX_31) Or (HDBArt = Kernel.EnumDictionary.eHDBArt.LANLADEX_32) Then
                 lz(1) = lz(1) + 30
                 m_lel1 = m_lel1 + 30
             End If
-            If (HDBArt = Contracts.EnumDictionary.eHDBArt.LANLADEX_RISS_31) Then
+            If (HDBArt = Kernel.EnumDictionary.eHDBArt.LANLADEX_RISS_31) Then
                 lz(1) = lz(1) + 20
                 m_lel1 = m_lel1 + 20
             End If
@@ -1373,9 +1373,9 @@ Anord_bestimmt:
             m_BETA_red = m_BETAfak
         Else
             Select Case m_Beta_From
-                Case Contracts.EnumDictionary.eLEF_InputCalculation.LEF_Input
+                Case Kernel.EnumDictionary.eLEF_InputCalculation.LEF_Input
                     Select Case m_Abmin_ua
-                        Case Contracts.EnumDictionary.eLEF_Abmin_ua.LEF_ua_HDB
+                        Case Kernel.EnumDictionary.eLEF_Abmin_ua.LEF_ua_HDB
                             Select Case m_Fall
                                 Case 4, 7
                                     m_BETA_red = Math.Max((1.17 * m_BETAfak / (1 + 0.2 * m_ls / m_d)), 1.0)
@@ -1384,27 +1384,27 @@ Anord_bestimmt:
                                     ' The result never drops below 1.0.
                                     m_BETA_red = Math.Max((1.17 * m_BETAfak / (1 + 0.15 * m_ls / m_d)), 1.0)
                             End Select
-                        Case Contracts.EnumDictionary.eLEF_Abmin_ua.LEF_ua_H525
+                        Case Kernel.EnumDictionary.eLEF_Abmin_ua.LEF_ua_H525
                             m_BETA_red = Math.Max((m_BETAfak / (1 + 0.1 * m_ls / m_d)), 1.1)
-                        Case Contracts.EnumDictionary.eLEF_Abmin_ua.LEF_ua_NONE
+                        Case Kernel.EnumDictionary.eLEF_Abmin_ua.LEF_ua_NONE
                             m_BETA_red = m_BETAfak
                     End Select
-                Case Contracts.EnumDictionary.eLEF_InputCalculation.LEF_Cal_ZUL
+                Case Kernel.EnumDictionary.eLEF_InputCalculation.LEF_Cal_ZUL
                     Select Case m_Fall
                         Case 4, 7
-                            If m_Beta_From = Contracts.EnumDictionary.eLEF_InputCalculation.LEF_Cal_ZUL Then
+                            If m_Beta_From = Kernel.EnumDictionary.eLEF_InputCalculation.LEF_Cal_ZUL Then
                                 m_BETA_red = Math.Max((1.17 * m_BETAfak / (1 + 0.2 * m_ls / m_d)), 1.0)
                             Else
                                 m_BETA_red = Math.Max((m_BETAfak / (1 + 0.2 * m_ls / m_d)), 1.0)
                             End If
                         Case Else
-                            If m_Beta_From = Contracts.EnumDictionary.eLEF_InputCalculation.LEF_Cal_ZUL Then
+                            If m_Beta_From = Kernel.EnumDictionary.eLEF_InputCalculation.LEF_Cal_ZUL Then
                                 m_BETA_red = Math.Max((1.17 * m_BETAfak / (1 + 0.15 * m_ls / m_d)), 1.0)
                             Else
                                 m_BETA_red = Math.Max((m_BETAfak / (1 + 0.15 * m_ls / m_d)), 1.0)
                             End If
                     End Select
-                Case Contracts.EnumDictionary.eLEF_InputCalculation.LEF_Cal_H525
+                Case Kernel.EnumDictionary.eLEF_InputCalculation.LEF_Cal_H525
                     m_BETA_red = Math.Max((m_BETAfak / (1 + 0.1 * m_ls / m_d)), 1.1)
             End Select
         End If
@@ -1823,13 +1823,13 @@ Anord_bestimmt:
         End Get
     End Property
 
-    Public ReadOnly Property ElementMarginInside As Double Implements IDefaultAnchorResults.ElementMarginInside
+    Public ReadOnly Property ElementMarginInside As Double Implements IDefaultTypeResult.ElementMarginInside
         Get
             Return zulElemabst
         End Get
     End Property
 
-    Public ReadOnly Property ElementMarginOutside As Double Implements IDefaultAnchorResults.ElementMarginOutside
+    Public ReadOnly Property ElementMarginOutside As Double Implements IDefaultTypeResult.ElementMarginOutside
         Get
             Return zulElemabst_Aussen
         End Get

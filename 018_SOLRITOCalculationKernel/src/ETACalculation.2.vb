@@ -10,7 +10,7 @@ Imports SellaVia.Math
 <Serializable>
 Public Class ETACalculation
     Inherits Ec2FraCalculation
-    Implements IETAResult(Of EnumDictionary.PerimeterType, EnumDictionary.QdynBasis), IInnerPerimeterResultETA(Of EnumDictionary.PerimeterType), IOuterPerimeterResultETA(Of EnumDictionary.PerimeterType), IAnchorDistanceZoneC
+    Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis), IInnerPerimeterResultETA(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultETA(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IAnchorDistanceZoneC
 
 
     ''' <summary>
@@ -228,7 +228,7 @@ Public Class ETACalculation
     End Sub
 
 #Region "ITAResult"
-    Public Property ShearSlendernessSteelShearHead As Double Implements IETAResult(Of EnumDictionary.PerimeterType, EnumDictionary.QdynBasis).ShearSlendernessSteelShearHead
+    Public Property ShearSlendernessSteelShearHead As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).ShearSlendernessSteelShearHead
 
 #End Region
 

@@ -326,7 +326,7 @@ Partial Public Class ETACalculation
 #Region "Main"
     Protected Sub CalculationMain()
         Dim IsTapered As Boolean = True
-        m_DecisiveReinforcement = SOLRITO.Contracts.EDecisiveCalculation.none
+        m_DecisiveReinforcement = SOLRITO.Contracts.EDecisiveCalculation.Static
         VARIABLE.D = m_A
         VARIABLE.B = m_B
         m_allowRefreshPerimeterUa = False
@@ -679,7 +679,7 @@ Partial Public Class ETACalculation
                     ' static area.
                     If (m_VEd_BetaFak_VRdsy * m_nue / Me.m_fyd < m_VEddynMax * m_nue / m_fyd) OrElse
                     (m_VEd_BetaFak_VRdsy * m_nue / Me.m_fyd < (m_VEddynMax - m_VEddynMin) / (70.0 / m_GAMMA_S) * m_nue) Then
-                        m_DecisiveReinforcement = SOLRITO.Contracts.EDecisiveCalculation.DynamicLoads
+                        m_DecisiveReinforcement = SOLRITO.Contracts.EDecisiveCalculation.NonPredominantlyStatic
                     End If
                     '**************************************************************************
                     '***Vorermittlung Dübelgeometrie

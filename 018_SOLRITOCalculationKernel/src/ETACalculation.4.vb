@@ -45,7 +45,7 @@ Partial Public Class ETACalculation
             If m_SlabTyp = eSlabTyp.SingleFoundation AndAlso m_ls > m_maxls + 0.01 Then
                 m_nStud = RoundUp(((m_maxls + m_DistanceFactor_ua * m_d - m_dm_crit * 0.99) / m_dm_crit - m_zcf) / m_zdf + 2)
                 m_IsUaRequired = False
-                Dim ua As IPerimeter = PerimeterService.PerimeterList.Where(Function(n) n.ID = "ua").FirstOrDefault
+                Dim ua As SOLRITO.Contracts.IPerimeter = PerimeterService.PerimeterList.Where(Function(n) n.ID = "ua").FirstOrDefault
                 If ua IsNot Nothing Then
                     PerimeterService.PerimeterList.Remove(ua)
                 End If
@@ -480,7 +480,7 @@ Partial Public Class ETACalculation
             m_dui = -1
             If Not (PerimeterCalculation Is Nothing) Then
                 PerimeterCalculation.SetUiPerimeter(m_PerimeterID, lp, affin)
-                Dim per As IPerimeter = PerimeterService.Item(m_PerimeterID)
+                Dim per As SOLRITO.Contracts.IPerimeter = PerimeterService.Item(m_PerimeterID)
                 m_dui = per.deltaU(mm)
             End If
             If m_dui < 0 Then

@@ -139,7 +139,7 @@ Public Class ETACalculation
                     .u0_VRd_max = .b1 + .a1 - .du0
                     .ASt_u0 = .a1 * .b1
                 Case 5
-                    .u0_VRd_max = Math.Min(PI * .A - .du0 - 0, 12 * m_dm_crit)
+                    .u0_VRd_max = System.Math.Min(PI * .A - .du0 - 0, 12 * m_dm_crit)
                     .ASt_u0 = PI / 4 * .a1 ^ 2
                 Case 6
                     ' Side of a square with the same area as the circle. For example, A = 400
@@ -206,9 +206,9 @@ Public Class ETACalculation
                         ' With automatic sigma0, the soil pressure under Acrit is taken as a
                         ' divisor instead of an added term. For example, Acrit/(lx*ly) = 0.25
                         ' raises the value by 1/0.75 = 1.333. This requires Acrit < lx*ly.
-                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d / (1 - .Acrit / (.lx * .ly))
+                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d / (1 - .Acrit / (.lx * .ly))
                     Else
-                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d + .Acrit * m_SIGMA_0 * .BETAfak
+                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d + .Acrit * m_SIGMA_0 * .BETAfak
                     End If
                 Case EnumDictionary.eSlabTyp.BottomPlate
                     m_VRdMaxPreFactor = 1.5
@@ -218,9 +218,9 @@ Public Class ETACalculation
                     Dim vmin_Factor As Double = 1
                     If DesignCode = "ETAD" Then vmin_Factor = 1.2
                     If Not (m_IsSoilPressureIterative) Then
-                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d + m_SIGMA_0_RedFactor * .Acrit * m_SIGMA_0 * .BETAfak
+                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d + m_SIGMA_0_RedFactor * .Acrit * m_SIGMA_0 * .BETAfak
                     Else
-                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d + .Acrit * m_SIGMA_0 * .BETAfak
+                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d + .Acrit * m_SIGMA_0 * .BETAfak
                     End If
             End Select
 
@@ -474,7 +474,7 @@ Public Class ETACalculation
         m_min_roh_My = MathPlus.RoundUp(minRohy * f_ETAD * 1.15 / (450 * m_d ^ 2) * 100.0, 2)
 
         ' The combined value is the geometric mean of the x and y ratios.
-        m_min_roh_M = Math.Sqrt(m_min_roh_Mx * m_min_roh_My)
+        m_min_roh_M = System.Math.Sqrt(m_min_roh_Mx * m_min_roh_My)
 
     End Sub
 
@@ -628,7 +628,7 @@ Public Class ETACalculation
         ' Fatigue check with Beta*VEdmax/VRd <= min(0.9, 0.5 + 0.45*Beta*VEdmin/VRd). For
         ' example, a min ratio of 0.6 gives a limit of 0.5 + 0.27 = 0.77. If it already holds
         ' at ls = 0, no extra stud length is needed.
-        If m_Beta_dynRed * m_VEddynMax / m_VRd_ct_a_Dyn <= Math.Min(0.9, 0.5 + 0.45 * m_Beta_dynRed * m_VEddynMin / m_VRd_ct_a_Dyn) Then
+        If m_Beta_dynRed * m_VEddynMax / m_VRd_ct_a_Dyn <= System.Math.Min(0.9, 0.5 + 0.45 * m_Beta_dynRed * m_VEddynMin / m_VRd_ct_a_Dyn) Then
             PlusRTF.OutText("ls,dyn = " & Format(m_lsDyn, "0.00") & " mm")
 
             m_erf_ua_Dyn = m_ua_SOLRITO
@@ -639,7 +639,7 @@ Public Class ETACalculation
             m_lsDyn = m_ls
             Get_ua_TMP()
             Get_VRd_ct_a_Dyn()
-            If m_Beta_dynRed * m_VEddynMax / m_VRd_ct_a_Dyn > Math.Min(0.9, 0.5 + 0.45 * m_Beta_dynRed * m_VEddynMin / m_VRd_ct_a_Dyn) Then
+            If m_Beta_dynRed * m_VEddynMax / m_VRd_ct_a_Dyn > System.Math.Min(0.9, 0.5 + 0.45 * m_Beta_dynRed * m_VEddynMin / m_VRd_ct_a_Dyn) Then
                 m_erf_ua_Dyn = m_ua_SOLRITO
                 m_lsDyn_OK = False
 
@@ -656,14 +656,14 @@ Public Class ETACalculation
                 ' Bisection between lsOld, the last length that failed, and eps, the last
                 ' length that passed. It stops once the two are within 0.01 mm, so m_ls ends
                 ' inside that final interval.
-                While (Math.Abs(eps - lsOld) > 0.01)
+                While (System.Math.Abs(eps - lsOld) > 0.01)
 
                     Get_ua_TMP()
                     Get_VRd_ct_a_Dyn()
 
                     ' Inside the loop equality counts as failing (<), while the first check
                     ' accepts it (<=).
-                    If m_Beta_dynRed * m_VEddynMax / m_VRd_ct_a_Dyn < Math.Min(0.9, 0.5 + 0.45 * m_Beta_dynRed * m_VEddynMin / m_VRd_ct_a_Dyn) Then
+                    If m_Beta_dynRed * m_VEddynMax / m_VRd_ct_a_Dyn < System.Math.Min(0.9, 0.5 + 0.45 * m_Beta_dynRed * m_VEddynMin / m_VRd_ct_a_Dyn) Then
                         eps = m_ls
                         m_ls = m_ls - ((m_ls - lsOld) / 2)
                     Else
@@ -700,12 +700,12 @@ Public Class ETACalculation
                         ' Beta shrinks as ls grows but never drops below 1. For example,
                         ' Beta_dynFak = 1.2 and ls = d outside Fall 4 and 7 give 1.17*1.2/1.15
                         ' = 1.221. Fall 4 and 7 use 0.2 instead of 0.15.
-                        m_Beta_dynRed = Math.Max(1.17 * m_Beta_dynFak / (1 + 0.2 * m_ls / m_d), 1)
+                        m_Beta_dynRed = System.Math.Max(1.17 * m_Beta_dynFak / (1 + 0.2 * m_ls / m_d), 1)
                     Case Else
-                        m_Beta_dynRed = Math.Max(1.17 * m_Beta_dynFak / (1 + 0.15 * m_ls / m_d), 1)
+                        m_Beta_dynRed = System.Math.Max(1.17 * m_Beta_dynFak / (1 + 0.15 * m_ls / m_d), 1)
                 End Select
             Case Contracts.EnumDictionary.QdynBasis.Value10 'Kommt derzeit nicht vor.
-                m_Beta_dynRed = Math.Max(m_Beta_dynFak / (1 + 0.1 * m_ls / m_d), 1.1)
+                m_Beta_dynRed = System.Math.Max(m_Beta_dynFak / (1 + 0.1 * m_ls / m_d), 1.1)
             Case Contracts.EnumDictionary.QdynBasis.Value11
                 m_Beta_dynRed = m_Beta_dynFak
         End Select

@@ -59,7 +59,7 @@ Public Class ETACalculation
         End Get
     End Property
 
-    Public ReadOnly Property PerimeterType As PerimeterType Implements IPerimeterResult(Of PerimeterType).PerimeterType
+    Public ReadOnly Property PerimeterType As PerimeterType Implements Contracts.Calculation.IETAResult(Of PerimeterType, QdynBasis).PerimeterType
         Get
             Return m_PerimeterType
         End Get
@@ -326,18 +326,18 @@ Public Class ETACalculation
 #End Region
 
 #Region "Outer Perimeter"
-    Public ReadOnly Property VRdmax() As Double Implements IOuterPerimeterResultETA(Of PerimeterType).VRdmax
+    Public ReadOnly Property VRdmax() As Double Implements IInnerPerimeterResultETA(Of PerimeterType).VRdmax
         Get
             Return m_VRd_max_HDB
         End Get
     End Property
 
-    Public ReadOnly Property CRdc() As Double Implements IOuterPerimeterResultETA(Of PerimeterType).CRdc
+    Public ReadOnly Property CRdc() As Double Implements IInnerPerimeterResultETA(Of PerimeterType).CRdc
         Get
             Return m_CRdc_ucrit
         End Get
     End Property
-    Public ReadOnly Property CRdc_VRdMax() As Double Implements IOuterPerimeterResultETA(Of PerimeterType).CRdc_VRdMax
+    Public ReadOnly Property CRdc_VRdMax() As Double Implements IInnerPerimeterResultETA(Of PerimeterType).CRdc_VRdMax
         Get
             Return m_CRdc_VRdMax
         End Get
@@ -357,7 +357,7 @@ Public Class ETACalculation
 #End Region
 
 
-    Public ReadOnly Property ACrit() As Double Implements IPerimeterResult(Of PerimeterType).ACrit, IOuterPerimeterResultETA(Of PerimeterType).ACrit
+    Public ReadOnly Property ACrit() As Double Implements IInnerPerimeterResultETA(Of PerimeterType).ACrit
         Get
             Return m_Acrit
         End Get
@@ -424,38 +424,38 @@ Public Class ETACalculation
     End Property
 
 
-    Public ReadOnly Property CRdc_a() As Double Implements IETAResult(Of PerimeterType, QdynBasis).CRdc_a
+    Public ReadOnly Property CRdc_a() As Double Implements IOuterPerimeterResultETA(Of PerimeterType).CRdc_a
         Get
             Return m_CRdc_a
         End Get
     End Property
 
-    Public ReadOnly Property vmin_a_m2() As Double Implements IETAResult(Of PerimeterType, QdynBasis).vmin_a_m2
+    Public ReadOnly Property vmin_a_m2() As Double Implements IOuterPerimeterResultETA(Of PerimeterType).vmin_a_m2
         Get
             Return m_min_vRd_ct_m_a / m_d
         End Get
     End Property
 
-    Public ReadOnly Property vRdc_a_m2() As Double Implements IETAResult(Of PerimeterType, QdynBasis).vRdc_a_m2
+    Public ReadOnly Property vRdc_a_m2() As Double Implements IOuterPerimeterResultETA(Of PerimeterType).vRdc_a_m2
         Get
             Return m_CRdc_a * m_kappa_a * (m_roh_crit * m_fck) ^ (1 / 3)
         End Get
     End Property
 
-    Public ReadOnly Property VRdc_a() As Double Implements IETAResult(Of PerimeterType, QdynBasis).VRdc_a
+    Public ReadOnly Property VRdc_a() As Double Implements IOuterPerimeterResultETA(Of PerimeterType).VRdc_a
         Get
             Return m_VRd_ct_a_HDB
         End Get
     End Property
 
-    Public ReadOnly Property Acrit_lsw() As Double Implements IETAResult(Of PerimeterType, QdynBasis).Acrit_lsw
+    Public ReadOnly Property Acrit_lsw() As Double Implements IOuterPerimeterResultETA(Of PerimeterType).Acrit_lsw
         Get
             Return m_Acrit_lsw
         End Get
     End Property
 
 
-    Public ReadOnly Property VRdc_aAddDeltaVEd() As Double Implements IETAResult(Of PerimeterType, QdynBasis).VRdc_aAddDeltaVEd
+    Public ReadOnly Property VRdc_aAddDeltaVEd() As Double Implements IOuterPerimeterResultETA(Of PerimeterType).VRdc_aAddDeltaVEd
         Get
 
             Select Case m_SlabTyp

@@ -1693,7 +1693,7 @@ Partial Public Class Ec2FraCalculation
                Case 1, 5
                   m_PerimeterType = Contracts.EnumDictionary.PerimeterType.CircleSpiral3x
                Case 2, 3, 6
-                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.Rectangle
+                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.Rectangular
                Case 4, 7
                   m_PerimeterType = Contracts.EnumDictionary.PerimeterType.Points
                Case 8

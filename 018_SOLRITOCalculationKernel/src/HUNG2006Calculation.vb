@@ -27,7 +27,7 @@ Public Class HUNG2006Calculation
     Private m_WithBondVerficationInUcrit As Boolean
     Private m_vEdi(), m_vEdia(), m_BETA_red_DIN() As Double
     Private m_Beta_dyn, m_Beta_dynFak, m_Beta_dynRed As Double
-    Private m_Basis_dyn As EnumDictionary.QdynBasis
+    Private m_Basis_dyn As SOLRITO.Contracts.EnumDictionary.QdynBasis
     Private m_LimitDynSigmaMin_fcdflat As Double
     Private m_VEddynMax_Vrdct As Double
     Private m_VRd_ct_a_Dyn As Double
@@ -183,11 +183,11 @@ Public Class HUNG2006Calculation
             m_Beta_dyn = value
         End Set
     End Property
-    Public Property BasisDyn As EnumDictionary.QdynBasis
+    Public Property BasisDyn As SOLRITO.Contracts.EnumDictionary.QdynBasis
         Get
             Return m_Basis_dyn
         End Get
-        Set(value As EnumDictionary.QdynBasis)
+        Set(value As SOLRITO.Contracts.EnumDictionary.QdynBasis)
             m_Basis_dyn = value
         End Set
     End Property
@@ -369,7 +369,7 @@ Public Class HUNG2006Calculation
         Get
             Dim Text As String
             Select Case m_Basis_dyn
-                Case EnumDictionary.QdynBasis.Z_15_1_213
+                Case SOLRITO.Contracts.EnumDictionary.QdynBasis.Z_15_1_213
                     Select Case m_Fall
                         Case 4, 7
                             Text = "</sy/b/></t/dyn, red/> = </k/max/> { " & Format(1.17, "0.00") & "</sy/#215/></sy/b/></t/dyn/>/" & _
@@ -378,10 +378,10 @@ Public Class HUNG2006Calculation
                             Text = "</sy/b/></t/dyn, red/> = </k/max/> { " & Format(1.17, "0.00") & "</sy/#215/></sy/b/></t/dyn/>/" & _
                                              "(1+" & Format(0.15, "0.00") & "</sy/#215/> l</t/s/>/d</t/m/>) ; " & Format(1, "0.0") & " } = " & Format(m_Beta_dynRed, "0.00") & " (Z-15.1-213)"
                     End Select
-                Case EnumDictionary.QdynBasis.Heft525
+                Case SOLRITO.Contracts.EnumDictionary.QdynBasis.Heft525
                     Text = "</sy/b/></t/dyn, red/> = </k/max/> { " & Format(m_BETAfak, "0.00") & "/" & _
                                             "(1+" & Format(0.1, "0.00") & "</sy/#215/> l</t/s/>/d</t/m/>) ; " & Format(1.1, "0.0") & " } = " & Format(m_Beta_dynRed, "0.00") & " (Heft 525)"
-                Case EnumDictionary.QdynBasis.None
+                Case SOLRITO.Contracts.EnumDictionary.QdynBasis.None
                     Text = "</sy/b/></t/dyn, red/> = </sy/b/></t/dyn/> = " & Format(m_BETAfak, "0.00")
                 Case Else
                     Text = String.Empty
@@ -617,15 +617,15 @@ Public Class HUNG2006Calculation
         ' Any other case number leaves m_PerimeterType unchanged.
         Select Case m_Fall
             Case 1, 5
-                m_PerimeterType = EnumDictionary.PerimeterType.Inner
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.Inner
             Case 2, 3, 6
-                m_PerimeterType = EnumDictionary.PerimeterType.Outer
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.Outer
             Case 4, 7
-                m_PerimeterType = EnumDictionary.PerimeterType.Corner
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.Corner
             Case 8
-                m_PerimeterType = EnumDictionary.PerimeterType.OuterRecess
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.OuterRecess
             Case 9
-                m_PerimeterType = EnumDictionary.PerimeterType.CornerInner
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.CornerInner
         End Select
 
         Call IsBladeColumn()

@@ -4,7 +4,7 @@ Imports SOLRITO.Contracts
 ''' Implementers must also satisfy every inherited contract, including raising PropertyChanged.
 ''' </summary>
 Public Interface IDesignCodeCalculation
-    Inherits IRefresh, ICalculationStrategySOLRITO, ISetStudAvailable, System.ComponentModel.INotifyPropertyChanged
+    Inherits IRefresh, ICalculationStrategy, ISetStudAvailable, System.ComponentModel.INotifyPropertyChanged
 
     Sub Start()
 

@@ -13,7 +13,7 @@ Imports SOLRITO.Project
 ''' </summary>
 <Serializable>
 Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
-    Implements ISIA2622013Result(Of EnumDictionary.PerimeterType), IInnerPerimeterResultSIA2622013(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSIA2622013(Of EnumDictionary.PerimeterType), IAnchorDistanceZoneC
+    Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IAnchorDistanceZoneC
 
 
 #Region "Protected Overrides"

@@ -18,13 +18,13 @@ Partial Public Class SIA2622013Calculation
     ''' reference, so callers see, and can alter, the live calculation state.
     ''' </summary>
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property Psi_x As Double() Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Psi_x
+    Public ReadOnly Property Psi_x As Double() Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Psi_x
         Get
             Return m_Psi_x
         End Get
     End Property
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property Psi_y As Double() Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Psi_y
+    Public ReadOnly Property Psi_y As Double() Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Psi_y
         Get
             Return m_Psi_y
         End Get
@@ -84,7 +84,7 @@ Partial Public Class SIA2622013Calculation
     ''' array behind the public msd_x property.
     ''' </summary>
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property mRd_x As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).msd_x
+    Public ReadOnly Property mRd_x As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).MSd_x
         Get
             Return m_mRd_x
         End Get
@@ -93,7 +93,7 @@ Partial Public Class SIA2622013Calculation
     ''' The interface member msd_y is answered by m_mRd_y, as with mRd_x above.
     ''' </summary>
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property mRd_y As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).msd_y
+    Public ReadOnly Property mRd_y As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).MSd_y
         Get
             Return m_mRd_y
         End Get
@@ -117,18 +117,18 @@ Partial Public Class SIA2622013Calculation
             Return m_min_roh_y
         End Get
     End Property
-    Public Shadows ReadOnly Property VRdc_Vd As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).VRdc_Vd
+    Public Shadows ReadOnly Property VRdc_Vd As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).VRdc_Vd
         Get
             Return m_VRdc_Vd
         End Get
     End Property
-    Public ReadOnly Property ke_req As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ke_req, IDefaultResult.ke_req
+    Public ReadOnly Property ke_req As Double Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ke_req
         Get
             Return m_ke_out_req
         End Get
     End Property
 
-    Public ReadOnly Property ke_prov As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ke_prov, IDefaultResult.ke_prov
+    Public ReadOnly Property ke_prov As Double Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ke_prov
         Get
             Return m_ke_out_prov
         End Get
@@ -152,7 +152,7 @@ Partial Public Class SIA2622013Calculation
         End Get
     End Property
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property UCrit As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UCrit, IDefaultResult.UCrit
+    Public ReadOnly Property UCrit As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UCrit
         Get
             Return m_ucrit
         End Get
@@ -168,14 +168,14 @@ Partial Public Class SIA2622013Calculation
     End Property
 
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property LsAvailable As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).LsAvailable, IDefaultResult.LsAvailable
+    Public ReadOnly Property LsAvailable As Double Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).LsAvailable
         Get
             Return m_lsExisting
         End Get
     End Property
 
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property LsReq As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).LsReq, IDefaultResult.LsReq
+    Public ReadOnly Property LsReq As Double Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).LsReq
         Get
             Return erf_ls_SOLRITO
         End Get
@@ -186,13 +186,13 @@ Partial Public Class SIA2622013Calculation
         End Get
     End Property
 
-    Public ReadOnly Property UAvailable As Double Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UAvailable, IDefaultResult.UAvailable
+    Public ReadOnly Property UAvailable As Double Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UAvailable
         Get
             Return m_vorh_ua
         End Get
     End Property
 
-    Public ReadOnly Property UReq As Double Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UReq, IDefaultResult.UReq
+    Public ReadOnly Property UReq As Double Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UReq
         Get
             Return m_ua
         End Get
@@ -238,7 +238,7 @@ Partial Public Class SIA2622013Calculation
             Return Is_As_necessary
         End Get
     End Property
-    <System.ComponentModel.Browsable(False)> Private ReadOnly Property SOLRITOArt_1 As SOLRITO.Contracts.EnumDictionary.SOLRITOArt Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).SOLRITOArt
+    <System.ComponentModel.Browsable(False)> Private ReadOnly Property SOLRITOArt_1 As SOLRITO.Contracts.EnumDictionary.HDBArt Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).HDBArt
         Get
             Return SOLRITOArt
         End Get

@@ -500,7 +500,7 @@ Public Class SIA2622013VariantsCalculation
                                                                            .ID = 99999,
                                                                            .PropertyName = String.Empty,
                                                                            .Text = My.Resources.WhenUsingSteelshearheadSplitPerimeterSectionsAreNotAllowed,
-                                                                           .Type = EValidationType.Errors,
+                                                                           .Type = EValidationType.Error,
                                                                            .DepencyProperty = String.Empty
                                                                            }
             End Select

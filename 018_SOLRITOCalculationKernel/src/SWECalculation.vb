@@ -13,34 +13,34 @@ Imports SellaVia.Math
 ''' </summary>
 Public Class SWECalculation
     Inherits DesignCodeMethodBase
-    Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)), _
-        IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType), ISWELoadIncreaseResults
+    Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)), _
+        IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), ISWELoadIncreaseResults
 
 #Region "4149-2015"
 
-    Public ReadOnly Property PerimeterType As EnumDictionary.PerimeterType Implements IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType).PerimeterType
+    Public ReadOnly Property PerimeterType As SOLRITO.Contracts.EnumDictionary.PerimeterType Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).PerimeterType
         Get
             Return m_InnerPerimeterType
         End Get
     End Property
     Private m_dui As Double
 
-    Public ReadOnly Property DIdBHB As Double Implements IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType).DIdBHB
+    Public ReadOnly Property DIdBHB As Double Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).DIdBHB
         Get
             Return _B_id
         End Get
     End Property
-    Public ReadOnly Property IInnerPerimeterResultSWE_FV1 As Double Implements IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType).FV1
+    Public ReadOnly Property IInnerPerimeterResultSWE_FV1 As Double Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).FV1
         Get
             Return _fv1
         End Get
     End Property
-    Public ReadOnly Property FV1Id As Double Implements IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType).FV1Id
+    Public ReadOnly Property FV1Id As Double Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).FV1Id
         Get
             Return _fv1_id
         End Get
     End Property
-    Public ReadOnly Property UBHB As Double Implements IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType).U
+    Public ReadOnly Property UBHB As Double Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).U
         Get
             Return _u1
         End Get
@@ -48,43 +48,43 @@ Public Class SWECalculation
 
 
     Private m_ucrit As Double
-    Public ReadOnly Property UCrit As Double Implements IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType).UCrit
+    Public ReadOnly Property UCrit As Double Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UCrit
         Get
             Return m_ucrit
         End Get
     End Property
 
-    Private ReadOnly Property IOuterPerimeterResultSWE_LsAvailable As Double Implements IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType).LsAvailable
+    Private ReadOnly Property IOuterPerimeterResultSWE_LsAvailable As Double Implements IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).LsAvailable
         Get
             Return m_ls
         End Get
     End Property
 
-    Private ReadOnly Property IOuterPerimeterResultSWE_LsReq As Double Implements IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType).LsReq
+    Private ReadOnly Property IOuterPerimeterResultSWE_LsReq As Double Implements IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).LsReq
         Get
             Return erf_ls_HDB
         End Get
     End Property
 
-    Private ReadOnly Property IOuterPerimeterResultSWE_UReq As Double Implements IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType).UReq
+    Private ReadOnly Property IOuterPerimeterResultSWE_UReq As Double Implements IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UReq
         Get
             Return m_erf_ua_HDB
         End Get
     End Property
 
-    Private ReadOnly Property IOuterPerimeterResultSWE_UAvailable As Double Implements IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType).UAvailable
+    Private ReadOnly Property IOuterPerimeterResultSWE_UAvailable As Double Implements IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UAvailable
         Get
             Return m_vorh_ua
         End Get
     End Property
 
-    Private ReadOnly Property IOuterPerimeterResultSWE_PerimeterType As EnumDictionary.PerimeterType Implements IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType).PerimeterType
+    Private ReadOnly Property IOuterPerimeterResultSWE_PerimeterType As SOLRITO.Contracts.EnumDictionary.PerimeterType Implements IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).PerimeterType
         Get
             Return m_OuterPerimeterType
         End Get
     End Property
 
-    Public ReadOnly Property FV1A As Double Implements IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType).FV1A
+    Public ReadOnly Property FV1A As Double Implements IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).FV1A
         Get
             Return _fv1_a
         End Get
@@ -141,99 +141,97 @@ Public Class SWECalculation
     ''' The result interfaces return this same object, so they are live views. They change on
     ''' every new Calculation and are not snapshots.
     ''' </summary>
-    Private ReadOnly Property LoadIncreaseResults As ISWELoadIncreaseResults Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).LoadIncreaseResults
+    Private ReadOnly Property LoadIncreaseResults As ISWELoadIncreaseResults Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).LoadIncreaseResults
         Get
             Return Me
         End Get
     End Property
 
-    Private ReadOnly Property InnerPerimeter As IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType) Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).InnerPerimeter
+    Private ReadOnly Property InnerPerimeter As IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType) Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).InnerPerimeter
         Get
             Return Me
         End Get
     End Property
 
-    Private ReadOnly Property OuterPerimeter As IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType) Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).OuterPerimeter
+    Private ReadOnly Property OuterPerimeter As IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType) Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).OuterPerimeter
         Get
             Return Me
         End Get
     End Property
 
-    Private ReadOnly Property PerimeterType1 As EnumDictionary.PerimeterType Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).PerimeterType
+    Private ReadOnly Property PerimeterType1 As SOLRITO.Contracts.EnumDictionary.PerimeterType Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).PerimeterType
         Get
             Return m_PerimeterType
         End Get
     End Property
 
-    Private ReadOnly Property VRdBHB As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).VRdBHB
+    Private ReadOnly Property VRdBHB As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).VRdBHB
         Get
             Return _VRd_BHB
         End Get
     End Property
 
-    Private ReadOnly Property VRdMaxHDB As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).VRdMaxHDB
+    Private ReadOnly Property VRdMaxHDB As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).VRdMaxHDB
         Get
             Return m_VRd_max_HDB
         End Get
     End Property
 
-    Private ReadOnly Property IsInternColumn As Boolean Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).IsInternColumn
+    Private ReadOnly Property IsInternColumn As Boolean Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).IsInternColumn
         Get
             Return m_CalAsInternColumn
         End Get
     End Property
 
-    Private ReadOnly Property IsReinforcementRequired As Boolean Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).IsReinforcementRequired, _
-        IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType).IsReinforcementRequired
+    Private ReadOnly Property IsReinforcementRequired As Boolean Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).IsReinforcementRequired
         Get
             Return m_Is_As_necessary
         End Get
     End Property
 
-    Private ReadOnly Property ISWEResult_VEd As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).VEd, _
-        IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType).VEd
+    Private ReadOnly Property ISWEResult_VEd As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).VEd
         Get
             Return m_VEd
         End Get
     End Property
 
-    Private ReadOnly Property MaxRho As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).MaxRho
+    Private ReadOnly Property MaxRho As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).MaxRho
         Get
             Return max_roh
         End Get
     End Property
 
-    Private ReadOnly Property Rho As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).Rho
+    Private ReadOnly Property Rho As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).Rho
         Get
             Return m_roh
         End Get
     End Property
 
-    Private ReadOnly Property VEdBetaFactor As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).VEdBetaFactor
+    Private ReadOnly Property VEdBetaFactor As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).VEdBetaFactor
         Get
             Return m_VEd_BetaFak
         End Get
     End Property
 
-    Private ReadOnly Property ISWEResult_Kappa As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).Kappa
+    Private ReadOnly Property ISWEResult_Kappa As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).Kappa
         Get
             Return m_kappa
         End Get
     End Property
 
-    Private ReadOnly Property VRdCtAHDB As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).VRdCtAHDB
+    Private ReadOnly Property VRdCtAHDB As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).VRdCtAHDB
         Get
             Return m_VRd_ct_a_HDB
         End Get
     End Property
 
-    Private ReadOnly Property VRdSy As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).VRdSy
+    Private ReadOnly Property VRdSy As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).VRdSy
         Get
             Return m_VRd_sy
         End Get
     End Property
 
-    Private ReadOnly Property Fsw As Double Implements ISWEResult(Of EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType)).Fsw
+    Private ReadOnly Property Fsw As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).Fsw
         Get
             Return _fsw
         End Get
@@ -261,7 +259,7 @@ Public Class SWECalculation
     End Property
 
 
-    Public ReadOnly Property dua As Double Implements IOuterPerimeterResultSWE(Of EnumDictionary.PerimeterType).dua
+    Public ReadOnly Property dua As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).dua
         Get
             Return m_dua
         End Get
@@ -573,22 +571,22 @@ Public Class SWECalculation
                 'Innen
                 detNueValuesInternalRectangle()
             Case 2
-                If m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown Then
                     detNueValues_EdgeUpDown()
                 Else
                     detNueValuesInternalRectangle()
                 End If
             Case 3
-                If m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown Then
                     detNueValues_EdgeLeftRight()
                 Else
                     detNueValuesInternalRectangle()
                 End If
             Case 4
 
-                If m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown _
-                        Or m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Inner _
-                        Or m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Outer Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown _
+                        Or m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner _
+                        Or m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Outer Then
                     ' Both lengths subtract the same m_dui, so only the geometry decides. When
                     ' length1 is the longer one, the left/right formulas are used, meaning the
                     ' shorter orientation governs.
@@ -599,7 +597,7 @@ Public Class SWECalculation
                     Else
                         detNueValues_EdgeUpDown()
                     End If
-                ElseIf m_TempPerimeterType = EnumDictionary.PerimeterType.InternRound Then
+                ElseIf m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound Then
                     detNueValuesInternalRound()
 
                 Else
@@ -620,20 +618,20 @@ Public Class SWECalculation
                     ' corners and edges.
                     If _eta > 0.9 Then _eta = 0.9
 
-                    m_InnerPerimeterType = EnumDictionary.PerimeterType.corner
+                    m_InnerPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.corner
                 End If
             Case 5
                 detNueValuesInternalRound()
             Case 6
-                If m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown Then
                     detNueValues_EdgeRound()
                 Else
                     detNueValuesInternalRound()
                 End If
             Case 7
-                If m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown Or m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Inner Or m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Outer Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown Or m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner Or m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Outer Then
                     detNueValues_EdgeRound()
-                ElseIf m_TempPerimeterType = EnumDictionary.PerimeterType.InternRound Then
+                ElseIf m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound Then
                     detNueValuesInternalRound()
                 Else
                     Dim schwerachsenEck As Double
@@ -647,7 +645,7 @@ Public Class SWECalculation
 
                     If _eta > 0.9 Then _eta = 0.9
 
-                    m_InnerPerimeterType = EnumDictionary.PerimeterType.corner
+                    m_InnerPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.corner
 
                 End If
             Case 8
@@ -658,7 +656,7 @@ Public Class SWECalculation
                 Dim schwerachsenEck As Double = (Math.Sqrt(2) * (m_A + m_A) + m_d)
                 _eta = (1 / (1 + (1.5 * Math.Abs(_ex - _ey)) / schwerachsenEck))
                 If _eta > 0.9 Then _eta = 0.9
-                m_InnerPerimeterType = EnumDictionary.PerimeterType.corner
+                m_InnerPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.corner
             Case 9
                 ' Case 9 overwrites the edge distances c and E with zero. The zeros stay in
                 ' the fields after this method returns.
@@ -703,7 +701,7 @@ Public Class SWECalculation
         schwerachsenRund = Math.Sqrt(Math.Pow(_ex, 2) + Math.Pow(_ey, 2))
         _eta = (1 / (1 + ((2 * schwerachsenRund) / (m_A + m_d))))
 
-        m_InnerPerimeterType = EnumDictionary.PerimeterType.InternRound
+        m_InnerPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound
     End Sub
 
     ''' <summary>
@@ -729,7 +727,7 @@ Public Class SWECalculation
 
         _eta = lx / (lx + 1.5 * (Math.Abs(_ex) + Math.Abs(_ey)))
 
-        m_InnerPerimeterType = EnumDictionary.PerimeterType.InternRound
+        m_InnerPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound
     End Sub
 
     ''' <summary>
@@ -757,7 +755,7 @@ Public Class SWECalculation
         mu = Math.Sqrt(hk * Dd)
         _eta = 1 / (1 + ((1.5 * (Math.Abs(_ex) + Math.Abs(_ey))) / mu))
 
-        m_InnerPerimeterType = EnumDictionary.PerimeterType.edge_updown_Outer
+        m_InnerPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Outer
 
         If _eta > 0.9 Then _eta = 0.9
 
@@ -782,7 +780,7 @@ Public Class SWECalculation
         mu = Math.Sqrt(Dd * hk)
         _eta = 1 / (1 + ((1.5 * (Math.Abs(_ex) + Math.Abs(_ey))) / mu))
 
-        m_InnerPerimeterType = EnumDictionary.PerimeterType.edge_updown_Inner
+        m_InnerPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner
 
         If _eta > 0.9 Then _eta = 0.9
 
@@ -796,8 +794,8 @@ Public Class SWECalculation
 
         Dim Dd As Double, Bd As Double, mu As Double
 
-        If m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown _
-                Or m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Inner Then
+        If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown _
+                Or m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner Then
             Dd = m_A + m_d
             Bd = m_A + m_d / 2 + m_E
 
@@ -809,9 +807,9 @@ Public Class SWECalculation
             Dim bk As Double = Math.PI * (rk + m_A / 2) + m_A + 2 * m_E
             _y1 = ((Math.PI * (rk + m_A / 2) * (2 / Math.PI * (rk + m_A / 2) + m_A / 2)) + (m_A ^ 2) / 4 - (m_E ^ 2)) / bk - m_A / 2
 
-            m_InnerPerimeterType = EnumDictionary.PerimeterType.edge_updown_Inner
+            m_InnerPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner
 
-        ElseIf m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Outer Then
+        ElseIf m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Outer Then
             Dd = m_A + m_d
             Bd = m_A + m_d / 2 + m_c
             _y1 = 0
@@ -821,7 +819,7 @@ Public Class SWECalculation
             Dim bk As Double = Math.PI * (rk + m_A / 2) + m_A + 2 * m_c
             _x1 = ((Math.PI * (rk + m_A / 2) * (2 / Math.PI * (rk + m_A / 2) + m_A / 2)) + (m_A ^ 2) / 4 - (m_c ^ 2)) / bk - m_A / 2
 
-            m_InnerPerimeterType = EnumDictionary.PerimeterType.edge_updown_Outer
+            m_InnerPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Outer
         Else
             Throw New NotSupportedException()
         End If
@@ -891,7 +889,7 @@ Public Class SWECalculation
 
                 u_temp = 2 * (m_A + m_B) + 2 * ls * Math.PI - m_dui
 
-                m_TempPerimeterType = EnumDictionary.PerimeterType.InternRound
+                m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound
 
                 ' In case 4, dui_temp follows the winning candidate. Each losing comparison
                 ' restores m_dui, so m_dui ends at the opening loss of the perimeter that was
@@ -904,7 +902,7 @@ Public Class SWECalculation
 
                 If D2 < u_temp Then
                     u_temp = D2
-                    m_TempPerimeterType = EnumDictionary.PerimeterType.corner
+                    m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.corner
                     dui_temp = m_dui
                 Else
                     m_dui = dui_temp
@@ -919,7 +917,7 @@ Public Class SWECalculation
                 InRS.Restore_Fall()
                 If D1 < u_temp Then
                     u_temp = D1
-                    m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Inner
+                    m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner
                     dui_temp = m_dui
                 Else
                     m_dui = dui_temp
@@ -931,7 +929,7 @@ Public Class SWECalculation
                 InRS.Restore_Fall()
                 If D3 < u_temp Then
                     u_temp = D3
-                    m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Outer
+                    m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Outer
                 Else
                     m_dui = dui_temp
                 End If
@@ -945,7 +943,7 @@ Public Class SWECalculation
                 '''''''''''''''''''''''''''''''''
 
                 u_temp = (m_A + 2 * ls) * Math.PI - m_dui
-                m_TempPerimeterType = EnumDictionary.PerimeterType.InternRound
+                m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound
 
 
                 dui_temp = m_dui
@@ -955,7 +953,7 @@ Public Class SWECalculation
                 D2 = Math.Sqrt(2) * (m_A + m_c + m_E) + m_A + 2 * ls - m_dui
                 If D2 < u_temp Then
                     u_temp = D2
-                    m_TempPerimeterType = EnumDictionary.PerimeterType.corner
+                    m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.corner
                 Else
                     m_dui = dui_temp
                 End If
@@ -968,7 +966,7 @@ Public Class SWECalculation
                 InRS.Restore_Fall()
                 If D1 < u_temp Then
                     u_temp = D1
-                    m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Inner
+                    m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner
                 Else
                     m_dui = dui_temp
                 End If
@@ -981,7 +979,7 @@ Public Class SWECalculation
                 InRS.Restore_Fall()
                 If D3 < u_temp Then
                     u_temp = D3
-                    m_TempPerimeterType = EnumDictionary.PerimeterType.edge_updown_Outer
+                    m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Outer
                 Else
                     m_dui = dui_temp
                 End If
@@ -990,7 +988,7 @@ Public Class SWECalculation
                 Get_du_holes(ls, False)
 
                 u_temp = Math.Sqrt(2) * 2 * m_A + 2 * ls - m_dui
-                m_TempPerimeterType = EnumDictionary.PerimeterType.corner
+                m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.corner
         End Select
         Return u_temp
     End Function
@@ -1014,7 +1012,7 @@ Public Class SWECalculation
 
             Case 2
                 'Randstütze U_parallel
-                If m_TempPerimeterType = EnumDictionary.PerimeterType.InternRound Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound Then
                     Get_u_BHB = (Me.B_id + 2 * ls) * Math.PI
                 Else
                     Get_u_BHB = (Me.B_id + 2 * ls) * Math.PI / 2 + Me.B_id + 2 * m_E
@@ -1024,7 +1022,7 @@ Public Class SWECalculation
 
             Case 3
                 'Randstütze U_senkrecht
-                If m_TempPerimeterType = EnumDictionary.PerimeterType.InternRound Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound Then
                     Get_u_BHB = (Me.B_id + 2 * ls) * Math.PI
                 Else
                     Get_u_BHB = (Me.B_id + 2 * ls) * Math.PI / 2 + Me.B_id + 2 * m_c
@@ -1039,10 +1037,10 @@ Public Class SWECalculation
                 Dim length1 As Double, length2 As Double
 
                 Select Case MyBase.m_TempPerimeterType
-                    Case EnumDictionary.PerimeterType.InternRound
+                    Case SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound
                         Get_u_BHB = (Me.B_id + 2 * ls) * Math.PI
-                    Case EnumDictionary.PerimeterType.edge_updown, EnumDictionary.PerimeterType.edge_updown_Inner, _
-                        EnumDictionary.PerimeterType.edge_updown_Outer
+                    Case SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown, SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner, _
+                        SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Outer
 
                         InRS.Save_Fall("fall2") 'Randkraft parallel zu u
                         Get_du_holes(ls, True)
@@ -1181,18 +1179,18 @@ Public Class SWECalculation
         Select Case m_Fall
 
             Case 1, 5
-                m_PerimeterType = EnumDictionary.PerimeterType.InternRound
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound
 
             Case 2, 3, 6
-                m_PerimeterType = EnumDictionary.PerimeterType.edge_updown
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown
             Case 4, 7
-                m_PerimeterType = EnumDictionary.PerimeterType.corner
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.corner
 
             Case 8
-                m_PerimeterType = EnumDictionary.PerimeterType.InternRectangle
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRectangle
 
             Case 9
-                m_PerimeterType = EnumDictionary.PerimeterType.edge_updown_edge
+                m_PerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_edge
         End Select
         IsBladeColumn()
         SetB_id()

@@ -127,7 +127,7 @@ Err_Get_Bogen_Sektor:
             Beta2 = Alpha2
             If Schnitt_Schnittwinkel(SE, SA, Beta1, Beta2, False, False, 0.0) Then
                 'die Winkelbereiche von Schnlittwinkel und Sektor schneiden
-                If PL.norm = SOLRITO.Contracts.EnumDictionary.eNorm.ZUL Or PL.norm = SOLRITO.Contracts.EnumDictionary.eNorm.POLEN_ZUL Then
+                If PL.norm = SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ZUL Or PL.norm = SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.POLEN_ZUL Then
                     SEP = ST.d
                 Else
                     SEP = ST.c
@@ -242,13 +242,13 @@ Err_Get_Kreis_Sektor:
 
 
         Select Case PL.norm
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.SWE_ZUL
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SWE_ZUL
                 Get_delta_ui_SWE(Kennung, Öff, St, PL, ls, affin)
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.POLEN_ZUL             'ZUL
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.POLEN_ZUL             'ZUL
                 Get_delta_ui_ZUL(Kennung, Öff, St, PL)
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.POLEN_DIN, SOLRITO.Contracts.EnumDictionary.eNorm.DIN           'DIN
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.POLEN_DIN, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.DIN           'DIN
                 Get_delta_ui_DIN(Kennung, Öff, St, PL)
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.BS_8110             'BS8110
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.BS_8110             'BS8110
                 ' An ls of 0.01 or less means the norm default is used: 1.5·hm for BS 8110 and the
                 ' approvals below, 2·hm for Eurocode 2 and ETA, and 0.5·hm for the SIA norms.
                 ' Example: hm = 0.24 gives 0.36, 0.48 and 0.12.
@@ -257,27 +257,27 @@ Err_Get_Kreis_Sektor:
                 End If
                 Get_delta_ui_BS8110(Kennung, Öff, St, PL, ls, affin)
 
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.BS_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.DIN_1045_1, SOLRITO.Contracts.EnumDictionary.eNorm.ÖNORM_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.ZUL_DIN1045_1,
-                 SOLRITO.Contracts.EnumDictionary.eNorm.PL_2005, SOLRITO.Contracts.EnumDictionary.eNorm.ZUL_HUNG2006, SOLRITO.Contracts.EnumDictionary.eNorm.CZ_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.DAU_ZUL,
-                 SOLRITO.Contracts.EnumDictionary.eNorm.BEL_ZUL
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.BS_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.DIN_1045_1, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ÖNORM_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ZUL_DIN1045_1,
+                 SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.PL_2005, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ZUL_HUNG2006, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.CZ_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.DAU_ZUL,
+                 SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.BEL_ZUL
                 'alles gleich der Stahlbetonverfahrens
                 If ls <= 0.01 Then
                     ls = 1.5 * PL.hm
                 End If
                 Get_delta_ui_BS8110SOLRITO(Kennung, Öff, St, PL, ls, affin)
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.EC2_FRA, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_GER, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_ITA, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_A, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_SWE, SOLRITO.Contracts.EnumDictionary.eNorm.ETA
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_FRA, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_GER, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_ITA, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_A, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_SWE, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ETA
                 If ls <= 0.01 Then
                     ls = 2 * PL.hm
                 End If
                 Get_delta_ui_BS8110SOLRITO(Kennung, Öff, St, PL, ls, affin)
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.SIA_262_2013_03, SOLRITO.Contracts.EnumDictionary.eNorm.SIA_262_2013
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262_2013_03, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262_2013
 
                 If ls <= 0.01 Then
                     ls = 0.5 * PL.hm
                 End If
                 Get_delta_ui_BS8110SOLRITO(Kennung, Öff, St, PL, ls, affin)
 
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.SIA_ZUL               'SIA
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_ZUL               'SIA
 
                 ' The legacy perimeter type and the cases fall10 and fall11 always use 0.5·hm and
                 ' ignore any ls passed in.
@@ -290,7 +290,7 @@ Err_Get_Kreis_Sektor:
                     Get_delta_ui_BS8110SOLRITO(Kennung, Öff, St, PL, ls, affin)
                 End If
 
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.SIA_262_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.SIA_262
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262
 
                 Select Case St.Fall
                     Case "fall2", "fall3", "fall4", "fall6", "fall7", "fall8", "fall9", "fall10", "fall11"
@@ -299,7 +299,7 @@ Err_Get_Kreis_Sektor:
                         End If
                         Get_delta_ui_SIA(Kennung, Öff, St, PL, ls)
                     Case Else
-                        If SIA262.ke_From = SOLRITO.Contracts.EnumDictionary.eLEF_InputCalculation.LEF_SIA_43627 Then
+                        If SIA262.ke_From = SOLRITO.Calculation.Kernel.EnumDictionary.eLEF_InputCalculation.LEF_SIA_43627 Then
                             If ls <= 0.01 Then
                                 ls = 0.5 * PL.hm
                             End If
@@ -341,15 +341,15 @@ Err_Get_Kreis_Sektor:
         ' ZUL and DIN norms set dui to 0. Norms not listed here, such as the SIA and SWE ones,
         ' leave Öff.dui as it was.
         Select Case PL.norm
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.POLEN_ZUL                  'ZUL
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.POLEN_ZUL                  'ZUL
                 Öff.dui = 0
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.POLEN_DIN, SOLRITO.Contracts.EnumDictionary.eNorm.DIN                 'DIN
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.POLEN_DIN, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.DIN                 'DIN
                 Öff.dui = 0
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.BS_8110, SOLRITO.Contracts.EnumDictionary.eNorm.BS_ZUL                   'BS 8110
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.BS_8110, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.BS_ZUL                   'BS 8110
                 Get_delta_u0_BS(Kennung, Öff, St, PL, ls, affin)
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.EC2_FRA, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_GER,
-                 SOLRITO.Contracts.EnumDictionary.eNorm.EC2_ITA, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_A,
-                 SOLRITO.Contracts.EnumDictionary.eNorm.EC2_SWE, SOLRITO.Contracts.EnumDictionary.eNorm.ETA    'Eurocode 2
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_FRA, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_GER,
+                 SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_ITA, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_A,
+                 SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_SWE, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ETA    'Eurocode 2
                 Get_delta_u0_EC2(Kennung, Öff, St, PL, ls, affin)
 
         End Select
@@ -375,23 +375,23 @@ Err_Get_Kreis_Sektor:
 
 
         Select Case PL.norm
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.ETA, SOLRITO.Contracts.EnumDictionary.eNorm.ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.POLEN_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.DIN, SOLRITO.Contracts.EnumDictionary.eNorm.POLEN_DIN, SOLRITO.Contracts.EnumDictionary.eNorm.BS_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.DIN_1045_1, SOLRITO.Contracts.EnumDictionary.eNorm.ÖNORM_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.ZUL_DIN1045_1, SOLRITO.Contracts.EnumDictionary.eNorm.PL_2005, SOLRITO.Contracts.EnumDictionary.eNorm.ZUL_HUNG2006,
-                SOLRITO.Contracts.EnumDictionary.eNorm.EC2_FRA, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_GER, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_ITA, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_A, SOLRITO.Contracts.EnumDictionary.eNorm.EC2_SWE,
-                SOLRITO.Contracts.EnumDictionary.eNorm.CZ_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.DAU_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.BEL_ZUL,
-                SOLRITO.Contracts.EnumDictionary.eNorm.BS_8110, SOLRITO.Contracts.EnumDictionary.eNorm.SIA_262_2013_03, SOLRITO.Contracts.EnumDictionary.eNorm.SIA_262_2013
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ETA, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.POLEN_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.DIN, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.POLEN_DIN, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.BS_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.DIN_1045_1, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ÖNORM_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ZUL_DIN1045_1, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.PL_2005, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ZUL_HUNG2006,
+                SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_FRA, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_GER, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_ITA, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_A, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_SWE,
+                SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.CZ_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.DAU_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.BEL_ZUL,
+                SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.BS_8110, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262_2013_03, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262_2013
 
                 'nach folgenden Normensätze bleibt die Randverformung außerhalb des Pilzkopfbereichs unverändert
                 Öff.dua = 0
                 Return
 
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.SIA_ZUL, SOLRITO.Contracts.EnumDictionary.eNorm.SIA_262, SOLRITO.Contracts.EnumDictionary.eNorm.SIA_262_ZUL           'SIA
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262_ZUL           'SIA
 
                 'nach folgedem Normensatz wird die Verformung außerhalb des Pilzkopfbereichs geburechnet
                 Get_delta_ua_SIA(Kennung, Öff, St, PL, ls)
                 Return
 
             ' SWE_ZUL and any norm not listed leave Öff.dua unchanged.
-            Case SOLRITO.Contracts.EnumDictionary.eNorm.SWE_ZUL
+            Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SWE_ZUL
 
         End Select
 

@@ -506,7 +506,7 @@ End Select
     ''' </summary>
     Private Function PointOnPlane2D(p As PointD, s As PointD, p1E As PointD, p2E As PointD) As Boolean
         Dim LE As New EquationSolver2D(p1E.X - s.X, p2E.X - s.X, p.X - s.X, p1E.Y - s.Y, p2E.Y - s.Y, p.Y - s.Y)
-        If LE.SolutionStatus = Status.OneSolution Then
+        If LE.SolutionStatus = EquationSolver2D.Status.OneSolution Then
             If LE.X >= 0 And LE.Y >= 0 Then Return True
         End If
         Return False

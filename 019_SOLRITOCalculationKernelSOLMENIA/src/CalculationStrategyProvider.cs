@@ -1,6 +1,6 @@
 using System;
 using SOLRITO.Contracts;
-using SOLRITO.Contracts.SOLMENIA;
+using SOLRITO.Contracts.HDBS;
 using System.ComponentModel;
 using SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment;
 using SellaVia.Common;
@@ -15,7 +15,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
     internal class CalculationStrategyProvider : ICalculationStrategyProvider, IRequesting, INotifyPropertyChanged, IView
     {
         private IApplicationService serviceContainer;
-        private IPositionSOLMENIA position;
+        private IPositionHDBS position;
         private IDesignCodeCalculation designCodeCalculation;
         private IViewController viewController;
         private IInputAssignment _InputAssignment;
@@ -131,7 +131,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             {
                 // SetDesignCodeCalculation reads position.Common, so the model must be an
                 // IPositionSOLMENIA.
-                position = ViewController.Model as IPositionSOLMENIA;
+                position = ViewController.Model as IPositionHDBS;
                 SetDesignCodeCalculation();
                 ViewController.Attach(this);
                 if (designCodeCalculation != null)
@@ -302,7 +302,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             switch (e.PropertyName)
             {
                 case "IModel":
-                    position = ViewController.Model as IPositionSOLMENIA;
+                    position = ViewController.Model as IPositionHDBS;
                     SetDesignCodeCalculation();
                     break;
                 case "Common.DesignCode":

@@ -543,7 +543,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 return true;
             }
 
-            if (m_LoadOption != ELoadOption.pointload || Math.Abs(m_PointGdQd) < 0.001 || this.m_isDataWritingBack)
+            if (m_LoadOption != ELoadOption.PointLoad || Math.Abs(m_PointGdQd) < 0.001 || this.m_isDataWritingBack)
             {
                 return true;
             }

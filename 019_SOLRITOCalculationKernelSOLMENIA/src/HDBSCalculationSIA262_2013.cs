@@ -10,7 +10,6 @@ using SellaVia.ComponentModel;
 using SellaVia.Contracts;
 using SellaVia.Contracts.Data;
 using SellaVia.Contracts.Item;
-using SellaVia.Math.MaximumMinimumPoint;
 
 using ASFrame.Extensions;
 

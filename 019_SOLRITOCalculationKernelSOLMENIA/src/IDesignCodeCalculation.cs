@@ -3,7 +3,7 @@ using SOLRITO.Contracts.HDBS;
 using System.ComponentModel;
 namespace SOLRITO.Calculation.Kernel.SOLMENIA
 {
-    public interface IDesignCodeCalculation : ICalculationStrategyHDBS, ICalculationResultsHDBS, ISetStudAvailable, IRefresh, INotifyPropertyChanged
+    public interface IDesignCodeCalculation : ICalculationStrategy, ICalculationResultsHDBS, ISetStudAvailable, IRefresh, INotifyPropertyChanged
     {
         /// <summary>
         /// Runs the calculation; Status reports its outcome afterwards.

@@ -1,11 +1,11 @@
 using SOLRITO.Contracts;
-using SOLRITO.Contracts.SOLMENIA;
+using SOLRITO.Contracts.HDBS;
 using System;
 using System.ComponentModel;
 
 namespace SOLRITO.Calculation.Kernel.SOLMENIA
 {
-    internal class SOLMENIACalculationSIA262 : SOLMENIACalculationBase, ISIA262ResultSOLMENIA, ICalculationResult, ICalculationErrorResult, IResultSOLMENIA
+    internal class SOLMENIACalculationSIA262 : SOLMENIACalculationBase, ISIA262ResultHDBS, ICalculationResult, ICalculationErrorResult, IResultHDBS
     {
         private SOLMENIACalculationSIA262Core leftCalculation;
         private SOLMENIACalculationSIA262Core rightCalculation;
@@ -60,8 +60,8 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         [Description("rechte Plattenseite")]
         public SOLMENIACalculationSIA262Core Right => rightCalculation;
 
-        public override ICalculationResultsSOLMENIAValues LeftResults => leftCalculation;
-        public override ICalculationResultsSOLMENIAValues RightResults => rightCalculation;
+        public override ICalculationResultsHDBSValues LeftResults => leftCalculation;
+        public override ICalculationResultsHDBSValues RightResults => rightCalculation;
 
         [Description("Schubbewehtung a,sw,req berechnen oder eingeben")]
         public EShearReinforcementInputType ShearReinforcementInputType
@@ -147,11 +147,11 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             rightCalculation.Set_select_dA(dA10, dA12, dA14, dA16, dA18, dA20, dA24, dA25);
         }
 
-        IResultSOLMENIAValues IResultSOLMENIA.Left => leftCalculation;
-        IResultSOLMENIAValues IResultSOLMENIA.Right => rightCalculation;
+        IResultHDBSValues IResultHDBS.Left => leftCalculation;
+        IResultHDBSValues IResultHDBS.Right => rightCalculation;
 
-        ISIA262ResultSOLMENIAValues ISIA262ResultSOLMENIA.Left => leftCalculation;
-        ISIA262ResultSOLMENIAValues ISIA262ResultSOLMENIA.Right => rightCalculation;
+        ISIA262ResultHDBSValues ISIA262ResultHDBS.Left => leftCalculation;
+        ISIA262ResultHDBSValues ISIA262ResultHDBS.Right => rightCalculation;
 
         /// <summary>
         /// Returns the first positive code, checking the right side before the left. The left side

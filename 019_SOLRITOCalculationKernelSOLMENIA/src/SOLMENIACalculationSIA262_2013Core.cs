@@ -1,5 +1,5 @@
 using SOLRITO.Contracts;
-using SOLRITO.Contracts.SOLMENIA;
+using SOLRITO.Contracts.HDBS;
 using SellaVia.Common;
 using SellaVia.Math;
 using System;
@@ -14,7 +14,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
     #region Rechenkern SIA262_2013
 
     internal class SOLMENIACalculationSIA262_2013Core : SOLMENIACalculationCoreBase
-        , ISIA262_2013ResultSOLMENIAValues, ICalculationResult, ICalculationErrorResult, IResultSOLMENIAValues
+        , ISIA262_2013ResultHDBSValues, ICalculationResult, ICalculationErrorResult, IResultHDBSValues
     {
         /// <summary>
         /// These design values are set from the concrete class in the Concrete setter. A class not
@@ -141,7 +141,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         /// rechn. Auflager und Auflagertyp
         /// </summary>
         [Description("rechn. Auflager und Auflagertyp")]
-        public SOLRITO.Contracts.SOLMENIA.ESupportType SupportType
+        public SOLRITO.Contracts.HDBS.ESupportType SupportType
         {
             get { return m_SupportType; }
             set { m_SupportType = value; }
@@ -1297,22 +1297,22 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
 
 
-        double ISIA262_2013ResultSOLMENIAValues.kc
+        double ISIA262_2013ResultHDBSValues.kc
         {
             get { return m_kc; }
         }
 
-        double ISIA262_2013ResultSOLMENIAValues.kd
+        double ISIA262_2013ResultHDBSValues.kd
         {
             get { return m_kd; }
         }
 
-        double ISIA262_2013ResultSOLMENIAValues.kg
+        double ISIA262_2013ResultHDBSValues.kg
         {
             get { return m_kg; }
         }
 
-        double ISIA262_2013ResultSOLMENIAValues.Epsilon_v
+        double ISIA262_2013ResultHDBSValues.Epsilon_v
         {
             get { return m_Epsilon_v; }
         }
@@ -1322,17 +1322,17 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             get { return this.m_ErrorCode; }
         }
 
-        double ISIA262_2013ResultSOLMENIAValues.TauCd
+        double ISIA262_2013ResultHDBSValues.TauCd
         {
             get { return m_Tau_cd; }
         }
 
-        double ISIA262_2013ResultSOLMENIAValues.fcd
+        double ISIA262_2013ResultHDBSValues.fcd
         {
             get { return m_fcd; }
         }
 
-        string ISIA262_2013ResultSOLMENIAValues.SumElements
+        string ISIA262_2013ResultHDBSValues.SumElements
         {
             get
             {
@@ -1364,18 +1364,18 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             }
         }
 
-        int ISIA262_2013ResultSOLMENIAValues.SumElementsCount
+        int ISIA262_2013ResultHDBSValues.SumElementsCount
         {
             // The count is reported only after the summary text was built and positions exist.
             get { return (this.m_SumElements.Length == 0 || this.m_StudrailPositions == null) ? 0 : this.m_SumElementsCount; }
         }
 
-        bool ISIA262_2013ResultSOLMENIAValues.IsShearReinforcementRequiredOutsideOfTheArea
+        bool ISIA262_2013ResultHDBSValues.IsShearReinforcementRequiredOutsideOfTheArea
         {
             get { return this.m_IsShearReinforcementRequiredOutsideOfTheArea; }
         }
 
-        double ISIA262_2013ResultSOLMENIAValues.min_As_sw_m2
+        double ISIA262_2013ResultHDBSValues.min_As_sw_m2
         {
             get { return m_min_As_sw_m2; }
         }

@@ -17,7 +17,7 @@ namespace SOLRITO.DependencyRules.NomCoHDBZ {
                 return new ValidationMessage {
                     ID = 1001,
                     Text = string.Format(Resources.UpperConcreteCoverIncreasedFormat, "35 mm"),
-                    Type = EValidationType.Default,
+                    Type = EValidationType.Note,
                     PropertyName = "Slab.co",
                     DepencyProperty = string.Empty
                 };

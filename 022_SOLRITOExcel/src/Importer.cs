@@ -1,5 +1,6 @@
 using ExcelDataReader;
 using SOLRITO.Contracts;
+using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Excel.Properties;
 using SOLRITO.Project;
 using SellaVia.Data;
@@ -102,7 +103,7 @@ namespace SOLRITO.Excel
                     ++currentRow;
                     row.Arrangement.Art = GetHDBArt(table);
                     ++currentRow;
-                    row.Arrangement.Combinations.Site = table.Rows[currentRow][currentColumn].ToString().Contains("Bottom") ? EElementPlacing.Bottom : EElementPlacing.Middle;
+                    row.Arrangement.Combinations.Site = table.Rows[currentRow][currentColumn].ToString().Contains("Bottom") ? EElementPlacing.DOWN : EElementPlacing.UP;
                     ++currentRow;
                     row.Arrangement.Combinations.ElementsArrangement = table.Rows[currentRow][currentColumn].ToString();
                     ++currentRow; 
@@ -203,7 +204,7 @@ namespace SOLRITO.Excel
 
                 else if (row[++upTo].ToDouble() > 0)
                 {
-                    position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Reinforcement;
+                    position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Area;
                     var reinfprovider = position.Geometry.Slab.RhoProvider as reinfArea;
                     reinfprovider.set_dm(Linear.mm, position.Geometry.Slab.dm.get_Value(Linear.mm));
                     reinfprovider.set_dmY(Linear.mm, position.Geometry.Slab.DmY.get_Value(Linear.mm));
@@ -212,7 +213,7 @@ namespace SOLRITO.Excel
                 }
                 else if (row[upTo + 2].ToDouble() > 0)
                 {
-                    position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.BarcountandBardiameter;
+                    position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.BarCountAndDiameter;
 
                     var reinfprovider = position.Geometry.Slab.RhoProvider as BarCountAndDiameter;
                     reinfprovider.set_dm(Linear.mm, position.Geometry.Slab.dm.get_Value(Linear.mm));
@@ -227,7 +228,7 @@ namespace SOLRITO.Excel
                 }
                 else if (row[upTo+6].ToDouble() > 0)
                 {
-                    position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.BardistanceandBardiameter;
+                    position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.BarDistanceAndDiameter;
 
                     var reinfprovider = position.Geometry.Slab.RhoProvider as BarDistanceAndDiameter;
                     reinfprovider.set_dm(Linear.mm, position.Geometry.Slab.dm.get_Value(Linear.mm));
@@ -446,7 +447,7 @@ namespace SOLRITO.Excel
                 return HDBArt.HDB2_3Diaphragm;
 
             if (type.Contains("complete"))
-                return HDBArt.HDBComplete;
+                return HDBArt.HDBcomplete;
 
             if (type.Contains("HDB-Z"))
                 return HDBArt.HDBZ;

@@ -33,8 +33,9 @@ namespace SOLRITO.Extended
             {
                 // Setting an equal value raises no event.
                 if (!object.Equals(value, this.Value)) {
-                    var notifyChange = value as INotifyPropertyChanged;
+                    var notifyChange = m_value as INotifyPropertyChanged;
                     if (notifyChange != null) notifyChange.PropertyChanged -= OnValuePropertyChanged;
+                    notifyChange = value as INotifyPropertyChanged;
 
                     m_value = value;
 

@@ -36,10 +36,10 @@ namespace SOLRITO.Geometry
             {
                 return null;
             }
-            // The cast yields null when position is not a SOLRITOPosition. pos is read for every
+            // The cast yields null when position is not a HDBPosition. pos is read for every
             // rail element's heights and for the shear head, so those steps depend on the cast
             // succeeding.
-            SOLRITO.Project.SOLRITOPosition pos = position as SOLRITOPosition;
+            SOLRITO.Project.HDBPosition pos = position as HDBPosition;
             Arrangement3DGeometry arrangement3DGeometry = new Arrangement3DGeometry();
             // A null rail list is treated as empty, so a shear-head-only call still reaches the
             // shear head branch below.
@@ -192,7 +192,7 @@ namespace SOLRITO.Geometry
         /// must be a SteelShearHeadUProfileModel, or the cast throws.
         /// </summary>
         private ISteelShearhead3DGeometry CreateSteelShearHeadGeometry_Old(ISSHProperties steelShearhead,
-            SOLRITOPosition solritoPos,
+            HDBPosition solritoPos,
             ISteelShearHeadProfileModel profile)
         {
             SteelShearhead3DGeometry pssh3d = new SteelShearhead3DGeometry();
@@ -540,7 +540,7 @@ namespace SOLRITO.Geometry
         /// A ProfilType that is neither U nor Heb gives no arms.
         /// </summary>
         private ISteelShearhead3DGeometry CreateSteelShearHeadGeometry_HSP(ISSHProperties_HSP steelShearhead,
-            SOLRITOPosition solritoPos,
+            HDBPosition solritoPos,
             ISteelShearHeadProfileModel profile)
         {
             SteelShearhead3DGeometry pssh3d = new SteelShearhead3DGeometry();
@@ -563,7 +563,7 @@ namespace SOLRITO.Geometry
 
             // The channel arms repeat the old builder's geometry exactly: same directions, corner
             // insert points, length A - B and contour.
-            if (steelShearhead.ProfilType.Equals(ESteelShearHeadProfileType.U))
+            if (steelShearhead.ProfilType.Equals(ESteelShearHeadProfileType.UNP))
             {
                 SteelShearHeadUProfileModel profileU = (SteelShearHeadUProfileModel)profile;
 
@@ -687,7 +687,7 @@ namespace SOLRITO.Geometry
 
             // The wide-flange arms keep the raw section values on the geometry and also draw an
             // explicit contour.
-            if (steelShearhead.ProfilType.Equals(ESteelShearHeadProfileType.Heb))
+            if (steelShearhead.ProfilType.Equals(ESteelShearHeadProfileType.HEB))
             {
                 SteelShearHeadHEBProfileModel profileHEB = (SteelShearHeadHEBProfileModel)profile;
 
@@ -1059,7 +1059,7 @@ namespace SOLRITO.Geometry
         /// throws.
         /// </summary>
         private ISteelShearhead3DGeometry CreateSteelShearHeadGeometry_DURA(ISSHProperties_DURA steelShearhead,
-            SOLRITOPosition solritoPos,
+            HDBPosition solritoPos,
             ISteelShearHeadProfileModel profile)
         {
             SteelShearhead3DGeometry pssh3d = new SteelShearhead3DGeometry();
@@ -1081,7 +1081,7 @@ namespace SOLRITO.Geometry
 
             // Channel arms: corner insert points at ±E/2, counterclockwise directions, and length
             // A - B.
-            if (steelShearhead.ProfilType.Equals(ESteelShearHeadProfileType.U))
+            if (steelShearhead.ProfilType.Equals(ESteelShearHeadProfileType.UNP))
             {
                 SteelShearHeadUProfileModel profileU = (SteelShearHeadUProfileModel)profile;
 
@@ -1200,7 +1200,7 @@ namespace SOLRITO.Geometry
             }
 
             // Wide-flange arms, placed on a square of side A - 2·b_UNP.
-            if (steelShearhead.ProfilType.Equals(ESteelShearHeadProfileType.Heb))
+            if (steelShearhead.ProfilType.Equals(ESteelShearHeadProfileType.HEB))
             {
                 SteelShearHeadHEBProfileModel profileHEB = (SteelShearHeadHEBProfileModel)profile;
 

@@ -3,6 +3,7 @@ using System.ComponentModel;
 using System.Linq;
 using ASFrame.Extensions;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Contracts.Geometry;
 using SOLRITO.Contracts.Calculation;
 

@@ -6,7 +6,6 @@ using SOLRITO.Contracts.Geometry;
 using HDBS.Contracts;
 using ASFrame.Extensions;
 using SOLRITO.Contracts.HDBS;
-using SOLRITO.Contracts.Hdbz;
 using SellaVia.Math;
 using SellaVia.Common;
 using SOLRITO.Project;

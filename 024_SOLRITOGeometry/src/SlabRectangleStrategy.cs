@@ -1,5 +1,6 @@
 using SellaVia.Math;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Contracts.Geometry;
 using System.Linq;
 using System;

@@ -66,7 +66,7 @@ Public MustInherit Class ASlabCutGraphicBase
             ' from the top. Every other combination means bottom support.
             Return m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Vollplatte_oben OrElse
                 m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Balkenplatte_oben OrElse
-                (m_position.Common.Product = EProduct.Fighter And m_position.Pririra.DirectionOfLoad = EDirectionOfLoad.Top)
+                (m_position.Common.Product = EProduct.Fighter And m_position.Pririra.DirectionOfLoad = EDirectionOfLoad.DownwardLoad)
         End Get
     End Property
 

@@ -25,7 +25,7 @@ Public Class SteelShearHeadDURA2DCut
    Public Sub New(ByVal viewPort As vp_Viewport, ByVal serviceContainer As IApplicationService,
                   ByVal profile As SteelShearHeadProfile,
                   ByVal profileProperties As ISteelShearHeadProfileProperties,
-                  ByVal position As SOLRITOPosition,
+                  ByVal position As HDBPosition,
                   withEventHandling As Boolean)
       ' Forwards the position to the base. The other overload leaves the position to the base
       ' constructor.
@@ -47,7 +47,7 @@ Public Class SteelShearHeadHSP2DCut
    Public Sub New(ByVal viewPort As vp_Viewport, ByVal serviceContainer As IApplicationService,
                   ByVal profile As SteelShearHeadProfile,
                   ByVal profileProperties As ISteelShearHeadProfileProperties,
-                  ByVal position As SOLRITOPosition,
+                  ByVal position As HDBPosition,
                   withEventHandling As Boolean)
       MyBase.New(viewPort, serviceContainer, profile, profileProperties, position, withEventHandling)
    End Sub
@@ -72,7 +72,7 @@ Public Class SteelShearHeadAN2DCut
    Public Sub New(ByVal viewPort As vp_Viewport, ByVal serviceContainer As IApplicationService,
                   ByVal profile As SteelShearHeadProfile,
                   ByVal uProfile As SteelShearHeadUProfile,
-                  ByVal position As SOLRITOPosition,
+                  ByVal position As HDBPosition,
                   withEventHandling As Boolean)
       MyBase.New(viewPort, serviceContainer, profile, CType(uProfile, ISteelShearHeadProfileProperties), position, withEventHandling)
    End Sub
@@ -92,7 +92,7 @@ Public Class SteelShearHeadDN2DCut
    Public Sub New(ByVal viewPort As vp_Viewport, ByVal serviceContainer As IApplicationService,
                   ByVal profile As SteelShearHeadProfile,
                   ByVal uProfile As SteelShearHeadUProfile,
-                  ByVal position As SOLRITOPosition,
+                  ByVal position As HDBPosition,
                   withEventHandling As Boolean)
       MyBase.New(viewPort, serviceContainer, profile, CType(uProfile, ISteelShearHeadProfileProperties), position, withEventHandling)
    End Sub
@@ -112,7 +112,7 @@ Public Class SteelShearHeadHN2DCut
    Public Sub New(ByVal viewPort As vp_Viewport, ByVal serviceContainer As IApplicationService,
                   ByVal profile As SteelShearHeadProfile,
                   ByVal uProfile As SteelShearHeadUProfile,
-                  ByVal position As SOLRITOPosition,
+                  ByVal position As HDBPosition,
                   withEventHandling As Boolean)
       MyBase.New(viewPort, serviceContainer, profile, CType(uProfile, ISteelShearHeadProfileProperties), position, withEventHandling)
    End Sub

@@ -66,7 +66,7 @@ Public MustInherit Class ASteelShearHeadCut
     End Sub
 
     Public Sub New(viewPort As vp_Viewport, serviceContainer As IApplicationService,
-                   profile As SteelShearHeadProfile, uProfile As ISteelShearHeadProfileProperties, position As SOLRITOPosition, withEventHandling As Boolean)
+                   profile As SteelShearHeadProfile, uProfile As ISteelShearHeadProfileProperties, position As HDBPosition, withEventHandling As Boolean)
         MyBase.New(viewPort, serviceContainer)
 
         m_withEventHandling = withEventHandling
@@ -372,7 +372,7 @@ Public MustInherit Class ASteelShearHeadCut
     Protected Overridable Sub init(serviceContainer As Contracts.IApplicationService,
                                    profile As SteelShearHeadProfile,
                                    profileProperties As Contracts.ISteelShearHeadProfileProperties,
-                                   position As SOLRITOPosition)
+                                   position As HDBPosition)
         Clear()
         Legend = New List(Of String)
         Dim uProfile As SteelShearHeadUProfile = Nothing
@@ -389,7 +389,7 @@ Public MustInherit Class ASteelShearHeadCut
         End If
     End Sub
 
-    Private Sub CreateUProfileCut(profile As SteelShearHeadProfile, position As SOLRITOPosition, uProfile As SteelShearHeadUProfile)
+    Private Sub CreateUProfileCut(profile As SteelShearHeadProfile, position As HDBPosition, uProfile As SteelShearHeadUProfile)
         If Viewport Is Nothing OrElse profile Is Nothing OrElse uProfile Is Nothing Then Exit Sub
 
         Dim uPolygon = New SteelShearHeadUPolygonCut(Viewport, uProfile)
@@ -507,7 +507,7 @@ Public MustInherit Class ASteelShearHeadCut
         DimensionLineHeight.SetValue(Bounds.Left, Bounds.Bottom, Bounds.Left, Bounds.Top, String.Empty)
     End Sub
 
-    Private Sub CreateHEBProfileCut(profile As SteelShearHeadProfile, position As SOLRITOPosition, hebProfile As SteelShearHeadHEBProfile)
+    Private Sub CreateHEBProfileCut(profile As SteelShearHeadProfile, position As HDBPosition, hebProfile As SteelShearHeadHEBProfile)
         If Viewport Is Nothing OrElse profile Is Nothing OrElse hebProfile Is Nothing Then Exit Sub
         Dim hebPolygon = New SteelShearHeadHEBPolygonCut(Viewport, hebProfile)
         Dim colorProvider = m_serviceProvider.GetService(Of ColorProxyController)

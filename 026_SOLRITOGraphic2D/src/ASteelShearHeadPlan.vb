@@ -36,10 +36,10 @@ Public MustInherit Class ASteelShearHeadPlan
     ''' Returning True means r and p were set and an opening is drawn. The same variables are reused
     ''' for every side.
     ''' </summary>
-    Protected MustOverride Function tryGetOpeningDataTop(position As SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
-    Protected MustOverride Function tryGetOpeningDataLeft(position As SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
-    Protected MustOverride Function tryGetOpeningDataBottom(position As SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
-    Protected MustOverride Function tryGetOpeningDataRight(position As SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected MustOverride Function tryGetOpeningDataTop(position As HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected MustOverride Function tryGetOpeningDataLeft(position As HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected MustOverride Function tryGetOpeningDataBottom(position As HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected MustOverride Function tryGetOpeningDataRight(position As HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
 
 #End Region
 
@@ -240,13 +240,13 @@ Public MustInherit Class ASteelShearHeadPlan
 
     End Sub
 
-    Protected Function getColumnWidth(position As SOLRITOPosition) As Double
+    Protected Function getColumnWidth(position As HDBPosition) As Double
 
         Return position.Geometry.Column.a(m_measurementUnit)
 
     End Function
 
-    Protected Function getColumnHeight(position As SOLRITOPosition) As Double
+    Protected Function getColumnHeight(position As HDBPosition) As Double
 
         Dim value As Double
 
@@ -278,7 +278,7 @@ Public MustInherit Class ASteelShearHeadPlan
     ''' <summary>
     ''' A Nothing position leaves existing openings unchanged.
     ''' </summary>
-    Public Sub AddOpenings(position As SOLRITOPosition)
+    Public Sub AddOpenings(position As HDBPosition)
 
         Dim r As Double
 

@@ -272,7 +272,7 @@ Public Class BarCut : Inherits AbstractBindingPartPicture
         m_description = railList.Marking
 
         ' Site and Bottom are compared by their names, not by value.
-        m_isDown = String.Equals(m_position.Arrangement.Combinations.Site.ToString(), EElementPlacing.Bottom.ToString())
+        m_isDown = String.Equals(m_position.Arrangement.Combinations.Site.ToString(), EElementPlacing.DOWN.ToString())
 
         Dim anchors As List(Of IAnchor) = railList.Anchors
 
@@ -353,8 +353,8 @@ Public Class BarCut : Inherits AbstractBindingPartPicture
 
         ' The leader is 10 units long and is turned 90 degrees here and -90 degrees in
         ' MoveToBottom, so it points to opposite sides.
-        Geo.Move(p1, 10, 0)
-        Geo.DrivePoint_DEG(p1, p0, 90)
+        SellaVia.ViewGraphic.Geo.Move(p1, 10, 0)
+        SellaVia.ViewGraphic.Geo.DrivePoint_DEG(p1, p0, 90)
 
         Marking.SetValues(p1, p0, m_markingNumber)
     End Sub
@@ -372,8 +372,8 @@ Public Class BarCut : Inherits AbstractBindingPartPicture
         Dim p0 = New vp_Point(x + CDbl(IIf(FromLeftToRight, Width, -Width)) / 2, y - BarHeight / 2)
         Dim p1 = p0.Clone()
 
-        Geo.Move(p1, 10, 0)
-        Geo.DrivePoint_DEG(p1, p0, -90)
+        SellaVia.ViewGraphic.Geo.Move(p1, 10, 0)
+        SellaVia.ViewGraphic.Geo.DrivePoint_DEG(p1, p0, -90)
 
         Marking.SetValues(p1, p0, m_markingNumber)
     End Sub

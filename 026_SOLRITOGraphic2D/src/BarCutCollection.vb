@@ -140,7 +140,7 @@ Public Class BarCutCollection : Inherits vp_PartPicture
     Private Sub InitGraphic(ByRef railList As IRailList)
         ' Compared by name; an Upper site sets m_isDown, which selects bottom-up installation
         ' text.
-        m_isDown = String.Equals(m_position.Arrangement.Combinations.Site.ToString(), EElementPlacing.Upper.ToString())
+        m_isDown = String.Equals(m_position.Arrangement.Combinations.Site.ToString(), EElementPlacing.UP.ToString())
         Legend = New List(Of String)
 
         Dim Markings As New Dictionary(Of String, Integer)

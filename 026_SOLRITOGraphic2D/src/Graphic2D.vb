@@ -453,7 +453,7 @@ Public Class Graphic2D
 
 	Public Sub ModelPropertyChanged(ByVal sender As Object, _
 									ByVal e As System.ComponentModel.PropertyChangedEventArgs) _
-						Implements SOLRITO.Contracts.IHDBMetaView.ModelPropertyChanged
+						Implements IView.ModelPropertyChanged
 
 		Try
 			' Model changes are ignored while the viewport is disabled.

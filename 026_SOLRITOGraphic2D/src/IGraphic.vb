@@ -6,6 +6,6 @@ Public Interface IGraphic
     ''' <summary>
     ''' The position is passed ByRef, so an implementation may replace the caller's reference.
     ''' </summary>
-    Sub Init(ByRef position As SOLRITOPosition)
+    Sub Init(ByRef position As HDBPosition)
 
 End Interface

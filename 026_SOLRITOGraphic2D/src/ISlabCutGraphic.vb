@@ -13,7 +13,7 @@ Public Interface ISlabCutGraphic
 
     Function AsVp_Element() As vp_ViewBase
 
-    ReadOnly Property Position As SOLRITOPosition
+    ReadOnly Property Position As HDBPosition
     ReadOnly Property LegendInsertPoint As vp_Point
     Sub MoveBar(ByRef bar As BarCutCollection)
     Sub SetLatticeGirderDimLines(ByRef latticeGirder As Pririra.Graphic2D.LatticeGirderCut, status As Boolean)

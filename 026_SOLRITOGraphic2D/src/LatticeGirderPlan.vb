@@ -24,7 +24,7 @@ Public Class LatticeGirderPlan
 
     Private _columnDistance As SellaVia.Measurement.Linear
     Private _bondproof As IBondProofResults
-    Private _position As SOLRITOPosition
+    Private _position As HDBPosition
     Private _offSet As System.Drawing.PointF = New System.Drawing.PointF(0, 0)
     ''' <summary>
     ''' In the same centimetre units as the geometry. It shifts the free edges of "uGTS" in
@@ -92,7 +92,7 @@ Public Class LatticeGirderPlan
     ''' Must run before Modify or a Calculated event. SetLatticeGirder reads _position without a
     ''' null check.
     ''' </summary>
-    Public Overrides Sub Init(ByRef position As SOLRITOPosition)
+    Public Overrides Sub Init(ByRef position As HDBPosition)
         _position = position
         Me.setColorsAndBindings()
     End Sub
@@ -186,7 +186,7 @@ Public Class LatticeGirderPlan
 
         Dim modifiedWidth, modifiedHeight As Double
         Select Case _position.LatticeBeam.LatticeGriderOrientation
-            Case EnumDictionary.LatticeGriderOrientation.Vertikal
+            Case EnumDictionary.LatticeGriderOrientation.Vertical
                 ' Rounds the girder length up to whole sub-elements and then to an even
                 ' number, so the field splits into two equal halves, one girder row each. For
                 ' example, 160 / 30 gives Ceiling 6, which is already even, so the height is
@@ -520,7 +520,7 @@ Public Class LatticeGirderPlan
     ''' a field of 161 the result is 7. The result is 0 when not even one girder fits.
     ''' </summary>
     Private Function GetLatticeGirderCount(ByVal defaultWidth As Double, ByVal defaultHeight As Double) As Integer
-        If _position.LatticeBeam.LatticeGriderOrientation = EnumDictionary.LatticeGriderOrientation.Vertikal Then
+        If _position.LatticeBeam.LatticeGriderOrientation = EnumDictionary.LatticeGriderOrientation.Vertical Then
             For index As Integer = 1 To Integer.MaxValue
                 If index * (LatticeGirderSubElementPlan.Width + _distance.Value(Linear.cm)) > defaultWidth Then
 
@@ -553,7 +553,7 @@ Public Class LatticeGirderPlan
         Dim xValue As Double
         Dim yValue As Double
 
-        If _position.LatticeBeam.LatticeGriderOrientation = EnumDictionary.LatticeGriderOrientation.Vertikal Then
+        If _position.LatticeBeam.LatticeGriderOrientation = EnumDictionary.LatticeGriderOrientation.Vertical Then
             yValue = modifiedHeight / 2 - _axisDistance
             For index = 0 To count - 1
                 If index = 0 Then

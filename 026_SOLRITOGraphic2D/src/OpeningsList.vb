@@ -97,7 +97,7 @@ Public Class OpeningsList
         Dim l = lineList(Index * 2)
         Dim nP1 As New PointD(), nP2 As New PointD()
         If opening.DY = 0 Then
-            Geo.TangentToCircle(lineP1, New PointD(opening.Bounds.Left + opening.Bounds.Width / 2, CDbl(opening.Bounds.Top + opening.Bounds.Height / 2)), opening.DX / 2, opening.DX, nP1, nP2)
+            SellaVia.Math.Geo.TangentToCircle(lineP1, New PointD(opening.Bounds.Left + opening.Bounds.Width / 2, CDbl(opening.Bounds.Top + opening.Bounds.Height / 2)), opening.DX / 2, opening.DX, nP1, nP2)
         Else
             Calculation_TangentToRectangleOpening(opening, nP1, nP2)
         End If
@@ -127,7 +127,7 @@ Public Class OpeningsList
     End Property
     Private Sub Calculation_TangentToRectangleOpening(ByVal opening As OpeningGraphic, ByRef nP1 As PointD, ByRef nP2 As PointD)
 
-        Geo.TangentToRectangle(lineP1, opening.Bounds.Left, opening.Bounds.Top, opening.Bounds.Width, opening.Bounds.Height, (opening.Bounds.Width + opening.Bounds.Height) / 2, nP1, nP2)
+        SellaVia.Math.Geo.TangentToRectangle(lineP1, opening.Bounds.Left, opening.Bounds.Top, opening.Bounds.Width, opening.Bounds.Height, (opening.Bounds.Width + opening.Bounds.Height) / 2, nP1, nP2)
 
         Select Case position.Common.DesignCode
             ' Only these exact design codes widen the tangents. Any other code keeps the plain

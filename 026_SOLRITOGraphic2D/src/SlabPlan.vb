@@ -229,7 +229,7 @@ Public Class SlabPlan
                 ' spot where that line crosses the column axis, (0, its own Y), which tilts
                 ' the edge by e_Angle. This runs after the Drive above, so for a bottom edge
                 ' the pivots already have negative Y. Angles below 0.001° are skipped.
-                If Math.Abs(column.e_Angle(SellaVia.Measurement.Degree.DEG)) > 0.001 Then
+                If System.Math.Abs(column.e_Angle(SellaVia.Measurement.Degree.DEG)) > 0.001 Then
                     SellaVia.ViewGraphic.Geo.DrivePoint_DEG(m_rectangle.Point(0), New vp_Point(0, m_rectangle.Point(0).Y), column.e_Angle(SellaVia.Measurement.Degree.DEG))
                     SellaVia.ViewGraphic.Geo.DrivePoint_DEG(m_rectangle.Point(m_rectangle.Count - 1), New vp_Point(0, m_rectangle.Point(m_rectangle.Count - 1).Y), column.e_Angle(SellaVia.Measurement.Degree.DEG))
                 End If
@@ -447,7 +447,7 @@ Public Class SlabPlan
                 ' so the position given to Insert has no effect. The corner point ends up
                 ' between the two perimeter points that flank it angularly. This ordering
                 ' assumes every outline point is seen from the origin at a distinct angle.
-                plist = plist.OrderBy(Function(n) Math.Atan2(n.Y, n.X)).ToList
+                plist = plist.OrderBy(Function(n) System.Math.Atan2(n.Y, n.X)).ToList
 
         End Select
 
@@ -683,7 +683,7 @@ Public Class SlabPlan
                 ' its place in the order is right even though it is not multiplied by 10 like
                 ' the perimeter points. Its two neighbours in that order become the ends of
                 ' the edge line.
-                plist = plist.OrderBy(Function(n) Math.Atan2(n.Y, n.X)).ToList
+                plist = plist.OrderBy(Function(n) System.Math.Atan2(n.Y, n.X)).ToList
                 Dim index As Integer = plist.IndexOf(v2)
                 ' Adding Count before subtracting keeps the left operand of Mod non-negative,
                 ' because VB's Mod keeps the sign of the dividend. With 5 points and the
@@ -693,7 +693,7 @@ Public Class SlabPlan
                 Dim index2 As Integer = (plist.Count + (index + 1)) Mod plist.Count
 
                 l.SetValue(plist(index1).X / 10, plist(index1).Y / 10, plist(index2).X / 10, plist(index2).Y / 10)
-                If Math.Abs(column.e_Angle(SellaVia.Measurement.Degree.DEG)) > 0.01 Then
+                If System.Math.Abs(column.e_Angle(SellaVia.Measurement.Degree.DEG)) > 0.01 Then
                     If column.IsEdgeDown Then
                         ' The angle mark sits 10 cm beyond the edge, on the column axis. Base
                         ' direction 0 is used for an edge running along x, and 90 for one
@@ -723,13 +723,13 @@ Public Class SlabPlan
                 v1.Rotate(column.c_Angle(SellaVia.Measurement.Degree.DEG))
                 Dim v2 As New PointD(v1.X, v1.Y)
                 plist.Add(v2)
-                plist = plist.OrderBy(Function(n) Math.Atan2(n.Y, n.X)).ToList
+                plist = plist.OrderBy(Function(n) System.Math.Atan2(n.Y, n.X)).ToList
                 Dim index As Integer = plist.IndexOf(v2)
                 Dim index1 As Integer = (plist.Count + (index - 1)) Mod plist.Count
                 Dim index2 As Integer = (plist.Count + (index + 1)) Mod plist.Count
                 l.SetValue(plist(index1).X / 10, plist(index1).Y / 10, plist(index2).X / 10, plist(index2).Y / 10)
 
-                If Math.Abs(column.c_Angle(SellaVia.Measurement.Degree.DEG)) > 0.01 Then
+                If System.Math.Abs(column.c_Angle(SellaVia.Measurement.Degree.DEG)) > 0.01 Then
                     If column.IsEdgeLeft Then
                         Dim ac As New vp_AngleSegment(Viewport, -a_2 - cc - 10, 0, 90, column.c_Angle(SellaVia.Measurement.Degree.DEG))
                         MyBase.Add(ac)
@@ -777,7 +777,7 @@ Public Class SlabPlan
                 ' sorting and its neighbours share units with it.
                 Dim x2 As New PointD(x1.X * 10, x1.Y * 10)
                 plist.Insert(1, x2)
-                plist = plist.OrderBy(Function(n) Math.Atan2(n.Y, n.X)).ToList
+                plist = plist.OrderBy(Function(n) System.Math.Atan2(n.Y, n.X)).ToList
                 Dim index As Integer = plist.IndexOf(x2)
                 Dim index1 As Integer = (plist.Count + (index - 1)) Mod plist.Count
                 Dim index2 As Integer = (plist.Count + (index + 1)) Mod plist.Count
@@ -787,7 +787,7 @@ Public Class SlabPlan
                 ly.SetValue(x2.X / 10, x2.Y / 10, plist(index2).X / 10, plist(index2).Y / 10)
                 lx.SetValue(plist(index1).X / 10, plist(index1).Y / 10, x2.X / 10, x2.Y / 10)
 
-                If Math.Abs(column.e_Angle(SellaVia.Measurement.Degree.DEG)) > 0.01 Then
+                If System.Math.Abs(column.e_Angle(SellaVia.Measurement.Degree.DEG)) > 0.01 Then
                     If column.IsEdgeDown Then
                         MyBase.Add(New vp_AngleSegment(Viewport, 0, -b_2 - e - 10, 0, column.e_Angle(SellaVia.Measurement.Degree.DEG)))
                     Else
@@ -795,7 +795,7 @@ Public Class SlabPlan
                     End If
                 End If
 
-                If Math.Abs(column.c_Angle(SellaVia.Measurement.Degree.DEG)) > 0.01 Then
+                If System.Math.Abs(column.c_Angle(SellaVia.Measurement.Degree.DEG)) > 0.01 Then
                     If column.IsEdgeLeft Then
                         MyBase.Add(New vp_AngleSegment(Viewport, -a_2 - cc - 10, 0, 90, column.c_Angle(SellaVia.Measurement.Degree.DEG)))
                     Else
@@ -1294,8 +1294,8 @@ Public Class SlabPlan
                     ' centre. s is the angle at that offset, and f_1 = R·(1 - cos s) is how
                     ' far the arc falls back from the bounding square. Example: a = 40 and dm
                     ' = 20 give R = 140 and sin s = 18/140, so f_1 ≈ 1.16 cm.
-                    s = Math.Asin((b_2 - jointWidth_2) / (b_2 + hm))
-                    f_1 = (b_2 + hm) * (1 - Math.Cos(s))
+                    s = System.Math.Asin((b_2 - jointWidth_2) / (b_2 + hm))
+                    f_1 = (b_2 + hm) * (1 - System.Math.Cos(s))
                 End If
                 ' In this case the joint coordinates are measured from the lower-left corner
                 ' of the circle's bounding square, which runs from 0 to a + 2·hm, not from the
@@ -1308,8 +1308,8 @@ Public Class SlabPlan
                 f_1 = 0
                 If (m_position.Pririra.JointHorizontalAlignment <> EJointHorizontalAlignment.Free) Then
                     f = b_2
-                    s = Math.Asin((b_2 - jointWidth_2) / (b_2 + hm))
-                    f_1 = (b_2 + hm) * (1 - Math.Cos(s))
+                    s = System.Math.Asin((b_2 - jointWidth_2) / (b_2 + hm))
+                    f_1 = (b_2 + hm) * (1 - System.Math.Cos(s))
                 End If
                 joint(2).SetValue(s_1 + hm + b_2 - jointWidth_2, f_1, s_1 + hm + b_2 + jointWidth_2, hm + f)
                 joint(3).SetValue(s_1 + hm + b_2 - jointWidth_2, a + hm - f, s_1 + hm + b_2 + jointWidth_2, 2 * hm + a - f_1)
@@ -1323,14 +1323,14 @@ Public Class SlabPlan
                 If (m_position.Pririra.JointVerticalAlignment <> EJointVerticalAlignment.Free) Then
                     f = a_2
 
-                    s = Math.Asin((b_2 - jointWidth_2) / (a_2 + hm))
+                    s = System.Math.Asin((b_2 - jointWidth_2) / (a_2 + hm))
                     ' Trimming only applies when the joint lies on the rounded half of the
                     ' outline, away from the edge: top alignment with the edge below, or
                     ' bottom alignment with the edge above. On the straight half, f_1 stays 0.
                     If (m_position.Pririra.JointVerticalAlignment = EJointVerticalAlignment.Top And column.IsEdgeDown) Or
                 (m_position.Pririra.JointVerticalAlignment = EJointVerticalAlignment.Bottom And column.IsEdgeUp) Then
 
-                        f_1 = (a_2 + hm) * (1 - Math.Cos(s))
+                        f_1 = (a_2 + hm) * (1 - System.Math.Cos(s))
 
                     End If
 
@@ -1349,8 +1349,8 @@ Public Class SlabPlan
                 If (m_position.Pririra.JointHorizontalAlignment <> EJointHorizontalAlignment.Free) Then
                     f = a_2
 
-                    s = Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
-                    f_1 = (a_2 + hm) * (1 - Math.Cos(s))
+                    s = System.Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
+                    f_1 = (a_2 + hm) * (1 - System.Math.Cos(s))
 
                 End If
                 If column.IsEdgeUp Then
@@ -1370,13 +1370,13 @@ Public Class SlabPlan
 
                 If (m_position.Pririra.JointVerticalAlignment <> EJointVerticalAlignment.Free) Then
                     f = a_2
-                    s = Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
+                    s = System.Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
                     ' VB's And binds tighter than Or, so this reads as (Top And IsEdgeDown) Or
                     ' (Bottom And IsEdgeUp). That matches the explicit parentheses in case 6.
                     If m_position.Pririra.JointVerticalAlignment = EJointVerticalAlignment.Top And column.IsEdgeDown Or
                         m_position.Pririra.JointVerticalAlignment = EJointVerticalAlignment.Bottom And column.IsEdgeUp Then
 
-                        f_1 = (a_2 + hm) * (1 - Math.Cos(s))
+                        f_1 = (a_2 + hm) * (1 - System.Math.Cos(s))
                     End If
                 End If
                 If column.IsEdgeDown And column.IsEdgeLeft Then
@@ -1404,11 +1404,11 @@ Public Class SlabPlan
 
                 If (m_position.Pririra.JointHorizontalAlignment <> EJointHorizontalAlignment.Free) Then
                     f2 = a_2
-                    s = Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
+                    s = System.Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
                     If m_position.Pririra.JointHorizontalAlignment = EJointHorizontalAlignment.Right And column.IsEdgeLeft Or
                         m_position.Pririra.JointHorizontalAlignment = EJointHorizontalAlignment.Left And column.IsEdgeRight Then
 
-                        f3 = (a_2 + hm) * (1 - Math.Cos(s))
+                        f3 = (a_2 + hm) * (1 - System.Math.Cos(s))
 
                     End If
                 End If
@@ -1476,8 +1476,8 @@ Public Class SlabPlan
                         Dim f1 As Double = 0
                         If (m_position.Pririra.JointVerticalAlignment <> EJointVerticalAlignment.Free) Then
                             f0 = b_2
-                            s = Math.Asin((b_2 - jointWidth_2) / (b_2 + hm))
-                            f1 = (b_2 + hm) * (1 - Math.Cos(s))
+                            s = System.Math.Asin((b_2 - jointWidth_2) / (b_2 + hm))
+                            f1 = (b_2 + hm) * (1 - System.Math.Cos(s))
                         End If
 
                         joint(0).SetValue(-a_2 - hm + f1, s_2 - jointWidth_2, -a_2 + f0, s_2 + jointWidth_2)
@@ -1489,8 +1489,8 @@ Public Class SlabPlan
                         Dim f1 As Double = 0
                         If (m_position.Pririra.JointVerticalAlignment <> EJointVerticalAlignment.Free) Then
                             f0 = a_2
-                            s = Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
-                            f1 = (a_2 + hm) * (1 - Math.Cos(s))
+                            s = System.Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
+                            f1 = (a_2 + hm) * (1 - System.Math.Cos(s))
                         End If
 
                         joint(0).SetValue(-a_2 - hm + f1, s_2 - jointWidth_2, -a_2 + f0, s_2 + jointWidth_2)
@@ -1505,8 +1505,8 @@ Public Class SlabPlan
                         Dim f3 As Double = 0
                         If (m_position.Pririra.JointHorizontalAlignment <> EJointHorizontalAlignment.Free) Then
                             f2 = b_2
-                            s = Math.Asin((b_2 - jointWidth_2) / (b_2 + hm))
-                            f3 = (b_2 + hm) * (1 - Math.Cos(s))
+                            s = System.Math.Asin((b_2 - jointWidth_2) / (b_2 + hm))
+                            f3 = (b_2 + hm) * (1 - System.Math.Cos(s))
                         End If
 
                         joint(2).SetValue(s_1 - jointWidth_2, b_2 + hm - f3, s_1 + jointWidth_2, b_2 - f2)
@@ -1518,8 +1518,8 @@ Public Class SlabPlan
                         Dim f3 As Double = 0
                         If (m_position.Pririra.JointHorizontalAlignment <> EJointHorizontalAlignment.Free) Then
                             f2 = a_2
-                            s = Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
-                            f3 = (a_2 + hm) * (1 - Math.Cos(s))
+                            s = System.Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
+                            f3 = (a_2 + hm) * (1 - System.Math.Cos(s))
                         End If
 
                         joint(2).SetValue(s_1 - jointWidth_2, b_2 + hm - f3, s_1 + jointWidth_2, b_2 - f2)
@@ -1535,8 +1535,8 @@ Public Class SlabPlan
                     If (m_position.Pririra.JointVerticalAlignment <> EJointVerticalAlignment.Free) Then
                         f = a_2
 
-                        s = Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
-                        f_1 = (a_2 + hm) * (1 - Math.Cos(s))
+                        s = System.Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
+                        f_1 = (a_2 + hm) * (1 - System.Math.Cos(s))
                     End If
                     joint(0).SetValue(f_1, s_2 + hm + a_2 - jointWidth_2, hm + f, s_2 + hm + a_2 + jointWidth_2)
                     joint(1).SetValue(hm + a - f, s_2 + hm + a_2 - jointWidth_2, a + 2 * hm - f_1, s_2 + hm + a_2 + jointWidth_2)
@@ -1545,8 +1545,8 @@ Public Class SlabPlan
                     If m_position.Pririra.JointHorizontalAlignment <> EJointHorizontalAlignment.Free Then
                         f = a_2
 
-                        s = Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
-                        f_1 = (a_2 + hm) * (1 - Math.Cos(s))
+                        s = System.Math.Asin((a_2 - jointWidth_2) / (a_2 + hm))
+                        f_1 = (a_2 + hm) * (1 - System.Math.Cos(s))
                     End If
 
                     joint(2).SetValue(s_1 + hm + a_2 - jointWidth_2, f_1, s_1 + hm + a_2 + jointWidth_2, hm + f)

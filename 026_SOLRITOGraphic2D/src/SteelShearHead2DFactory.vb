@@ -44,11 +44,11 @@ Public Class SteelShearHead2DFactory
             If profileUDictionary.ContainsKey(CInt(results.SteelShearHead.h.Value(Linear.mm))) Then
                 Dim UProfile As SteelShearHeadUProfile = profileUDictionary.Item(CInt(results.SteelShearHead.h.Value(Linear.mm)))
                 Select Case results.SteelShearHead.Type
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.AN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbAN
                         plan = New SteelShearHeadAN2DPlan(viewPort, m_serviceContainer, profile, UProfile)
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.DN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbDN
                         plan = New SteelShearHeadDN2DPlan(viewPort, m_serviceContainer, profile, UProfile)
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.HN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbHN
                         plan = New SteelShearHeadHN2DPlan(viewPort, m_serviceContainer, profile, UProfile)
                     Case HDRC.EnumDictionary.ESteelShearHeadType.HSP
                         ' HSP and DURA use their own profile built from results, not the
@@ -74,11 +74,11 @@ Public Class SteelShearHead2DFactory
             If profileUDictionary.ContainsKey(CInt(results.SteelShearHead.h.Value(Linear.mm))) Then
                 Dim UProfile As SteelShearHeadUProfile = profileUDictionary.Item(CInt(results.SteelShearHead.h.Value(Linear.mm)))
                 Select Case results.SteelShearHead.Type
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.AN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbAN
                         plan = New SteelShearHeadAN2DPlan(viewPort, m_serviceContainer, profile, UProfile, showDimensionLines)
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.DN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbDN
                         plan = New SteelShearHeadDN2DPlan(viewPort, m_serviceContainer, profile, UProfile, showDimensionLines)
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.HN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbHN
                         plan = New SteelShearHeadHN2DPlan(viewPort, m_serviceContainer, profile, UProfile, showDimensionLines)
                     Case HDRC.EnumDictionary.ESteelShearHeadType.HSP
                         Dim HSPProfile As New SteelShearHeadProfile_HSP(results)
@@ -127,11 +127,11 @@ Public Class SteelShearHead2DFactory
             If profileUDictionary.ContainsKey(CInt(results.SteelShearHead.h.Value(Linear.mm))) Then
                 Dim UProfile As SteelShearHeadUProfile = profileUDictionary.Item(CInt(results.SteelShearHead.h.Value(Linear.mm)))
                 Select Case results.SteelShearHead.Type
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.AN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbAN
                         cut = New SteelShearHeadAN2DCut(viewPort, m_serviceContainer, profile, UProfile, m_withEventHandling)
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.DN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbDN
                         cut = New SteelShearHeadDN2DCut(viewPort, m_serviceContainer, profile, UProfile, m_withEventHandling)
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.HN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbHN
                         cut = New SteelShearHeadHN2DCut(viewPort, m_serviceContainer, profile, UProfile, m_withEventHandling)
                     Case HDRC.EnumDictionary.ESteelShearHeadType.HSP
                         Dim HSPProfile As New SteelShearHeadProfile_HSP(results)
@@ -179,11 +179,11 @@ Public Class SteelShearHead2DFactory
             If profileUDictionary.ContainsKey(CInt(results.SteelShearHead.h.Value(Linear.mm))) Then
                 Dim UProfile As SteelShearHeadUProfile = profileUDictionary.Item(CInt(results.SteelShearHead.h.Value(Linear.mm)))
                 Select Case results.SteelShearHead.Type
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.AN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbAN
                         cut = New SteelShearHeadAN2DCut(viewPort, m_serviceContainer, profile, UProfile, position, m_withEventHandling)
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.DN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbDN
                         cut = New SteelShearHeadDN2DCut(viewPort, m_serviceContainer, profile, UProfile, position, m_withEventHandling)
-                    Case HDRC.EnumDictionary.ESteelShearHeadType.HN
+                    Case HDRC.EnumDictionary.ESteelShearHeadType.hdbHN
                         cut = New SteelShearHeadHN2DCut(viewPort, m_serviceContainer, profile, UProfile, position, m_withEventHandling)
                     Case HDRC.EnumDictionary.ESteelShearHeadType.HSP
                         Dim HSPProfile As New SteelShearHeadProfile_HSP(results)

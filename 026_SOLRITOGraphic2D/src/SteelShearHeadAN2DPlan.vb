@@ -115,7 +115,7 @@ Public Class SteelShearHeadAN2DPlan
     ''' All four sides return False, so for this variant AddOpenings only clears existing openings.
     ''' </summary>
     Protected Overrides Function tryGetOpeningDataBottom(
-        position As SOLRITOPosition,
+        position As HDBPosition,
         ByRef r As Double,
         ByRef p As vp_Point) As Boolean
 
@@ -124,7 +124,7 @@ Public Class SteelShearHeadAN2DPlan
     End Function
 
     Protected Overrides Function tryGetOpeningDataLeft(
-        position As SOLRITOPosition,
+        position As HDBPosition,
         ByRef r As Double,
         ByRef p As vp_Point) As Boolean
 
@@ -133,7 +133,7 @@ Public Class SteelShearHeadAN2DPlan
     End Function
 
     Protected Overrides Function tryGetOpeningDataRight(
-        position As SOLRITOPosition,
+        position As HDBPosition,
         ByRef r As Double,
         ByRef p As vp_Point) As Boolean
 
@@ -142,7 +142,7 @@ Public Class SteelShearHeadAN2DPlan
     End Function
 
     Protected Overrides Function tryGetOpeningDataTop(
-        position As SOLRITOPosition,
+        position As HDBPosition,
         ByRef r As Double,
         ByRef p As vp_Point) As Boolean
 

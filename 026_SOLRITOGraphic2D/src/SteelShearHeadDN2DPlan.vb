@@ -134,7 +134,7 @@ Public Class SteelShearHeadDN2DPlan
     End Sub
 
 
-    Protected Overrides Function tryGetOpeningDataBottom(position As Project.SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected Overrides Function tryGetOpeningDataBottom(position As Project.HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
         ' Half the column height. The function returns False when this is 0 or less, and then r
         ' and p are left as passed in.
         Dim y As Double = Me.getColumnHeight(position) / 2.0
@@ -146,7 +146,7 @@ Public Class SteelShearHeadDN2DPlan
             p = New vp_Point(0, -(y + r))
         End If
     End Function
-    Protected Overrides Function tryGetOpeningDataLeft(position As Project.SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected Overrides Function tryGetOpeningDataLeft(position As Project.HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
         ' Same rule along x, using half the column width.
         Dim x As Double = Me.getColumnWidth(position) / 2.0
         tryGetOpeningDataLeft = x > 0
@@ -155,7 +155,7 @@ Public Class SteelShearHeadDN2DPlan
             p = New vp_Point(-(x + r), 0)
         End If
     End Function
-    Protected Overrides Function tryGetOpeningDataRight(position As Project.SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected Overrides Function tryGetOpeningDataRight(position As Project.HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
         Dim x As Double = Me.getColumnWidth(position) / 2.0
         tryGetOpeningDataRight = x > 0
         If tryGetOpeningDataRight Then
@@ -163,7 +163,7 @@ Public Class SteelShearHeadDN2DPlan
             p = New vp_Point(x + r, 0)
         End If
     End Function
-    Protected Overrides Function tryGetOpeningDataTop(position As Project.SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected Overrides Function tryGetOpeningDataTop(position As Project.HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
         Dim y As Double = Me.getColumnHeight(position) / 2.0
         tryGetOpeningDataTop = y > 0
         If tryGetOpeningDataTop Then

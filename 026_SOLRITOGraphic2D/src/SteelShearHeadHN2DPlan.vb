@@ -92,7 +92,7 @@ Public Class SteelShearHeadHN2DPlan
     ''' openings need it unturned. Whichever pair is asked for first fixes m_isRotated, and
     ''' later requests for the other pair return False.
     ''' </summary>
-    Protected Overrides Function tryGetOpeningDataTop(ByVal position As SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected Overrides Function tryGetOpeningDataTop(ByVal position As HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
         Dim halfSideLength As Double = getColumnHeight(position) / 2.0
         ' Fails on a zero or negative column size, or when an earlier left/right opening has
         ' already fixed the drawing as unrotated.
@@ -115,7 +115,7 @@ Public Class SteelShearHeadHN2DPlan
 
         Return success
     End Function
-    Protected Overrides Function tryGetOpeningDataRight(ByVal position As SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected Overrides Function tryGetOpeningDataRight(ByVal position As HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
         Dim halfSideLength As Double = getColumnWidth(position) / 2.0
         ' Mirrors the top check: this fails once a top or bottom opening has turned the
         ' drawing.
@@ -132,7 +132,7 @@ Public Class SteelShearHeadHN2DPlan
 
         Return success
     End Function
-    Protected Overrides Function tryGetOpeningDataBottom(ByVal position As SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected Overrides Function tryGetOpeningDataBottom(ByVal position As HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
         Dim halfSideLength As Double = getColumnHeight(position) / 2.0
         Dim success As Boolean = (halfSideLength > 0.0) AndAlso
                 (Not m_isRotated.HasValue OrElse (m_isRotated.HasValue AndAlso m_isRotated.Value))
@@ -152,7 +152,7 @@ Public Class SteelShearHeadHN2DPlan
 
         Return success
     End Function
-    Protected Overrides Function tryGetOpeningDataLeft(ByVal position As SOLRITOPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
+    Protected Overrides Function tryGetOpeningDataLeft(ByVal position As HDBPosition, ByRef r As Double, ByRef p As vp_Point) As Boolean
         Dim halfSideLength As Double = getColumnWidth(position) / 2.0
         Dim success As Boolean = (halfSideLength > 0.0) AndAlso
                 (Not m_isRotated.HasValue OrElse (m_isRotated.HasValue AndAlso Not m_isRotated.Value))

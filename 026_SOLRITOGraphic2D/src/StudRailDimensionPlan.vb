@@ -155,10 +155,10 @@ Public Class StudRailDimensionPlan
                     ' treated as equal. The first rail must have at least one element.
                     beltWidth = _arragementService.StudRailList(0).Elements(0).StripWidth
                     ' Platten neben der Transportbahn ermitteln
-                    corridorPoints = Geo.GetPointsLineAround(axe.StartVec.ToPointD(), axe.EndVec.ToPointD(), beltWidth / 2, beltWidth / 2)
+                    corridorPoints = SellaVia.Math.Geo.GetPointsLineAround(axe.StartVec.ToPointD(), axe.EndVec.ToPointD(), beltWidth / 2, beltWidth / 2)
 
                     For Each element As IStudRail In _arragementService.StudRailList
-                        If Geo.PointInPolygon(corridorPoints, element.InsertPoint.ToPointD()) Then
+                        If SellaVia.Math.Geo.PointInPolygon(corridorPoints, element.InsertPoint.ToPointD()) Then
                             points.Add(element.InsertPoint.ToPointD())
                         End If
                     Next

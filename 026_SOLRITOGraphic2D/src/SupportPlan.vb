@@ -116,7 +116,7 @@ Public Class SupportPlan
                 Dim x As Double = column.a(measurementUnit)
                 ' Leg width is capped at a. Example a = 40, b = 25: points (0,0), (25,0),
                 ' (25,-40), (-15,-40), (-15,-15), (0,-15).
-                Dim y As Double = Math.Min(column.a(measurementUnit), column.b(measurementUnit))
+                Dim y As Double = System.Math.Min(column.a(measurementUnit), column.b(measurementUnit))
 
                 graphic = GraphicPoly
                 Me.Add(graphic)
@@ -258,7 +258,7 @@ Public Class SupportPlan
             Select Case geoCase
                 Case 8
                     Dim a As Double = column.a(measurementUnit)
-                    Dim b As Double = Math.Min(column.a(measurementUnit), column.b(measurementUnit))
+                    Dim b As Double = System.Math.Min(column.a(measurementUnit), column.b(measurementUnit))
                     Dim pol As vp_Polygon = CType(graphic, vp_Polygon)
 
                     ' Point indices 0 to 5 follow the order of the NewPoint calls in InitGraphic

@@ -9,8 +9,6 @@ using System.Windows.Media;
 using System.Windows.Media.Media3D;
 using System.Windows.Threading;
 using SOLRITO.Contracts;
-using SellaVia.Math.Geometry;
-using SellaVia.Math.Linear;
 using System.Diagnostics;
 using SellaVia.Measurement;
 using DependencyProperty = System.Windows.DependencyProperty;

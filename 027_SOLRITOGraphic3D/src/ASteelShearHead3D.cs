@@ -158,12 +158,12 @@ namespace SOLRITO.Graphic3D
 
 		protected abstract void addSkeleton(SteelShearHeadProfile profile, Material material);
 
-		protected double getColumnWidth(SOLRITOPosition position)
+		protected double getColumnWidth(HDBPosition position)
 		{
 			return position.Geometry.Column.a.Value(LinearUnit);
 		}
 
-		protected double getColumnHeight(SOLRITOPosition position)
+		protected double getColumnHeight(HDBPosition position)
 		{
 			// Which side of the column counts as height depends on UnitCase; cases not listed
 			// return 0.
@@ -189,10 +189,10 @@ namespace SOLRITO.Graphic3D
 		/// Each returns false when no opening can be placed on that side; r and p are then not
 		/// used.
 		/// </summary>
-		protected abstract bool tryGetOpeningDataTop(SOLRITOPosition position, out double r, out Point3D p);
-		protected abstract bool tryGetOpeningDataLeft(SOLRITOPosition position, out double r, out Point3D p);
-		protected abstract bool tryGetOpeningDataBottom(SOLRITOPosition position, out double r, out Point3D p);
-		protected abstract bool tryGetOpeningDataRight(SOLRITOPosition position, out double r, out Point3D p);
+		protected abstract bool tryGetOpeningDataTop(HDBPosition position, out double r, out Point3D p);
+		protected abstract bool tryGetOpeningDataLeft(HDBPosition position, out double r, out Point3D p);
+		protected abstract bool tryGetOpeningDataBottom(HDBPosition position, out double r, out Point3D p);
+		protected abstract bool tryGetOpeningDataRight(HDBPosition position, out double r, out Point3D p);
 
 		protected List<PointD> getOpening(double r, Point3D p)
 		{
@@ -211,7 +211,7 @@ namespace SOLRITO.Graphic3D
 			return points;
 		}
 
-		public void AddOpenings(SOLRITOPosition position)
+		public void AddOpenings(HDBPosition position)
 		{
 			if (position != null)
 			{

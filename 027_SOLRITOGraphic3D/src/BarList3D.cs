@@ -10,7 +10,7 @@ namespace SOLRITO.Graphic3D
 	/// <summary>
 	/// Places a bar list of a position relative to the slab and the column.
 	/// </summary>
-	internal class BarList3D : ABarList3D<SOLRITOPosition>
+	internal class BarList3D : ABarList3D<HDBPosition>
 	{
 		#region Constructor
 
@@ -39,7 +39,7 @@ namespace SOLRITO.Graphic3D
 
 		#endregion
 
-		protected override void setTransformation(SOLRITOPosition position)
+		protected override void setTransformation(HDBPosition position)
 		{
 			Vector3D slabSize = getSlabSize(position);
 			Vector3D columnSize = getColumnSize(position);
@@ -67,13 +67,13 @@ namespace SOLRITO.Graphic3D
 			Transformation.OffsetZ = +((cL / 2) + columnMargin.Z) - slabSize.Z / 2;
 		}
 
-		protected override Vector3D getSlabSize(SOLRITOPosition position)
+		protected override Vector3D getSlabSize(HDBPosition position)
 		{
 			VirtualPosition virtualPosition = new VirtualPosition(position, LinearUnit);
 			return getSlabSize(virtualPosition);
 		}
 
-		protected override double getOffsetY(SOLRITOPosition position)
+		protected override double getOffsetY(HDBPosition position)
 		{
 			if (position != null)
 			{
@@ -95,7 +95,7 @@ namespace SOLRITO.Graphic3D
 			return new Vector3D(width, height, length);
 		}
 
-		protected Vector3D getColumnSize(SOLRITOPosition position)
+		protected Vector3D getColumnSize(HDBPosition position)
 		{
 			VirtualPosition virtualPosition = new VirtualPosition(position, LinearUnit);
 			return getColumnSize(virtualPosition);
@@ -109,7 +109,7 @@ namespace SOLRITO.Graphic3D
 			return new Vector3D(width, height, length);
 		}
 
-		protected Vector3D getColumnMargin(SOLRITOPosition position)
+		protected Vector3D getColumnMargin(HDBPosition position)
 		{
 			VirtualPosition virtualPosition = new VirtualPosition(position, LinearUnit);
 			return getColumnMargin(virtualPosition);
@@ -123,7 +123,7 @@ namespace SOLRITO.Graphic3D
 			return new Vector3D(width, height, length);
 		}
 
-		protected Vector3D getColumnRotation(SOLRITOPosition position)
+		protected Vector3D getColumnRotation(HDBPosition position)
 		{
 			VirtualPosition virtualPosition = new VirtualPosition(position, LinearUnit);
 			return getColumnRotation(virtualPosition);

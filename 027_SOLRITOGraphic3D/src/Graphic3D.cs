@@ -31,7 +31,7 @@ namespace SOLRITO.Graphic3D
     /// calculation. Child parts receive DataContext, ServiceContainer, Viewport, EventSource and
     /// AutoRefresh through OnPropertyChanged.
     /// </summary>
-    class Graphic3D : AServiceContainerWrapper3D<SOLRITOPosition>
+    class Graphic3D : AServiceContainerWrapper3D<HDBPosition>
     {
         #region protected-definition
         protected static readonly DependencyPropertyKey Slab3DKey = AHDBObject.RegisterReadOnly<Slab3D, Graphic3D>("Slab3D", null, new PropertyChangedCallback(AGraphic3DBase.OnPropertyChanged));
@@ -269,7 +269,7 @@ namespace SOLRITO.Graphic3D
                 //handel DataContext
                 case var any when any == DataContextProperty:
                     {
-                        SOLRITOPosition model = args.NewValue as SOLRITOPosition;
+                        HDBPosition model = args.NewValue as HDBPosition;
                         //Set SOLRITO Calculation Model for Graphical Components
                         if (Slab3D != null)
                         {
@@ -529,7 +529,7 @@ namespace SOLRITO.Graphic3D
             // product never shows both.
             switch (dataContext.Common.Product)
             {
-                case EProduct.SOLRITO:
+                case EProduct.HDB:
                     LatticeGrider = null;
                     OnSolritoCalculated(dataContext);
                     break;
@@ -542,7 +542,7 @@ namespace SOLRITO.Graphic3D
         #endregion
 
         #region private-method
-        private void OnSolritoCalculated(SOLRITOPosition dataContext)
+        private void OnSolritoCalculated(HDBPosition dataContext)
         {
             //Set ShearHead3D
             if (dataContext != null)
@@ -558,7 +558,7 @@ namespace SOLRITO.Graphic3D
         #endregion
 
         #region private-method
-        private void OnFdbCalculated(SOLRITOPosition dataContext)
+        private void OnFdbCalculated(HDBPosition dataContext)
         {
             var etaResult = dataContext.GetPririraEtaResults();
             if (etaResult != null)

@@ -16,7 +16,7 @@ namespace SOLRITO.Graphic3D
     /// position gets HDBS.Graphic3D. The view is rebuilt whenever the position or its IsHDBS flag
     /// changes.
     /// </summary>
-    class Graphic3DControler : AServiceContainerWrapper3D<SOLRITOPosition>, IView
+    class Graphic3DControler : AServiceContainerWrapper3D<HDBPosition>, IView
     {
         #region protected-definition
         protected static DependencyPropertyKey Graphic3DKey = AHDBObject.RegisterReadOnly<AGraphic3DBase, Graphic3DControler>("Graphic3D", null, new PropertyChangedCallback(AGraphic3DBase.OnPropertyChanged));
@@ -147,9 +147,9 @@ namespace SOLRITO.Graphic3D
             switch (e.PropertyName)
             {
                 case var any when any == nameof(IModel):
-                    DataContext = ((IViewController)sender).Model as SOLRITOPosition;
+                    DataContext = ((IViewController)sender).Model as HDBPosition;
                     break;
-                case var any when any == nameof(SOLRITOPosition.IsHDBS):
+                case var any when any == nameof(HDBPosition.IsHDBS):
                     // Assumes DataContext is set, because this message only follows a loaded
                     // model. Any toggle builds a fresh graphic, even for the same type.
                     if (!DataContext.IsHDBS)
@@ -164,14 +164,14 @@ namespace SOLRITO.Graphic3D
         #region private-method
         private void setGraphicValues(AGraphic3DBase graphic, IBasePosition dataContext, IApplicationService serviceContainer)
         {
-            var wrapper = graphic as AServiceContainerWrapper3D<SOLRITOPosition>;
+            var wrapper = graphic as AServiceContainerWrapper3D<HDBPosition>;
             if (wrapper != null)
             {
                 // A context is passed on only when its type fits the wrapper. A null context
                 // always passes so that a graphic can be cleared.
                 if (dataContext == null || !dataContext.IsHDBS)
                 {
-                    wrapper.DataContext = (SOLRITOPosition)dataContext;
+                    wrapper.DataContext = (HDBPosition)dataContext;
                     // Uses the controller's own ServiceContainer, not the parameter, so a call
                     // from ServiceContainer changed passes the new value only because it is
                     // already set.
@@ -185,7 +185,7 @@ namespace SOLRITO.Graphic3D
                 {
                     if (dataContext == null || dataContext.IsHDBS)
                     {
-                        wrapperHDBS.DataContext = (SOLRITOPosition)dataContext;
+                        wrapperHDBS.DataContext = (HDBPosition)dataContext;
                         wrapperHDBS.ServiceContainer = ServiceContainer;
                     }
                 }

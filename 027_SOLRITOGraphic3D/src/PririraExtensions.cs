@@ -11,7 +11,7 @@ namespace SOLRITO.Graphic3D
   /// </summary>
   internal static class PririraExtensions
   {
-    public static IETAResults GetPririraEtaResults(this SOLRITOPosition position)
+    public static IETAResults GetPririraEtaResults(this HDBPosition position)
     {
       if (position == null)
         throw new ArgumentNullException(nameof (position));

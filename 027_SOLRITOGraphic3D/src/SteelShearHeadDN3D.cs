@@ -103,7 +103,7 @@ namespace SOLRITO.Graphic3D
             Add(meshWrapper);
         }
 
-        protected override bool tryGetOpeningDataBottom(SOLRITOPosition position, out double r, out Point3D p)
+        protected override bool tryGetOpeningDataBottom(HDBPosition position, out double r, out Point3D p)
         {
             r = 0;
             p = default;
@@ -120,7 +120,7 @@ namespace SOLRITO.Graphic3D
             return success;
         }
 
-        protected override bool tryGetOpeningDataLeft(SOLRITOPosition position, out double r, out Point3D p)
+        protected override bool tryGetOpeningDataLeft(HDBPosition position, out double r, out Point3D p)
         {
             r = 0;
             p = default;
@@ -134,7 +134,7 @@ namespace SOLRITO.Graphic3D
             return success;
         }
 
-        protected override bool tryGetOpeningDataRight(SOLRITOPosition position, out double r, out Point3D p)
+        protected override bool tryGetOpeningDataRight(HDBPosition position, out double r, out Point3D p)
         {
             r = 0;
             p = default;
@@ -148,7 +148,7 @@ namespace SOLRITO.Graphic3D
             return success;
         }
 
-        protected override bool tryGetOpeningDataTop(SOLRITOPosition position, out double r, out Point3D p)
+        protected override bool tryGetOpeningDataTop(HDBPosition position, out double r, out Point3D p)
         {
             r = 0;
             p = default;

@@ -59,7 +59,7 @@ namespace SOLRITO.Graphic3D
             Add(meshWrapperRightBottom);
         }
 
-        protected override bool tryGetOpeningDataBottom(SOLRITOPosition position, out double r, out Point3D p)
+        protected override bool tryGetOpeningDataBottom(HDBPosition position, out double r, out Point3D p)
         {
             r = 0.0;
             p = new Point3D();
@@ -90,7 +90,7 @@ namespace SOLRITO.Graphic3D
             return success;
         }
 
-        protected override bool tryGetOpeningDataLeft(SOLRITOPosition position, out double r, out Point3D p)
+        protected override bool tryGetOpeningDataLeft(HDBPosition position, out double r, out Point3D p)
         {
             r = 0.0;
             p = new Point3D();
@@ -113,7 +113,7 @@ namespace SOLRITO.Graphic3D
             return success;
         }
 
-        protected override bool tryGetOpeningDataRight(SOLRITOPosition position, out double r, out Point3D p)
+        protected override bool tryGetOpeningDataRight(HDBPosition position, out double r, out Point3D p)
         {
             r = 0.0;
             p = new Point3D();
@@ -134,7 +134,7 @@ namespace SOLRITO.Graphic3D
             return success;
         }
 
-        protected override bool tryGetOpeningDataTop(SOLRITOPosition position, out double r, out Point3D p)
+        protected override bool tryGetOpeningDataTop(HDBPosition position, out double r, out Point3D p)
         {
             r = 0.0;
             p = new Point3D();

@@ -2,7 +2,6 @@ using Pririra.Calculation.EnumDictionary;
 using Pririra.Controls;
 using Pririra.Project;
 using SOLRITO.Contracts.Calculation;
-using SOLRITO.Contracts.Configuration;
 using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using SOLRITO.Graphic3D.Properties;

@@ -21,12 +21,12 @@ namespace SOLRITO.Graphic3D
         IVirtualSlab m_vSlab;
         const int hmMultiplicator = 6;
 
-        public VirtualSupport(SOLRITOPosition position)
+        public VirtualSupport(HDBPosition position)
             : base(position)
         {
 
         }
-        public VirtualSupport(SOLRITOPosition position, MeasurementUnit<Linear> linearUnit)
+        public VirtualSupport(HDBPosition position, MeasurementUnit<Linear> linearUnit)
             : base(position, linearUnit)
         {
 
@@ -262,7 +262,7 @@ namespace SOLRITO.Graphic3D
         {
             if (m_position.Geometry.Slab.SlabType == SlabTyp.UpperMedium ||
                 m_position.Geometry.Slab.SlabType == SlabTyp.UpperReinforcement ||
-                (m_position.Common.Product == EProduct.BSFlex && m_position.Pririra.DirectionOfLoad == EDirectionOfLoad.Upwards))
+                (m_position.Common.Product == EProduct.BSFlex && m_position.Pririra.DirectionOfLoad == EDirectionOfLoad.UpwardLoad))
                 return true;
             return false;
         }

@@ -34,7 +34,7 @@ namespace SOLRITO.MergedPrinting.Services
         /// <summary>
         /// Every position is initialized for printing with this subject.
         /// </summary>
-        private static readonly EPrintSubject PRINT_SUBJECT = EPrintSubject.Position;
+        private static readonly EPrintSubject PRINT_SUBJECT = EPrintSubject.Results;
 
         #endregion
         #region Non public class PrintingObject

@@ -95,7 +95,7 @@ Public Class PerimeterCalculation
     Protected Sub SetValuesForCalculationOfPerimeter()
         ' Product 0 takes the values from the design code calculation, and Product 1 from the
         ' Pririra strategy. Any other value leaves the previous source in place.
-        Select Case CType(m_serviceContainer.GetService(Of IViewController).Model, SOLRITOPosition).Common.Product
+        Select Case CType(m_serviceContainer.GetService(Of IViewController).Model, HDBPosition).Common.Product
             Case 0
                 m_ValuesForCalculationOfPerimeter = m_designCodeCalculation
             Case 1
@@ -1066,7 +1066,7 @@ Public Class PerimeterCalculation
     End Sub
 
     Protected Sub AccountOpenings(ByVal ls As Double, ByVal u As IPerimeter)
-        Dim model As SOLRITOPosition = m_serviceContainer.GetService(Of IViewController)().Model
+        Dim model As HDBPosition = m_serviceContainer.GetService(Of IViewController)().Model
         If model.Geometry.OpeningsList.Count = 0 Then Return 'Falls geplottete Durchbrüche vorhanden sind
         ' Each opening cuts the Net left by the openings before it, so the cuts add up. Gross
         ' is never touched.

@@ -53,13 +53,13 @@ Public Class PerimeterCalculationFactory
                 Return CType(CType(calculationService.CalculationStrategy, IDesignCodeVariantsCalculation).SelectedVariant, IModelForCalculationOfPerimeter).PerimeterModel
             ElseIf TypeOf calculationService.CalculationStrategy Is IDesignCodeMultipleCalculation Then
                 Return CType(CType(calculationService.CalculationStrategy, IDesignCodeMultipleCalculation).BaseCalculation, IModelForCalculationOfPerimeter).PerimeterModel
-            ElseIf TypeOf calculationService.CalculationStrategy Is SolritoZ.Calculation.Contracts.IDesignCodeMultipleCalculation Then
+            ElseIf TypeOf calculationService.CalculationStrategy Is HdbZ.Calculation.Contracts.IDesignCodeMultipleCalculation Then
                 ' Prefers the current calculation of a multiple calculation and falls back to its
                 ' base calculation while none is current.
-                If CType(calculationService.CalculationStrategy, SolritoZ.Calculation.Contracts.IDesignCodeMultipleCalculation).CurrentCalculation IsNot Nothing Then
-                    Return CType(CType(calculationService.CalculationStrategy, SolritoZ.Calculation.Contracts.IDesignCodeMultipleCalculation).CurrentCalculation, IModelForCalculationOfPerimeter).PerimeterModel
+                If CType(calculationService.CalculationStrategy, HdbZ.Calculation.Contracts.IDesignCodeMultipleCalculation).CurrentCalculation IsNot Nothing Then
+                    Return CType(CType(calculationService.CalculationStrategy, HdbZ.Calculation.Contracts.IDesignCodeMultipleCalculation).CurrentCalculation, IModelForCalculationOfPerimeter).PerimeterModel
                 Else
-                    Return CType(CType(calculationService.CalculationStrategy, SolritoZ.Calculation.Contracts.IDesignCodeMultipleCalculation).BaseCalculation, IModelForCalculationOfPerimeter).PerimeterModel
+                    Return CType(CType(calculationService.CalculationStrategy, HdbZ.Calculation.Contracts.IDesignCodeMultipleCalculation).BaseCalculation, IModelForCalculationOfPerimeter).PerimeterModel
                 End If
             End If
 
@@ -71,9 +71,9 @@ Public Class PerimeterCalculationFactory
         Dim dcmb = GetDesignCodeMethodBase(serviceContainer)
         If dcmb IsNot Nothing Then
 
-            ' Assumes the view controller's model is a SOLRITOPosition; any other model makes
+            ' Assumes the view controller's model is a HDBPosition; any other model makes
             ' this cast throw.
-            Dim position = CType(serviceContainer.GetService(Of IViewController).Model, SOLRITOPosition)
+            Dim position = CType(serviceContainer.GetService(Of IViewController).Model, HDBPosition)
 
             Select Case position.Common.DesignCode
 

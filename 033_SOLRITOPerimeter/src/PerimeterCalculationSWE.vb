@@ -24,7 +24,7 @@ Public Class PerimeterCalculationSWE
 
 #Region "Methods"
 
-    Protected Overrides Sub SetUcritPerimeter_Case4(ByVal ls As Double, ByVal u As IPerimeter)
+    Protected Overrides Sub SetUcritPerimeter_Case4(ByVal ls As Double, ByVal u As SOLRITO.Contracts.IPerimeter)
         ' VB's And binds tighter than Or, and neither operator short-circuits. The test
         ' therefore reads as (ID not "ua" and inner type normal) or (ID "ua" and outer type
         ' normal and ID not "uGTS").
@@ -73,7 +73,7 @@ Public Class PerimeterCalculationSWE
         End If
     End Sub
 
-    Protected Overrides Sub SetUcritPerimeter_Case7(ByVal ls As Double, ByVal u As IPerimeter)
+    Protected Overrides Sub SetUcritPerimeter_Case7(ByVal ls As Double, ByVal u As SOLRITO.Contracts.IPerimeter)
         If u.ID <> "ua" And m_designCodeCalculation.GetInnerPerimeterType = PerimeterType.NormalPerimeter Or u.ID = "ua" And m_designCodeCalculation.OuterPerimeterType = PerimeterType.NormalPerimeter And Not u.ID = "uGTS" Then
             SetUcritPerimeter_Case5(ls, u)
             Exit Sub
@@ -112,7 +112,7 @@ Public Class PerimeterCalculationSWE
     ''' Always builds the diagonal line, with no delegation and without e or c. The line ends on
     ''' y = a/2 and x = -a/2.
     ''' </summary>
-    Protected Overrides Sub SetUcritPerimeter_Case8(ByVal ls As Double, ByVal u As IPerimeter)
+    Protected Overrides Sub SetUcritPerimeter_Case8(ByVal ls As Double, ByVal u As SOLRITO.Contracts.IPerimeter)
         SetPerimeterElementsCount(u.Gross, 1, 0)
 
         Dim Position As HDBPosition = CType(CType(m_serviceContainer.GetService(Of IViewController)(), IController).Model, HDBPosition)

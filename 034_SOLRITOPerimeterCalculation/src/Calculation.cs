@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using SOLRITO.Perimeter.Contracs;
 using SellaVia.Math;
-using SolritoZ.Contracts;
+using HdbZ.Contracts;
 
 namespace SOLRITO.Perimeter.Calculation
 {
@@ -52,11 +52,11 @@ namespace SOLRITO.Perimeter.Calculation
 			PerimeterStrategy_Base s = null;
 			switch (model.ColumnType)
 			{
-				case EColumnType.Rectangular:
+				case EColumnType.Rectangle:
 				{
 					switch (model.EdgeType)
 					{
-						case EEdgeType.Internal:
+						case EEdgeType.None:
 						{
 							s = new PerimeterStrategy_RectangularInternal();
 							break;
@@ -75,11 +75,11 @@ namespace SOLRITO.Perimeter.Calculation
 
 					break;
 				}
-				case EColumnType.Circular:
+				case EColumnType.Circle:
 				{
 					switch (model.EdgeType)
 					{
-						case EEdgeType.Internal:
+						case EEdgeType.None:
 						{
 							s = new PerimeterStrategy_CircularInternal();
 							break;
@@ -102,7 +102,7 @@ namespace SOLRITO.Perimeter.Calculation
 				{
 					switch (model.EdgeType)
 					{
-						case EEdgeType.Internal:
+						case EEdgeType.None:
 						{
 							s = new PerimeterStrategy_OvalInternal();
 							break;
@@ -121,12 +121,12 @@ namespace SOLRITO.Perimeter.Calculation
 
 					break;
 				}
-				case EColumnType.InteriorJoint:
+				case EColumnType.InternalCorner:
 				{
 					s = new PerimeterStrategy_InternalCorner();
 					break;
 				}
-				case EColumnType.WallEnd:
+				case EColumnType.Wallend:
 				{
 					s = new PerimeterStrategy_Wallend();
 					break;
@@ -141,11 +141,11 @@ namespace SOLRITO.Perimeter.Calculation
 			PerimeterStrategy_Base s = null;
 			switch (model.ColumnType)
 			{
-				case EColumnType.Rectangular:
+				case EColumnType.Rectangle:
 				{
 					switch (model.EdgeType)
 					{
-						case EEdgeType.Internal:
+						case EEdgeType.None:
 						{
 							s = new PerimeterStrategy_Angular_RectangularInternal();
 							break;
@@ -164,11 +164,11 @@ namespace SOLRITO.Perimeter.Calculation
 
 					break;
 				}
-				case EColumnType.Circular:
+				case EColumnType.Circle:
 				{
 					switch (model.EdgeType)
 					{
-						case EEdgeType.Internal:
+						case EEdgeType.None:
 						{
 							s = new PerimeterStrategy_Angular_CircularInternal();
 							break;
@@ -191,7 +191,7 @@ namespace SOLRITO.Perimeter.Calculation
 				{
 					switch (model.EdgeType)
 					{
-						case EEdgeType.Internal:
+						case EEdgeType.None:
 						{
 							s = new PerimeterStrategy_Angular_OvalInternal();
 							break;
@@ -210,12 +210,12 @@ namespace SOLRITO.Perimeter.Calculation
 
 					break;
 				}
-				case EColumnType.InteriorJoint:
+				case EColumnType.InternalCorner:
 				{
 					s = new PerimeterStrategy_Angular_InternalCorner();
 					break;
 				}
-				case EColumnType.WallEnd:
+				case EColumnType.Wallend:
 				{
 					s = new PerimeterStrategy_Angular_Wallend();
 					break;
@@ -246,7 +246,7 @@ namespace SOLRITO.Perimeter.Calculation
 				Vector2D p2 = null;
 				// An opening with dy close to zero is treated as a circle of diameter dx.
 				if (opening.dy < 0.01)
-					VectorGeo.TangentToCircle(new Vector2D(), opening.Center, opening.dx / 2, ref p1, ref p2);
+					VectorGeo.TangentToCircle(new Vector2D(), opening.Center, opening.dx / 2, out p1, out p2);
 				else
 					switch (model.DesignCode)
 					{
@@ -268,7 +268,7 @@ namespace SOLRITO.Perimeter.Calculation
 						default:
 							VectorGeo.TangentToRectangle(new Vector2D(), opening.Center.X - opening.dx / 2,
 								opening.Center.Y - opening.dy / 2
-								, opening.dx, opening.dy, ref p1, ref p2);
+								, opening.dx, opening.dy, out p1, out p2);
 							break;
 					}
 
@@ -293,7 +293,7 @@ namespace SOLRITO.Perimeter.Calculation
 						var arc = section as IArcSection;
 						var newPoints = new Vector2D[6];
 						if (VectorGeo.ArcTrimMidOrDelete(arc.CenterVector, arc.StartVector, arc.EndVector, mPoint1,
-							vectorB1, dPerimeterRadius, mPoint1, vectorB2, dPerimeterRadius, ref newPoints))
+							vectorB1, dPerimeterRadius, mPoint1, vectorB2, dPerimeterRadius, out newPoints))
 						{
 							if (newPoints[0] != null && newPoints[1] != null)
 							{
@@ -326,7 +326,7 @@ namespace SOLRITO.Perimeter.Calculation
 						var line = section as ILineSection;
 						var newPoints = new Vector2D[4];
 						if (VectorGeo.LineTrimMidOrDelete(line.StartVector, line.EndVector, mPoint1, vectorB1,
-							dPerimeterRadius, mPoint1, vectorB2, dPerimeterRadius, ref newPoints))
+							dPerimeterRadius, mPoint1, vectorB2, dPerimeterRadius, out newPoints))
 						{
 							if (newPoints[0] != null && newPoints[1] != null)
 								perimeter2.Sections.Add(
@@ -359,7 +359,7 @@ namespace SOLRITO.Perimeter.Calculation
 		{
 			VectorGeo.TangentToRectangle(new Vector2D(), opening.Center.X - opening.dx / 2,
 				opening.Center.Y - opening.dy / 2
-				, opening.dx, opening.dy, ref nP1, ref nP2);
+				, opening.dx, opening.dy, out nP1, out nP2);
 			if (nP1 == null | nP2 == null) return;
 			var mPointA1 = new Vector2D(nP1);
 			var mPointA2 = new Vector2D(nP2);

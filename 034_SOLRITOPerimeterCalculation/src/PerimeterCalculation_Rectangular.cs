@@ -11,7 +11,7 @@ namespace SOLRITO.Perimeter.Calculation {
     public PerimeterStrategy_RectangularEdge() { }
     public override IPerimeter CreatePerimeter(IPerimeterModel model, double ls) {
       if (!(model is RectangleModel rectangleModel) ||
-          rectangleModel.EdgeType != EEdgeType.Auxiliary_Reinforced_Line
+          rectangleModel.EdgeType != EEdgeType.Edge
         ) {
         return null;
       }
@@ -23,13 +23,13 @@ namespace SOLRITO.Perimeter.Calculation {
       }
       if (rectangleModel.EdgeX != null &&
           rectangleModel.EdgeY == null &&
-          rectangleModel.EdgeX.Direction == EMathDirection.Negtive
+          rectangleModel.EdgeX.Direction == EMathDirection.Negative
         ) {
         return CreatePerimeter_EdgeBottom(rectangleModel, ls);
       }
       if (rectangleModel.EdgeY != null &&
           rectangleModel.EdgeX == null &&
-          rectangleModel.EdgeY.Direction == EMathDirection.Negtive
+          rectangleModel.EdgeY.Direction == EMathDirection.Negative
         ) {
         return CreatePerimeter_EdgeLeft(rectangleModel, ls);
       }
@@ -305,7 +305,7 @@ namespace SOLRITO.Perimeter.Calculation {
       model.y1 = model.x1;
       model.x = x;
       model.x1 = x1;
-      var matrix = new System.Windows.Media.Matrix();
+      var matrix = System.Windows.Media.Matrix.Identity;
       matrix.Rotate(90);
       foreach (var section in perimeter.Sections) {
         if (section is ILineSection) {
@@ -342,7 +342,7 @@ namespace SOLRITO.Perimeter.Calculation {
       model.x = x;
       model.x1 = x1;
 
-      var matrix = new System.Windows.Media.Matrix();
+      var matrix = System.Windows.Media.Matrix.Identity;
       matrix.Rotate(90);
       // Adds a 180 degree turn to the 90 degree rotation, which places the open side at the right
       // edge.

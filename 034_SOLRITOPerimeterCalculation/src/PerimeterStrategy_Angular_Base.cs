@@ -1,6 +1,6 @@
 using SOLRITO.Perimeter.Contracs;
 using SellaVia.Math;
-using SolritoZ.Contracts;
+using HdbZ.Contracts;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -403,7 +403,7 @@ namespace SOLRITO.Perimeter.Calculation
                     // When LineTrimMidOrDelete returns true, the section is replaced by up to two
                     // remaining pieces, or dropped if none remains. Otherwise it is kept
                     // unchanged.
-                    if (VectorGeo.LineTrimMidOrDelete(section.StartVector, section.EndVector, nullVector, v1, length, nullVector, v2, length, ref trims))
+                    if (VectorGeo.LineTrimMidOrDelete(section.StartVector, section.EndVector, nullVector, v1, length, nullVector, v2, length, out trims))
                     {
                         if (trims[0] != null && trims[1] != null)
                         {

@@ -1,5 +1,5 @@
 using SellaVia.Math;
-using SolritoZ.Contracts;
+using HdbZ.Contracts;
 
 namespace SOLRITO.Perimeter.Calculation
 {

@@ -13,28 +13,28 @@ namespace SOLRITO.Perimeter.Calculation
         }
 
         /// <summary>
-        /// Returns null for a null model, a non-External edge, a missing edge, or a direction
+        /// Returns null for a null model, a non-Corner edge, a missing edge, or a direction
         /// combination not listed below.
         /// </summary>
         public override IPerimeter CreatePerimeter(IPerimeterModel model)
         {
-            if (model == null || model.EdgeType != EEdgeType.External)
+            if (model == null || model.EdgeType != EEdgeType.Corner)
             {
                 return null;
             }
-            else if (model.EdgeX != null && model.EdgeY != null && model.EdgeX.Direction == EMathDirection.Left && model.EdgeY.Direction == EMathDirection.Up)
+            else if (model.EdgeX != null && model.EdgeY != null && model.EdgeX.Direction == EMathDirection.Positive && model.EdgeY.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeterWithLocation(model, EPerimeterLocation.BottomLeft, EPerimeterLocation.RightTop);
             }
-            else if (model.EdgeX != null && model.EdgeY != null && model.EdgeX.Direction == EMathDirection.Left && model.EdgeY.Direction == EMathDirection.Left)
+            else if (model.EdgeX != null && model.EdgeY != null && model.EdgeX.Direction == EMathDirection.Positive && model.EdgeY.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeterWithLocation(model, EPerimeterLocation.LeftTop, EPerimeterLocation.BottomRight);
             }
-            else if (model.EdgeY != null && model.EdgeX != null && model.EdgeX.Direction == EMathDirection.Up && model.EdgeY.Direction == EMathDirection.Up)
+            else if (model.EdgeY != null && model.EdgeX != null && model.EdgeX.Direction == EMathDirection.Negative && model.EdgeY.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeterWithLocation(model, EPerimeterLocation.RightBottom, EPerimeterLocation.TopLeft);
             }
-            else if (model.EdgeY != null && model.EdgeX != null && model.EdgeX.Direction == EMathDirection.Up && model.EdgeY.Direction == EMathDirection.Left)
+            else if (model.EdgeY != null && model.EdgeX != null && model.EdgeX.Direction == EMathDirection.Negative && model.EdgeY.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeterWithLocation(model, EPerimeterLocation.TopRight, EPerimeterLocation.LeftBottom);
             }

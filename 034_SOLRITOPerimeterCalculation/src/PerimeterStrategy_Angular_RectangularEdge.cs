@@ -21,19 +21,19 @@ namespace SOLRITO.Perimeter.Calculation
                 return null;
             }
 
-            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.Direction_Horizontal_Left)
+            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeterWithLocation(model, EPerimeterLocation.LeftTop, EPerimeterLocation.RightTop);
             }
-            else if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.Direction_Horizontal_Right)
+            else if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeterWithLocation(model, EPerimeterLocation.RightBottom, EPerimeterLocation.LeftBottom);
             }
-            if (model.EdgeY != null && model.EdgeX == null && model.EdgeY.Direction == EMathDirection.Direction_Horizontal_Right)
+            if (model.EdgeY != null && model.EdgeX == null && model.EdgeY.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeterWithLocation(model, EPerimeterLocation.BottomLeft, EPerimeterLocation.TopLeft);
             }
-            else if (model.EdgeY != null && model.EdgeX == null && model.EdgeY.Direction == EMathDirection.Direction_Horizontal_Left)
+            else if (model.EdgeY != null && model.EdgeX == null && model.EdgeY.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeterWithLocation(model, EPerimeterLocation.TopRight, EPerimeterLocation.BottomRight);
             }

@@ -1,5 +1,5 @@
 using SOLRITO.Perimeter.Contracs;
-using SolritoZ.Contracts;
+using HdbZ.Contracts;
 using SellaVia.Math;
 using System;
 using System.Linq;

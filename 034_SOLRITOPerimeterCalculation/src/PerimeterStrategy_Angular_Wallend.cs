@@ -1,5 +1,5 @@
 using System;
-using SolritoZ.Contracts;
+using HdbZ.Contracts;
 using SOLRITO.Perimeter.Contracs;
 using SellaVia.Math;
 using System.Linq;

@@ -12,42 +12,42 @@ namespace SOLRITO.Perimeter.Calculation
         }
 
         /// <summary>
-        /// Returns null unless the model is a CircleModel of type CircularCorner with a matching
+        /// Returns null unless the model is a CircleModel of type Corner with a matching
         /// pair of edge directions. Every corner is built by mirroring the top-left case.
         /// </summary>
         public override IPerimeter CreatePerimeter(IPerimeterModel model,double ls)
         {
             CircleModel circleModel = model as CircleModel;
             
-            if (circleModel == null || circleModel.EdgeType != EEdgeType.CircularCorner)
+            if (circleModel == null || circleModel.EdgeType != EEdgeType.Corner)
             {
                 return null;
             }
 
             if (circleModel.EdgeX != null && circleModel.EdgeY != null
-                && circleModel.EdgeX.Direction == EMathDirection.Direction_Horizontal_Left
-                && circleModel.EdgeY.Direction == EMathDirection.Direction_Horizontal_Right)
+                && circleModel.EdgeX.Direction == EMathDirection.Positive
+                && circleModel.EdgeY.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeter_CornerTopLeft(circleModel, ls);
             }
 
             if (circleModel.EdgeX != null && circleModel.EdgeY != null
-                && circleModel.EdgeX.Direction == EMathDirection.Direction_Horizontal_Left
-                && circleModel.EdgeY.Direction == EMathDirection.Direction_Horizontal_Left)
+                && circleModel.EdgeX.Direction == EMathDirection.Positive
+                && circleModel.EdgeY.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeter_CornerTopRight(circleModel, ls);
             }
 
             if (circleModel.EdgeY != null && circleModel.EdgeX != null
-                && circleModel.EdgeX.Direction == EMathDirection.Direction_Horizontal_Right
-                && circleModel.EdgeY.Direction == EMathDirection.Direction_Horizontal_Right)
+                && circleModel.EdgeX.Direction == EMathDirection.Negative
+                && circleModel.EdgeY.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeter_CornerBottomLeft(circleModel, ls);
             }
 
             if (circleModel.EdgeY != null && circleModel.EdgeX != null
-                && circleModel.EdgeX.Direction == EMathDirection.Direction_Horizontal_Right
-                && circleModel.EdgeY.Direction == EMathDirection.Direction_Horizontal_Left)
+                && circleModel.EdgeX.Direction == EMathDirection.Negative
+                && circleModel.EdgeY.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeter_CornerBottomRight(circleModel, ls);
             }

@@ -35,20 +35,20 @@ namespace SOLRITO.Perimeter.Calculation
 
             // Exactly one edge may be set: X alone picks top or bottom by its direction, Y alone
             // picks left or right.
-            if (cmodel.EdgeX != null && cmodel.EdgeY == null && cmodel.EdgeX.Direction == EMathDirection.Horizontal)
+            if (cmodel.EdgeX != null && cmodel.EdgeY == null && cmodel.EdgeX.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeter_EdgeTop(cmodel, ls);
             }
-            if (cmodel.EdgeX != null && cmodel.EdgeY == null && cmodel.EdgeX.Direction == EMathDirection.Vertical)
+            if (cmodel.EdgeX != null && cmodel.EdgeY == null && cmodel.EdgeX.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeter_EdgeBottom(cmodel, ls);
             }
-            if (cmodel.EdgeY != null && cmodel.EdgeX == null && cmodel.EdgeY.Direction == EMathDirection.Vertical)
+            if (cmodel.EdgeY != null && cmodel.EdgeX == null && cmodel.EdgeY.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeter_EdgeLeft(cmodel, ls);
             }
 
-            if (cmodel.EdgeY != null && cmodel.EdgeX == null && cmodel.EdgeY.Direction == EMathDirection.Horizontal)
+            if (cmodel.EdgeY != null && cmodel.EdgeX == null && cmodel.EdgeY.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeter_EdgeRight(cmodel, ls);
             }
@@ -188,7 +188,7 @@ namespace SOLRITO.Perimeter.Calculation
             model.EdgeX = null;
             model.EdgeY = angle;
 
-            Matrix m_y = new Matrix();
+            Matrix m_y = Matrix.Identity;
             // Rotating the top case by 90 degrees places the edge on the left side.
             m_y.Rotate(90); // 旋转90度
             foreach (var section in plh.Sections)
@@ -226,7 +226,7 @@ namespace SOLRITO.Perimeter.Calculation
             model.EdgeX = null;
             model.EdgeY = angle;
 
-            Matrix m_y = new Matrix();
+            Matrix m_y = Matrix.Identity;
             m_y.Rotate(90); // 旋转90度
             // The point reflection is applied after the 90 degree rotation, giving a net 270
             // degrees, which puts the edge on the right.

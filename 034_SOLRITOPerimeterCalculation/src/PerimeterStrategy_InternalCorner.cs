@@ -15,7 +15,7 @@ namespace SOLRITO.Perimeter.Calculation
 
         #region ## 介面 ##
         /// <summary>
-        /// Returns null when the model is not an InternalCornerModel, is not an internal edge,
+        /// Returns null when the model is not an InternalCornerModel, is not a corner,
         /// lacks either edge, or has a direction pair none of the four branches match.
         /// </summary>
         public override IPerimeter CreatePerimeter(IPerimeterModel model, double ls)
@@ -24,7 +24,7 @@ namespace SOLRITO.Perimeter.Calculation
             if (newModel == null)
                 return null;
 
-            if (newModel.EdgeType != EEdgeType.Internal)
+            if (newModel.EdgeType != EEdgeType.Corner)
                 return null;
 
             // EdgeX positive with EdgeY negative selects the top-left corner, which is the base

@@ -18,7 +18,7 @@ namespace SOLRITO.Perimeter.Calculation
 
         #region ## 介面 ##
         /// <summary>
-        /// Returns null when the model is not an OvalModel, is not internal, lacks either edge, or
+        /// Returns null when the model is not an OvalModel, is not a corner, lacks either edge, or
         /// has no matching direction pair.
         /// </summary>
         public override IPerimeter CreatePerimeter(IPerimeterModel model, double ls)
@@ -27,7 +27,7 @@ namespace SOLRITO.Perimeter.Calculation
             if (NewModel == null)
                 return null;
 
-            if (NewModel.EdgeType != EEdgeType.Internal)
+            if (NewModel.EdgeType != EEdgeType.Corner)
                 return null;
 
             if (NewModel.EdgeX != null && NewModel.EdgeY != null && NewModel.EdgeX.Direction == EMathDirection.Positive && NewModel.EdgeY.Direction == EMathDirection.Negative)
@@ -122,7 +122,7 @@ namespace SOLRITO.Perimeter.Calculation
             // 如果 y > x，進行矩陣變換，旋轉90度
             if (model.y > model.x)
             {
-                System.Windows.Media.Matrix trans = new System.Windows.Media.Matrix();
+                System.Windows.Media.Matrix trans = System.Windows.Media.Matrix.Identity;
                 // Rotating 90 degrees and then mirroring y maps (x, y) to (y, x), which undoes the
                 // swap of sides. Because that map is a reflection, the arc endpoints must be
                 // swapped below.
@@ -339,7 +339,7 @@ namespace SOLRITO.Perimeter.Calculation
             // 如果 y > x，進行矩陣變換，旋轉90度
             if (model.y > model.x)
             {
-                System.Windows.Media.Matrix trans = new System.Windows.Media.Matrix();
+                System.Windows.Media.Matrix trans = System.Windows.Media.Matrix.Identity;
                 trans.Rotate(90);
                 trans *= new System.Windows.Media.Matrix(1, 0, 0, -1, 0, 0);
 

@@ -7,7 +7,7 @@ using System.Windows.Media;
 namespace SOLRITO.Perimeter.Calculation
 {
     /// <summary>
-    /// Builds the outline of an oval with one side cut off by a straight edge; only EdgeType Cut
+    /// Builds the outline of an oval with one side cut off by a straight edge; only EdgeType Edge
     /// and exactly one of EdgeX or EdgeY are handled, otherwise null.
     /// </summary>
     class PerimeterStrategy_OvalEdge : PerimeterStrategy_Base
@@ -23,18 +23,18 @@ namespace SOLRITO.Perimeter.Calculation
                     return null;
             var mm = model as OvalModel;
 
-            if (mm.EdgeType != EEdgeType.Cut)
+            if (mm.EdgeType != EEdgeType.Edge)
                 return null;
 
-            // EdgeX Up or Down selects the top or bottom cut; EdgeY Down or Up selects the left or
-            // right cut. Any other combination falls through to null.
-            if ((mm.EdgeX != null) && (mm.EdgeY == null) && mm.EdgeX.Direction == EMathDirection.Up)
+            // EdgeX Positive or Negative selects the top or bottom cut; EdgeY Negative or Positive
+            // selects the left or right cut. Any other combination falls through to null.
+            if ((mm.EdgeX != null) && (mm.EdgeY == null) && mm.EdgeX.Direction == EMathDirection.Positive)
                 return CreatePerimeter_EdgeTop(mm, ls);
-            if ((mm.EdgeX != null) && (mm.EdgeY == null) && mm.EdgeX.Direction == EMathDirection.Down)
+            if ((mm.EdgeX != null) && (mm.EdgeY == null) && mm.EdgeX.Direction == EMathDirection.Negative)
                 return CreatePerimeter_EdgeBottom(mm, ls);
-            if ((mm.EdgeY != null) && (mm.EdgeX == null) && mm.EdgeY.Direction == EMathDirection.Down)
+            if ((mm.EdgeY != null) && (mm.EdgeX == null) && mm.EdgeY.Direction == EMathDirection.Negative)
                 return CreatePerimeter_EdgeLeft(mm, ls);
-            if ((mm.EdgeY != null) && (mm.EdgeX == null) && mm.EdgeY.Direction == EMathDirection.Up)
+            if ((mm.EdgeY != null) && (mm.EdgeX == null) && mm.EdgeY.Direction == EMathDirection.Positive)
                 return CreatePerimeter_EdgeRight(mm, ls);
 
             return null;
@@ -413,7 +413,7 @@ namespace SOLRITO.Perimeter.Calculation
             model.x1 = tx1;
 
             // Turning by 90 degrees moves the top cut over to the left side.
-            var trans = new System.Windows.Media.Matrix();
+            var trans = System.Windows.Media.Matrix.Identity;
             trans.Rotate(90);
 
             foreach (var v in result.Sections)
@@ -467,7 +467,7 @@ namespace SOLRITO.Perimeter.Calculation
             model.x = tx;
             model.x1 = tx1;
 
-            var trans = new System.Windows.Media.Matrix();
+            var trans = System.Windows.Media.Matrix.Identity;
             trans.Rotate(90);
 
             trans = new System.Windows.Media.Matrix(-1, 0, 0, -1, 0, 0) * trans;

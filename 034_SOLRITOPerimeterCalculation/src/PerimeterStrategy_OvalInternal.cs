@@ -105,7 +105,7 @@ namespace SOLRITO.Perimeter.Calculation
             // the long side. The transform is applied to the section vectors in place.
             if (mm.y > mm.x)
             {
-                var m = new System.Windows.Media.Matrix();
+                var m = System.Windows.Media.Matrix.Identity;
                 m.Rotate(90);
                 foreach (var v in perimeter.Sections)
                 {

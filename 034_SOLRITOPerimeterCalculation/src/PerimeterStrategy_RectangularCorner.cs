@@ -34,23 +34,23 @@ namespace SOLRITO.Perimeter.Calculation
                 return default(IPerimeter);
             }
            
-            // The pair of edge directions picks the corner: X horizontal with Y vertical is the
+            // The pair of edge directions picks the corner: X positive with Y negative is the
             // base top-left case, and the other three pairs are drawn by mirroring it.
-            if (rmodel.EdgeX != null && rmodel.EdgeY != null && rmodel.EdgeX.Direction == EMathDirection.Horizontal && rmodel.EdgeY.Direction == EMathDirection.Vertical)
+            if (rmodel.EdgeX != null && rmodel.EdgeY != null && rmodel.EdgeX.Direction == EMathDirection.Positive && rmodel.EdgeY.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeter_CornerTopLeft(rmodel, ls);
             }
-            if (rmodel.EdgeX != null && rmodel.EdgeY != null && rmodel.EdgeX.Direction == EMathDirection.Horizontal && rmodel.EdgeY.Direction == EMathDirection.Horizontal)
+            if (rmodel.EdgeX != null && rmodel.EdgeY != null && rmodel.EdgeX.Direction == EMathDirection.Positive && rmodel.EdgeY.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeter_CornerTopRight(rmodel, ls);
             }
 
-            if (rmodel.EdgeY != null && rmodel.EdgeX != null && rmodel.EdgeX.Direction == EMathDirection.Vertical && rmodel.EdgeY.Direction == EMathDirection.Vertical)
+            if (rmodel.EdgeY != null && rmodel.EdgeX != null && rmodel.EdgeX.Direction == EMathDirection.Negative && rmodel.EdgeY.Direction == EMathDirection.Negative)
             {
                 return CreatePerimeter_CornerBottomLeft(rmodel, ls);
             }
 
-            if (rmodel.EdgeY != null && rmodel.EdgeX != null &&rmodel.EdgeX.Direction == EMathDirection.Vertical && rmodel.EdgeY.Direction == EMathDirection.Horizontal)
+            if (rmodel.EdgeY != null && rmodel.EdgeX != null &&rmodel.EdgeX.Direction == EMathDirection.Negative && rmodel.EdgeY.Direction == EMathDirection.Positive)
             {
                 return CreatePerimeter_CornerBottomRight(rmodel, ls);
             }

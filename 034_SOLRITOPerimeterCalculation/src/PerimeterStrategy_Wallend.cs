@@ -10,10 +10,10 @@ namespace SOLRITO.Perimeter.Calculation {
   internal class PerimeterStrategy_Wallend : PerimeterStrategy_Base {
     public PerimeterStrategy_Wallend() { }
     public override IPerimeter CreatePerimeter(IPerimeterModel model, double ls) {
-      // Only wall ends at an edge of type Auxiliary_Reinforced_Line are handled here; any other
+      // Only wall ends at an edge of type Edge are handled here; any other
       // model or edge type yields null.
       if (!(model is WallendModel wallendModel) || 
-          wallendModel.EdgeType != EEdgeType.Auxiliary_Reinforced_Line
+          wallendModel.EdgeType != EEdgeType.Edge
         ) {
         return null;
       }
@@ -27,13 +27,13 @@ namespace SOLRITO.Perimeter.Calculation {
       }
       if (wallendModel.EdgeX != null &&
           wallendModel.EdgeY == null &&
-          wallendModel.EdgeX.Direction == EMathDirection.Negtive
+          wallendModel.EdgeX.Direction == EMathDirection.Negative
         ) {
         return CreatePerimeter_EdgeBottom(wallendModel, ls);
       }
       if (wallendModel.EdgeY != null &&
           wallendModel.EdgeX == null &&
-          wallendModel.EdgeY.Direction == EMathDirection.Negtive
+          wallendModel.EdgeY.Direction == EMathDirection.Negative
         ) {
         return CreatePerimeter_EdgeLeft(wallendModel, ls);
       }
@@ -118,7 +118,7 @@ namespace SOLRITO.Perimeter.Calculation {
     }
     private IPerimeter CreatePerimeter_EdgeLeft(WallendModel model, double ls) {
       IPerimeter perimeter = CreatePerimeter_EdgeTop(model, ls);
-      var matrix = new System.Windows.Media.Matrix();
+      var matrix = System.Windows.Media.Matrix.Identity;
       // A 90 degree rotation turns the top-edge outline toward the left edge.
       matrix.Rotate(90);
       foreach (var section in perimeter.Sections) {
@@ -139,7 +139,7 @@ namespace SOLRITO.Perimeter.Calculation {
     }
     private IPerimeter CreatePerimeter_EdgeRight(WallendModel model, double ls) {
       IPerimeter perimeter = CreatePerimeter_EdgeTop(model, ls);
-      var matrix = new System.Windows.Media.Matrix();
+      var matrix = System.Windows.Media.Matrix.Identity;
       matrix.Rotate(90);
       // Adds a 180 degree turn to the 90 degree rotation, which places the open side at the right
       // edge.

@@ -4,9 +4,9 @@ Friend Module FormulaExtensions
     ''' Never returns Nothing. A missing service or an unknown property yields an operand whose
     ''' name and index spell out the problem as text.
     ''' </summary>
-    Public Function CreateVarName(ByVal source As HDB.Contracts.IVarNameService, ByVal propertyName As String) As ASFrame.Formula.VarnameOperand
+    Public Function CreateVarName(ByVal source As SOLRITO.Contracts.IVarNameService, ByVal propertyName As String) As ASFrame.Formula.VarnameOperand
         If source IsNot Nothing Then
-            Dim varNameEntry As HDB.Contracts.IVarNameWrapper = source.Items(propertyName)
+            Dim varNameEntry As SOLRITO.Contracts.IVarNameWrapper = source.Items(propertyName)
             If varNameEntry IsNot Nothing Then
                 Return New ASFrame.Formula.VarnameOperand With {.Name = varNameEntry.Name, .Index = varNameEntry.Index}
             Else
@@ -21,7 +21,7 @@ Friend Module FormulaExtensions
     ''' Both operands are resolved through CreateVarName, so unknown names become marker
     ''' operands instead of failing.
     ''' </summary>
-    Public Function CreateOperation(source As HDB.Contracts.IVarNameService, propertyName1 As String, operationOperator As String, propertyName2 As String) As ASFrame.Formula.Operation
+    Public Function CreateOperation(source As SOLRITO.Contracts.IVarNameService, propertyName1 As String, operationOperator As String, propertyName2 As String) As ASFrame.Formula.Operation
         Return New ASFrame.Formula.Operation With {.Operand1 = CreateVarName(source, propertyName1), .Operator = operationOperator, .Operand2 = CreateVarName(source, propertyName2)}
     End Function
 

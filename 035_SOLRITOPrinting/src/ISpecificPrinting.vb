@@ -3,10 +3,10 @@
 ''' </summary>
 Public Interface ISpecificPrinting
     Property PageFrame As SellaVia.PageFrame
-    Property Position As HDB.Contracts.IBasePosition
+    Property Position As SOLRITO.Contracts.IBasePosition
     Property TabStop As Integer
     ReadOnly Property GraphicInfoTextRowCount As Integer
-    Property ServiceContainer As HDB.Contracts.IApplicationService
+    Property ServiceContainer As SOLRITO.Contracts.IApplicationService
     ReadOnly Property IsShowGraphic As Boolean
     Sub PrintHeader(g As Graphics, Page As Integer)
     Sub PrintInput(g As Graphics, Page As Integer)

@@ -187,7 +187,7 @@ Partial Friend Class PagePrintingResults
                     ' Keeps the aspect ratio of the drawing bounds at half width, capped by the
                     ' free height. For bounds of 400 x 200 and a half width of 90, the height is
                     ' 45.
-                    heightGraphic = Math.Min(widthPartGraphic / pGeoPlan.Bounds.Width * pGeoPlan.Bounds.Height, widthGraphic)
+                    heightGraphic = System.Math.Min(widthPartGraphic / pGeoPlan.Bounds.Width * pGeoPlan.Bounds.Height, widthGraphic)
                     pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthPartGraphic, heightGraphic)
                     pGeoPlan.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                     pGeoPlan.Viewport.Reset()
@@ -205,7 +205,7 @@ Partial Friend Class PagePrintingResults
                     Call pGeoPlan.InitPrinting("")
 
                     pGeoPlan.Reset()
-                    heightGraphic = Math.Min(widthPartGraphic / pGeoPlan.Bounds.Width * pGeoPlan.Bounds.Height, widthGraphic)
+                    heightGraphic = System.Math.Min(widthPartGraphic / pGeoPlan.Bounds.Width * pGeoPlan.Bounds.Height, widthGraphic)
                     pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthPartGraphic, heightGraphic)
                     pGeoPlan.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                     pGeoPlan.Viewport.Reset()
@@ -235,7 +235,7 @@ Partial Friend Class PagePrintingResults
                     Call pGeoCut.InitPrinting("")
 
                     pGeoCut.Reset()
-                    heightGraphic = Math.Min(widthPartGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height, widthGraphic)
+                    heightGraphic = System.Math.Min(widthPartGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height, widthGraphic)
                     ' Offset to the right half: one half width plus the BetweenDistY gap.
                     pGeoCut.Viewport.Size(xGraphic + widthPartGraphic + BetweenDistY, yGraphic, widthPartGraphic, heightGraphic)
                     pGeoCut.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
@@ -253,7 +253,7 @@ Partial Friend Class PagePrintingResults
                     Call pGeoCut.InitPrinting("")
 
                     pGeoCut.Reset()
-                    heightGraphic = Math.Min(widthPartGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height, widthGraphic)
+                    heightGraphic = System.Math.Min(widthPartGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height, widthGraphic)
                     pGeoCut.Viewport.Size(xGraphic + widthPartGraphic + BetweenDistY, yGraphic, widthPartGraphic, heightGraphic)
                     pGeoCut.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                     pGeoCut.Viewport.Reset()
@@ -320,7 +320,7 @@ Partial Friend Class PagePrintingResults
                 ' fits. For a bounds height of 300 and a printed height of 60, the scale is 50,
                 ' printed as 1:50.
                 scaleGraphic = CDbl(10 * pGeoCut.Bounds.Height / heightGraphic)
-                scaleGraphic = Math.Max(scaleGraphic, CDbl(10 * pGeoCut.Bounds.Width / widthGraphic))
+                scaleGraphic = System.Math.Max(scaleGraphic, CDbl(10 * pGeoCut.Bounds.Width / widthGraphic))
                 ' CInt rounds the scale to a whole number for the label.
                 .OutTextRowf(g, $"</TAB/25/>{My.Resources.DrawingRessource.Scale} 1:{CInt(scaleGraphic).ToString("")}")
 
@@ -374,8 +374,8 @@ Partial Friend Class PagePrintingResults
                 pGeoPlan.Reset()
                 ' Height ratio is rounded to one decimal and width ratio to a whole number. The
                 ' larger one is printed.
-                scaleGraphic = Math.Round(10 * pGeoPlan.Bounds.Height / heightGraphic, 1)
-                scaleGraphic = Math.Max(scaleGraphic, Math.Round(10 * pGeoPlan.Bounds.Width / widthGraphic))
+                scaleGraphic = System.Math.Round(10 * pGeoPlan.Bounds.Height / heightGraphic, 1)
+                scaleGraphic = System.Math.Max(scaleGraphic, System.Math.Round(10 * pGeoPlan.Bounds.Width / widthGraphic))
                 .OutTextRowf(g, $"</TAB/25/>{My.Resources.DrawingRessource.Scale} 1:{CInt(scaleGraphic).ToString("")}")
 
                 pGeoPlan.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
@@ -488,12 +488,12 @@ Partial Friend Class PagePrintingResults
                 Dim aviableHightPart2 = aviableHight * pGeoPlan.Bounds.Height / (pGeoCut.Bounds.Height + pGeoPlan.Bounds.Height)
                 ' Section height is the smaller of its share and its aspect-ratio height at full
                 ' width.
-                heightGraphic = CSng(Math.Min(widthGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height, aviableHightPart1))
+                heightGraphic = CSng(System.Math.Min(widthGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height, aviableHightPart1))
 
                 pGeoCut.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic)
                 pGeoCut.Reset()
-                scaleGraphic = Math.Round(10 * pGeoCut.Bounds.Height / heightGraphic, 1)
-                scaleGraphic = Math.Max(scaleGraphic, Math.Round(10 * pGeoCut.Bounds.Width / widthGraphic))
+                scaleGraphic = System.Math.Round(10 * pGeoCut.Bounds.Height / heightGraphic, 1)
+                scaleGraphic = System.Math.Max(scaleGraphic, System.Math.Round(10 * pGeoCut.Bounds.Width / widthGraphic))
                 .OutTextRowf(g, $"</TAB/25/>{My.Resources.DrawingRessource.Scale} 1:{CInt(scaleGraphic).ToString("")}")
 
                 pGeoCut.Viewport.Reset()
@@ -517,7 +517,7 @@ Partial Friend Class PagePrintingResults
                 widthGraphic = .ClientBound.Width - 10
                 heightGraphic = .ClientBound.Bottom - yGraphic
 
-                heightGraphic = CSng(Math.Min(widthGraphic / pGeoPlan.Bounds.Width * pGeoPlan.Bounds.Height, aviableHightPart2))
+                heightGraphic = CSng(System.Math.Min(widthGraphic / pGeoPlan.Bounds.Width * pGeoPlan.Bounds.Height, aviableHightPart2))
 
                 pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic)
                 pGeoPlan.Reset()
@@ -529,7 +529,7 @@ Partial Friend Class PagePrintingResults
 
                 Dim scaleEvaluated = 1.0
                 scaleGraphic = 10 * pGeoPlan.Bounds.Height / heightGraphic
-                scaleGraphic = Math.Max(scaleGraphic, 10 * pGeoPlan.Bounds.Width / widthGraphic)
+                scaleGraphic = System.Math.Max(scaleGraphic, 10 * pGeoPlan.Bounds.Width / widthGraphic)
                 ' If the plan alone would need a larger scale than the section, the section's
                 ' scale is kept and the ratio goes to Print. Section 1:50 and plan 1:75 give
                 ' scaleEvaluated 1.5.
@@ -601,7 +601,7 @@ Partial Friend Class PagePrintingResults
                 ' Same scale rule as the ordinary section: the larger of the height and width
                 ' ratios.
                 scaleGraphic = CDbl(10 * pGeoCut.Bounds.Height / heightGraphic)
-                scaleGraphic = Math.Max(scaleGraphic, CDbl(10 * pGeoCut.Bounds.Width / widthGraphic))
+                scaleGraphic = System.Math.Max(scaleGraphic, CDbl(10 * pGeoCut.Bounds.Width / widthGraphic))
                 .OutTextRowf(g, $"</TAB/25/>{My.Resources.DrawingRessource.Scale} 1:{CInt(scaleGraphic).ToString("")}")
 
                 pGeoCut.Viewport.Reset()
@@ -644,8 +644,8 @@ Partial Friend Class PagePrintingResults
                 pGeoPlan.Viewport.Size(PageFrame.ClientBound.Right - widthGraphic, yGraphic, widthGraphic, heightGraphic,
                                        False)
                 pGeoPlan.Reset()
-                scaleGraphic = Math.Round(10 * pGeoPlan.Bounds.Height / heightGraphic, 1)
-                scaleGraphic = Math.Max(scaleGraphic, Math.Round(10 * pGeoPlan.Bounds.Width / widthGraphic))
+                scaleGraphic = System.Math.Round(10 * pGeoPlan.Bounds.Height / heightGraphic, 1)
+                scaleGraphic = System.Math.Max(scaleGraphic, System.Math.Round(10 * pGeoPlan.Bounds.Width / widthGraphic))
 
                 pGeoPlan.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 Dim detailView As String = "Detail"
@@ -710,8 +710,8 @@ Partial Friend Class PagePrintingResults
 
                 pGeoPlanAll.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic)
                 pGeoPlanAll.Reset()
-                scaleGraphic = Math.Round(10 * pGeoPlanAll.Bounds.Height / heightGraphic, 1)
-                scaleGraphic = Math.Max(scaleGraphic, Math.Round(10 * pGeoPlanAll.Bounds.Width / widthGraphic))
+                scaleGraphic = System.Math.Round(10 * pGeoPlanAll.Bounds.Height / heightGraphic, 1)
+                scaleGraphic = System.Math.Max(scaleGraphic, System.Math.Round(10 * pGeoPlanAll.Bounds.Width / widthGraphic))
                 .OutTextRowf(g, $"</TAB/25/>{My.Resources.DrawingRessource.Scale} 1:{CInt(scaleGraphic).ToString("")}")
 
                 pGeoPlanAll.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite()

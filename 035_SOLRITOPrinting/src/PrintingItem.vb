@@ -225,7 +225,7 @@ Public Class PrintingItem
 
             ' Zoom is saved only when it changed by more than 0.001. It is stored in percent,
             ' so 1.25 becomes "125".
-            If Math.Abs(m_PreviewZoom - printpreview.Zoom) > 0.001 Then
+            If System.Math.Abs(m_PreviewZoom - printpreview.Zoom) > 0.001 Then
                 m_PreviewZoom = printpreview.Zoom
 
                 SellaVia.Setting.SetValue("PrintPreView", "Zoom", (m_PreviewZoom * 100).ToString)
@@ -389,7 +389,7 @@ Public Class PrintingItem
 
         If (m_printDocument.PrinterSettings.PrintRange = PrintRange.SomePages) Then
             ' A some-pages run starts at FromPage, never below page 1.
-            m_pageFrame.Page = Math.Max(1, (m_printDocument.PrinterSettings.FromPage))
+            m_pageFrame.Page = System.Math.Max(1, (m_printDocument.PrinterSettings.FromPage))
         End If
 
         ' PrintOptions must supply a side notation, because OnPrintPage reads its Enabled flag

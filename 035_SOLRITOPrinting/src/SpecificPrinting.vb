@@ -70,7 +70,7 @@ Public Class SpecificShortPrintingSWE
 				symb = CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit).Symbol
 				Me.PrintLine(g, InputRessource.ShearCapacityWithoutPunchingShearReinforcement, "V", "Rd,BHB", s, symb)
 
-				s = result.VRdMaxSOLRITO.ToString(locAppMeasureUnit.Format(CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit)))
+				s = result.VRdMaxHDB.ToString(locAppMeasureUnit.Format(CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit)))
 				symb = CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit).Symbol
 				Me.PrintLine(g, InputRessource.MaximumShearCapacityWithDoubleHeadedStuds, "V", "Rd,max,SOLRITO", s, symb)
 
@@ -83,13 +83,13 @@ Public Class SpecificShortPrintingSWE
 					.LineRow(g)
 					.OutTextRow(g, InputRessource.NoShearReinforcementRequired)
 					.LineRow(g)
-				ElseIf result.VEd > result.VRdMaxSOLRITO Or result.ErrorID <> eError.NoError Then
+				ElseIf result.VEd > result.VRdMaxHDB Or result.ErrorID <> eError.NoError Then
 					'Nachweis gescheitert
 					.OutTextRow(False)
 					' The format arguments fill the markup tags, so the template keeps only
 					' the tag layout. The values 1.25 and 0.4 appear as printed text only and
 					' are not used in any calculation here.
-					Dim vRdMaax As String = String.Format("{0} {1} {2} {1} </SYM/{3}/> {1} {4}</BOT/{5}/></top/{6}/> {1} {7}</BOT/{8}/> = {9}", "n", Dot, "m", "p", "d", "s", "2", "f", "sw", V(result.VRdMaxSOLRITO, CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit), True, ""))
+					Dim vRdMaax As String = String.Format("{0} {1} {2} {1} </SYM/{3}/> {1} {4}</BOT/{5}/></top/{6}/> {1} {7}</BOT/{8}/> = {9}", "n", Dot, "m", "p", "d", "s", "2", "f", "sw", V(result.VRdMaxHDB, CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit), True, ""))
 					Dim vedv As String = String.Format("{0} = {1} {2} (</SYM/{3}/> - {4}) {2} {5}</BOT/{6}/>!!!", V(result.VEdBetaFactor, CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit), True, ""), "1.25", Dot, "k", "0.4", "f", "sd")
 					.OutTextRowf(g, String.Format("{0} {1} {2}", vRdMaax, ">"c, vedv))
 					.LineRow(g)

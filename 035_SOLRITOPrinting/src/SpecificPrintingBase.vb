@@ -347,7 +347,7 @@ Public MustInherit Class SpecificPrintingBase
     Protected Function GetFormatCalculatedAsPerimeterTypeString(perimeterType As PerimeterType) As String
         ' Perimeter types not listed return an empty string.
         Select Case perimeterType
-            Case EnumDictionary.PerimeterType.Innen
+            Case EnumDictionary.PerimeterType.Inner
                 Return $"{InputRessource.PerimeterAsEdgeColumn}"
             Case EnumDictionary.PerimeterType.EdgeInTermsOfSpan
                 Return $"{InputRessource.PerimeterAsEdgeColumn}, {InputRessource.EdgeParallelTo} {V("Column.a")}"
@@ -629,7 +629,7 @@ Public MustInherit Class SpecificPrintingBase
     Protected Overridable Sub PrintReinforcement(ByRef g As Graphics)
         Dim s1, s2, s3 As String
         Select Case Pos.Geometry.Slab.ReinforcementInputOptionIndex
-            Case EInputOptionsReinforcement.Surface
+            Case EInputOptionsReinforcement.Area
                 s1 = CType(Pos.Geometry.Slab.RhoProvider, reinfArea).asX(locAppMeasureUnit.AsSurfaceUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.AsSurfaceUnit))
                 s2 = $"{CType(locAppMeasureUnit.AsSurfaceUnit, MeasurementUnit).Symbol}/m"
                 s3 = $"({V(locVarNameService.Items("rhoSimple.RhoX"))} = {F(Pos.Geometry.Slab.RhoProvider.GetRohX)} %)"
@@ -668,7 +668,7 @@ Public MustInherit Class SpecificPrintingBase
                 s1 = F(Pos.Geometry.Slab.RhoProvider.GetRoh)
                 s2 = $"%"
                 PrintLine(g, InputRessource.ReinforcementRatio, locVarNameService.Items("rhoSimple.Rho").Name, locVarNameService.Items("rhoSimple.Rho").Index, s1, s2)
-            Case EInputOptionsReinforcement.RohNotEntered
+            Case EInputOptionsReinforcement.Ratio
                 ' ρ uses a fixed "0.0##" format here instead of F, so up to three decimals show.
                 s1 = CType(Pos.Geometry.Slab.RhoProvider, rhoSimple).Rho.ToString("0.0##")
                 ' With no reinforcement entered, the area shown for both directions comes from
@@ -1017,11 +1017,11 @@ Public MustInherit Class SpecificPrintingBase
         pf.OutTextRowf(g, $"{U(BondVerification.di)}", False)
         Dim r As Integer
         Select Case Pos.LatticeBeam.BoundProofType
-            Case EBondProofTypes.only
+            Case EBondProofTypes.HdbOptionalLatticeGriders
                 pf.OutTextRow(g, pf.Current.X + 5, pf.Row, $"({BondVerification.HDBOptionalLatticeGirders})")
-            Case EBondProofTypes.without
+            Case EBondProofTypes.HdbWithoutLatticeGriders
                 pf.OutTextRow(g, pf.Current.X + 5, pf.Row, $"({BondVerification.HDBWithoutLatticeGirders})")
-            Case EBondProofTypes.include
+            Case EBondProofTypes.LatticeGridersOnly
                 pf.OutTextRow(g, pf.Current.X + 5, pf.Row, $"({BondVerification.LatticeGirdersOnly})")
         End Select
 

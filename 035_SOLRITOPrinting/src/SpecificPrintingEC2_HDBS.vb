@@ -143,8 +143,8 @@ Public Class SpecificPrintingEC2_HDBS
                            Pos.LoadsS.Right.DistributedGdQd.Value(Distributedload.kN_m2), Pos.LoadsS.Left.DistributedGdQd.Value(Distributedload.kN_m2), Distributedload.kN_m2.Symbol, _varNameService.Items("HDBS.Loads.DistributedQd").Name, _varNameService.Items("HDBS.Loads.DistributedQd").Index)
 
                         'Linienlasten
-                        If ((Pos.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.Line)) And (Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001)) _
-                       Or ((_t2Support) And (Pos.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.Line)) And (Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001)) Then
+                        If ((Pos.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.LineLoad)) And (Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001)) _
+                       Or ((_t2Support) And (Pos.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.LineLoad)) And (Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001)) Then
 
                             ' A side counts as loaded only if its option is Line and
                             ' |LineGdQd| > 0.001 kN/m. A side failing this prints 0 for both
@@ -155,12 +155,12 @@ Public Class SpecificPrintingEC2_HDBS
                             Dim tmpLineLeftA As Double = Pos.LoadsS.Left.LineA.Value(locAppMeasureUnit.MainLinearUnit)
                             Dim tmpLineRightA As Double = Pos.LoadsS.Right.LineA.Value(locAppMeasureUnit.MainLinearUnit)
 
-                            If ((Not Pos.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.Line)) Or Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) <= 0.001) Then
+                            If ((Not Pos.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.LineLoad)) Or Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) <= 0.001) Then
                                 tmpRightLineQd = 0.0
                                 tmpLineRightA = 0.0
                             End If
 
-                            If ((Not Pos.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.Line)) Or Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) <= 0.001) Then
+                            If ((Not Pos.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.LineLoad)) Or Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) <= 0.001) Then
                                 tmpLeftLineQd = 0.0
                                 tmpLineLeftA = 0.0
                             End If
@@ -173,8 +173,8 @@ Public Class SpecificPrintingEC2_HDBS
 
                         ' This uses the same rule as the line loads, with the 0.001 kN
                         ' threshold, and the width b is also zeroed for an unloaded side.
-                        If ((Pos.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.Point)) And (Math.Abs(Pos.LoadsS.Right.PointGdQd.Value(Pointload.kN)) > 0.001)) _
-                       Or ((_t2Support) And (Pos.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.Point)) And (Math.Abs(Pos.LoadsS.Left.PointGdQd.Value(Pointload.kN)) > 0.001)) Then
+                        If ((Pos.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.PointLoad)) And (Math.Abs(Pos.LoadsS.Right.PointGdQd.Value(Pointload.kN)) > 0.001)) _
+                       Or ((_t2Support) And (Pos.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.PointLoad)) And (Math.Abs(Pos.LoadsS.Left.PointGdQd.Value(Pointload.kN)) > 0.001)) Then
 
                             'Punktlasten
                             Dim tmpLeftPointQd As Double = Pos.LoadsS.Left.PointGdQd.Value(Pointload.kN)
@@ -184,13 +184,13 @@ Public Class SpecificPrintingEC2_HDBS
                             Dim tmpPointLeftb As Double = Pos.LoadsS.Left.PointB.Value(locAppMeasureUnit.MainLinearUnit)
                             Dim tmpPointRightb As Double = Pos.LoadsS.Right.PointB.Value(locAppMeasureUnit.MainLinearUnit)
 
-                            If ((Not Pos.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.Point)) Or Math.Abs(Pos.LoadsS.Right.PointGdQd.Value(Pointload.kN)) <= 0.001) Then
+                            If ((Not Pos.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.PointLoad)) Or Math.Abs(Pos.LoadsS.Right.PointGdQd.Value(Pointload.kN)) <= 0.001) Then
                                 tmpRightPointQd = 0.0
                                 tmpPointRightA = 0.0
                                 tmpPointRightb = 0.0
                             End If
 
-                            If ((Not Pos.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.Point)) Or Math.Abs(Pos.LoadsS.Left.PointGdQd.Value(Pointload.kN)) <= 0.001) Then
+                            If ((Not Pos.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.PointLoad)) Or Math.Abs(Pos.LoadsS.Left.PointGdQd.Value(Pointload.kN)) <= 0.001) Then
                                 tmpLeftPointQd = 0.0
                                 tmpPointLeftA = 0.0
                                 tmpPointLeftb = 0.0
@@ -393,7 +393,7 @@ Public Class SpecificPrintingEC2_HDBS
     ''' The exact minimum width option gives an area per m², and every other option gives per m.
     ''' </summary>
     Private Function GetSurfaceExtension() As String
-        Return If(Pos.GeometryS.Slab.SlabWidthOption = ESlabWidthOption.ExakteMindestbereite, "/m²", "/m")
+        Return If(Pos.GeometryS.Slab.SlabWidthOption = ESlabWidthOption.Exactly, "/m²", "/m")
     End Function
 
     ''' <summary>

@@ -118,7 +118,7 @@ Public Class SpecificPrintingETAD_FDBII
 					' whether it starts at 1.96 or 1.5 for edge slabs.
 					Dim compareFactor As Double = 1.96
 					If Pos.Geometry.Slab.SlabType = SlabTyp.SlabOnEdge OrElse Pos.Geometry.Slab.SlabType = SlabTyp.FreeEdge Then compareFactor = 1.5
-					If Pos.Loads.StaticLoad.IsLoadDin4149 Then compareFactor = Math.Min(compareFactor, 1.4)
+					If Pos.Loads.StaticLoad.IsLoadDin4149 Then compareFactor = System.Math.Min(compareFactor, 1.4)
 
 					Select Case Pos.Geometry.Slab.SlabType
 						Case SlabTyp.SlabOnEdge
@@ -143,7 +143,7 @@ Public Class SpecificPrintingETAD_FDBII
 						Case SlabTyp.FreeEdge
 
 						Case Else
-							If Pos.Common.DesignCode = "ETAD" AndAlso Math.Abs(sr.InnerPerimeter.CRdc - sr.InnerPerimeter.CRdc_VRdMax) > 0.0001 Then
+							If Pos.Common.DesignCode = "ETAD" AndAlso System.Math.Abs(sr.InnerPerimeter.CRdc - sr.InnerPerimeter.CRdc_VRdMax) > 0.0001 Then
 								' When the two CRd,c values differ, VRd,c is rescaled to the
 								' VRd,max coefficient. Example: VRdc 500, CRdc 0.18 and
 								' CRdc_VRdMax 0.12 give 333.33.

@@ -183,7 +183,7 @@ Public Class SpecificPrintingETAD_HDBZ
 					If Pos.Geometry.Slab.SlabType = SlabTyp.Flat OrElse Pos.Geometry.Slab.SlabType = SlabTyp.Voided Then prefactor = 1.5
 					' Inside this branch IsLoadDin4149 always holds, so the cap always
 					' applies. Both 1.96 and 1.5 become 1.4 in the printed formula.
-					If Pos.Loads.StaticLoad.IsLoadDin4149 Then prefactor = Math.Min(prefactor, 1.4)
+					If Pos.Loads.StaticLoad.IsLoadDin4149 Then prefactor = System.Math.Min(prefactor, 1.4)
 
 					Select Case Pos.Geometry.Slab.SlabType
 						Case SlabTyp.Flat
@@ -216,7 +216,7 @@ Public Class SpecificPrintingETAD_HDBZ
 							End If
 
 						Case Else
-							If Pos.Common.DesignCode = "ETAD" AndAlso Math.Abs(seisResults.InnerPerimeter.CRdc - seisResults.InnerPerimeter.CRdc_VRdMax) > 0.0001 Then
+							If Pos.Common.DesignCode = "ETAD" AndAlso System.Math.Abs(seisResults.InnerPerimeter.CRdc - seisResults.InnerPerimeter.CRdc_VRdMax) > 0.0001 Then
 								' Rescales VRd,c from the CRd,c prefactor to the VRd,max
 								' prefactor, e.g. 500 / 0.12 * 0.135 = 562.5.
 								r = $"V</bot/Rd,max,E/> = {Format(prefactor, "0.0#")}{Dot}{V("V", "Rd,c,ETA")} = {Format(prefactor, "0.0#")}{Dot}{V(seisResults.InnerPerimeter.VRdc / seisResults.InnerPerimeter.CRdc * seisResults.InnerPerimeter.CRdc_VRdMax, locAppMeasureUnit.PointloadUnit)} = {V(seisResults.InnerPerimeter.VRdmax, locAppMeasureUnit.PointloadUnit)}"
@@ -397,7 +397,7 @@ Public Class SpecificPrintingETAD_HDBZ
 
 			' Prints the separate VRd,max prefactor only when the two CRd,c values differ by
 			' more than 0.0001. Otherwise they count as equal and the plain formula is used.
-			If Pos.Common.DesignCode = "ETAD" AndAlso Math.Abs(results.InnerPerimeter.CRdc - results.InnerPerimeter.CRdc_VRdMax) > 0.0001 Then
+			If Pos.Common.DesignCode = "ETAD" AndAlso System.Math.Abs(results.InnerPerimeter.CRdc - results.InnerPerimeter.CRdc_VRdMax) > 0.0001 Then
 				' The same resource template is reused, with the approval number in its text
 				' swapped by Replace before formatting.
 				PrintLine(g, String.Format(InputRessource.PrefactorForX0ToETA120454X1.Replace("ETA 12/0454", "Z-15.1-330"), "V</bot/Rd,max/>", "C</bot/Rd,c/>"), String.Empty,
@@ -428,7 +428,7 @@ Public Class SpecificPrintingETAD_HDBZ
 						End If
 
 					Case Else
-						If Pos.Common.DesignCode = "ETAD" AndAlso Math.Abs(results.InnerPerimeter.CRdc - results.InnerPerimeter.CRdc_VRdMax) > 0.0001 Then
+						If Pos.Common.DesignCode = "ETAD" AndAlso System.Math.Abs(results.InnerPerimeter.CRdc - results.InnerPerimeter.CRdc_VRdMax) > 0.0001 Then
 							' Rescales VRd,c to the VRd,max prefactor. For example, VRdc 500
 							' with CRdc 0.12 and CRdc_VRdMax 0.135 gives 500 / 0.12 * 0.135 =
 							' 562.5.

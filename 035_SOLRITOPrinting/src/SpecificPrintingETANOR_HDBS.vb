@@ -148,18 +148,18 @@ Public Class SpecificPrintingETANOR_HDBS
 						' The line-load rows appear if either side has a user-defined line
 						' load above 0.001 kN/m in magnitude. The left side only counts on a
 						' two-sided support.
-						If ((Pos.LoadsS.Right.LoadOption = ELoadOption.UserDefined And Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001) Or (_t2Support And Pos.LoadsS.Left.LoadOption = ELoadOption.UserDefined And Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001)) Then
+						If ((Pos.LoadsS.Right.LoadOption = ELoadOption.LineLoad And Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001) Or (_t2Support And Pos.LoadsS.Left.LoadOption = ELoadOption.LineLoad And Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001)) Then
 							Dim vslgs As Double = Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)
 							Dim vsrgs As Double = Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)
 							Dim vslas As Double = Pos.LoadsS.Left.LineA.Value(locAppMeasureUnit.MainLinearUnit)
 							Dim vsras As Double = Pos.LoadsS.Right.LineA.Value(locAppMeasureUnit.MainLinearUnit)
 							' A side that does not qualify prints 0 for load and distance
 							' instead of whatever value it still holds.
-							If (Not Pos.LoadsS.Right.LoadOption = ELoadOption.UserDefined Or Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) <= 0.001) Then
+							If (Not Pos.LoadsS.Right.LoadOption = ELoadOption.LineLoad Or Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) <= 0.001) Then
 								vsrgs = 0
 								vsras = 0
 							End If
-							If (Not Pos.LoadsS.Left.LoadOption = ELoadOption.UserDefined Or Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) <= 0.001) Then
+							If (Not Pos.LoadsS.Left.LoadOption = ELoadOption.LineLoad Or Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) <= 0.001) Then
 								vslgs = 0
 								vslas = 0
 							End If

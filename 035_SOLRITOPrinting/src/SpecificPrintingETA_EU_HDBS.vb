@@ -11,7 +11,7 @@ Imports SOLRITO.Printing.My.Resources
 ''' Prints the ETA shear reinforcement report for slabs. It reuses the EC2 printing base and
 ''' overrides the header, input, calculation and value-row layout.
 ''' </summary>
-<HdbSpecificPrinting(0, "101", "ETA", True, SOLRITO.Contracts.EPrintingCategory.HDB_S)>
+<HdbSpecificPrinting(0, "101", "ETA", True, EPrintingCategory.HDB_S)>
 Public Class SpecificPrintingETA_EU_HDBS
     Inherits SpecificPrintingEC2_HDBS
 
@@ -172,9 +172,9 @@ Public Class SpecificPrintingETA_EU_HDBS
                         ' A line-load row appears only when a side uses the Line option with a
                         ' magnitude above 0.001 kN/m; anything at or below that counts as no
                         ' load. The left side is considered only in two-sided mode.
-                        If (Pos.LoadsS.Right.LoadOption = SOLRITO.Contracts.ELoadOption.Line AndAlso
+                        If (Pos.LoadsS.Right.LoadOption = SOLRITO.Contracts.ELoadOption.LineLoad AndAlso
                         Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > Math.Pow(10, -3)) OrElse
-                            (_t2Support AndAlso Pos.LoadsS.Left.LoadOption = SOLRITO.Contracts.ELoadOption.Line AndAlso
+                            (_t2Support AndAlso Pos.LoadsS.Left.LoadOption = SOLRITO.Contracts.ELoadOption.LineLoad AndAlso
                          Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > Math.Pow(10, -3)) Then
                             Dim LeftLineGdQd = Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)
                             Dim RightLineGdQd = Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)
@@ -184,11 +184,11 @@ Public Class SpecificPrintingETA_EU_HDBS
                             ' A side that does not carry its own line load prints 0 for both
                             ' load and distance, so stored values from an inactive option
                             ' never reach the report.
-                            If Pos.LoadsS.Right.LoadOption <> SOLRITO.Contracts.ELoadOption.Line OrElse Not Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > Math.Pow(10, -3) Then
+                            If Pos.LoadsS.Right.LoadOption <> SOLRITO.Contracts.ELoadOption.LineLoad OrElse Not Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > Math.Pow(10, -3) Then
                                 RightLineGdQd = 0
                                 RightLineA = 0
                             End If
-                            If Pos.LoadsS.Left.LoadOption <> SOLRITO.Contracts.ELoadOption.Line OrElse Not Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > Math.Pow(10, -3) Then
+                            If Pos.LoadsS.Left.LoadOption <> SOLRITO.Contracts.ELoadOption.LineLoad OrElse Not Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > Math.Pow(10, -3) Then
                                 LeftLineGdQd = 0
                                 LeftLineA = 0
                             End If

@@ -267,7 +267,7 @@ Public Class SpecificPrintingETA_HDBS
 
                     ' Only TwoWay slabs show a design area load with a line load. All other
                     ' slab types print soil pressure from the same DistributedGdQd field.
-                    If Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWay Then
+                    If Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWaySlab Then
                         'dann wie bis jetzt die Flächenlast darstellen
                         Call PrintValueLine(g, RessInput.AreaLoad, _varNameService.Items("HDBS.Loads.DistributedGd").Name,
                                             _varNameService.Items("HDBS.Loads.DistributedGd").Index,
@@ -282,8 +282,8 @@ Public Class SpecificPrintingETA_HDBS
                         ' with |LineGdQd| above 0.001 kN/m. The left side counts only for
                         ' two-sided support. And and Or do not short-circuit, so both sides'
                         ' values are always read.
-                        If (Pos.LoadsS.Right.LoadOption.Equals(ELoadOption.TotalLoad) And Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001) Or
-                         (_t2Support And Pos.LoadsS.Left.LoadOption.Equals(ELoadOption.TotalLoad) And Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001) Then
+                        If (Pos.LoadsS.Right.LoadOption.Equals(ELoadOption.LineLoad) And Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001) Or
+                         (_t2Support And Pos.LoadsS.Left.LoadOption.Equals(ELoadOption.LineLoad) And Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001) Then
 
                             Dim ll As Double = Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)
                             Dim rl As Double = Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)
@@ -292,12 +292,12 @@ Public Class SpecificPrintingETA_HDBS
 
                             ' A side that does not itself qualify is zeroed, so its column
                             ' does not show a load that is ignored.
-                            If Not Pos.LoadsS.Right.LoadOption.Equals(ELoadOption.TotalLoad) Or Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) <= 0.001 Then
+                            If Not Pos.LoadsS.Right.LoadOption.Equals(ELoadOption.LineLoad) Or Math.Abs(Pos.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) <= 0.001 Then
                                 rl = 0.0
                                 rl_a = 0.0
                             End If
 
-                            If Not Pos.LoadsS.Left.LoadOption.Equals(ELoadOption.TotalLoad) Or Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) <= 0.001 Then
+                            If Not Pos.LoadsS.Left.LoadOption.Equals(ELoadOption.LineLoad) Or Math.Abs(Pos.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) <= 0.001 Then
                                 ll = 0.0
                                 ll_a = 0.0
                             End If
@@ -702,10 +702,10 @@ Public Class SpecificPrintingETA_HDBS
 
             ' OneWay and TwoWay slabs use the upper cover for one-sided support and the lower
             ' cover for two-sided support. Every other slab type takes the opposite cover.
-            Dim [ctype] As String = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.OneWay Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWay, "HDBS.Slab.Co", "HDBS.Slab.Cu").ToString
+            Dim [ctype] As String = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.OneWaySlab Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWaySlab, "HDBS.Slab.Co", "HDBS.Slab.Cu").ToString
 
             If Pos.Common.SupportType = ESupportType.Support_t2 Then
-                [ctype] = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.OneWay Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWay, "HDBS.Slab.Cu", "HDBS.Slab.Co").ToString()
+                [ctype] = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.OneWaySlab Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWaySlab, "HDBS.Slab.Cu", "HDBS.Slab.Co").ToString()
             End If
 
             ' The numbers are formatted with the current culture, so 0.9 can appear with a

@@ -1112,7 +1112,7 @@ Public Class SpecificPrintingETA_HDBZ
         End Function
 
       Select Case Pos.Geometry.Slab.ReinforcementInputOptionIndex
-        Case EInputOptionsReinforcement.reinfArea
+        Case EInputOptionsReinforcement.Area
           ' Each case casts RhoProvider to the class matching ReinforcementInputOptionIndex. A
           ' provider of another class makes CType throw.
           FStab = CType(Pos.Geometry.Slab.RhoProvider, SOLRITO.Project.reinfArea).asX(locAppMeasureUnit.AsSurfaceUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.AsSurfaceUnit))
@@ -1160,7 +1160,7 @@ Public Class SpecificPrintingETA_HDBZ
           FErg += mySignFunction(Pos.Geometry.Slab.RhoProvider.GetRoh, results.MaxRho) + F(results.MaxRho, "0.00") + " %"
           PrintLine(g, My.Resources.InputRessource.ReinforcementRatio, locVarNameService.Items("rhoSimple.Rho").Name, locVarNameService.Items("rhoSimple.Rho").Index, FStab, FErg)
 
-        Case EInputOptionsReinforcement.rhoSimple
+        Case EInputOptionsReinforcement.Ratio
           FStab = CType(Pos.Geometry.Slab.RhoProvider, SOLRITO.Project.rhoSimple).Rho.ToString("0.0##")
 
           lsw = "(" + V(locVarNameService.Items("reinfArea.asX").Name, locVarNameService.Items("reinfArea.asX").Index) +

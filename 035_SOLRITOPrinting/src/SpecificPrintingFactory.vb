@@ -16,9 +16,9 @@ Public Class SpecificPrintingFactory
         Dim calculationService = serviceContainer.GetService(Of ICalculationService)
 
         Select Case pos.Common.Product
-            Case EProduct.eHDB
+            Case EProduct.HDB
                 pcat = EPrintingCategory.HDB
-                If pos.Arrangement.Art = EnumDictionary.HDBArt.Zugbalken Then
+                If pos.Arrangement.Art = EnumDictionary.HDBArt.HDBZ Then
                     pcat = EPrintingCategory.HDB_Z
                 End If
 
@@ -28,7 +28,7 @@ Public Class SpecificPrintingFactory
                 End If
 
 
-            Case EProduct.eFDB
+            Case EProduct.FDB
                 pcat = EPrintingCategory.FDB
                 ' Without an Pririra strategy, FDB positions are served by HDB-category
                 ' layouts.

@@ -808,7 +808,7 @@ Public Class SpecificPrintingHDBDIN10451
                 End If
 
 
-            Case EnumDictionary.QdynBasis.Heft_525
+            Case EnumDictionary.QdynBasis.Heft525
                 PrintLine(g, "</sym/b/></bot/dyn, red/>", "</ITA/max/> { " & Format(results.BetaFactor, "0.00") &
                           "/(1+" & Format(0.1, "0.00") & Dot & "l</bot/s/>/d</bot/m/>) ; " & Format(1.1, "0.0") & " }",
                           results.BetaDynRed.ToString("0.00") & " (Heft 525)", True)

@@ -137,8 +137,8 @@ Public Class SpecificPrintingSIA262_2013_HDBS
                             ' Line loads are printed when the right side has one, or, on a T/2
                             ' support, the left side has one. A magnitude of 0.001 kN/m or less
                             ' counts as no load.
-                            If (.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.Lineload) And (Math.Abs(.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001)) _
-                               Or (Me._t2Support And (.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.Lineload) And (Math.Abs(.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001))) Then
+                            If (.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.LineLoad) And (Math.Abs(.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001)) _
+                               Or (Me._t2Support And (.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.LineLoad) And (Math.Abs(.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001))) Then
                                 Dim PrintLeftLine As Double = .LoadsS.Left.LineGdQd.Value(Lineload.kN_m)
                                 Dim PrintRightLine As Double = .LoadsS.Right.LineGdQd.Value(Lineload.kN_m)
                                 Dim PrintLeftLineA As Double = .LoadsS.Left.LineA.Value(Linear.mm)
@@ -146,12 +146,12 @@ Public Class SpecificPrintingSIA262_2013_HDBS
 
                                 ' A side that does not itself qualify prints 0 for both load and
                                 ' distance, rather than whatever values it still holds.
-                                If Not (.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.Lineload) And (Math.Abs(.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001)) Then
+                                If Not (.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.LineLoad) And (Math.Abs(.LoadsS.Right.LineGdQd.Value(Lineload.kN_m)) > 0.001)) Then
                                     PrintRightLine = 0
                                     PrintRightLineA = 0
                                 End If
 
-                                If Not (.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.Lineload) And (Math.Abs(.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001)) Then
+                                If Not (.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.LineLoad) And (Math.Abs(.LoadsS.Left.LineGdQd.Value(Lineload.kN_m)) > 0.001)) Then
                                     PrintLeftLine = 0
                                     PrintLeftLineA = 0
                                 End If
@@ -167,8 +167,8 @@ Public Class SpecificPrintingSIA262_2013_HDBS
 
                             ' The same rule as for line loads applies, with a 0.001 kN threshold
                             ' and three values per side.
-                            If (.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.Pointload) And (Math.Abs(.LoadsS.Right.PointGdQd.Value(Pointload.kN)) > 0.001)) _
-                               Or (Me._t2Support And (.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.Pointload) And (Math.Abs(.LoadsS.Left.PointGdQd.Value(Pointload.kN)) > 0.001))) Then
+                            If (.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.PointLoad) And (Math.Abs(.LoadsS.Right.PointGdQd.Value(Pointload.kN)) > 0.001)) _
+                               Or (Me._t2Support And (.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.PointLoad) And (Math.Abs(.LoadsS.Left.PointGdQd.Value(Pointload.kN)) > 0.001))) Then
 
                                 Dim PrintLeftPoint As Double = .LoadsS.Left.PointGdQd.Value(Pointload.kN)
                                 Dim PrintRightPoint As Double = .LoadsS.Right.PointGdQd.Value(Pointload.kN)
@@ -179,13 +179,13 @@ Public Class SpecificPrintingSIA262_2013_HDBS
 
                                 ' A side that does not qualify prints 0 for load, distance and
                                 ' width.
-                                If Not (.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.Pointload) And (Math.Abs(.LoadsS.Right.PointGdQd.Value(Pointload.kN)) > 0.001)) Then
+                                If Not (.LoadsS.Right.LoadOption.Equals(Contracts.ELoadOption.PointLoad) And (Math.Abs(.LoadsS.Right.PointGdQd.Value(Pointload.kN)) > 0.001)) Then
                                     PrintRightPoint = 0
                                     PrintRightPointA = 0
                                     PrintRightPointB = 0
                                 End If
 
-                                If Not (.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.Pointload) And (Math.Abs(.LoadsS.Left.PointGdQd.Value(Pointload.kN)) > 0.001)) Then
+                                If Not (.LoadsS.Left.LoadOption.Equals(Contracts.ELoadOption.PointLoad) And (Math.Abs(.LoadsS.Left.PointGdQd.Value(Pointload.kN)) > 0.001)) Then
                                     PrintLeftPoint = 0
                                     PrintLeftPointA = 0
                                     PrintLeftPointB = 0

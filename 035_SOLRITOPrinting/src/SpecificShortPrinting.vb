@@ -82,7 +82,7 @@ Public Class SpecificShortPrintingDIN10451
 			' a ratio clearly above the printed maximum counts. Example: MaxRho 1.996 prints
 			' as 2.00, Rho 2.00005 passes and Rho 2.01 fails. A failure prints only this
 			' message and none of the checks.
-			If Math.Round(r.MaxRho, 2) < r.Rho - 0.0001 Then
+			If System.Math.Round(r.MaxRho, 2) < r.Rho - 0.0001 Then
 				pf.OutTextRow()
 				pf.OutTextRowf(g, String.Format(My.Resources.InputRessource.ExistingReinforcementRatioIsLargerThanTheMaxPermitted, r.Rho, r.MaxRho))
 				pf.OutTextRow()
@@ -95,7 +95,7 @@ Public Class SpecificShortPrintingDIN10451
 			' This uses the same rounding and tolerance, but against the minimum ratio from
 			' moments. The minimum-moment note is printed before the failure message, and the
 			' report stops there.
-			If Math.Round(r.MinRhoMoments, 2) > r.Rho + 0.0001 Then
+			If System.Math.Round(r.MinRhoMoments, 2) > r.Rho + 0.0001 Then
 
 				PrintComment10529(g, r)
 				pf.OutTextRow()
@@ -280,7 +280,7 @@ Public Class SpecificShortPrintingDIN10451
 			End If
 		Else
 			If list.Count > 0 Then
-				pf.Row += Math.Round(ta.Height / pf.HeightRow, 1, MidpointRounding.ToEven) + 1
+				pf.Row += System.Math.Round(ta.Height / pf.HeightRow, 1, MidpointRounding.ToEven) + 1
 			End If
 			Dim minAswExists As Boolean = False
 			For i As Integer = 1 To list.Count

@@ -82,7 +82,7 @@ Public Class SpecificShortPrintingETANOR_HDBS
         ' When the printable width is below 163, every tab stop moves left by the shortfall. For
         ' example, a width of 150 gives t3 = 13, so tabVarName becomes 117. At a width of 163 or
         ' more, t3 is 0.
-        t3 = Math.Max(t1, t2 - _PageFrame.ClientBound.Width)
+        t3 = System.Math.Max(t1, t2 - _PageFrame.ClientBound.Width)
 
         ' With two supports the columns start 25 units further left, which leaves room for the
         ' second value column at tabValue2.
@@ -201,18 +201,18 @@ Public Class SpecificShortPrintingETANOR_HDBS
                         Me.PrintValueLine(g, InputRessource.AreaLoad, _varNameService.Items("HDBS.Loads.DistributedGd").Name, _varNameService.Items("HDBS.Loads.DistributedGd").Index, Pos.LoadsS.Right.DistributedGdQd.Value(Measurement.Distributedload.kN_m2), Pos.LoadsS.Left.DistributedGdQd.Value(Measurement.Distributedload.kN_m2), Measurement.Distributedload.kN_m2.Symbol, _varNameService.Items("HDBS.Loads.DistributedQd").Name, _varNameService.Items("HDBS.Loads.DistributedQd").Index, "0.#")
                         ' Line load rows appear when at least one side uses Vorwerte with
                         ' |LineGdQd| > 0.001 kN/m. The left side counts only with two supports.
-                        If (Me.Pos.LoadsS.Right.LoadOption.Equals(ELoadOption.Vorwerte) And Math.Abs(Me.Pos.LoadsS.Right.LineGdQd.Value(Measurement.Lineload.kN_m)) > 0.001) Or (Me._t2Support And Me.Pos.LoadsS.Left.LoadOption.Equals(ELoadOption.Vorwerte) And Math.Abs(Me.Pos.LoadsS.Left.LineGdQd.Value(Measurement.Lineload.kN_m)) > 0.001) Then
+                        If (Me.Pos.LoadsS.Right.LoadOption.Equals(ELoadOption.LineLoad) And System.Math.Abs(Me.Pos.LoadsS.Right.LineGdQd.Value(Measurement.Lineload.kN_m)) > 0.001) Or (Me._t2Support And Me.Pos.LoadsS.Left.LoadOption.Equals(ELoadOption.LineLoad) And System.Math.Abs(Me.Pos.LoadsS.Left.LineGdQd.Value(Measurement.Lineload.kN_m)) > 0.001) Then
                             Dim lGdQd_Left = Me.Pos.LoadsS.Left.LineGdQd.Value(Measurement.Lineload.kN_m)
                             Dim lGdQd_Right = Me.Pos.LoadsS.Right.LineGdQd.Value(Measurement.Lineload.kN_m)
                             Dim lA_Left = Me.Pos.LoadsS.Left.LineA.Value(locAppMeasureUnit.MainLinearUnit)
                             Dim lA_Right = Me.Pos.LoadsS.Right.LineA.Value(locAppMeasureUnit.MainLinearUnit)
                             ' A side without its own line load prints 0 for both the load and the
                             ' distance, so the two columns stay paired.
-                            If Not Me.Pos.LoadsS.Right.LoadOption.Equals(ELoadOption.Vorwerte) Or Math.Abs(Me.Pos.LoadsS.Right.LineGdQd.Value(Measurement.Lineload.kN_m)) <= 0.001 Then
+                            If Not Me.Pos.LoadsS.Right.LoadOption.Equals(ELoadOption.LineLoad) Or System.Math.Abs(Me.Pos.LoadsS.Right.LineGdQd.Value(Measurement.Lineload.kN_m)) <= 0.001 Then
                                 lGdQd_Right = 0.0
                                 lA_Right = 0.0
                             End If
-                            If Not Me.Pos.LoadsS.Left.LoadOption.Equals(ELoadOption.Vorwerte) Or Math.Abs(Me.Pos.LoadsS.Left.LineGdQd.Value(Measurement.Lineload.kN_m)) <= 0.001 Then
+                            If Not Me.Pos.LoadsS.Left.LoadOption.Equals(ELoadOption.LineLoad) Or System.Math.Abs(Me.Pos.LoadsS.Left.LineGdQd.Value(Measurement.Lineload.kN_m)) <= 0.001 Then
                                 lGdQd_Left = 0.0
                                 lA_Left = 0.0
                             End If

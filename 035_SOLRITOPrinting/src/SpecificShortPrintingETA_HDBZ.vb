@@ -166,7 +166,7 @@ Public Class SpecificShortPrintingETA_HDBZ
                 ' MaxRho is rounded to the printed precision, and 0.0001 of slack is allowed.
                 ' A Rho of 1.50 against a MaxRho of 1.498 (printed 1.50) is therefore not
                 ' reported as exceeding.
-                If Math.Round(res.MaxRho, 2) < res.Rho - 0.0001 Then
+                If System.Math.Round(res.MaxRho, 2) < res.Rho - 0.0001 Then
                     .OutTextRow()
                     .OutTextRowf(g, String.Format(My.Resources.InputRessource.ExistingReinforcementRatioIsLargerThanTheMaxPermitted, res.Rho, res.MaxRho))
 
@@ -276,7 +276,7 @@ Public Class SpecificShortPrintingETA_HDBZ
         ' The description starts at the description tab unless it would overrun the right
         ' edge, in which case it is right-aligned. For example, with the tab at 130, a width
         ' of 70 and a right edge of 190, it starts at 120.
-        PageFrame.OutTextRowf(g, Math.Min(PageFrame.ClientBound.Left + tabDescription, PageFrame.ClientBound.Right - descriptionSize.Width), PageFrame.Row, description)
+        PageFrame.OutTextRowf(g, System.Math.Min(PageFrame.ClientBound.Left + tabDescription, PageFrame.ClientBound.Right - descriptionSize.Width), PageFrame.Row, description)
 
     End Sub
 
@@ -289,7 +289,7 @@ Public Class SpecificShortPrintingETA_HDBZ
         ' This mirrors the maximum check in the other direction: the minimum is rounded to two
         ' decimals and Rho gets 0.0001 of slack. Returning True tells the caller that the
         ' shortfall and the failed proof were already printed.
-        If Math.Round(res.MinRho_NA9_3_1_1, 2) > results.Rho + 0.0001 Then
+        If System.Math.Round(res.MinRho_NA9_3_1_1, 2) > results.Rho + 0.0001 Then
 
             With _PageFrame
                 .OutTextRow()
@@ -324,7 +324,7 @@ Public Class SpecificShortPrintingETA_HDBZ
         ' Each value is rounded to two decimals before subtracting, so the sign matches the
         ' two values printed with "0.00". For example, 0.854 and 0.851 both print as 0.85, the
         ' difference is 0, and "=" is shown.
-        Dim comp As Double = Math.Round(Math.Round(results.DynUaValue1, 2) - Math.Round(results.DynUaValue2, 2), 2)
+        Dim comp As Double = System.Math.Round(System.Math.Round(results.DynUaValue1, 2) - System.Math.Round(results.DynUaValue2, 2), 2)
 
         Select Case True
             Case comp < 0 : strEval = "<"c
@@ -351,7 +351,7 @@ Public Class SpecificShortPrintingETA_HDBZ
 
         ' Same rounding rule as the outer-perimeter check: the comparison sign follows the
         ' printed two-decimal values, not the raw doubles.
-        Dim comp As Double = Math.Round(Math.Round(results.DynUCritValue1, 2) - Math.Round(results.DynUCritValue2, 2), 2)
+        Dim comp As Double = System.Math.Round(System.Math.Round(results.DynUCritValue1, 2) - System.Math.Round(results.DynUCritValue2, 2), 2)
 
         Select Case True
             Case comp < 0 : strEval = "<"c
@@ -381,15 +381,15 @@ Public Class SpecificShortPrintingETA_HDBZ
         Dim fnEval As Func(Of Double, Double, String) = Function(value1 As Double, value2 As Double) As String
 
                                                             Select Case True
-                                                                Case Math.Round(value1, 2) < Math.Round(value2, 2) : Return " < "
-                                                                Case Math.Round(value1, 2) > Math.Round(value2, 2) : Return " > "
+                                                                Case System.Math.Round(value1, 2) < System.Math.Round(value2, 2) : Return " < "
+                                                                Case System.Math.Round(value1, 2) > System.Math.Round(value2, 2) : Return " > "
                                                                 Case Else : Return " = "
                                                             End Select
 
                                                         End Function
 
         Select Case Pos.Geometry.Slab.ReinforcementInputOptionIndex
-            Case EInputOptionsReinforcement.reinfAreaXY
+            Case EInputOptionsReinforcement.Area
                 strValue = CType(Pos.Geometry.Slab.RhoProvider, reinfArea).asX(locAppMeasureUnit.AsSurfaceUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.AsSurfaceUnit))
                 strUnit = locAppMeasureUnit.AsSurfaceUnit.Symbol & "/m"
                 strEval = "(" & V(locVarNameService.Items("rhoSimple.RhoX")) & " = " & F(Pos.Geometry.Slab.RhoProvider.GetRohX, "0.00") & " %" & ")"
@@ -442,7 +442,7 @@ Public Class SpecificShortPrintingETA_HDBZ
 
                 PrintLine(g, My.Resources.InputRessource.ReinforcementRatio, locVarNameService.Items("rhoSimple.Rho").Name, locVarNameService.Items("rhoSimple.Rho").Index, strValue, strUnit)
 
-            Case EInputOptionsReinforcement.reinfAreaAvgRho
+            Case EInputOptionsReinforcement.Ratio
                 ' This option prints Rho with up to three decimals. It shows one area for both
                 ' directions, computed as RhoX times dm in cm (in cm²/m) and converted to the
                 ' display unit.

@@ -119,7 +119,7 @@ Public Class SpecificShortPrintingSIA262_2013 : Inherits SpecificPrintingSIA262_
         ' reaches the combined ratio row below.
         Select Case selectedInput
 
-            Case EInputOptionsReinforcement.UserDefinedArea
+            Case EInputOptionsReinforcement.Area
                 val = DirectCast(Pos.Geometry.Slab.RhoProvider, reinfArea).asX(locAppMeasureUnit.AsSurfaceUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.AsSurfaceUnit))
                 unit = $"{locAppMeasureUnit.AsSurfaceUnit.Symbol}/m"
                 ' The ratio is shown in percent with two decimals, next to the area it is
@@ -138,7 +138,7 @@ Public Class SpecificShortPrintingSIA262_2013 : Inherits SpecificPrintingSIA262_
                 val = F(Pos.Geometry.Slab.RhoProvider.GetRoh, "0.00")
                 unit = "%"
                 Return
-            Case EInputOptionsReinforcement.BarNumber_Diameter
+            Case EInputOptionsReinforcement.BarCountAndDiameter
                 val = CType(Pos.Geometry.Slab.RhoProvider, BarCountAndDiameter).BarCountX.ToString & " </SYM/#198/>" &
                          CType(Pos.Geometry.Slab.RhoProvider, BarCountAndDiameter).DiameterX(locAppMeasureUnit.SlabLinearUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.SlabLinearUnit))
                 unit = String.Empty
@@ -153,7 +153,7 @@ Public Class SpecificShortPrintingSIA262_2013 : Inherits SpecificPrintingSIA262_
                 val = F(Pos.Geometry.Slab.RhoProvider.GetRoh, "0.00")
                 unit = "%"
                 Return
-            Case EInputOptionsReinforcement.BarSpacing_Diameter
+            Case EInputOptionsReinforcement.BarDistanceAndDiameter
                 val = "</SYM/#198/>" & CType(Pos.Geometry.Slab.RhoProvider, BarDistanceAndDiameter).DiameterX(locAppMeasureUnit.SlabLinearUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.SlabLinearUnit)) & " / " &
                          CType(Pos.Geometry.Slab.RhoProvider, BarDistanceAndDiameter).BarDistanceX(locAppMeasureUnit.SlabLinearUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.SlabLinearUnit))
                 unit = locAppMeasureUnit.SlabLinearUnit.Symbol
@@ -168,7 +168,7 @@ Public Class SpecificShortPrintingSIA262_2013 : Inherits SpecificPrintingSIA262_
                 val = F(Pos.Geometry.Slab.RhoProvider.GetRoh, "0.00")
                 unit = "%"
                 Return
-            Case EInputOptionsReinforcement.Simple
+            Case EInputOptionsReinforcement.Ratio
 
                 ' Rho and RhoY are percentages, formatted to two decimals for the combined
                 ' row.

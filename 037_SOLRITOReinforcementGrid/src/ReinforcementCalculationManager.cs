@@ -24,7 +24,7 @@ namespace SOLRITO.ReinforcementGrid
 
         private BackgroundWorker m_worker;
         private IViewController _viewController;
-        private SOLRITOPosition _position;
+        private HDBPosition _position;
         private Slab _slab;
         private vp_Polygon _clippingPolygon;
         private List<vp_Polygon> _openingClippingPolygons;
@@ -49,7 +49,7 @@ namespace SOLRITO.ReinforcementGrid
         public ReinforcementCalculationManager(IViewController viewController)
         {
             _viewController = viewController.ThrowIfNull("viewController");
-            _position = viewController?.Model as SOLRITOPosition;
+            _position = viewController?.Model as HDBPosition;
             CreateNewWorker();
             _viewPort = new vp_Viewport();
         }
@@ -67,13 +67,13 @@ namespace SOLRITO.ReinforcementGrid
 
             // The model is read again each run, so a position swapped on the controller since
             // construction is used.
-            _position = _viewController?.Model as SOLRITOPosition;
+            _position = _viewController?.Model as HDBPosition;
             _nomCx = param.Options.NomCx;
             _nomCy = param.Options.NomCy;
             _slab = _position.Geometry.Slab;
 
             // Calculate base values
-            if (_slab.SlabType != SlabTyp.SINGLE_FOUNDATION)
+            if (_slab.SlabType != SlabTyp.SingleFoundation)
             {
                 // Grid span for slabs: twice 7 × the larger of dm and DmY, plus the larger column
                 // side; for dm = 20, DmY = 16 and a column of 400 × 300 this is 2·140 + 400 = 680
@@ -892,7 +892,7 @@ namespace SOLRITO.ReinforcementGrid
             {
                 case 1:
                 case 10:
-                    if (_position.Geometry.Slab.SlabType != SlabTyp.SINGLE_FOUNDATION)
+                    if (_position.Geometry.Slab.SlabType != SlabTyp.SingleFoundation)
                     {
                         _clippingPolygon.NewPoint(-a / 2 - dmx, -b / 2 - dmy);
                         _clippingPolygon.NewPointDelta(2 * dmx + a, 0);
@@ -978,7 +978,7 @@ namespace SOLRITO.ReinforcementGrid
                     }
                     break;
                 case 5:
-                    if (_position.Geometry.Slab.SlabType != SlabTyp.SINGLE_FOUNDATION)
+                    if (_position.Geometry.Slab.SlabType != SlabTyp.SingleFoundation)
                     {
                         _clippingPolygon.NewPoint(-a / 2 - dmx, -a / 2 - dmy);
                         _clippingPolygon.NewPointDelta(2 * dmx + a, 0);

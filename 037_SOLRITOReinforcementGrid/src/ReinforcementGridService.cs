@@ -174,7 +174,7 @@ namespace SOLRITO.ReinforcementGrid
                 // the model. It is assigned before recalculating so the calculation sees the new
                 // values. On cancel or no change, the edited clone is discarded.
                 _reinforcementGridOptions = cloneOptions;
-                (((IController)viewController).Model as SOLRITOPosition).ReinforcementGridOptions = cloneOptions;
+                (((IController)viewController).Model as HDBPosition).ReinforcementGridOptions = cloneOptions;
                 _calculationManager.CalculateResults(_reinforcementGridOptions);
             }
         }
@@ -216,7 +216,7 @@ namespace SOLRITO.ReinforcementGrid
                 // A new model brings its own options, which replace the current ones before
                 // recalculation.
                 case "IModel":
-                    _reinforcementGridOptions = (((IController)viewController).Model as SOLRITOPosition).ReinforcementGridOptions;
+                    _reinforcementGridOptions = (((IController)viewController).Model as HDBPosition).ReinforcementGridOptions;
                     _calculationManager.CalculateResults(_reinforcementGridOptions);
                     break;
                 //二次构造-1，如果模型属性在这里变化，那么重新计算钢筋网格结果

@@ -223,7 +223,7 @@ namespace SOLRITO.SteelShearHead
             {
                 // auto is rejected here, so a stored head always carries a concrete type; any auto
                 // choice has to be settled before assignment.
-                if (value == ESteelShearHeadType.auto)
+                if (value == ESteelShearHeadType.Auto)
                 {
                     throw new NotSupportedException("The value \"auto\" is not allowed.");
                 }

@@ -119,7 +119,7 @@ namespace SOLRITO.SteelShearHead
 
         public bool Selection()
         {
-            SOLRITOPosition position = (SOLRITOPosition)m_ViewController.Model;
+            HDBPosition position = (HDBPosition)m_ViewController.Model;
 
             double Col_a = 0;
             double Col_b = 0;
@@ -144,7 +144,7 @@ namespace SOLRITO.SteelShearHead
 
             switch (position.Arrangement.Art)
             {
-                case SOLRITOArt.Europilz:
+                case HDBArt.Europilz:
                     {
                         // The effective depth passed on is the mean of the two directions.
                         // Example: dm = 200 and DmY = 180 give 190.
@@ -152,13 +152,13 @@ namespace SOLRITO.SteelShearHead
                             (position.Geometry.Slab.dm.get_Value(Linear.mm) + position.Geometry.Slab.DmY.get_Value(Linear.mm)) / 2d, position.StealShearHead.get_c(Linear.mm), position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
                             position.StealShearHead.IsOpeningBottom, position.StealShearHead.Type);
                     }
-                case SOLRITOArt.Halfenpilz:
+                case HDBArt.Halfenpilz:
                     {
                         return Selection_Halfenpilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) / position.Loads.StaticLoad.LoadIncreasePercent, Col_a, Col_b, position.Geometry.Slab.h.get_Value(Linear.mm),
                             (position.Geometry.Slab.dm.get_Value(Linear.mm) + position.Geometry.Slab.DmY.get_Value(Linear.mm)) / 2d, position.StealShearHead.get_c(Linear.mm), position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
                             position.StealShearHead.IsOpeningBottom, position.StealShearHead.Type);
                     }
-                case SOLRITOArt.Durapilz:
+                case HDBArt.Durapilz:
                     {
                         // Durapilz raises the load by the percentage. Example: VEd = 500 kN at 10
                         // % gives 550 kN.
@@ -191,7 +191,7 @@ namespace SOLRITO.SteelShearHead
         {
             // After a successful calculation, the chosen head's name is copied into the position's
             // marking.
-            SOLRITOPosition position = m_ViewController.Model as SOLRITOPosition;
+            HDBPosition position = m_ViewController.Model as HDBPosition;
             if (m_Calculation.Status.OK)
             {
                 ISteelShearHeadResults results = position.Results as ISteelShearHeadResults;
@@ -204,7 +204,7 @@ namespace SOLRITO.SteelShearHead
 
         private void m_Calculation_Cleared(object sender, EventArgs e)
         {
-            SOLRITOPosition position = m_ViewController.Model as SOLRITOPosition;
+            HDBPosition position = m_ViewController.Model as HDBPosition;
             // The marking is kept while the view is writing data back. Clearing it then would wipe
             // the value being stored.
             if (!m_ViewController.IsDataWritingBack)
@@ -311,15 +311,15 @@ namespace SOLRITO.SteelShearHead
                 switch (m_XMLDoc.DocumentElement.ChildNodes[i].Attributes[0].Value)
                 {
                     case "AN":
-                        Type = ESteelShearHeadType.AN;
+                        Type = ESteelShearHeadType.hdbAN;
                         Coll = m_AN;
                         break;
                     case "HN":
-                        Type = ESteelShearHeadType.HN;
+                        Type = ESteelShearHeadType.hdbHN;
                         Coll = m_HN;
                         break;
                     case "DN":
-                        Type = ESteelShearHeadType.DN;
+                        Type = ESteelShearHeadType.hdbDN;
                         Coll = m_DN;
                         break;
                 }
@@ -385,7 +385,7 @@ namespace SOLRITO.SteelShearHead
             }
         }
 
-        private bool Selection_Europilz(SOLRITOPosition position, double VEd, double Col_a, double Col_b, double h, double dm, double c, bool OpeningLeft, bool OpeningRight, bool OpeningTop, bool OpeningBottom, ESteelShearHeadType steelShearHeadType)
+        private bool Selection_Europilz(HDBPosition position, double VEd, double Col_a, double Col_b, double h, double dm, double c, bool OpeningLeft, bool OpeningRight, bool OpeningTop, bool OpeningBottom, ESteelShearHeadType steelShearHeadType)
         {
             List<ISSHProperties> Coll = null;
             double minCol = 0;
@@ -453,17 +453,17 @@ namespace SOLRITO.SteelShearHead
 
                         break;
                     }
-                case ESteelShearHeadType.AN:
+                case ESteelShearHeadType.hdbAN:
                     {
                         Coll = m_AN;
                         break;
                     }
-                case ESteelShearHeadType.DN:
+                case ESteelShearHeadType.hdbDN:
                     {
                         Coll = m_DN;
                         break;
                     }
-                case ESteelShearHeadType.HN:
+                case ESteelShearHeadType.hdbHN:
                     {
                         Coll = m_HN;
                         break;
@@ -742,7 +742,7 @@ namespace SOLRITO.SteelShearHead
             }
         }
 
-        private bool Selection_Halfenpilz(SOLRITOPosition position, double VEd, double Col_a, double Col_b, double h, double dm, double c, bool OpeningLeft, bool OpeningRight, bool OpeningTop, bool OpeningBottom, ESteelShearHeadType steelShearHeadType)
+        private bool Selection_Halfenpilz(HDBPosition position, double VEd, double Col_a, double Col_b, double h, double dm, double c, bool OpeningLeft, bool OpeningRight, bool OpeningTop, bool OpeningBottom, ESteelShearHeadType steelShearHeadType)
         {
             List<ISSHProperties_HSP> HSPL = null;
             double minCol = 0;
@@ -982,7 +982,7 @@ namespace SOLRITO.SteelShearHead
             }
         }
 
-        private bool Selection_Durapilz(SOLRITOPosition position, double VEd, double Col_a, double Col_b, double h, double dm, double c, bool OpeningLeft, bool OpeningRight, bool OpeningTop, bool OpeningBottom, ESteelShearHeadType steelShearHeadType)
+        private bool Selection_Durapilz(HDBPosition position, double VEd, double Col_a, double Col_b, double h, double dm, double c, bool OpeningLeft, bool OpeningRight, bool OpeningTop, bool OpeningBottom, ESteelShearHeadType steelShearHeadType)
         {
             List<ISSHProperties_DURA> DURAL = null;
 
@@ -1057,7 +1057,7 @@ namespace SOLRITO.SteelShearHead
             return (m_AllowableSteelShearHeads.Count > 0);
         }
 
-        private double GetMminDistanceForReinforcement(SOLRITOPosition position)
+        private double GetMminDistanceForReinforcement(HDBPosition position)
         {
             if (position.Geometry.Slab.RhoProvider is BarCountAndDiameter)
             {

@@ -4,7 +4,6 @@ using System.Windows;
 
 using SellaVia.Common;
 
-using SOLRITO.Contracts.Types;
 using SOLRITO.Project;
 using SOLRITO.ViewModel.Ressource;
 using SOLRITO.Contracts;

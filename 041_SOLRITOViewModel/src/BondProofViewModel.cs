@@ -268,13 +268,13 @@ namespace SOLRITO.ViewModel
         {
             this.AlignmentGirders_List.Clear();
             this.AlignmentGirders_List.Add(new ImageTextObjectProvider<LatticeGriderOrientation>(LatticeBeamRessource.Horizontal, null, LatticeGriderOrientation.Horizontal));
-            this.AlignmentGirders_List.Add(new ImageTextObjectProvider<LatticeGriderOrientation>(LatticeBeamRessource.Vertical, null, LatticeGriderOrientation.Verical));
+            this.AlignmentGirders_List.Add(new ImageTextObjectProvider<LatticeGriderOrientation>(LatticeBeamRessource.Vertical, null, LatticeGriderOrientation.Vertical));
             switch (this.Position.LatticeBeam.LatticeGriderOrientation)
             {
                 case LatticeGriderOrientation.Horizontal:
                     this.alignmentGirdersIndex = 0;
                     break;
-                case LatticeGriderOrientation.Verical:
+                case LatticeGriderOrientation.Vertical:
                     this.alignmentGirdersIndex = 1;
                     break;
             }

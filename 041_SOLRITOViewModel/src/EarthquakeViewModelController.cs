@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using SOLRITO.Project;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using System.Windows;
 using Pririra.Contracts;
 

@@ -91,10 +91,10 @@ namespace SOLRITO.ViewModel
         {
             switch (typ)
             {
-                case SlabTyp.BodenPlatte: return GeneralRessource.FloorSlab;
-                case SlabTyp.OrtbetonDecke: return GeneralRessource.CastInSituSlab;
-                case SlabTyp.ElementDecke: return GeneralRessource.PrefabricatedSlab;
-                case SlabTyp.Fundament: return GeneralRessource.SingleFoundation;
+                case SlabTyp.BottomPlate: return GeneralRessource.FloorSlab;
+                case SlabTyp.CastInSituSlab: return GeneralRessource.CastInSituSlab;
+                case SlabTyp.PrefabricatedSlab: return GeneralRessource.PrefabricatedSlab;
+                case SlabTyp.SingleFoundation: return GeneralRessource.SingleFoundation;
                 default:
                     throw new ArgumentException(@"Plattentyp nicht gefunden", "typ");
             }
@@ -108,13 +108,13 @@ namespace SOLRITO.ViewModel
         {
             switch (typ)
             {
-                case SlabTyp.BodenPlatte:
+                case SlabTyp.BottomPlate:
                     return @"/SOLRITO.Windows;component/Images/SlabTypes/Bodenplatte.bmp";
-                case SlabTyp.OrtbetonDecke:
+                case SlabTyp.CastInSituSlab:
                     return @"/SOLRITO.Windows;component/Images/SlabTypes/Ortbetondecke.bmp";
-                case SlabTyp.ElementDecke:
+                case SlabTyp.PrefabricatedSlab:
                     return @"/SOLRITO.Windows;component/Images/SlabTypes/Elementdecke.bmp";
-                case SlabTyp.Fundament:
+                case SlabTyp.SingleFoundation:
                     return @"/SOLRITO.Windows;component/Images/SlabTypes/Einzelfundament.bmp";
                 default:
                     throw new ArgumentException(@"Plattentyp nicht gefunden", "typ");
@@ -139,9 +139,9 @@ namespace SOLRITO.ViewModel
         {
             switch (placing)
             {
-                case EElementPlacing.Top:
+                case EElementPlacing.UP:
                     return GeneralRessource.Top;
-                case EElementPlacing.Bottom:
+                case EElementPlacing.DOWN:
                     return GeneralRessource.Bottom;
                 default:
                     throw new ArgumentException(@"Einbaulage nicht gefunden", "placing");
@@ -152,9 +152,9 @@ namespace SOLRITO.ViewModel
         {
             switch (placing)
             {
-                case EElementPlacing.Top:
+                case EElementPlacing.UP:
                     return @"/SOLRITO.Windows;component/Images/BuildInSite/Einbau_von_oben.bmp";
-                case EElementPlacing.Bottom:
+                case EElementPlacing.DOWN:
                     return @"/SOLRITO.Windows;component/Images/BuildInSite/Einbau_von_unten.bmp";
                 default:
                     throw new ArgumentException(@"Einbaulage nicht gefunden", "placing");
@@ -168,33 +168,33 @@ namespace SOLRITO.ViewModel
         /// <param name="typ"></param>
         /// <returns></returns>
         [Obsolete("Objekte an die Oberfläche geben und nicht ImageTextObjectProvider; WPF-Konverter sollten eingesetzt werden")]
-        internal static ImageTextObjectProvider<SOLRITOArt> create(SOLRITOArt typ)
+        internal static ImageTextObjectProvider<HDBArt> create(HDBArt typ)
         {
-            return new ImageTextObjectProvider<SOLRITOArt>(getSOLRITOTypeText(typ), getSOLRITOTypeImageSource(typ), typ);
+            return new ImageTextObjectProvider<HDBArt>(getSOLRITOTypeText(typ), getSOLRITOTypeImageSource(typ), typ);
         }
         
         /// <summary>
         /// Unlike the other text helpers this never throws: an unlisted SOLRITOArt falls back to
         /// its enum name.
         /// </summary>
-        private static string getSOLRITOTypeText(SOLRITOArt typ)
+        private static string getSOLRITOTypeText(HDBArt typ)
         {
             switch (typ)
             {
-                case SOLRITOArt.SOLRITO2er3er:
+                case HDBArt.HDB2er3er:
                     return GeneralRessource.SOLRITO2er3er;
-                case SOLRITOArt.SOLRITOCompl2er3er:
+                case HDBArt.SOLRITOCompl2er3er:
                     return GeneralRessource.HDBcomplete;
                 // RissDL and RissDLP share one display text and one image, so both look the same
                 // in the combo box.
-                case SOLRITOArt.RissDL:
-                case SOLRITOArt.RissDLP:
+                case HDBArt.RISSDL:
+                case HDBArt.RissDLP:
                     return "RISS-DL";
-                case SOLRITOArt.SchubkopfAussen:
+                case HDBArt.SchubkopfAussen:
                     return GeneralRessource.SOLRITOSteelShearHead;
-                case SOLRITOArt.SOLRITOFirst:
+                case HDBArt.SOLRITOFirst:
                     return "SOLRITO-F";
-                case SOLRITOArt.HDBZ:
+                case HDBArt.HDBZ:
                     return "SOLRITO-Z";
                 default :
                     return ""+typ;
@@ -205,22 +205,22 @@ namespace SOLRITO.ViewModel
         /// Unlisted SOLRITOArt values fall back to the SOLRITO2er3er icon instead of throwing,
         /// matching the text fallback.
         /// </summary>
-        private static string getSOLRITOTypeImageSource(SOLRITOArt typ)
+        private static string getSOLRITOTypeImageSource(HDBArt typ)
         {
             switch (typ)
             {
-                case SOLRITOArt.SOLRITO2er3er:
+                case HDBArt.HDB2er3er:
                     return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITO2er3er.ico";
-                case SOLRITOArt.SOLRITOCompl2er3er:
+                case HDBArt.SOLRITOCompl2er3er:
                     return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITOComplete.ico";
-                case SOLRITOArt.SOLRITOFirst:
+                case HDBArt.SOLRITOFirst:
                     return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITO-F.ico";
-                case SOLRITOArt.RissDL:
-                case SOLRITOArt.RissDLP:
+                case HDBArt.RISSDL:
+                case HDBArt.RissDLP:
                     return @"/SOLRITO.Windows;component/Images/ElementTypes/RISS-DL.png";
-                case SOLRITOArt.SchubkopfAussen:
+                case HDBArt.SchubkopfAussen:
                     return @"/SOLRITO.Windows;component/Images/ElementTypes/RISS-Stern.png";
-                case SOLRITOArt.HDBZ:
+                case HDBArt.HDBZ:
                     return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITO-Z.ico";
                 default:
                     return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITO2er3er.ico";
@@ -247,11 +247,11 @@ namespace SOLRITO.ViewModel
         {
             switch (proofType)
             {
-                case EBondProofTypes.SOLRITOOptionalLatticeGirder:
+                case EBondProofTypes.HdbOptionalLatticeGriders:
                     return LatticeBeamRessource.SolritoOptionalLatticeGriders;
-                case EBondProofTypes.SOLRITOWithoutLatticeGirder:
+                case EBondProofTypes.HdbWithoutLatticeGriders:
                     return LatticeBeamRessource.SolritoWithoutLatticeGriders;
-                case EBondProofTypes.LatticeGirdersOnly:
+                case EBondProofTypes.LatticeGridersOnly:
                     return LatticeBeamRessource.LatticeGridersOnly;
                 default:
                     throw new ArgumentException(@"Verbundnachweisart nicht gefunden", "proofType");

@@ -8,6 +8,7 @@ namespace SOLRITO.ViewModel
     using ASFrame.Windows.ViewModels;
     using Pririra.Contracts;
     using SOLRITO.Contracts;
+    using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
     using SOLRITO.Project;
     using SOLRITO.ViewModel.Ressource;
     using SellaVia.Measurement;
@@ -82,8 +83,8 @@ namespace SOLRITO.ViewModel
 
             m_DirectionOfLoadView.Source = new List<EDirectionOfLoad>
             {
-                EDirectionOfLoad.Top,
-                EDirectionOfLoad.Bottom
+                EDirectionOfLoad.DownwardLoad,
+                EDirectionOfLoad.UpwardLoad
             };
 
             // Upper loop sizes are in centimetres, matching the unit UpperLoop_Value reads and

@@ -115,8 +115,8 @@ namespace SOLRITO.ViewModel
                 case "SIA 262 03":
                 case "SIA 262:2013":
                 case "SIA 262:2013 03":
-                    if (Position.Arrangement.Art == SOLRITOArt.SchubkopfAussen
-                        || Position.Arrangement.Art == SOLRITOArt.SchubkopfInnen)
+                    if (Position.Arrangement.Art == HDBArt.SchubkopfAussen
+                        || Position.Arrangement.Art == HDBArt.SchubkopfInnen)
                     {
                         SteelShearHeadVisibility = System.Windows.Visibility.Visible;
                     }
@@ -126,7 +126,7 @@ namespace SOLRITO.ViewModel
                     }
                     break;
                 case "ETAD":
-                    if (Position.Arrangement.Art == SOLRITOArt.SOLRITO_C)
+                    if (Position.Arrangement.Art == HDBArt.SOLRITO_C)
                     {
                         SteelShearHeadVisibility = System.Windows.Visibility.Visible;
                     }
@@ -167,9 +167,9 @@ namespace SOLRITO.ViewModel
                     // value.
                     switch (Position.Geometry.Slab.SlabType)
                     {
-                        case SlabTyp.OrtbetonDecke:
-                        case SlabTyp.BodenPlatte:
-                        case SlabTyp.Fundament:
+                        case SlabTyp.CastInSituSlab:
+                        case SlabTyp.BottomPlate:
+                        case SlabTyp.SingleFoundation:
                             if (IsHDBS_Value)
                             {
                                 DynamicTabItemVisibility = System.Windows.Visibility.Collapsed;
@@ -177,17 +177,17 @@ namespace SOLRITO.ViewModel
                             }
                             else
                             {
-                                if (Position.Common.Product == SOLRITO.Contracts.EProduct.SOLRITO)
+                                if (Position.Common.Product == SOLRITO.Contracts.EProduct.HDB)
                                 {
                                     if (Position.Common.DesignCode.Equals("SIA 262:2013 03"))
                                     {
-                                        DynamicTabItemVisibility = ((Position.Arrangement.Art.Equals(SOLRITOArt.SchubkopfAussen))
-                                        || (Position.Arrangement.Art.Equals(SOLRITOArt.SchubkopfInnen)))
+                                        DynamicTabItemVisibility = ((Position.Arrangement.Art.Equals(HDBArt.SchubkopfAussen))
+                                        || (Position.Arrangement.Art.Equals(HDBArt.SchubkopfInnen)))
                                         ? System.Windows.Visibility.Collapsed : System.Windows.Visibility.Visible;
                                     }
-                                    else if ((Position.Common.DesignCode.Equals("ETAD")) && (Position.Arrangement.Art.Equals(SOLRITOArt.SOLRITO_C)))
+                                    else if ((Position.Common.DesignCode.Equals("ETAD")) && (Position.Arrangement.Art.Equals(HDBArt.SOLRITO_C)))
                                     {
-                                        DynamicTabItemVisibility =(Position.Arrangement.Art.Equals(SOLRITOArt.SOLRITO_C)) ? System.Windows.Visibility.Collapsed: System.Windows.Visibility.Visible;
+                                        DynamicTabItemVisibility =(Position.Arrangement.Art.Equals(HDBArt.SOLRITO_C)) ? System.Windows.Visibility.Collapsed: System.Windows.Visibility.Visible;
                                     }
                                     else
                                     {
@@ -200,7 +200,7 @@ namespace SOLRITO.ViewModel
                                 }
                             }
                             break;
-                        case SlabTyp.ElementDecke:
+                        case SlabTyp.PrefabricatedSlab:
                             DynamicTabItemVisibility = System.Windows.Visibility.Collapsed;
                             break;
                     }
@@ -237,7 +237,7 @@ namespace SOLRITO.ViewModel
                 case "ETANL":
                 case "ETAPL":
                 case "ETAES":
-                    if (Position.Geometry.Slab.SlabType == SlabTyp.ElementDecke && !IsHDBS_Value)
+                    if (Position.Geometry.Slab.SlabType == SlabTyp.PrefabricatedSlab && !IsHDBS_Value)
                     {
                         BondProofTabItemVisibility = System.Windows.Visibility.Visible;
                     }

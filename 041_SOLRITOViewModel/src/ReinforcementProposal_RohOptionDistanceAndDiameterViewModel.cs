@@ -1,6 +1,7 @@
 using System;
 using System.Text;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using SellaVia.Measurement;
 

@@ -1,8 +1,6 @@
 using System.ComponentModel;
 using SOLRITO.ViewModel.Ressource;
 using SOLRITO.Contracts.HDBS;
-using SOLRITO.Contracts.HDCalculation;
-using SOLRITO.Contracts.HDCalculation.StaticLoads;
 using SOLRITO.ViewModel.HdbS.Measurement;
 using SOLRITO.ViewModel.Measurement;
 using SOLRITO.ViewModel.HdbS.Measurement.ForcePair;

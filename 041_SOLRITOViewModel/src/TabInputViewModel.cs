@@ -6,6 +6,7 @@ using System.Linq;
 
 using SellaVia.Common;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.ViewModel.Ressource;
 using System.Windows;
 

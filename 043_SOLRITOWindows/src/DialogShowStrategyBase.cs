@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using SOLRITO.Project;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SellaVia.Measurement;
 using System.Windows;
 using SOLRITO.Windows;

@@ -11,7 +11,7 @@ namespace SOLRITO.Windows
     /// </summary>
     internal class DialogShowStrategy_ETA : DialogShowStrategy_EC2
     {
-        public DialogShowStrategy_ETA(SOLRITO.Project.SOLRITOPosition position)
+        public DialogShowStrategy_ETA(SOLRITO.Project.HDBPosition position)
             : base(position)
         {
 

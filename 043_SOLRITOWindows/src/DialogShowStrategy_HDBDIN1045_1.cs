@@ -13,7 +13,7 @@ namespace SOLRITO.Windows
     /// </summary>
     internal class DialogShowStrategy_HDBDIN1045_1 : DialogShowStrategyBase
     {
-        public DialogShowStrategy_HDBDIN1045_1(SOLRITO.Project.SOLRITOPosition position)
+        public DialogShowStrategy_HDBDIN1045_1(SOLRITO.Project.HDBPosition position)
             : base(position)
         {
 

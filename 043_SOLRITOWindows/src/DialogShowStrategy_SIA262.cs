@@ -13,7 +13,7 @@ namespace SOLRITO.Windows
     /// </summary>
     internal class DialogShowStrategy_SIA262 : DialogShowStrategyBase
     {
-        public DialogShowStrategy_SIA262(SOLRITO.Project.SOLRITOPosition position)
+        public DialogShowStrategy_SIA262(SOLRITO.Project.HDBPosition position)
             : base(position)
         {
 

@@ -11,7 +11,7 @@ namespace SOLRITO.Windows
     /// </summary>
     internal class DialogShowStrategy_SIA2622013 : DialogShowStrategy_SIA262
     {
-        public DialogShowStrategy_SIA2622013(SOLRITO.Project.SOLRITOPosition position)
+        public DialogShowStrategy_SIA2622013(SOLRITO.Project.HDBPosition position)
             : base(position)
         {
 

@@ -263,9 +263,9 @@ namespace SOLRITO.Windows
         {
             switch (value)
             {
-                case EElementPlacing.PlaceUp:
+                case EElementPlacing.UP:
                     return PlacingUpImageSource;
-                case EElementPlacing.PlaceDown:
+                case EElementPlacing.DOWN:
                     return PlacingDownImageSource;
             }
             throw new ArgumentException("Einbaulage nicht gefunden", "placing");

@@ -61,7 +61,7 @@ namespace SOLRITO.Windows
             switch (createMode)
             {
                 // Any mode other than InformationName falls through to this branch.
-                case ECreatePositionsWith.SamePosition:
+                case ECreatePositionsWith.OK:
                 default:
                     {
                         // Replacing an existing position needs a Yes from the user; answering No
@@ -80,7 +80,7 @@ namespace SOLRITO.Windows
                         }
                     }
                     break;
-                case ECreatePositionsWith.InformationName:
+                case ECreatePositionsWith.NEW:
                     {
                         // Renaming only applies when a position is selected; otherwise the new
                         // position is added.

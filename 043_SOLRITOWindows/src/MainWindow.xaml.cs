@@ -7,6 +7,7 @@ using System.Windows.Input;
 using System.Windows.Forms.Integration;
 using SOLRITO.Project;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using System.IO;
 using System.Reflection;
 using SellaVia.Data;
@@ -139,7 +140,7 @@ namespace SOLRITO.Windows
 
                 // Adds the controller's current model to the emptied data. A model that is not a
                 // StructureElement is passed as null.
-                if(ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value == ECreatePositionsWith.Bemessung)
+                if(ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value == ECreatePositionsWith.OK)
                     ApplicationServices.GetInstance().GetService<IDataElementService>().Add(cntrl.Model as SellaVia.Data.StructureElement);
             }
         }
@@ -329,7 +330,7 @@ namespace SOLRITO.Windows
                     AppLoadSave.SaveSettings();
 
                 IOptionsService cntrl = ApplicationServices.GetInstance().GetService(typeof(IOptionsService)) as IOptionsService;
-                if (cntrl != null && cntrl.ProgramStartType.Value == EnumDictionary.ProgramStartType.LastElement)
+                if (cntrl != null && cntrl.ProgramStartType.Value == EnumDictionary.ProgramStartType.LASTSETTINGS)
                 {
                     var vc = ApplicationServices.GetInstance().GetService(typeof(IViewController)) as IViewController;
                     var pos = vc.Model as HDBPosition;

@@ -11,6 +11,7 @@ using SOLRITO.Windows;
 using SOLRITO.Windows.Commands;
 using System.Windows.Media.TextFormatting;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SellaVia.Common;
 
 namespace SOLRITO.Windows

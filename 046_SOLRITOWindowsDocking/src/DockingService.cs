@@ -1,4 +1,5 @@
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using System;
 using System.Collections.Generic;
 using System.IO;

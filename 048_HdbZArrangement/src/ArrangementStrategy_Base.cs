@@ -1,5 +1,6 @@
 using ASFrame.Extensions;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Contracts.Geometry;
 using System;
 using System.Collections.Generic;
@@ -9,6 +10,9 @@ using SOLRITO.Perimeter.Contracs;
 using HdbZ.Contracts;
 using HdbZ.Project;
 using SellaVia.Math;
+using IColumnRectangleModel = SOLRITO.Perimeter.Contracs.IColumnRectangleModel;
+using IColumnWallendModel = SOLRITO.Perimeter.Contracs.IColumnWallendModel;
+using IEdgeModel = SOLRITO.Perimeter.Contracs.IEdgeModel;
 
 namespace HdbZ.Arrangement
 {

@@ -6,6 +6,7 @@ namespace HdbZ.Calculation.ETA
     using System.Linq;
     using ASFrame.Extensions;
     using SOLRITO.Contracts;
+    using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
     using SOLRITO.Perimeter.Contracs;
     using SOLRITO.Project;
     using HdbZ.Arrangement;
@@ -2619,7 +2620,7 @@ namespace HdbZ.Calculation.ETA
                 m_IsUaRequired = false;
 
                 // wenn erf_ls größer als max_ls wird, wird der Umfang nicht mehr erkannt: vorhandenen Umfang ua entfernen
-                IPerimeter tmpPerimeterUa = this.perimeterService.PerimeterList.Where(n => n.ID == "ua").FirstOrDefault();
+                SOLRITO.Contracts.IPerimeter tmpPerimeterUa = this.perimeterService.PerimeterList.Where(n => n.ID == "ua").FirstOrDefault();
                 if (tmpPerimeterUa != null)
                     this.perimeterService.PerimeterList.Remove(tmpPerimeterUa);
             }
@@ -3001,7 +3002,7 @@ namespace HdbZ.Calculation.ETA
             m_allowable_dA.Clear();
             m_IsUaRequired = true;
             m_Is_As_necessary = true;
-            DecisiveReinforcement = EDecisiveCalculation.Reinforcement;
+            DecisiveReinforcement = EDecisiveCalculation.Static;
 
             n1 = 0;
             n2 = 0;
@@ -3148,7 +3149,7 @@ namespace HdbZ.Calculation.ETA
 
             if (!m_IsUaRequired)
             {
-                IPerimeter tmpPerimeterUa = this.perimeterService.PerimeterList.Where(n => n.ID == "ua").FirstOrDefault();
+                SOLRITO.Contracts.IPerimeter tmpPerimeterUa = this.perimeterService.PerimeterList.Where(n => n.ID == "ua").FirstOrDefault();
                 if (tmpPerimeterUa != null)
                     this.perimeterService.PerimeterList.Remove(tmpPerimeterUa);
             }

@@ -1,6 +1,7 @@
 using System;
 
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 
 using SellaVia.Common;
 using SellaVia.Math;

@@ -7,9 +7,9 @@ using ASFrame.Extensions;
 using HdbZ.Contracts;
 
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Contracts.Calculation;
 using SOLRITO.Contracts.Calculation.Perimeter;
-using SOLRITO.Contracts.Calculation.US;
 
 using SellaVia.Common;
 using SellaVia.Math;

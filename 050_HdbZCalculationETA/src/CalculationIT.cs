@@ -3,7 +3,6 @@ using System.Text.RegularExpressions;
 
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.Calculation;
-using SOLRITO.Contracts.Calculation.US;
 
 using SellaVia.Common;
 using SellaVia.Math;

@@ -6,7 +6,6 @@ using SellaVia.Math;
 
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.Calculation;
-using SOLRITO.Contracts.Calculation.US;
 
 namespace HdbZ.Calculation.ETA
 {

@@ -1,8 +1,6 @@
 using System;
 using System.Linq;
 using SOLRITO.Contracts;
-using SOLRITO.Contracts.Commons.SEW_9300;
-using SOLRITO.Contracts.HDBAssemblies.Commons;
 using SOLRITO.Project;
 using SellaVia.CommonsDrawing;
 using SellaVia.ViewGraphic;

@@ -2,9 +2,6 @@ using System;
 using System.ComponentModel.Composition;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
-using SOLRITO.Contracts.Position;
-using SOLRITO.Contracts.Position.Common;
-using SOLRITO.Contracts.EntityFramework;
 
 namespace SOLRITO.DependencyRules.NomCu
 {
@@ -32,7 +29,7 @@ namespace SOLRITO.DependencyRules.NomCu
         {
           ID = 1001,
           Text = String.Format(global::SOLRITO.DependencyRules.NomCu.Properties.Resources.LowerConcreteCoverIncreasedFormat, "35 mm"),
-          Type = EValidationType.Information,
+          Type = EValidationType.Note,
           PropertyName = "Slab.cu",
           DepencyProperty = String.Empty
         };

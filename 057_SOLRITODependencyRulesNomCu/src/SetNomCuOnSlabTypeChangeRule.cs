@@ -1,10 +1,7 @@
 using System;
 using System.ComponentModel.Composition;
 using System.ComponentModel;
-using SOLRITO.Contracts.Position;
 using SOLRITO.Project;
-using SOLRITO.Contracts.EntityFramework;
-using SOLRITO.Contracts.Position.Common;
 
 namespace SOLRITO.DependencyRules.NomCu
 {

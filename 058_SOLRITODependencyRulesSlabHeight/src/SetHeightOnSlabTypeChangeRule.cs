@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using CollCom = System.ComponentModel.Composition;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using HF = SellaVia.Measurement;
 
 namespace SOLRITO.DependencyRules.SlabHeight

@@ -22,7 +22,7 @@ namespace SOLRITO.DependencyRules.StaticHeight
 				{
 					ID = 1003,
 					Text = string.Format(Resources.StaticHeightSetFormat, "455 mm"),
-					Type = EValidationType.OK,
+					Type = EValidationType.Note,
 					PropertyName = "Slab.dm",
 					DepencyProperty = string.Empty,
 				};

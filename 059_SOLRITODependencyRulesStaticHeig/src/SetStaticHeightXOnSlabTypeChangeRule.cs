@@ -64,7 +64,7 @@ namespace SOLRITO.DependencyRules.StaticHeight
 							var dm = PositionProvider.Position.Geometry.Slab.dm.Value(Linear.mm);
 							switch (PositionProvider.Position.Geometry.Slab.SlabType)
 							{
-								case SlabTyp.hollow_core_slab or SlabTyp.filler_joist_slab:
+								case SlabTyp.hollowCore or SlabTyp.filler_joist_slab:
 									if (dm != 455.0)
 									{
 										// Saves the height from before the switch, so switching

@@ -22,7 +22,7 @@ namespace SOLRITO.DependencyRules.StaticHeight
 				{
 					ID = 1004,
 					Text = string.Format(Resources.StaticHeightSetFormat, "435 mm"),
-					Type = EValidationType.OK,
+					Type = EValidationType.Note,
 					PropertyName = "Slab.DmY",
 					DepencyProperty = string.Empty,
 				};

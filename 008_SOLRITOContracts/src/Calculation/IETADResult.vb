@@ -3,7 +3,7 @@ Namespace Calculation
 ''' Holds two IETAResult views, static and seismic, which share both type parameters.
 ''' </summary>
 Public Interface IETADResult(Of PerimeterTyp, BaseDynType)
-        Inherits ICalculationResult, IBondProofResults
+        Inherits ICalculationResult, IBondProofResults, ICalculationErrorResult
 
         ReadOnly Property StaticResults As IETAResult(Of PerimeterTyp, BaseDynType)
         ReadOnly Property SeismicResults As IETAResult(Of PerimeterTyp, BaseDynType)

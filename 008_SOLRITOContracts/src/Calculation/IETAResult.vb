@@ -122,9 +122,7 @@ Public Interface IETAResult(Of PerimeterTyp, BaseDynType)
 
     ReadOnly Property MinRho_NA9_3_1_1 As Double
 
-    ReadOnly Property SOLRITOArt As EnumDictionary.SOLRITOArt
-
-    ReadOnly Property WithSteelShearHead As Boolean
+    ReadOnly Property HDBArt As EnumDictionary.HDBArt
 
 
     ReadOnly Property c_DURA As Double

@@ -19,7 +19,7 @@ Public Interface ISIA2622013Result(Of PerimeterTyp)
     ReadOnly Property VRdc() As Double()
     ReadOnly Property Vds As Double
 
-    ReadOnly Property SOLRITOArt As EnumDictionary.SOLRITOArt
+    ReadOnly Property HDBArt As EnumDictionary.HDBArt
     ''' <summary>
     ''' Named WidthSteelShearHead, as in ISIA262Result; the ETA contract uses WithSteelShearHead.
     ''' </summary>

@@ -15,7 +15,7 @@ Public Interface ISIA262Result(Of PerimeterTyp, VrdLimitTyp, UTypSIA, InnerPerim
 
     ReadOnly Property VRdeff As Double
 
-    ReadOnly Property VRdMaxSOLRITO As Double
+    ReadOnly Property VRdMaxHDB As Double
     ReadOnly Property VRda As Double
 
     ReadOnly Property AsNecessary As Boolean
@@ -69,7 +69,7 @@ Public Interface ISIA262Result(Of PerimeterTyp, VrdLimitTyp, UTypSIA, InnerPerim
     ReadOnly Property VRd_x As Double()
     ReadOnly Property VRd_y As Double()
 
-    ReadOnly Property SOLRITOArt As EnumDictionary.SOLRITOArt
+    ReadOnly Property HDBArt As EnumDictionary.HDBArt
     ReadOnly Property deltaVEdSlab As Double
 
     ReadOnly Property deltaVEdSigma0_qD As Double

@@ -37,7 +37,7 @@ Public Interface ISWEResult(Of PerimeterTyp, InnerPerimeterResult As IInnerPerim
 
     ReadOnly Property VRdBHB() As Double
 
-    ReadOnly Property VRdMaxSOLRITO() As Double
+    ReadOnly Property VRdMaxHDB() As Double
 
     ReadOnly Property IsInternColumn() As Boolean
 

@@ -6,5 +6,6 @@ Namespace Calculation
 ''' </summary>
 Public Interface ISteelShearHeadResults
     ReadOnly Property SteelShearHead As ISSHProperties
+    ReadOnly Property WithSteelShearHead As Boolean
 End Interface
 End Namespace

@@ -5,6 +5,7 @@ using System.ComponentModel;
 
 using ASFrame.Extensions;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using SOLRITO.AllPlan.Commands;
 
@@ -50,7 +51,7 @@ namespace SOLRITO.AllPlan.Services
                 // it switches to the CAD-driven mode.
                 if (Environment.CommandLine.Contains(filename))
                 {
-                    (applicationService.GetService<IDataElementService>().Root as HdbData).ProgramMode = EnumDictionary.ProgramMode.AllPlaneMode;
+                    (applicationService.GetService<IDataElementService>().Root as HdbData).ProgramMode = EnumDictionary.ProgramMode.allplan;
                 }
 
 
@@ -160,7 +161,7 @@ namespace SOLRITO.AllPlan.Services
             }
 
             allPlanCore.Save(fileName);
-            if ((applicationService.GetService<IDataElementService>().Root as HdbData).ProgramMode == EnumDictionary.ProgramMode.AllPlaneMode)
+            if ((applicationService.GetService<IDataElementService>().Root as HdbData).ProgramMode == EnumDictionary.ProgramMode.allplan)
             {
                 ApplicationCommands.Close.Execute(null, null);
             }

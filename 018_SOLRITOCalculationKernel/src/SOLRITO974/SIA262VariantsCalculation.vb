@@ -19,7 +19,7 @@ Public Class SIA262VariantsCalculation
 
 
     'Working Members
-    Private m_Position As SOLRITOPosition = Nothing
+    Private m_Position As HDBPosition = Nothing
     Private m_viewController As IViewController = Nothing
 
     Private m_Variants As New List(Of IDesignCodeCalculation)
@@ -216,15 +216,15 @@ Public Class SIA262VariantsCalculation
             Return DirectCast(m_SelectedVariant, ICalculationResults).IsReinforcementNessessary
         End Get
     End Property
-    Public ReadOnly Property PermissibleAnchorDistanceInSide() As Double Implements ICalculationResultsSOLRITO.PermissibleAnchorDistanceInSide
+    Public ReadOnly Property PermissibleAnchorDistanceInSide() As Double Implements ICalculationResultsHDB.PermissibleAnchorDistanceInSide
         Get
-            Return DirectCast(m_SelectedVariant, ICalculationResultsSOLRITO).PermissibleAnchorDistanceInSide
+            Return DirectCast(m_SelectedVariant, ICalculationResultsHDB).PermissibleAnchorDistanceInSide
         End Get
 
     End Property
-    Public ReadOnly Property PermissibleAnchorDistanceOutSide() As Double Implements ICalculationResultsSOLRITO.PermissibleAnchorDistanceOutSide
+    Public ReadOnly Property PermissibleAnchorDistanceOutSide() As Double Implements ICalculationResultsHDB.PermissibleAnchorDistanceOutSide
         Get
-            Return DirectCast(m_SelectedVariant, ICalculationResultsSOLRITO).PermissibleAnchorDistanceOutSide
+            Return DirectCast(m_SelectedVariant, ICalculationResultsHDB).PermissibleAnchorDistanceOutSide
         End Get
 
     End Property
@@ -240,19 +240,19 @@ Public Class SIA262VariantsCalculation
         End Get
 
     End Property
-    Public ReadOnly Property StudrailTypeBetween() As String Implements ICalculationResultsSOLRITO.StudrailTypeBetween
+    Public ReadOnly Property StudrailTypeBetween() As String Implements ICalculationResultsHDB.StudrailTypeBetween
         Get
-            Return DirectCast(m_SelectedVariant, ICalculationResultsSOLRITO).StudrailTypeBetween
+            Return DirectCast(m_SelectedVariant, ICalculationResultsHDB).StudrailTypeBetween
         End Get
     End Property
-    Public ReadOnly Property StudrailTypeInside() As String Implements ICalculationResultsSOLRITO.StudrailTypeInside
+    Public ReadOnly Property StudrailTypeInside() As String Implements ICalculationResultsHDB.StudrailTypeInside
         Get
-            Return DirectCast(m_SelectedVariant, ICalculationResultsSOLRITO).StudrailTypeInside
+            Return DirectCast(m_SelectedVariant, ICalculationResultsHDB).StudrailTypeInside
         End Get
     End Property
-    Public ReadOnly Property StudrailTypeOutside() As String Implements ICalculationResultsSOLRITO.StudrailTypeOutside
+    Public ReadOnly Property StudrailTypeOutside() As String Implements ICalculationResultsHDB.StudrailTypeOutside
         Get
-            Return DirectCast(m_SelectedVariant, ICalculationResultsSOLRITO).StudrailTypeOutside
+            Return DirectCast(m_SelectedVariant, ICalculationResultsHDB).StudrailTypeOutside
         End Get
     End Property
 
@@ -282,8 +282,8 @@ Public Class SIA262VariantsCalculation
             m_viewController = value
             If Not ViewController Is Nothing Then
                 ' m_Position is set only here, so Start depends on a view controller whose model
-                ' is a SOLRITOPosition.
-                m_Position = DirectCast(m_viewController.Model, SOLRITOPosition)
+                ' is a HDBPosition.
+                m_Position = DirectCast(m_viewController.Model, HDBPosition)
             End If
         End Set
     End Property
@@ -352,7 +352,7 @@ Public Class SIA262VariantsCalculation
 
         ' Steel shear head variants are built only for this arrangement and only when the service
         ' allows a selection.
-        If m_Position.Arrangement.Art = Global.SOLRITO.Contracts.EnumDictionary.SOLRITOArt.SOLRITO2er3er Then
+        If m_Position.Arrangement.Art = Global.SOLRITO.Contracts.EnumDictionary.HDBArt.HDB2er3er Then
 
 
             DirectCast(m_SelectedVariant, SIA262Calculation).SOLRITOArt = EnumDictionary.eSOLRITOArt.SOLRITO2er3er
@@ -403,7 +403,7 @@ Public Class SIA262VariantsCalculation
         m_SelectedVariant = selectedVariantTemp
 
         'Lösche die Kopie aus den Varianten
-        If m_Position.Arrangement.Art = Global.SOLRITO.Contracts.EnumDictionary.SOLRITOArt.SOLRITO2er3er Then
+        If m_Position.Arrangement.Art = Global.SOLRITO.Contracts.EnumDictionary.HDBArt.HDB2er3er Then
             ' With an opening on any side, the variant without a shear head drops out of the cost
             ' comparison. If shear head selection is off, the list is empty at this point.
             If m_Position.StealShearHead.IsOpeningTop Or m_Position.StealShearHead.IsOpeningBottom _
@@ -480,7 +480,7 @@ Public Class SIA262VariantsCalculation
         End If
 
         'Fügt die Teil-Berechnung 2 zur Variantenliste hinzu
-        If m_Position.Arrangement.Art = Global.SOLRITO.Contracts.EnumDictionary.SOLRITOArt.SOLRITO2er3er Then
+        If m_Position.Arrangement.Art = Global.SOLRITO.Contracts.EnumDictionary.HDBArt.HDB2er3er Then
 
             ' This case is reached when an opening exists and no error-free shear head variant was
             ' chosen. The selection is then still the original variant, which is put back at the

@@ -1,8 +1,7 @@
 using System;
 using System.Linq;
 using SOLRITO.Contracts;
-using SOLRITO.Contracts.SOLMENIA;
-using SOLRITO.Contracts.TestWriter;
+using SOLRITO.Contracts.HDBS;
 using SellaVia.Measurement;
 using SOLRITO.Contracts.EnumDictionary;
 using ASFrame.Extensions;
@@ -17,7 +16,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
     internal class InputAssignment : IInputAssignment
     {
         private IApplicationService serviceContainer;
-        private IPositionSOLMENIA position;
+        private IPositionHDBS position;
         private IViewController viewController;
         private IDesignCodeCalculation designCodeCalculation;
         protected clsSOLRITO_Availability av;
@@ -60,7 +59,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
             // The view's model must be an SOLMENIA position. Any other model leaves the calculation
             // untouched. viewController is null if no service container was given, and then this
             // line throws.
-            position = viewController.Model as IPositionSOLMENIA;
+            position = viewController.Model as IPositionHDBS;
             if (position == null)
                 return;
             // SIA 262

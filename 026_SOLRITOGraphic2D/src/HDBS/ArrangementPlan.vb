@@ -120,7 +120,7 @@ Namespace HDBS
 							Next
 							' Shadow rails show the rails continuing only when the slab width is
 							' estimated.
-							If _position.GeometryS.Slab.SlabWidthOption.Equals(ESlabWidthOption.SW_Estimated) Then
+							If _position.GeometryS.Slab.SlabWidthOption.Equals(ESlabWidthOption.EstimatedByApplicationService) Then
 								AddShadowRails()
 							End If
 							' The offset is applied once, after all rails including shadow rails
@@ -404,7 +404,7 @@ Namespace HDBS
 					
 			Next
 			''''''''''''''''''''''''''''''''''''''''''''''''''
-			If position.GeometryS.Slab.SlabWidthOption.Equals(ESlabWidthOption.SW_Estimated) Then
+			If position.GeometryS.Slab.SlabWidthOption.Equals(ESlabWidthOption.EstimatedByApplicationService) Then
 				If position.AnchorConfigS.Alignment.Equals(EAnchorAlignment.aaAbove) Then
 					If studRail.Elements.Count > 0 Then
 						'left

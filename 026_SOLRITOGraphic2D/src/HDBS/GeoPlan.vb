@@ -230,7 +230,7 @@ init:
             AddWallAndStructuralComponent()
 
             Add(arrangement)
-            arrangement.Init(CType(position, SOLRITOPosition))
+            arrangement.Init(CType(position, HDBPosition))
             Add(loads)
             loads.Init(position)
 
@@ -278,7 +278,7 @@ init:
         Private Sub AddWallAndStructuralComponent()
             If wall IsNot Nothing Then Remove(wall)
             If structuralComponent IsNot Nothing Then Remove(structuralComponent)
-            If position.Geometry.Slab.SlabType.Equals(SlabTyp.FULL_SLAB) Then
+            If position.Geometry.Slab.SlabType.Equals(SlabTyp.FullSlab) Then
                 Add(wall)
                 wall.Init(position)
                 wall.Reset()

@@ -101,7 +101,7 @@ Namespace HDBS
             x = 0
             ' Slab types BL1 and BL2 ignore line and point loads.
             If Not isSlab Then
-                If m_loads.LoadOption = ELoadOption.TotallineLoad Then
+                If m_loads.LoadOption = ELoadOption.LineLoad Then
                     If m_loads.LineGdQd.Value(Lineload.kN_m) <> 0 Then
                         ' m_xBase is subtracted because the whole path is passed to Move(m_xBase,
                         ' 0) at the end.
@@ -109,7 +109,7 @@ Namespace HDBS
                     End If
                 End If
 
-                If m_loads.LoadOption = ELoadOption.TotalPointload Then
+                If m_loads.LoadOption = ELoadOption.PointLoad Then
                     If m_loads.PointGdQd.Value(Pointload.kN) <> 0 Then
                         XPoint = m_loads.PointA.Value(Linear.cm) + _pos.Geometry.Support.T.Value(Linear.cm) / 2 - m_xBase
                     End If
@@ -133,7 +133,7 @@ Namespace HDBS
                     ' A concentrated load is drawn in the interval after sample x as two values at
                     ' the same XPoint, one before and one after subtracting it, which gives a
                     ' vertical step in the path.
-                    If (m_loads.LoadOption = ELoadOption.TotallineLoad) And (x <= XPoint) And (XPoint <= x + dx) Then
+                    If (m_loads.LoadOption = ELoadOption.LineLoad) And (x <= XPoint) And (XPoint <= x + dx) Then
                         AddValue(XPoint, pointGdVEd - m_loads.DistributedGdQd.Value(Distributedload.kN_m2) * XPoint / 100 * _pos.Geometry.Slab.Beff.Value(Linear.m) - PointValue)
                         ' A line load in kN/m becomes a force in kN over Beff. A point load is
                         ' already in kN.
@@ -141,7 +141,7 @@ Namespace HDBS
                         AddValue(XPoint, pointGdVEd - m_loads.DistributedGdQd.Value(Distributedload.kN_m2) * XPoint / 100 * _pos.Geometry.Slab.Beff.Value(Linear.m) - PointValue)
                     End If
 
-                    If (m_loads.LoadOption = ELoadOption.TotalPointload) And (x <= XPoint) And (XPoint <= x + dx) Then
+                    If (m_loads.LoadOption = ELoadOption.PointLoad) And (x <= XPoint) And (XPoint <= x + dx) Then
                         AddValue(XPoint, pointGdVEd - m_loads.DistributedGdQd.Value(Distributedload.kN_m2) * XPoint / 100 * _pos.Geometry.Slab.Beff.Value(Linear.m) - PointValue)
                         PointValue = m_loads.PointGdQd.Value(Pointload.kN)
                         AddValue(XPoint, pointGdVEd - m_loads.DistributedGdQd.Value(Distributedload.kN_m2) * XPoint / 100 * _pos.Geometry.Slab.Beff.Value(Linear.m) - PointValue)
@@ -209,7 +209,7 @@ Namespace HDBS
 
             End If
 
-            If loads.LoadOption = ELoadOption.TotallineLoad Then
+            If loads.LoadOption = ELoadOption.LineLoad Then
                 If loads.LineGdQd.Value(Lineload.kN_m) <> 0 Then
                     If m_isLineLoad Then
                         m_HeightFactor = Math.Min(m_HeightFactor, m_maxHeight / Math.Abs(loads.LineGdQd.Value(Lineload.kN_m)))
@@ -220,7 +220,7 @@ Namespace HDBS
                 End If
             End If
 
-            If loads.LoadOption = ELoadOption.TotalPointload Then
+            If loads.LoadOption = ELoadOption.PointLoad Then
                 If loads.PointGdQd.Value(Pointload.kN) <> 0 Then
                     If m_isLineLoad Then
                         m_HeightFactor = Math.Min(m_HeightFactor, m_maxHeight / Math.Abs(loads.PointGdQd.Value(Pointload.kN) / _pos.Geometry.Slab.Beff.Value(Linear.m)))

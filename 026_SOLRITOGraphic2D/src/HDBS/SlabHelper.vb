@@ -58,20 +58,20 @@ Public Class SlabHelper
 
         ' And evaluates every operand, so the load values are read even when the support type does
         ' not match.
-        If (pos.Common.SupportType.Equals(ESupportType.SUSPENDED_1_SIDE) And pos.Loads.Left.LoadOption.Equals(ELoadOption.LINELOAD) And pos.Loads.Left.LineGdQd.Value(Lineload.kN_m) > 0) Then
+        If (pos.Common.SupportType.Equals(ESupportType.SUSPENDED_1_SIDE) And pos.Loads.Left.LoadOption.Equals(ELoadOption.LineLoad) And pos.Loads.Left.LineGdQd.Value(Lineload.kN_m) > 0) Then
             ' Extends the side to reach the load position plus one slab thickness.
             lL = Math.Max(lL, pos.Loads.Left.LineA.Value(ml) + slab.H.Value(ml))
         End If
 
-        If (pos.Common.SupportType.Equals(ESupportType.SUSPENDED_1_SIDE) And pos.Loads.Left.LoadOption.Equals(ELoadOption.POINTLOAD) And pos.Loads.Left.PointGdQd.Value(Pointload.kN) > 0) Then
+        If (pos.Common.SupportType.Equals(ESupportType.SUSPENDED_1_SIDE) And pos.Loads.Left.LoadOption.Equals(ELoadOption.PointLoad) And pos.Loads.Left.PointGdQd.Value(Pointload.kN) > 0) Then
             lL = Math.Max(lL, pos.Loads.Left.PointA.Value(ml) + slab.H.Value(ml))
         End If
 
-        If (pos.Loads.Right.LoadOption.Equals(ELoadOption.LINELOAD) And pos.Loads.Right.LineGdQd.Value(Lineload.kN_m) > 0) Then
+        If (pos.Loads.Right.LoadOption.Equals(ELoadOption.LineLoad) And pos.Loads.Right.LineGdQd.Value(Lineload.kN_m) > 0) Then
             lR = Math.Max(lR, pos.Loads.Right.LineA.Value(ml) + slab.H.Value(ml))
         End If
 
-        If (pos.Loads.Right.LoadOption.Equals(ELoadOption.POINTLOAD) And pos.Loads.Right.PointGdQd.Value(Pointload.kN) > 0) Then
+        If (pos.Loads.Right.LoadOption.Equals(ELoadOption.PointLoad) And pos.Loads.Right.PointGdQd.Value(Pointload.kN) > 0) Then
             lR = Math.Max(lR, pos.Loads.Right.PointA.Value(ml) + slab.H.Value(ml))
         End If
 

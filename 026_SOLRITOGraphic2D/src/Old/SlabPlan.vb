@@ -133,7 +133,7 @@ Public Class SlabPlan
                 Case 8
 
                     ' Uses the larger of a and b with a single extension on both axes.
-                    Dim cmax = Math.Max(column.a(measurementUnit), column.b(measurementUnit))
+                    Dim cmax = System.Math.Max(column.a(measurementUnit), column.b(measurementUnit))
 
                     wMx = slab.dm.Value(measurementUnit) * hmMultiplicator + cmax
                     wMy = slab.dm.Value(measurementUnit) * hmMultiplicator + cmax

@@ -5,8 +5,6 @@ using System.Windows.Media.Media3D;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Contracts.HDBS;
-using SOLRITO.Contracts.HDBS.Scopes;
-using SOLRITO.Contracts.HDBS.Scopes.Geometry;
 using SellaVia.Measurement;
 using System.Collections.Generic;
 using System.ComponentModel;

@@ -18,7 +18,7 @@ namespace SOLRITO.Graphic3D.Mesh
     /// </summary>
     public class AnchorMesh : MeshGeneratorBase
     {
-        SOLRITOArt m_type;
+        HDBArt m_type;
         AxisAngleRotation3D rotate;
         RotateTransform3D xform;
         /// <summary>
@@ -147,7 +147,7 @@ namespace SOLRITO.Graphic3D.Mesh
         {
             get { return hCyl; }
         }
-        public SOLRITOArt Type
+        public HDBArt Type
         {
             get { return m_type; }
         }
@@ -427,7 +427,7 @@ namespace SOLRITO.Graphic3D.Mesh
         /// afterwards.
         /// </summary>
         public void CreateGeometry(double d0K, double d0A, double hEnd, double hPin, double hCyl
-            , SOLRITOArt type)
+            , HDBArt type)
         {
             this.d0K = d0K;
             this.d0A = d0A;
@@ -456,11 +456,11 @@ namespace SOLRITO.Graphic3D.Mesh
         /// <summary>
         /// Only the Riss type leaves out the head and its slant.
         /// </summary>
-        bool isRiss(SOLRITOArt value)
+        bool isRiss(HDBArt value)
         {
             switch (value)
             {
-                case SOLRITOArt.Riss:
+                case HDBArt.RISS:
                     return true;
             }
 

@@ -5,7 +5,6 @@ using System.Windows.Media;
 using System.Windows.Media.Animation;
 using System.Windows.Media.Media3D;
 
-using SOLRITO.Contracts.Graphic3D;
 
 using SellaVia.Measurement;
 

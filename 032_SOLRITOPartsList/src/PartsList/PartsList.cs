@@ -35,7 +35,7 @@ namespace SOLRITO.PartsList.PartsList
         /// </summary>
         private void CreateElementList()
         {
-            foreach (SOLRITOPosition pos in this.positionList)
+            foreach (HDBPosition pos in this.positionList)
             {
                 var railList = pos.RailList;
 
@@ -46,7 +46,7 @@ namespace SOLRITO.PartsList.PartsList
             this.CreateSumOfPositions();
             
         }
-        private string GetPostionName(SOLRITOPosition position)
+        private string GetPostionName(HDBPosition position)
         {
             string posName = "";
 
@@ -81,7 +81,7 @@ namespace SOLRITO.PartsList.PartsList
             return parentName;
         }
 
-        public void AddPosition(string position , SOLRITOPosition pos)
+        public void AddPosition(string position , HDBPosition pos)
         {
             IRailList list = pos.RailList;
         

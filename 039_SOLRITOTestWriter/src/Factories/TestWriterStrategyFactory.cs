@@ -100,13 +100,13 @@ namespace SOLRITO.TestWriter.Factories
         }
 
         /// <summary>
-        /// Throws if the model is not a SOLRITOPosition. Codes that are matched but have no writer
+        /// Throws if the model is not a HDBPosition. Codes that are matched but have no writer
         /// set the strategy to null. An unknown code falls to default and keeps the previous
         /// strategy.
         /// </summary>
         private void SetStrategy()
         {
-            string designCode = (ViewController.Model as SOLRITOPosition).Common.DesignCode;
+            string designCode = (ViewController.Model as HDBPosition).Common.DesignCode;
 
             switch (designCode)
             {

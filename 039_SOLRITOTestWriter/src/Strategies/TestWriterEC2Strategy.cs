@@ -1,5 +1,6 @@
 using SOLRITO.Calculation.Kernel;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using SellaVia.Measurement;
 using System.Linq;

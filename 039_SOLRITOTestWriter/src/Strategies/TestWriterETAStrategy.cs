@@ -256,8 +256,8 @@ namespace SOLRITO.TestWriter.Strategies
                     sb.AppendLine($"Assert.AreEqual({strategy.Arrangement.MaxDistanceZoneD.Value(Linear.mm).ToString(ci)},strategy.Arrangement.MaxDistanceZoneD(Linear.mm), 0.0001)"); //[mm]
                     // Enum results are written as fully qualified members so the generated test
                     // compiles without extra imports.
-                    sb.AppendLine($"Assert.AreEqual(HDB.Contracts.EnumDictionary.PerimeterType.{strategy.InnerPerimeterType.ToString()}, strategy.InnerPerimeterType)");
-                    sb.AppendLine($"Assert.AreEqual(HDB.Contracts.EnumDictionary.PerimeterType.{strategy.OuterPerimeterType.ToString()}, strategy.OuterPerimeterType)");
+                    sb.AppendLine($"Assert.AreEqual(SOLRITO.Contracts.EnumDictionary.PerimeterType.{strategy.InnerPerimeterType.ToString()}, strategy.InnerPerimeterType)");
+                    sb.AppendLine($"Assert.AreEqual(SOLRITO.Contracts.EnumDictionary.PerimeterType.{strategy.OuterPerimeterType.ToString()}, strategy.OuterPerimeterType)");
                     sb.AppendLine("");
 
                     for (int i = 0; i < strategy.Arrangement.LatticeGirders.Count; i++)
@@ -303,23 +303,23 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine("'Art des Stahlpilzes");
             switch (position.StealShearHead.Type)
             {
-                case SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.AN:
-                    sb.AppendLine("Pos.StealShearHead.Type = HDB.Contracts.EnumDictionary.ESteelShearHeadType.AN 'AN");
+                case SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.hdbAN:
+                    sb.AppendLine("Pos.StealShearHead.Type = SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.hdbAN 'AN");
                     break;
                 case SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.Auto:
-                    sb.AppendLine("Pos.StealShearHead.Type = HDB.Contracts.EnumDictionary.ESteelShearHeadType.Auto 'Auto");
+                    sb.AppendLine("Pos.StealShearHead.Type = SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.Auto 'Auto");
                     break;
-                case SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.DN:
-                    sb.AppendLine("Pos.StealShearHead.Type = HDB.Contracts.EnumDictionary.ESteelShearHeadType.DN 'DN");
+                case SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.hdbDN:
+                    sb.AppendLine("Pos.StealShearHead.Type = SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.hdbDN 'DN");
                     break;
-                case SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.HN:
-                    sb.AppendLine("Pos.StealShearHead.Type = HDB.Contracts.EnumDictionary.ESteelShearHeadType.HN 'HN");
+                case SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.hdbHN:
+                    sb.AppendLine("Pos.StealShearHead.Type = SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.hdbHN 'HN");
                     break;
                 case SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.DURA:
-                    sb.AppendLine("Pos.StealShearHead.Type = HDB.Contracts.EnumDictionary.ESteelShearHeadType.DURA 'DURA");
+                    sb.AppendLine("Pos.StealShearHead.Type = SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.DURA 'DURA");
                     break;
                 case SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.HSP:
-                    sb.AppendLine("Pos.StealShearHead.Type = HDB.Contracts.EnumDictionary.ESteelShearHeadType.HSP 'HSP");
+                    sb.AppendLine("Pos.StealShearHead.Type = SOLRITO.Contracts.EnumDictionary.ESteelShearHeadType.HSP 'HSP");
                     break;
             }
             sb.AppendLine();
@@ -867,8 +867,8 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine($"Pos.Geometry.Slab.Cu[Linear.mm] = {positionHDBS.Geometry.Slab.Cu.Value(Linear.mm).ToString(ci)};");
             sb.AppendLine($"Pos.Geometry.Slab.InputOptions = ESlabInputOption.{positionHDBS.Geometry.Slab.InputOptions.ToString()};");
             sb.AppendLine($"Pos.Geometry.Slab.Z[Linear.mm] = {positionHDBS.Geometry.Slab.Z.Value(Linear.mm).ToString(ci)};");
-            sb.AppendLine($"Pos.Geometry.Slab.SlabType = HDB.Contracts.EnumDictionary.SlabTyp.{positionHDBS.Geometry.Slab.SlabType.ToString()};");
-            sb.AppendLine($"Pos.Geometry.Slab.SlabWidthOption = HDB.Contracts.ESlabWidthOption.{positionHDBS.Geometry.Slab.SlabWidthOption.ToString()};");
+            sb.AppendLine($"Pos.Geometry.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.{positionHDBS.Geometry.Slab.SlabType.ToString()};");
+            sb.AppendLine($"Pos.Geometry.Slab.SlabWidthOption = SOLRITO.Contracts.ESlabWidthOption.{positionHDBS.Geometry.Slab.SlabWidthOption.ToString()};");
             sb.AppendLine();
 
             return sb.ToString();

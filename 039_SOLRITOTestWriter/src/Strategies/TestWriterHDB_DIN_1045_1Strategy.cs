@@ -5,6 +5,7 @@ using System.Linq;
 using System.Text;
 using SOLRITO.Calculation.Kernel;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using SOLRITO.Results;
 using SellaVia.Measurement;
@@ -260,7 +261,7 @@ namespace SOLRITO.TestWriter.Strategies
             // replayed girder takes the same branch.
             if (latticeGriderServiceability.IsCalculated)
             {
-                sb.AppendLine(String.Format("LatticeGriderServiceability.LatticeGriderType = HDB.Contracts.ELatticeGriderType.{0}", latticeGriderServiceability.LatticeGriderType));
+                sb.AppendLine(String.Format("LatticeGriderServiceability.LatticeGriderType = SOLRITO.Contracts.ELatticeGriderType.{0}", latticeGriderServiceability.LatticeGriderType));
                 sb.AppendLine(String.Format("LatticeGriderServiceability.ds(Linear.mm) = {0} 'Durchmesser Diagonalstab", latticeGriderServiceability.get_ds(Linear.mm).ToString(ci)));
                 sb.AppendLine(String.Format("LatticeGriderServiceability.b(Linear.mm) = {0} 'Abstand der Diagonalgruppen", latticeGriderServiceability.get_b(Linear.mm).ToString(ci)));
                 sb.AppendLine(String.Format("LatticeGriderServiceability.Alfa(Degree.DEG) = {0} 'Neigung der Diagonalen", latticeGriderServiceability.get_Alfa(Degree.DEG).ToString(ci)));
@@ -279,7 +280,7 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine("LatticeGriderAgainstShear.IsCalculated = " + latticeGriderAgainstShear.IsCalculated.ToString());
             if (latticeGriderAgainstShear.IsCalculated)
             {
-                sb.AppendLine(String.Format("LatticeGriderAgainstShear.LatticeGriderType = HDB.Contracts.ELatticeGriderType.{0}", latticeGriderAgainstShear.LatticeGriderType));
+                sb.AppendLine(String.Format("LatticeGriderAgainstShear.LatticeGriderType = SOLRITO.Contracts.ELatticeGriderType.{0}", latticeGriderAgainstShear.LatticeGriderType));
                 sb.AppendLine(String.Format("LatticeGriderAgainstShear.ds(Linear.mm) = {0} 'Durchmesser Diagonalstab", latticeGriderAgainstShear.get_ds(Linear.mm).ToString(ci)));
                 sb.AppendLine(String.Format("LatticeGriderAgainstShear.b(Linear.mm) = {0} 'Abstand der Diagonalgruppen", latticeGriderAgainstShear.get_b(Linear.mm).ToString(ci)));
                 sb.AppendLine(String.Format("LatticeGriderAgainstShear.Alfa(Degree.DEG) = {0} 'Neigung der Diagonalen", latticeGriderAgainstShear.get_Alfa(Degree.DEG).ToString(ci)));

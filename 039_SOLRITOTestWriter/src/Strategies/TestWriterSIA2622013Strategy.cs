@@ -331,8 +331,8 @@ namespace SOLRITO.TestWriter.Strategies
                     sb.AppendLine("roh.asY(Surface.mm2) = " + roh.get_asY(Surface.mm2).ToString(ci));
                     break;
                 case EInputOptionsReinforcement.Ratio:
-                case EInputOptionsReinforcement.ReinforcementMeasurementES:
-                case EInputOptionsReinforcement.ReinforcementMeasurementHDB:
+                case EInputOptionsReinforcement.BarCountAndDiameter:
+                case EInputOptionsReinforcement.BarDistanceAndDiameter:
                     sb.AppendLine("Pos.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio");
                     sb.AppendLine("Dim roh As rhoSimple = CType(Pos.Geometry.Slab.RhoProvider, rhoSimple)");
                     sb.AppendLine("roh.Rho = " + position.Geometry.Slab.RhoProvider.GetRohX().ToString(ci));

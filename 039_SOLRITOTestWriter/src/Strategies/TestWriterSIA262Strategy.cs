@@ -234,7 +234,7 @@ namespace SOLRITO.TestWriter.Strategies
                 // Diameter and mesh inputs are not reproduced. The test switches to ratio input
                 // and sets the ratios the provider currently derives, so it checks the calculation
                 // from the ratio onward.
-                case EInputOptionsReinforcement.Ratio: case EInputOptionsReinforcement.Diameter: case EInputOptionsReinforcement.Mesh:
+                case EInputOptionsReinforcement.Ratio: case EInputOptionsReinforcement.BarCountAndDiameter: case EInputOptionsReinforcement.BarDistanceAndDiameter:
                     sb.AppendLine("Pos.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio");
                     sb.AppendLine("Dim roh As rhoSimple = CType(Pos.Geometry.Slab.RhoProvider, rhoSimple)");
                     sb.AppendLine("roh.Rho = " + position.Geometry.Slab.RhoProvider.GetRohX().ToString(ci));
@@ -273,7 +273,7 @@ namespace SOLRITO.TestWriter.Strategies
             sb.Append(HeaderCSharp(string.Format("{0}Test", position.Common.DesignCode)));
             // Replace acts on the whole builder, so it turns the position declaration written by
             // the C# header into the HDBS interface. It must run after the header is appended.
-            sb.Replace("SOLRITOPosition Pos", "IPositionHDBS Pos");
+            sb.Replace("HDBPosition Pos", "IPositionHDBS Pos");
             sb.AppendLine("//Optionen");
             sb.AppendLine(string.Format("Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.{0};", positionHDBS.Common.ShearReinforcementInputType));
             // The embedded newline plus AppendLine leaves a blank line after the options.
@@ -470,7 +470,7 @@ namespace SOLRITO.TestWriter.Strategies
                             // option leaves LoadOption at its default in the generated test.
                             switch (positionHDBS.Loads.Left.LoadOption)
                             {
-                                case ELoadOption.Line:
+                                case ELoadOption.LineLoad:
                                     sb.AppendLine("//Linienlast");
                                     sb.AppendLine(string.Format("Pos.Loads.Left.LoadOption = Contracts.ELoadOption.{0};", positionHDBS.Loads.Left.LoadOption));
                                     sb.AppendLine(string.Format("Pos.Loads.Left.LineA[Linear.mm] = {0}; //Abstand vom Auflager",
@@ -478,7 +478,7 @@ namespace SOLRITO.TestWriter.Strategies
                                     sb.AppendLine(string.Format("Pos.Loads.Left.LineGdQd[Lineload.kN_m] = {0}; //Linienlast",
                                         positionHDBS.Loads.Left.LineGdQd[Lineload.kN_m].ToString(ci)));
                                     break;
-                                case ELoadOption.Point:
+                                case ELoadOption.PointLoad:
                                     sb.AppendLine("//Punktlast");
                                     sb.AppendLine(string.Format("Pos.Loads.Left.LoadOption = Contracts.ELoadOption.{0};", positionHDBS.Loads.Left.LoadOption));
                                     sb.AppendLine(string.Format("Pos.Loads.Left.PointA[Linear.mm] = {0}; //Abstand vom Auflager",
@@ -526,7 +526,7 @@ namespace SOLRITO.TestWriter.Strategies
                             positionHDBS.Loads.Right.DistributedGdQd[Distributedload.kN_m2].ToString(ci)));
                         switch (positionHDBS.Loads.Right.LoadOption)
                         {
-                            case ELoadOption.Line:
+                            case ELoadOption.LineLoad:
                                 sb.AppendLine("//Linienlast");
                                 sb.AppendLine(string.Format("Pos.Loads.Right.LoadOption = Contracts.ELoadOption.{0};", positionHDBS.Loads.Right.LoadOption));
                                 sb.AppendLine(string.Format("Pos.Loads.Right.LineA[Linear.mm] = {0}; //Abstand vom Auflager",
@@ -534,7 +534,7 @@ namespace SOLRITO.TestWriter.Strategies
                                 sb.AppendLine(string.Format("Pos.Loads.Right.LineGdQd[Lineload.kN_m] = {0}; //Linienlast",
                                     positionHDBS.Loads.Right.LineGdQd[Lineload.kN_m].ToString(ci)));
                                 break;
-                            case ELoadOption.Point:
+                            case ELoadOption.PointLoad:
                                 sb.AppendLine("//Punktlast");
                                 sb.AppendLine(string.Format("Pos.Loads.Right.LoadOption = Contracts.ELoadOption.{0};", positionHDBS.Loads.Right.LoadOption));
                                 sb.AppendLine(string.Format("Pos.Loads.Right.PointA[Linear.mm] = {0}; //Abstand vom Auflager",

@@ -20,9 +20,9 @@ namespace SOLRITO.TestWriter.Strategies
     {
         /// <summary>
         /// Filled on every GetTest call from ViewController.Model; the helpers below read it and
-        /// throw if the model is not a SOLRITOPosition.
+        /// throw if the model is not a HDBPosition.
         /// </summary>
-        protected SOLRITOPosition position;
+        protected HDBPosition position;
         protected SOLRITO.Contracts.HDBS.IPositionHDBS positionHDBS;
 
         protected StringBuilder sb;
@@ -50,7 +50,7 @@ namespace SOLRITO.TestWriter.Strategies
         /// </summary>
         public string GetTest()
         {
-            position = ViewController.Model as SOLRITOPosition;
+            position = ViewController.Model as HDBPosition;
             positionHDBS = position;
             sb = new StringBuilder();
 
@@ -72,7 +72,7 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine(string.Format("<TestMethod()> Public Sub {0}_{1}()",
                                         Regex.Replace(testName, @"(\#|\=|\+|\-|\*|\/| |\.)", "_"),
                                         Regex.Replace(position.Name, @"(\#|\=|\+|\-|\*|\/| |\.|\°|\(|\))", "_")));
-            sb.AppendLine("Dim Pos As SOLRITOPosition = New SOLRITOPosition");
+            sb.AppendLine("Dim Pos As HDBPosition = New HDBPosition");
             sb.AppendLine();
             sb.AppendLine("'Norm");
             sb.AppendLine(string.Format("Pos.Common.DesignCode = \"{0}\"", position.Common.DesignCode));
@@ -101,7 +101,7 @@ namespace SOLRITO.TestWriter.Strategies
                                         Regex.Replace(testName, @"(\=|\+|\-|\*|\/| |\.)", "_"),
                                         Regex.Replace(position.Name, @"(\=|\+|\-|\*|\/| |\.)", "_")));
             sb.AppendLine("{");
-            sb.AppendLine("SOLRITOPosition Pos = new SOLRITOPosition();");
+            sb.AppendLine("HDBPosition Pos = new HDBPosition();");
             sb.AppendLine();
             sb.AppendLine("//Norm");
             sb.AppendLine(string.Format("Pos.Common.DesignCode = \"{0}\";", position.Common.DesignCode));
@@ -268,12 +268,12 @@ namespace SOLRITO.TestWriter.Strategies
 
             sb.AppendLine();
             sb.AppendLine("'Elementart");
-            sb.AppendLine(string.Format("Pos.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.SOLRITOArt.{0}", position.Arrangement.Art.ToString()));
+            sb.AppendLine(string.Format("Pos.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.{0}", position.Arrangement.Art.ToString()));
 
             // The Z arrangement is written only for HDBZ elements.
-            if (position.Arrangement.Art == SOLRITOArt.HDBZ)
+            if (position.Arrangement.Art == HDBArt.HDBZ)
             {
-                sb.AppendLine(string.Format("Pos.Arrangement.SolritoZArrangement = SOLRITO.Contracts.ESolritoZArrangement.{0}", position.Arrangement.SolritoZArrangement.ToString()));
+                sb.AppendLine(string.Format("Pos.Arrangement.HdbZArrangement = SOLRITO.Contracts.EHdbZArrangement.{0}", position.Arrangement.HdbZArrangement.ToString()));
             }
 
             sb.AppendLine();

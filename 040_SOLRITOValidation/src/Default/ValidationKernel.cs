@@ -68,13 +68,13 @@ namespace SOLRITO.Validation.Default
                 Remove(EValidationMessageID.ERR_VEdMin_positive);
         }
 
-        protected virtual bool checkVEdMax(SOLRITOPosition position)
+        protected virtual bool checkVEdMax(HDBPosition position)
         {
             var name = string.Empty;
             return position.Loads.DynamicLoad.VEdMax[MeasurementService.PointloadUnit] < 0;
         }
 
-        protected virtual bool checkVEdMaxGreaterVEd(SOLRITOPosition position)
+        protected virtual bool checkVEdMaxGreaterVEd(HDBPosition position)
         {
             var dynVEdMax = position.Loads.DynamicLoad.VEdMax[MeasurementService.PointloadUnit];
             var staticVEd = position.Loads.StaticLoad.VEd[MeasurementService.PointloadUnit];
@@ -82,7 +82,7 @@ namespace SOLRITO.Validation.Default
             return dynVEdMax > staticVEd;
         }
 
-        protected virtual bool checkVEdMinGreaterVEdMax(SOLRITOPosition position)
+        protected virtual bool checkVEdMinGreaterVEdMax(HDBPosition position)
         {
             var dynVEdMax = position.Loads.DynamicLoad.VEdMax[MeasurementService.PointloadUnit];
             // Using double.Epsilon means any positive difference counts, so equal values do not
@@ -90,7 +90,7 @@ namespace SOLRITO.Validation.Default
             return position.Loads.DynamicLoad.VEdMin[MeasurementService.PointloadUnit] - dynVEdMax > double.Epsilon;
         }
 
-        protected virtual bool checkVEdMin(SOLRITOPosition position)
+        protected virtual bool checkVEdMin(HDBPosition position)
         {
             var name = string.Empty;
             return position.Loads.DynamicLoad.VEdMin[MeasurementService.PointloadUnit] < 0;
@@ -131,12 +131,12 @@ namespace SOLRITO.Validation.Default
                 Remove(EValidationMessageID.ERR_VdE_Greater_Vd);
         }
 
-        protected virtual bool checkVEd(SOLRITOPosition position)
+        protected virtual bool checkVEd(HDBPosition position)
         {
             return position.Loads.StaticLoad.VEd[MeasurementService.PointloadUnit] < 0;
         }
 
-        protected virtual bool checkVd_Greater_Vd(SOLRITOPosition position)
+        protected virtual bool checkVd_Greater_Vd(HDBPosition position)
         {
             // The earthquake comparison applies only to loads marked for DIN 4149; otherwise no
             // error is raised.
@@ -283,7 +283,7 @@ namespace SOLRITO.Validation.Default
         protected void setMessageCompleteElements()
         {
             if(checkCompleteElements(Position))
-                Add(EValidationType.Message,
+                Add(EValidationType.Note,
                     EValidationMessageID.MSG_CompleteElements,
                     string.Empty,
                     string.Empty,
@@ -296,7 +296,7 @@ namespace SOLRITO.Validation.Default
 
         #region Dm
 
-        protected virtual bool checkDmHC(SOLRITOPosition position)
+        protected virtual bool checkDmHC(HDBPosition position)
         {
             var name = string.Empty;
             double hStatic = position.GetStaticHeightX().Value[MeasurementService.MainLinearUnit];
@@ -308,7 +308,7 @@ namespace SOLRITO.Validation.Default
             return hStatic >= h - co;
         }
 
-        protected virtual bool checkDmMin50PercentHeight(SOLRITOPosition position)
+        protected virtual bool checkDmMin50PercentHeight(HDBPosition position)
         {
             var DmName = ServiceContainer.GetService<IVarNameService>()["Slab.dm"];
             var DmYName = ServiceContainer.GetService<IVarNameService>()["Slab.DmY"];
@@ -321,33 +321,33 @@ namespace SOLRITO.Validation.Default
                             position.Geometry.Slab.DmY.Value[Linear.mm] < position.Geometry.Slab.h.Value[Linear.mm] * 0.5;
         }
 
-        protected virtual bool checkMinConcreteCoverUpForSolritoZ(SOLRITOPosition position)
+        protected virtual bool checkMinConcreteCoverUpForSolritoZ(HDBPosition position)
         {
-            var isSolritoZ = position.Arrangement.Art == SOLRITOArt.HDBZ;
+            var isSolritoZ = position.Arrangement.Art == HDBArt.HDBZ;
             // The 0.001 mm tolerance keeps a cover of exactly 30 mm from failing because of unit
             // conversion rounding.
             var co = position.GetCo().Value[Linear.mm] < 30 - 0.001;
             return isSolritoZ && co;
         }
 
-        protected virtual bool checkMinConcreteCoverBottomForSolritoZ(SOLRITOPosition position)
+        protected virtual bool checkMinConcreteCoverBottomForSolritoZ(HDBPosition position)
         {
-            var isSolritoZ = position.Arrangement.Art == SOLRITOArt.HDBZ;
+            var isSolritoZ = position.Arrangement.Art == HDBArt.HDBZ;
             var cu = position.GetCu().Value[Linear.mm] < 30 - 0.001;
             return isSolritoZ && cu;
         }
 
-        protected virtual bool checkMaxConcreteCoverUpForSolritoZ(SOLRITOPosition position)
+        protected virtual bool checkMaxConcreteCoverUpForSolritoZ(HDBPosition position)
         {
-            var isSolritoZ = position.Arrangement.Art == SOLRITOArt.HDBZ;
+            var isSolritoZ = position.Arrangement.Art == HDBArt.HDBZ;
             // The allowed cover range for HDBZ is 30 to 55 mm, with the same 0.001 mm tolerance.
             var co = position.GetCo().Value[Linear.mm] > 55 + 0.001; ;
             return isSolritoZ && co;
         }
 
-        protected virtual bool checkMaxConcreteCoverBottomForSolritoZ(SOLRITOPosition position)
+        protected virtual bool checkMaxConcreteCoverBottomForSolritoZ(HDBPosition position)
         {
-            var isSolritoZ = position.Arrangement.Art == SOLRITOArt.HDBZ;
+            var isSolritoZ = position.Arrangement.Art == HDBArt.HDBZ;
             var cu = position.GetCu().Value[Linear.mm] > 55 + 0.001;
             return isSolritoZ && cu;
         }
@@ -355,15 +355,15 @@ namespace SOLRITO.Validation.Default
 
         #region Complete
 
-        protected virtual bool checkCompleteElements(SOLRITOPosition position)
+        protected virtual bool checkCompleteElements(HDBPosition position)
         {
             // The advice is given only when the design code offers the SOLRITO element type, the
             // slab is solid or ribbed, and the HDBK unit is chosen.
-            if (DesignCodeService != null && (DesignCodeService.Code as DesignCode).ElementTypes.Contains(SOLRITOArt.SOLRITO))
+            if (DesignCodeService != null && (DesignCodeService.Code as DesignCode).ElementTypes.Contains(HDBArt.HDB))
             {
-                if (position.Geometry.Slab.SlabType == SlabTyp.SolidSlab || position.Geometry.Slab.SlabType == SlabTyp.RibbedSlab)
+                if (position.Geometry.Slab.SlabType == SlabTyp.SolidSlab || position.Geometry.Slab.SlabType == SlabTyp.Rib)
                 {
-                    return position.Arrangement.Art == SOLRITOArt.HDBK;
+                    return position.Arrangement.Art == HDBArt.HDBK;
                 }
             }
 
@@ -600,7 +600,7 @@ namespace SOLRITO.Validation.Default
         private void setMessageEdgeDistanceC()
         {
             if (checkEdgeDistanceC(Position))
-                Add(EValidationType.Hint,
+                Add(EValidationType.Note,
                                                EValidationMessageID.HNT_EdgeDistanceC,
                                                "Column.c",
                                                "Slab.dm",
@@ -612,7 +612,7 @@ namespace SOLRITO.Validation.Default
         private void setMessageEdgeDistanceE()
         {
             if (checkEdgeDistanceE(Position))
-                Add(EValidationType.Hint,
+                Add(EValidationType.Note,
                                                EValidationMessageID.HNT_EdgeDistanceE,
                                                "Column.e",
                                                "Slab.dm",
@@ -674,7 +674,7 @@ namespace SOLRITO.Validation.Default
 
         #region Detail
 
-        protected virtual bool checkBgreaterFactorA(SOLRITOPosition position)
+        protected virtual bool checkBgreaterFactorA(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
             double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
@@ -696,7 +696,7 @@ namespace SOLRITO.Validation.Default
             return false;
         }
 
-        protected virtual bool checkAgreaterFactorB(SOLRITOPosition position)
+        protected virtual bool checkAgreaterFactorB(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
             double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
@@ -715,7 +715,7 @@ namespace SOLRITO.Validation.Default
             return false;
         }
 
-        protected virtual bool checkAgreaterD(SOLRITOPosition position)
+        protected virtual bool checkAgreaterD(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
             double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
@@ -732,7 +732,7 @@ namespace SOLRITO.Validation.Default
             return false;
         }
 
-        protected virtual EResultSpreadOfInfluence checkDgreaterSpreadOfInfluence(SOLRITOPosition position)
+        protected virtual EResultSpreadOfInfluence checkDgreaterSpreadOfInfluence(HDBPosition position)
         {
             var unitCase = position.Common.UnitCase;
             double dmm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
@@ -826,7 +826,7 @@ namespace SOLRITO.Validation.Default
             return EResultSpreadOfInfluence.NoError;
         }
 
-        protected virtual EResultSpreadOfInfluence checkDgreaterSpreadOfInfluenceDINEC2(SOLRITOPosition position)
+        protected virtual EResultSpreadOfInfluence checkDgreaterSpreadOfInfluenceDINEC2(HDBPosition position)
         {
             var unitCase = position.Common.UnitCase;
             var epsilon = 0.001;
@@ -888,7 +888,7 @@ namespace SOLRITO.Validation.Default
             return EResultSpreadOfInfluence.NoError;
         }
 
-        protected virtual EResultSpreadOfInfluence checkGreaterSpreadOfInfluenceSWE(SOLRITOPosition position)
+        protected virtual EResultSpreadOfInfluence checkGreaterSpreadOfInfluenceSWE(HDBPosition position)
         {
             var unitCase = position.Common.UnitCase;
             var epsilon = 0.001;
@@ -926,7 +926,7 @@ namespace SOLRITO.Validation.Default
             return EResultSpreadOfInfluence.NoError;
         }
 
-        protected virtual bool checkComment10521(SOLRITOPosition position)
+        protected virtual bool checkComment10521(HDBPosition position)
         {
             switch (Position.Common.DesignCode)
             {
@@ -972,7 +972,7 @@ namespace SOLRITO.Validation.Default
             return false;
         }
 
-        protected virtual bool checkSIA262AtoDM(SOLRITOPosition position)
+        protected virtual bool checkSIA262AtoDM(HDBPosition position)
         {
             double columnA;
             double slabDm;
@@ -994,7 +994,7 @@ namespace SOLRITO.Validation.Default
             return false;
         }
 
-        protected virtual bool checkSIA262BtoDM(SOLRITOPosition position)
+        protected virtual bool checkSIA262BtoDM(HDBPosition position)
         {
             double columnB;
             double slabDm;
@@ -1025,7 +1025,7 @@ namespace SOLRITO.Validation.Default
             return false;
         }
 
-        protected virtual bool checkEdgeDistanceC(SOLRITOPosition position)
+        protected virtual bool checkEdgeDistanceC(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
             double c = position.Geometry.Column.c[MeasurementService.MainLinearUnit];
@@ -1039,7 +1039,7 @@ namespace SOLRITO.Validation.Default
             return false;
         }
 
-        protected virtual bool checkEdgeDistanceE(SOLRITOPosition position)
+        protected virtual bool checkEdgeDistanceE(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
             double e = position.Geometry.Column.e[MeasurementService.MainLinearUnit];
@@ -1057,7 +1057,7 @@ namespace SOLRITO.Validation.Default
             return false;
         }
 
-        protected virtual bool checkOpeningInColumn(SOLRITOPosition position, out List<int> indices)
+        protected virtual bool checkOpeningInColumn(HDBPosition position, out List<int> indices)
         {
             indices = new List<int>();
 
@@ -1263,7 +1263,7 @@ namespace SOLRITO.Validation.Default
             return isPenetrated;
         }
 
-        protected bool checkEdgeDistanceParallelGap(SOLRITOPosition position, out string edgeDistancePropertyname)
+        protected bool checkEdgeDistanceParallelGap(HDBPosition position, out string edgeDistancePropertyname)
         {
             edgeDistancePropertyname = string.Empty;
             bool result = false;
@@ -1425,7 +1425,7 @@ namespace SOLRITO.Validation.Default
             return 0;
         }
 
-        protected virtual double getMaxDOnSpreadOfInfluence(SOLRITOPosition position)
+        protected virtual double getMaxDOnSpreadOfInfluence(HDBPosition position)
         {
             double dm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
             double h = position.Geometry.Slab.h.Value[MeasurementService.MainLinearUnit];
@@ -1488,7 +1488,7 @@ namespace SOLRITO.Validation.Default
             }
         }
 
-        protected virtual double getMaxSpreadOfInfluenceDIN(SOLRITOPosition position)
+        protected virtual double getMaxSpreadOfInfluenceDIN(HDBPosition position)
         {
             double dmmm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
             double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
@@ -1520,7 +1520,7 @@ namespace SOLRITO.Validation.Default
             }
         }
 
-        protected virtual void getMaxSpreadOfInfluenceDINCase4(SOLRITOPosition position, out double maxA, out double maxB)
+        protected virtual void getMaxSpreadOfInfluenceDINCase4(HDBPosition position, out double maxA, out double maxB)
         {
             double dmmm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
             double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
@@ -1538,7 +1538,7 @@ namespace SOLRITO.Validation.Default
             }
         }
 
-        protected virtual string getMaxSpreadOfInfluencePropertyCase4(SOLRITOPosition position)
+        protected virtual string getMaxSpreadOfInfluencePropertyCase4(HDBPosition position)
         {
             double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
             double b = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
@@ -1546,7 +1546,7 @@ namespace SOLRITO.Validation.Default
             return a > b ? "Column.a" : "Column.b";
         }
 
-        protected virtual string getMinSpreadOfInfluencePropertyCase4(SOLRITOPosition position)
+        protected virtual string getMinSpreadOfInfluencePropertyCase4(HDBPosition position)
         {
             double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
             double b = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
@@ -1554,7 +1554,7 @@ namespace SOLRITO.Validation.Default
             return a > b ? "Column.b" : "Column.a";
         }
 
-        protected virtual string getMaxDOnSpreadOfInfluenceText(SOLRITOPosition position, EResultSpreadOfInfluence result)
+        protected virtual string getMaxDOnSpreadOfInfluenceText(HDBPosition position, EResultSpreadOfInfluence result)
         {
             if (result == EResultSpreadOfInfluence.NoError)
                 return string.Empty;
@@ -1634,7 +1634,7 @@ namespace SOLRITO.Validation.Default
             return $"{ValueRangeRessource.IsGreaterThan} {valAsStr}";
         }
 
-        protected virtual int getSIADmAFactor(SOLRITOPosition position)
+        protected virtual int getSIADmAFactor(HDBPosition position)
         {
             switch (position.Common.UnitCase)
             {
@@ -1666,7 +1666,7 @@ namespace SOLRITO.Validation.Default
             return 0;
         }
 
-        protected virtual int getSIADmBFactor(SOLRITOPosition position)
+        protected virtual int getSIADmBFactor(HDBPosition position)
         {
             switch (position.Common.UnitCase)
             {

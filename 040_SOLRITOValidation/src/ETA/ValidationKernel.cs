@@ -200,7 +200,7 @@ namespace SOLRITO.Validation.ETA
 				var flag = Math.Min(rhoProvider.BarDistanceX(Linear.mm), rhoProvider.BarDistanceY(Linear.mm)) < 119.999;
 				return Position.Arrangement.Art == Contracts.EnumDictionary.HDBArt.Inside && flag;
 			}
-			case EInputOptionsReinforcement.BarcountAndDiameter:
+			case EInputOptionsReinforcement.BarCountAndDiameter:
 			{
 				var rhoProvider = Position.Geometry.Slab.RhoProvider as BarCountAndDiameter;
 				// 1000 divided by the bar count gives spacing per metre, e.g. 8 bars give 125 mm.
@@ -214,7 +214,7 @@ namespace SOLRITO.Validation.ETA
 
 		private void setMessageSingleFoundationLambda1_25()
 		{
-			if (Position.Geometry.Slab.SlabType != Contracts.EnumDictionary.SlabTyp.SingleFundation)
+			if (Position.Geometry.Slab.SlabType != Contracts.EnumDictionary.SlabTyp.SingleFoundation)
 			{
 				Remove(EValidationMessageID.ERR_SingleFoundationLambdaLittle1_25);
 				return;
@@ -247,7 +247,7 @@ namespace SOLRITO.Validation.ETA
 
 		private void setMessageSingleFoundationLambda4_5()
 		{
-			if (Position.Geometry.Slab.SlabType != Contracts.EnumDictionary.SlabTyp.SingleFundation)
+			if (Position.Geometry.Slab.SlabType != Contracts.EnumDictionary.SlabTyp.SingleFoundation)
 			{
 				Remove(EValidationMessageID.ERR_SingleFoundationLambdaGreater4_5);
 				return;

@@ -5,7 +5,6 @@ using System.Linq;
 using SellaVia.Measurement;
 
 using SOLRITO.Contracts;
-using SOLRITO.Contracts.Transverse;
 using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using SOLRITO.Validation;
@@ -117,7 +116,7 @@ namespace SOLRITO.Validation.SIA262
                 this.Remove(EValidationMessageID.ERR_DgreaterSOI_B);
                 if (1.5 * num - 2.0 * Column_a <= -1E-05)
                     return;
-                this.Add(EValidationType.e_Error, EValidationMessageID.ERR_DgreaterSOI_B, "Column.b", str1, this.getMaxDOnSpreadOfInfluenceText(this.Position, sioiComparisonResult).ToString());
+                this.Add(EValidationType.Error, EValidationMessageID.ERR_DgreaterSOI_B, "Column.b", str1, this.getMaxDOnSpreadOfInfluenceText(this.Position, sioiComparisonResult).ToString());
                 return;
             }
             double Column_a1 = this.Position.Geometry.Column.get_a(Linear.mm);
@@ -140,7 +139,7 @@ namespace SOLRITO.Validation.SIA262
                 }
                 this.Remove(EValidationMessageID.ERR_DgreaterSOI_A);
                 if (1.5 * num1 - 2.0 * Column_b1 > -1E-05)
-                    this.Add(EValidationType.e_Error, EValidationMessageID.ERR_DgreaterSOI_A, "Column.a", str1, this.getMaxDOnSpreadOfInfluenceText(this.Position, sioiComparisonResult).ToString());
+                    this.Add(EValidationType.Error, EValidationMessageID.ERR_DgreaterSOI_A, "Column.a", str1, this.getMaxDOnSpreadOfInfluenceText(this.Position, sioiComparisonResult).ToString());
             }
             this.Remove(EValidationMessageID.ERR_DgreaterSOI_B);
         }
@@ -152,7 +151,7 @@ namespace SOLRITO.Validation.SIA262
                 this.Position.Geometry.Slab.dm.get_Value(MeasurementService.MainLinearUnit);
                 this.Position.Geometry.Slab.DmY.get_Value(MeasurementService.MainLinearUnit);
                 this.Remove(EValidationMessageID.ERR_SIA262_hacPilz);
-                this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_hacPilz, "Column.PenetrationDepth", "SteelShearHead.c", string.Format(DepencyRessource.TheColumnPenetrationDepthMustNotBeGreaterT));
+                this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_hacPilz, "Column.PenetrationDepth", "SteelShearHead.c", string.Format(DepencyRessource.TheColumnPenetrationDepthMustNotBeGreaterT));
             }
             else
                 this.Remove(EValidationMessageID.ERR_SIA262_hacPilz);
@@ -183,7 +182,7 @@ namespace SOLRITO.Validation.SIA262
                 }
 
                 this.Remove(EValidationMessageID.ERR_SIA262_hacRISS);
-                this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_hacRISS, "Column.PenetrationDepth", str, string.Format(ValueRangeRessource.TheColumnPenetrationDepthMustNotBeGreaterT));
+                this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_hacRISS, "Column.PenetrationDepth", str, string.Format(ValueRangeRessource.TheColumnPenetrationDepthMustNotBeGreaterT));
             }
             else
                 this.Remove(EValidationMessageID.ERR_SIA262_hacRISS);
@@ -209,7 +208,7 @@ namespace SOLRITO.Validation.SIA262
             double num2 = this.getDFactorRound(this.Position.Common.UnitCase);
             string str = this.Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit) > this.Position.Geometry.Column.get_b(MeasurementService.MainLinearUnit) ? "Column.b" : "Column.a";
             if (num != 0)
-                this.Add(EValidationType.e_Error, EValidationMessageID.ERR_ABgreaterD, str, "Slab.dm", string.Concat(new object[]
+                this.Add(EValidationType.Error, EValidationMessageID.ERR_ABgreaterD, str, "Slab.dm", string.Concat(new object[]
                 {
                     ValueRangeRessource.IsGreaterThan,
                     " Slab.dm * ",
@@ -243,11 +242,11 @@ namespace SOLRITO.Validation.SIA262
         private void setMessageSIA262keDynamic()
         {
             if (this.checkSIA262keDynamicLT_05(this.Position))
-                this.Add(EValidationType.e_Warning, EValidationMessageID.WAR_SIA262_keDyn, "DynamicLoads.dynLoadIncreasePercent", "", this.Position.Loads.DynamicLoad.dynLoadIncreasePercent.ToString("0.0##") + " " + ValueRangeRessource.IsLowerThan + " " + 0.5.ToString("0.0") + ".");
+                this.Add(EValidationType.Warning, EValidationMessageID.WAR_SIA262_keDyn, "DynamicLoads.dynLoadIncreasePercent", "", this.Position.Loads.DynamicLoad.dynLoadIncreasePercent.ToString("0.0##") + " " + ValueRangeRessource.IsLowerThan + " " + 0.5.ToString("0.0") + ".");
             else
                 this.Remove(EValidationMessageID.WAR_SIA262_keDyn);
             if (this.checkSIA262keDynamicGT_1(this.Position))
-                this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_keDyn, "DynamicLoads.dynLoadIncreasePercent", "", this.Position.Loads.DynamicLoad.dynLoadIncreasePercent.ToString("0.0##") + " " + ValueRangeRessource.IsGreaterThan + " " + 1.0.ToString("0.0") + ".");
+                this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_keDyn, "DynamicLoads.dynLoadIncreasePercent", "", this.Position.Loads.DynamicLoad.dynLoadIncreasePercent.ToString("0.0##") + " " + ValueRangeRessource.IsGreaterThan + " " + 1.0.ToString("0.0") + ".");
             else
                 this.Remove(EValidationMessageID.ERR_SIA262_keDyn);
         }
@@ -274,14 +273,14 @@ namespace SOLRITO.Validation.SIA262
                 {
                     if (flag)
                     {
-                        this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_2013_DintX_HC, "Slab.MaterialOptions.DintX", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.co");
-                        this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_2013_DintX_CO, "Slab.MaterialOptions.DintX", "Slab.co", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.co");
+                        this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_2013_DintX_HC, "Slab.MaterialOptions.DintX", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.co");
+                        this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_2013_DintX_CO, "Slab.MaterialOptions.DintX", "Slab.co", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.co");
                         this.Remove(EValidationMessageID.ERR_SIA262_2013_DintX_CU);
                     }
                     else
                     {
-                        this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_2013_DintX_HC, "Slab.MaterialOptions.DintX", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.cu");
-                        this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_2013_DintX_CU, "Slab.MaterialOptions.DintX", "Slab.cu", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.cu");
+                        this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_2013_DintX_HC, "Slab.MaterialOptions.DintX", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.cu");
+                        this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_2013_DintX_CU, "Slab.MaterialOptions.DintX", "Slab.cu", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.cu");
                         this.Remove(EValidationMessageID.ERR_SIA262_2013_DintX_CO);
                     }
                 }
@@ -295,15 +294,15 @@ namespace SOLRITO.Validation.SIA262
                 {
                     if (flag)
                     {
-                        this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_2013_DintY_HC, "Slab.MaterialOptions.DintY", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.co");
-                        this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_2013_DintY_CO, "Slab.MaterialOptions.DintY", "Slab.co", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.co");
+                        this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_2013_DintY_HC, "Slab.MaterialOptions.DintY", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.co");
+                        this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_2013_DintY_CO, "Slab.MaterialOptions.DintY", "Slab.co", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.co");
                         this.Remove(EValidationMessageID.ERR_SIA262_2013_DintY_CU);
                         return;
                     }
                     else
                     {
-                        this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_2013_DintY_HC, "Slab.MaterialOptions.DintY", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.cu");
-                        this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_2013_DintY_CU, "Slab.MaterialOptions.DintY", "Slab.cu", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.cu");
+                        this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_2013_DintY_HC, "Slab.MaterialOptions.DintY", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.cu");
+                        this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_2013_DintY_CU, "Slab.MaterialOptions.DintY", "Slab.cu", ValueRangeRessource.IsGreaterThan + " Slab.h - Slab.cu");
                         this.Remove(EValidationMessageID.ERR_SIA262_2013_DintY_CO);
                         return;
                     }
@@ -333,9 +332,9 @@ namespace SOLRITO.Validation.SIA262
             this.Remove(EValidationMessageID.ERR_SIA262_2013_SintY);
             if (materialOption != null)
             {
-                EValidationType validationType = EValidationType.e_Error;
+                EValidationType validationType = EValidationType.Error;
                 if (this.Position.Arrangement.Art == HDBArt.e_IsSteelShearHead)
-                    validationType = EValidationType.e_Warning;
+                    validationType = EValidationType.Warning;
                 if (this.checkSintXA(this.Position, materialOption.TotalCollapseOption.SintX.get_Value(MeasurementService.MainLinearUnit)))
                 {
                     if (this.Position.Common.UnitCase == 9)
@@ -380,8 +379,8 @@ namespace SOLRITO.Validation.SIA262
                 string property1 = this.Position.GetValueBySlabPosition<string>("Slab.co", "Slab.cu");
                 EValidationMessageID property2 = this.Position.GetValueBySlabPosition<EValidationMessageID>(EValidationMessageID.ERR_DmYHC_CO, EValidationMessageID.ERR_DmYHC_CU);
                 EValidationMessageID property3 = this.Position.GetValueBySlabPosition<EValidationMessageID>(EValidationMessageID.ERR_DmYHC_CU, EValidationMessageID.ERR_DmYHC_CO);
-                this.Add(EValidationType.e_Error, EValidationMessageID.ERR_DmYHC, "Slab.DmY", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - " + property1);
-                this.Add(EValidationType.e_Error, property2, "Slab.DmY", property1, ValueRangeRessource.IsGreaterThan + " Slab.h - " + property1);
+                this.Add(EValidationType.Error, EValidationMessageID.ERR_DmYHC, "Slab.DmY", "Slab.h", ValueRangeRessource.IsGreaterThan + " Slab.h - " + property1);
+                this.Add(EValidationType.Error, property2, "Slab.DmY", property1, ValueRangeRessource.IsGreaterThan + " Slab.h - " + property1);
                 this.Remove(property3);
             }
             else
@@ -400,9 +399,9 @@ namespace SOLRITO.Validation.SIA262
                 double mm2 = this.Position.Geometry.Slab.DmY.get_Value(MeasurementService.MainLinearUnit);
                 this.Remove(EValidationMessageID.ERR_SIA262_cPilz);
                 if (this.PlusService != null && this.PlusService.Enabled && this.Position.StealShearHead.IsLimitcPilzIgnored)
-                    this.Add(EValidationType.e_Warning, EValidationMessageID.ERR_SIA262_cPilz, "SteelShearHead.c", mm1 >= mm2 ? "Slab.dm" : "Slab.DmY", string.Format(DepencyRessource.TheConcreteCoverOfTheEuropilzMayNotBeGreaterThan16Dm));
+                    this.Add(EValidationType.Warning, EValidationMessageID.ERR_SIA262_cPilz, "SteelShearHead.c", mm1 >= mm2 ? "Slab.dm" : "Slab.DmY", string.Format(DepencyRessource.TheConcreteCoverOfTheEuropilzMayNotBeGreaterThan16Dm));
                 else
-                    this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_cPilz, "SteelShearHead.c", mm1 >= mm2 ? "Slab.dm" : "Slab.DmY", string.Format(DepencyRessource.TheConcreteCoverOfTheEuropilzMayNotBeGreaterThan16Dm));
+                    this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_cPilz, "SteelShearHead.c", mm1 >= mm2 ? "Slab.dm" : "Slab.DmY", string.Format(DepencyRessource.TheConcreteCoverOfTheEuropilzMayNotBeGreaterThan16Dm));
             }
             else
                 this.Remove(EValidationMessageID.ERR_SIA262_cPilz);
@@ -411,11 +410,11 @@ namespace SOLRITO.Validation.SIA262
         protected override void setMessageDmHa120()
         {
             if (this.Position.Geometry.Slab.dm.get_Value(Linear.mm) - this.Position.Geometry.Column.get_PenetrationDepth(Linear.mm) < 119.999)
-                this.Add(EValidationType.e_Error, EValidationMessageID.ERR_DmHa120, "Slab.dm", "Column.PenetrationDepth", string.Format("{0} - {1} {2} {3}", "Slab.dm", "Column.PenetrationDepth", ValueRangeRessource.IsLowerThan, "120 mm"));
+                this.Add(EValidationType.Error, EValidationMessageID.ERR_DmHa120, "Slab.dm", "Column.PenetrationDepth", string.Format("{0} - {1} {2} {3}", "Slab.dm", "Column.PenetrationDepth", ValueRangeRessource.IsLowerThan, "120 mm"));
             else
                 this.Remove(EValidationMessageID.ERR_DmHa120);
             if (this.DmIsSplitted() && this.Position.Geometry.Slab.DmY.get_Value(Linear.mm) - this.Position.Geometry.Column.get_PenetrationDepth(Linear.mm) < 119.999)
-                this.Add(EValidationType.e_Error, EValidationMessageID.ERR_DmHa120_Y, "Slab.DmY", "Column.PenetrationDepth", string.Format("{0} - {1} {2} {3}", "Slab.DmY", "Column.PenetrationDepth", ValueRangeRessource.IsLowerThan, "120 mm"));
+                this.Add(EValidationType.Error, EValidationMessageID.ERR_DmHa120_Y, "Slab.DmY", "Column.PenetrationDepth", string.Format("{0} - {1} {2} {3}", "Slab.DmY", "Column.PenetrationDepth", ValueRangeRessource.IsLowerThan, "120 mm"));
             else
                 this.Remove(EValidationMessageID.ERR_DmHa120_Y);
         }
@@ -439,9 +438,9 @@ namespace SOLRITO.Validation.SIA262
             {
                 this.Remove(EValidationMessageID.ERR_SIA26_OpiningInsideSteelShearHead);
                 if (this.PlusService != null && this.PlusService.Enabled)
-                    this.Add(EValidationType.e_Warning, EValidationMessageID.ERR_SIA26_OpiningInsideSteelShearHead, string.Empty, string.Empty, DepencyRessource.SpecialConstructionOpeningInSteelshearheadAvailableSpecialConstructionNecessaryPleaseContactTheTechnicalOfficeStaffOfDALNONOSwissAGInfoDalnonoCh);
+                    this.Add(EValidationType.Warning, EValidationMessageID.ERR_SIA26_OpiningInsideSteelShearHead, string.Empty, string.Empty, DepencyRessource.SpecialConstructionOpeningInSteelshearheadAvailableSpecialConstructionNecessaryPleaseContactTheTechnicalOfficeStaffOfDALNONOSwissAGInfoDalnonoCh);
                 else
-                    this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA26_OpiningInsideSteelShearHead, string.Empty, string.Empty, DepencyRessource.SpecialConstructionOpeningInSteelshearheadAvailableSpecialConstructionNecessaryPleaseContactTheTechnicalOfficeStaffOfDALNONOSwissAGInfoDalnonoCh);
+                    this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA26_OpiningInsideSteelShearHead, string.Empty, string.Empty, DepencyRessource.SpecialConstructionOpeningInSteelshearheadAvailableSpecialConstructionNecessaryPleaseContactTheTechnicalOfficeStaffOfDALNONOSwissAGInfoDalnonoCh);
             }
             else
                 this.Remove(EValidationMessageID.ERR_SIA26_OpiningInsideSteelShearHead);
@@ -468,11 +467,11 @@ namespace SOLRITO.Validation.SIA262
         private void setMessageSIA262ke()
         {
             if (this.checkSIA262keLT_05(this.Position))
-                this.Add(EValidationType.e_Warning, EValidationMessageID.WAR_SIA262_ke, "StaticLoad.LoadIncreasePercent", "", this.Position.Loads.StaticLoad.LoadIncreasePercent.ToString("0.0##") + " " + ValueRangeRessource.IsLowerThan + " " + 0.5.ToString("0.0") + ".");
+                this.Add(EValidationType.Warning, EValidationMessageID.WAR_SIA262_ke, "StaticLoad.LoadIncreasePercent", "", this.Position.Loads.StaticLoad.LoadIncreasePercent.ToString("0.0##") + " " + ValueRangeRessource.IsLowerThan + " " + 0.5.ToString("0.0") + ".");
             else
                 this.Remove(EValidationMessageID.WAR_SIA262_ke);
             if (this.checkSIA262keGT_1(this.Position))
-                this.Add(EValidationType.e_Error, EValidationMessageID.ERR_SIA262_ke, "StaticLoad.LoadIncreasePercent", "", this.Position.Loads.StaticLoad.LoadIncreasePercent.ToString("0.0##") + " " + ValueRangeRessource.IsGreaterThan + " " + 1.0.ToString("0.0") + ".");
+                this.Add(EValidationType.Error, EValidationMessageID.ERR_SIA262_ke, "StaticLoad.LoadIncreasePercent", "", this.Position.Loads.StaticLoad.LoadIncreasePercent.ToString("0.0##") + " " + ValueRangeRessource.IsGreaterThan + " " + 1.0.ToString("0.0") + ".");
             else
                 this.Remove(EValidationMessageID.ERR_SIA262_ke);
         }

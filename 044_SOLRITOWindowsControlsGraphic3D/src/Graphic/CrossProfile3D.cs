@@ -1,6 +1,5 @@
 using devDept.Eyeshot;
 using devDept.Eyeshot.Entities;
-using SOLRITO.Contracts.Design;
 using SOLRITO.Contracts.Geometry;
 using SellaVia.Math;
 using System;

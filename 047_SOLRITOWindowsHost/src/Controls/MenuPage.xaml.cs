@@ -1,6 +1,7 @@
 using ASFrame.Extensions;
 using ASFrame.IO;
 using SOLRITO.Contracts;
+using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using SOLRITO.Windows.Host.Commands;
 using SOLRITO.Windows.Host.Properties;

@@ -6,6 +6,7 @@ namespace SOLRITO.Windows.Host.ViewModels
     using SellaVia.Data;
     using SellaVia.Update.WpfDialog;
     using SOLRITO.Contracts;
+    using EnumDictionary = SOLRITO.Contracts.EnumDictionary;
     using SOLRITO.Project;
     using SOLRITO.ViewModel;
     using System;
@@ -241,7 +242,7 @@ namespace SOLRITO.Windows.Host.ViewModels
                 loadSaveService.FileName = string.Empty;
                 AppData.Clear();
                 viewController.Clear();
-                if (ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value == ECreatePositionsWith.OneNewPosition)
+                if (ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value == ECreatePositionsWith.OK)
                 {
                     var app = ApplicationServices.GetInstance().GetService<IDataElementService>();
                     app.Add(viewController.Model as StructureElement, true, false);
@@ -297,7 +298,7 @@ namespace SOLRITO.Windows.Host.ViewModels
                 if (!PrintCanExecute && Calculation != null)
                     Calculation.Start();
 
-                Printing.PreView(EPrintSubject.ResultPage);
+                Printing.PreView(EPrintSubject.Results);
             }
         }
         private void ApplicationCommandsPrint_Executed(object sender, ExecutedRoutedEventArgs e)
@@ -308,7 +309,7 @@ namespace SOLRITO.Windows.Host.ViewModels
                 if (!PrintCanExecute && Calculation != null)
                     Calculation.Start();
 
-                Printing.Print(EPrintSubject.ResultPage);
+                Printing.Print(EPrintSubject.Results);
             }
         }
 
@@ -375,7 +376,7 @@ namespace SOLRITO.Windows.Host.ViewModels
 
                 if (sfd.ShowDialog() == System.Windows.Forms.DialogResult.OK)
                 {
-                    printingService.PrintImage(EPrintSubject.ResultPage, sfd.FileName);
+                    printingService.PrintImage(EPrintSubject.Results, sfd.FileName);
                 }
             }
         }
@@ -435,7 +436,7 @@ namespace SOLRITO.Windows.Host.ViewModels
             ECreatePositionsWith posOptions = ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value;
             // With OneNewPosition, an already selected position is edited in place; otherwise the
             // model is added as a new one.
-            if (posOptions == ECreatePositionsWith.OneNewPosition)
+            if (posOptions == ECreatePositionsWith.OK)
             {
                 if (AppData.SelectedElement is StructurePosition)//bearbeiten, wenn SelectedElement != null (Pos. wurde schon einmal hinzugefügt)
                 {
@@ -642,8 +643,8 @@ namespace SOLRITO.Windows.Host.ViewModels
                 {
                     // LastPosition is only written on close under the LastPosition start type, so
                     // under Empty a value stored earlier is still applied here.
-                    if (optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.LastPosition ||  //Last opened position
-                        optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.Empty)    //Empty position
+                    if (optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.LASTSETTINGS ||  //Last opened position
+                        optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.STANDARD)    //Empty position
                     {                        
                         string lastPosition = Setting.GetValue<string>("Options", "LastPosition", string.Empty);
                         
@@ -658,7 +659,7 @@ namespace SOLRITO.Windows.Host.ViewModels
                     }
                 }
 
-                if (optionsService.CreatePositions.Value == ECreatePositionsWith.OneNewPosition)
+                if (optionsService.CreatePositions.Value == ECreatePositionsWith.OK)
                 {
                     var app = ApplicationServices.GetInstance().GetService<IDataElementService>();
                     app.Add(view.Model as StructureElement, true,true);
@@ -760,7 +761,7 @@ namespace SOLRITO.Windows.Host.ViewModels
                 }
 
                 IOptionsService optionsService = ApplicationServices.GetInstance().GetService(typeof(IOptionsService)) as IOptionsService;
-                if (optionsService != null && optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.LastPosition)
+                if (optionsService != null && optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.LASTSETTINGS)
                 {
                     IViewController view = ApplicationServices.GetInstance().GetService(typeof(IViewController)) as IViewController;
                     Setting.SetValue("Options", "LastPosition", (view.Model as HDBPosition).GetXML());

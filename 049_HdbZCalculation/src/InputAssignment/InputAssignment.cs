@@ -1,5 +1,6 @@
 using ASFrame.Extensions;
 using SOLRITO.Contracts;
+using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using HdbZ.Arrangement;
 using HdbZ.Calculation.Contracts;

@@ -71,7 +71,7 @@ namespace HdbZ.Geometry.Plan
             Points.Add(Points[Points.Count - 1] - b);
             Points.Add(Points[Points.Count - 1] + side1);
 
-            for (double val = 0; val < 90 + phi; val = Math.Min(val + 10, 90 + phi))
+            for (double val = 0; val < 90 + geometry.Angle.get_Value(_Angular.DEG); val = Math.Min(val + 10, 90 + geometry.Angle.get_Value(_Angular.DEG)))
             {
                 Vector2D temp2 = new Vector2D(r, 0);
                 temp2.Rotate(val);

@@ -78,7 +78,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 			}
 
 			// Read once because support and input types are checked many times below.
-			SOLRITO.Contracts.HDBS.ICommonData common = position.Common;
+			SOLRITO.Contracts.HDBS.ICommon common = position.Common;
 
 			FlowDocumentFormatTextCreator txtCreator = new FlowDocumentFormatTextCreator("Blue");
 

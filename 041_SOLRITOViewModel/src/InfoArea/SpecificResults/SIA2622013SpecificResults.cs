@@ -184,7 +184,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
             }
 
             // The rotation warning applies only to one-way and two-way slabs.
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.TwoWay || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.OneWay)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.TwoWaySlab || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.OneWaySlab)
             {
                 // The larger of the two rotations decides. For example, ψx = 0.006 and ψy = 0.009
                 // gives a maximum of 0.009, so no warning is shown, while 0.007 and 0.008 would

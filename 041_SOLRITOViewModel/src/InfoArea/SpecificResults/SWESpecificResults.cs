@@ -36,7 +36,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                     GetFormatValueString(res.OuterPerimeter.UReq, m_measurementService.MainLinearUnit),
                     GetFormatValueString(res.OuterPerimeter.LsAvailable, m_measurementService.MainLinearUnit)));
                 string vrdbHB = GetFormatValueString(res.VRdBHB, m_measurementService.PointloadUnit);
-                string vrdMaxSOLRITO = GetFormatValueString(res.VRdMaxSOLRITO, m_measurementService.PointloadUnit);
+                string vrdMaxSOLRITO = GetFormatValueString(res.VRdMaxHDB, m_measurementService.PointloadUnit);
                 string vrdCHDB = GetFormatValueString(res.VRdCtAHDB, m_measurementService.PointloadUnit);
                 // The three resistances use the point-load unit.
                 sbhnl.AppendLine(string.Format("VRd,BHB = {0}; VRd,SOLRITO,max = {1}; ß × Vrd,ct,SOLRITO = {2}", vrdbHB, vrdMaxSOLRITO, vrdCHDB));

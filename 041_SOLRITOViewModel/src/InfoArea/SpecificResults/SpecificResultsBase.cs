@@ -28,7 +28,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
         protected FlowDocument resultFlowDocument;
         protected IViewController viewController;
         protected AppMeasureUnit m_measurementService;
-        protected SOLRITOPosition position;
+        protected HDBPosition position;
         protected Paragraph paraHeader;
         protected ICalculationService calculation;
         #endregion fields
@@ -78,9 +78,9 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
         /// </summary>
         public virtual void Refresh()
         {
-            // A model that is not a SOLRITOPosition gives null here, and the failure branch below
+            // A model that is not a HDBPosition gives null here, and the failure branch below
             // reads position without a check.
-            position = viewController.Model as SOLRITOPosition;
+            position = viewController.Model as HDBPosition;
             paraHeader.Inlines.Clear();
            
             // On a failed calculation only warnings are written and Refreshing is skipped, so no
@@ -180,18 +180,17 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 
             switch (position.Geometry.Slab.ReinforcementInputOptionIndex)
             {
-                case EInputOptionsReinforcement.ByArea:
+                case EInputOptionsReinforcement.Area:
                     // Area input reads the areas directly and needs RhoProvider to be a reinfArea,
                     // otherwise the cast throws.
                     return string.Format("asx = {0:0.0} cm²/m | asy = {1:0.0} cm²/m",
                         ((reinfArea)slab.RhoProvider).get_asX(Surface.cm2),
                         ((reinfArea)slab.RhoProvider).get_asY(Surface.cm2));
-                case EInputOptionsReinforcement.ByRhoXY:
-                case EInputOptionsReinforcement.ByRhoX:
+                case EInputOptionsReinforcement.Ratio:
                     // Ratio times depth in cm gives cm²/m, for example 0.005 × 20 cm = 0.1.
                     return string.Format("asx = {0:0.0} cm²/m | asy = {1:0.0} cm²/m",
                         slab.RhoProvider.GetRohX() * dm, slab.RhoProvider.GetRohY() * dnet);
-                case EInputOptionsReinforcement.ByDiameterAndSpace:
+                case EInputOptionsReinforcement.BarDistanceAndDiameter:
                     return string.Format("asx = {0:0.0} cm²/m | asy = {1:0.0} cm²/m",
                         slab.RhoProvider.GetRohX() * dm, slab.RhoProvider.GetRohY() * dnet);
 
@@ -210,7 +209,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
             {
                 // Round arrangements get a fixed type name; every other arrangement takes its text
                 // from the resources.
-                if (position.Arrangement.Art == SOLRITOArt.Round) return "Europilz type";
+                if (position.Arrangement.Art == HDBArt.Round) return "Europilz type";
                 else return Ressource.SteelShearHeadRessource.DALNONOSteelshearheadType;
             }
         }

@@ -1,0 +1,18 @@
+Imports System.Windows
+
+''' <summary>
+''' Base of the program's dependency objects; Register and RegisterReadOnly declare a dependency
+''' property of type T on TOwner with its default value and change callback.
+''' </summary>
+Public MustInherit Class AHDBObject
+    Inherits DependencyObject
+
+    Public Shared Function Register(Of T, TOwner)(name As String, defaultValue As T, callback As PropertyChangedCallback) As DependencyProperty
+        Return DependencyProperty.Register(name, GetType(T), GetType(TOwner), New PropertyMetadata(defaultValue, callback))
+    End Function
+
+    Public Shared Function RegisterReadOnly(Of T, TOwner)(name As String, defaultValue As T, callback As PropertyChangedCallback) As DependencyPropertyKey
+        Return DependencyProperty.RegisterReadOnly(name, GetType(T), GetType(TOwner), New PropertyMetadata(defaultValue, callback))
+    End Function
+
+End Class

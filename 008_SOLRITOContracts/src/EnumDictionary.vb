@@ -1,0 +1,436 @@
+''' <summary>
+''' The application's enumerations. Where the kernel (018) has a twin (eSlabTyp, eHDBArt), its
+''' member names are used here too.
+''' </summary>
+Namespace EnumDictionary
+
+    ''' <summary>
+    ''' The low values are bit flags tested with And by the perimeter calculations: bit 1 one
+    ''' side or configuration, bit 2 the long side (SIA) or right/left (DIN), bit 4 the c-side
+    ''' extension; kernels also store raw flag values (8, 16, 32). Names of one value are the
+    ''' design codes' words for the same case; the named shapes start at 1000.
+    ''' </summary>
+    Public Enum PerimeterType
+        None = 0
+        NoSides = 0
+        NormalPerimeter = 0
+        Type_0 = 0
+        Type_1 = 1
+        SingleConfiguration = 1
+        SingleSide_Top_Bottom = 1
+        DirectionPerimeter = 1
+        LongSide = 2
+        SingleSide_Right_Left = 2
+        Tucked_in_diagonal = 2
+        Type_3 = 3
+        DoubleSideAllSides_Left = 3
+        Type_4 = 4
+        Type_5 = 5
+        Inner = 1000
+        Outer
+        Corner
+        CornerInner
+        InnenDirekt
+        EdgeInTermsOfDepth
+        EdgeInTermsOfSpan
+        Rectangular
+        InternRound
+        InternRectangle
+        InnerColumn
+        OuterColumn
+        OuterColumnC
+        OuterColumnE
+        OuterCornerColumn
+        OuterRecess
+        BladeColumn
+        CircleSpiral3x
+        edge_updown
+        edge_updown_Inner
+        edge_updown_Outer
+        edge_updown_edge
+        uiminRand
+        uiminRandFlügel
+        uiminRand3Flügel
+        uiminRand2fach
+        uiminInnen
+        uiminEcke
+        uiminEckeRand
+        umin
+        ueb
+        ubw
+        U
+        U3
+        WandSt
+        EckSt
+        Tension
+        Points
+        group1
+        group2
+        group4
+        group8
+        group16
+        Matrix1
+        Matrix2
+        Matrix3
+        SysPerimeter_Compression_NoX
+        SysPerimeter_Compression_Y
+        SysPerimeter_Corner
+        SysPerimeter_EdgeOpening
+        SysPerimeter_Hole
+        Full
+        Free_Side
+        Free_Corner
+        Free_Wall_1a
+        Inner_Corner_1a
+    End Enum
+
+    Public Enum SlabTyp
+        CastInSituSlab
+        PrefabricatedSlab
+        BottomPlate
+        SingleFoundation
+        Hochbau
+        Fundamentplatte
+        Compound
+        upstand
+        Slab
+        Flat
+        Flatslab
+        FullSlab
+        Solid
+        SolidSlab
+        massive
+        Massivdecke
+        Vollplatte_oben
+        Platte
+        Floor
+        Area
+        AreaSdl
+        Flächentragwerk
+        Normal
+        Standard
+        Rib
+        DoubleRib
+        OneWaySlab
+        TwoWaySlab
+        TwoWayProp
+        Plattenbalken
+        Balkenplatte_oben
+        Beam
+        Wall
+        Stütze
+        InternalColumn
+        Voided
+        SlabVoided
+        Hollow
+        hollowCore
+        HolnlochNoPlank
+        AlveolarSlab
+        filler_joist_slab
+        TJoist
+        Hourdi
+        Mehrschichtplatte
+        BubbleDeck
+        BubbleDeck_Hybrid
+        BubbleDeck_Plus
+        UliTec
+        Filigree
+        Precast
+        FullPrecast
+        LeichtbetonDeckeFertigteile
+        Composit
+        Semi
+        InSitu
+        WeightedSlab
+        MonoBlock
+        Bisecure
+        Sparrenplatten
+        Sparrenplatten2
+        Pririra
+        Pririradecke
+        hdbIsolatedSlab
+        Insulation
+        Logged
+        Jetstream
+        Highway
+        Railway
+        Augmented
+        AugmentedSymmetrical
+        Kellerdecke
+        SECONDFLOOR
+        THIRDFLOOR
+        SlabInLoft
+        SlabBeforeLoft
+        OendiaphragmWithLoft
+        OendiaphragmWithoutLoft
+        SlabOnEdge
+        FreeEdge
+        Edge
+        Corner
+        ContinuesLeft
+        ContinuesRight
+        CriticalForSlabPunching
+        QUAD_CONSOLE
+        withBeam
+        withHammerhead
+        e_Top
+        e_Bottom
+        TopRail
+        TopTrapezoidal
+        UpperMedium
+        UpperReinforcement
+        BL1
+        BL2
+        Angled_Slab
+        IBregular_Slab
+        Grade3
+        Grade5
+        CSD
+        SystemSlab
+        frei
+        Foundation
+        SlabFoundation
+        FlachGruendung
+        Grundkoerper
+        Foot
+        Pad
+        BASEPLATE
+        Baseplates
+        RingFooting
+        ZFoundation
+        HailFoundation
+        EinzelnFundamentplatte
+        MittigeFundamentplatte
+        PilesSupport
+        Liner
+        Liner_MP
+        Liner_SP
+        Constructional_raft
+        Constructional_soil
+        Constructional_soil_and_raft
+        Stiff_raft_and_constructional_soil
+    End Enum
+
+    ''' <summary>Element type of an arrangement (stud rails, steel shear heads, HDB-Z, ...).</summary>
+    Public Enum HDBArt
+        HDB2er3er
+        HDBcomplete
+        HDB_F
+        LANLADEX_RISS_31
+        HDB
+        HDB2auf1
+        HDB2_3Diaphragm
+        HDBSHeadedBoltRailConstructed
+        HDB_ZUGBAND
+        Europilz = 9
+        DURASteelShearHead = 10
+        HDBZ
+        HDBK
+        HDBplus
+        SOLRITO_C
+        SOLRITOFirst
+        SOLRITOCompl2er3er
+        SOLRITOLight
+        SOLRITOStarr
+        Plain
+        Round
+        ETA
+        ZEB
+        ZEBV
+        ZD
+        ZDB
+        Z
+        Pririra
+        Art7
+        Art7_off
+        Art9
+        ArtL_off
+        Art_HBV
+        RISS
+        RissDLP
+        RISSDL
+        RISSDS
+        RISSQUSA
+        RSS
+        SST
+        SSD
+        SRB
+        URB
+        KNB
+        N
+        CN
+        CNL
+        BSE
+        BHF3
+        STABG
+        HS
+        DIN
+        Special
+        Herkommlich
+        StahlKopfbolzen
+        HalfPost
+        Durapilz
+        Halfenpilz
+        SchubkopfInnen
+        SchubkopfAussen
+        Durchstanzkelche
+        Inside
+        Outside
+        e_IsSteelShearHead
+        e_IsRiss
+        e_IsTopsy
+        Dübelschiene
+        Einzeldübel
+        Längsschiene
+        Stegschiene
+        Zugbalken
+        FürDecken
+        FürBodenplatten
+        FürFundamente
+        FürKonsolen
+        Balken
+        RandBuegel
+        Massivdiele_VS
+        T_TS
+        m_110
+        m_130
+        singleColumn
+        Slab
+        MonoSlab
+        OneWaySlab
+        RibSlab
+        CommunityWall
+        CompleteElement
+        three
+        four
+        five
+    End Enum
+
+    ''' <summary>Basis of the dynamic load (fatigue) check.</summary>
+    Public Enum QdynBasis
+        None
+        Heft525
+        H525
+        HDB_Zulassung
+        ZUL
+        DIN1045
+        DIN_1045_1
+        Z_15_1_213
+        LEF_Without
+        LEF_DIN1045_1
+        LEF_DIN1992_1_1
+        Based_on_EC2
+        Based_on_EC2_ConsiderConcreteStrength
+        No_beta_dyn_reduction
+        KombiBetaDynTime
+        MaxvalueTime
+        MaxQdynValueTime
+        Nqu
+        PER_perimeter
+        Red
+        Value10
+        Value11
+        base_1
+    End Enum
+
+    Public Enum ESteelShearHeadType
+        Undefiened
+        Auto
+        hdbHN
+        hdbDN
+        hdbAN
+        hdbUN
+        hdbUAN
+        DURA
+        HSP
+        WSP
+        SSH
+        Selvizo
+        UNICAM
+        SbD_Typ_1
+    End Enum
+
+    Public Enum ESteelShearHeadProfileType
+        HEB
+        UNP
+    End Enum
+
+    ''' <summary>How the program runs: alone or for a partner tool.</summary>
+    Public Enum ProgramMode
+        Normal
+        standalone
+        Standard
+        Auto
+        Interacitve
+        Combination
+        allplan
+        EClipse
+        RIB
+        CAD
+        CSM
+        MB
+        MBenf
+        Word
+        Steel
+        AbLStudent
+        dBase3_HDB
+    End Enum
+
+    Public Enum ProgramStartType
+        STANDARD
+        LASTSETTINGS
+        USER_DEFINED
+    End Enum
+
+    Public Enum ReinforcementElementPosition
+        Above
+        Below
+    End Enum
+
+    Public Enum LatticeGriderOrientation
+        Horizontal
+        Vertical
+    End Enum
+
+    Public Enum ColumnTypeKeSIA
+        Internal
+        Edge
+        Corner
+        a_a_EdgewiseColumn
+        B_b_FlatwiseColumn2
+    End Enum
+
+    ''' <summary>Which multiple of the shear resistance limits VRd,max (SIA 262).</summary>
+    Public Enum eVRdmaxLimitType
+        VRdmax_2
+        VRdmax_3
+        VRdmax_35
+        VRdmax_4
+    End Enum
+
+    Public Enum eU_TYP_SIA
+        Red
+        Krit
+        LEGACY
+    End Enum
+
+    ''' <summary>Country of a design code; the value is the country's calling code.</summary>
+    Public Enum EDesignCode
+        ECC = 0
+        NED = 31
+        BEL = 32
+        FRA = 33
+        ESP = 34
+        HUN = 36
+        ITA = 39
+        CHE = 41
+        AUT = 43
+        GBR = 44
+        SWE = 46
+        NOR = 47
+        POL = 48
+        GER = 49
+        CZE = 420
+    End Enum
+
+End Namespace

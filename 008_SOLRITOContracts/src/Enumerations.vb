@@ -1,0 +1,150 @@
+''' <summary>Product family of a position.</summary>
+Public Enum EProduct
+    HDB
+    FDB
+    Pririra
+    HdbZ
+    HDBV
+    None
+    Standard
+    Slab
+    DKM
+    ISEC
+    HCC
+    Latus
+    BSFlex
+    Fighter
+    FZ
+    FG
+    GarageLift
+    Doppelkopf
+    BauteilAuswertung
+    eXtraMurEta
+End Enum
+
+Public Enum EPrintSubject
+    Results
+    PartsList
+    OrderList
+End Enum
+
+''' <summary>The load case that decides the shear reinforcement; Static unless another is set.</summary>
+Public Enum EDecisiveCalculation
+    [Static]
+    NonPredominantlyStatic
+    Seismic
+    Minimum
+End Enum
+
+Public Enum EDirectionOfLoad
+    DownwardLoad
+    UpwardLoad
+End Enum
+
+Public Enum EInputInclinationDiagonalBar
+    Angle
+    Height
+End Enum
+
+Public Enum ELatticeGriderType
+    Type1
+    Type3
+    Type115
+    Type116
+    F
+    M
+    Z
+    ZT
+End Enum
+
+Public Enum ESlabWidthOption
+    None
+    Exactly
+    KommaFestlegen
+    EstimatedByApplicationService
+    RestrictedAt1m
+    ActualWidth
+    SlabWidth
+    PositiveConstantValue
+    RefAtBoxOuterEdge
+    b600
+    b1000
+    Verteilt
+    EckverankerungMitundOhneHandausdaten
+    Trapez
+    LConsole
+    ENDLESS
+End Enum
+
+Public Enum EValidationType
+    [Error]
+    Warning
+    Note
+End Enum
+
+Public Enum ElementPlacing
+    BoltDistance
+    Crosswise
+    Lengthwise
+    Below
+    Inside
+End Enum
+
+''' <summary>OK: positions are made with the apply button; NEW: with separate buttons.</summary>
+Public Enum ECreatePositionsWith
+    OK
+    [NEW]
+End Enum
+
+Public Enum ELoadOption
+    LineLoad
+    PointLoad
+End Enum
+
+Public Enum EHdbZArrangement
+    Auto
+    None
+    简约
+    简约对角线
+    满布
+    经济对角线
+    ArrangementTangential
+    ExternalDistribution
+    FixedAxis_HdbZOnAxis
+    Smooth_borderline_section
+    TWTIC_Combined
+    TWTIC_Staggered
+    TWTIC_NotStaggered
+End Enum
+
+Public Enum ESlabInputOption
+    Input
+    InputZ
+    InputByConcreteCover
+    Z
+    zl
+    d
+    DMinus10
+    Blanket
+End Enum
+
+Public Enum EMaterialCotOption
+    UseInput
+    EditOption
+End Enum
+
+''' <summary>The position's unit case (geometry case): its value is Common.UnitCase.</summary>
+Public Enum EUnitCase
+    Typ_1 = 1
+    Typ_2 = 2
+    Typ_3 = 3
+    Typ_4 = 4
+    Typ_5 = 5
+    Typ_6 = 6
+    Typ_7 = 7
+    CRF3 = 8
+    CRF4 = 9
+    Typ_10 = 10
+    Typ_11 = 11
+    VectorBased = 101
+End Enum

@@ -1,0 +1,43 @@
+Imports SellaVia.Measurement
+
+''' <summary>
+''' What a stud rail position (IPosition) and an HDB-S position share; IsHDBS tells which
+''' geometry (Geometry or GeometryS) is in use.
+''' </summary>
+Public Interface IBasePosition
+
+    ReadOnly Property IsHDBS As Boolean
+
+    ReadOnly Property Geometry As IBaseGeometry
+
+    ReadOnly Property GeometryS As HDBS.IGeometry
+
+    ReadOnly Property Common As IBaseCommon
+
+    ReadOnly Property RailList As IRailList
+
+End Interface
+
+Public Interface IBaseGeometry
+
+    ReadOnly Property Slab As ISlab
+
+    ReadOnly Property Column As IColumn
+
+End Interface
+
+Public Interface IBaseSlab
+
+    Property SlabType As EnumDictionary.SlabTyp
+
+    ReadOnly Property Co As IMeasurementProperty(Of Linear)
+
+    ReadOnly Property Cu As IMeasurementProperty(Of Linear)
+
+End Interface
+
+Public Interface IBaseCommon
+
+    Property UnitCase As Integer
+
+End Interface

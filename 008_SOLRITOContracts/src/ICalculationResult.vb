@@ -1,0 +1,3 @@
+''' <summary>Marks the results of a calculation (position.Results).</summary>
+Public Interface ICalculationResult
+End Interface

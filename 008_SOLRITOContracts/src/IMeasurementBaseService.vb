@@ -1,0 +1,3 @@
+''' <summary>Base of IMeasurementService.</summary>
+Public Interface IMeasurementBaseService
+End Interface
