@@ -123,7 +123,7 @@ Public Class CAD
             Dim cadNode As XmlNode = xmlNode.SelectSingleNode("CAD")
             If (Not cadNode Is Nothing) Then
                 Dim tmpNode As XmlNode
-                Dim arrangementService As IArrangementService = DirectCast(Services.ApplicationServices.GetInstance.GetService(GetType(IArrangementService)), IArrangementService)
+                Dim arrangementService As IArrangementService = DirectCast(ApplicationServices.GetInstance.GetService(GetType(IArrangementService)), IArrangementService)
 
                 ' Without a registered arrangement service nothing is loaded, and all three lists
                 ' keep their previous contents.

@@ -15,6 +15,7 @@ Public Class Column
     Inherits AMissingPropertyBase
     Implements IModel
     Implements IDataXMLValues
+    Implements Contracts.IColumn
 
     Private _a As Linear = Linear.Create()
     Private _b As Linear = Linear.Create()
@@ -321,7 +322,7 @@ Public Class Column
     End Property
 
 
-    Public Property IsAutoInfluence As Boolean
+    Public Property IsAutoInfluence As Boolean Implements Contracts.IColumn.IsAutoInfluence
         <DebuggerStepThrough>
         Get
             Return m_isAutoInfluence

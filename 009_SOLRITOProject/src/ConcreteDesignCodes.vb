@@ -46,13 +46,10 @@ Public Class ETADDesignCode
             Return Nothing
         End Get
     End Property
-    Public Overrides Property NationalAnnex As String
+    Public Overrides ReadOnly Property NationalAnnex As String
         Get
             Return "D"
         End Get
-        Set(ByVal value As String)
-
-        End Set
     End Property
 #End Region
 
@@ -102,13 +99,13 @@ Public Class ETADDesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.RibSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
         ' CommunityWall and CompleteElement are both offered here. ETAA adds only
         ' CommunityWall, and the other variants offer neither.
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.CommunityWall)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.CompleteElement)
+        ElementTypes.Add(EnumDictionary.HDBArt.CommunityWall)
+        ElementTypes.Add(EnumDictionary.HDBArt.CompleteElement)
 
         ' Main dimensions are handled in cm, slab dimensions in mm.
         m_MainLinearUnit = Measurement.Linear.cm
@@ -191,13 +188,10 @@ Public Class ETANORDesignCode
             Return Nothing
         End Get
     End Property
-    Public Overrides Property NationalAnnex As String
+    Public Overrides ReadOnly Property NationalAnnex As String
         Get
             Return "NOR"
         End Get
-        Set(ByVal value As String)
-
-        End Set
     End Property
 #End Region
 
@@ -242,9 +236,9 @@ Public Class ETANORDesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.RibSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
 
         m_MainLinearUnit = Measurement.Linear.cm
         m_SlabLinearUnit = Measurement.Linear.mm
@@ -323,13 +317,10 @@ Public Class ETADesignCode
             Return Nothing
         End Get
     End Property
-    Public Overrides Property NationalAnnex As String
+    Public Overrides ReadOnly Property NationalAnnex As String
         Get
             Return "EU"
         End Get
-        Set(ByVal value As String)
-
-        End Set
     End Property
 #End Region
 
@@ -382,9 +373,9 @@ Public Class ETADesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.RibSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
 
         m_MainLinearUnit = Measurement.Linear.cm
         m_SlabLinearUnit = Measurement.Linear.mm
@@ -459,13 +450,10 @@ Public Class ETAADesignCode
             Return Nothing
         End Get
     End Property
-    Public Overrides Property NationalAnnex As String
+    Public Overrides ReadOnly Property NationalAnnex As String
         Get
             Return "A"
         End Get
-        Set(ByVal value As String)
-
-        End Set
     End Property
 #End Region
 
@@ -513,12 +501,12 @@ Public Class ETAADesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.RibSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
         ' CommunityWall is the only element type added beyond the three shared by all
         ' variants.
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.CommunityWall)
+        ElementTypes.Add(EnumDictionary.HDBArt.CommunityWall)
 
         m_MainLinearUnit = Measurement.Linear.cm
         m_SlabLinearUnit = Measurement.Linear.mm
@@ -593,13 +581,10 @@ Public Class ETASWEDesignCode
             Return Nothing
         End Get
     End Property
-    Public Overrides Property NationalAnnex As String
+    Public Overrides ReadOnly Property NationalAnnex As String
         Get
             Return "SWE"
         End Get
-        Set(ByVal value As String)
-
-        End Set
     End Property
 #End Region
 
@@ -645,9 +630,9 @@ Public Class ETASWEDesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.SOLRITOArt.RibSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
 
         m_MainLinearUnit = Measurement.Linear.cm
         m_SlabLinearUnit = Measurement.Linear.mm

@@ -7,7 +7,7 @@ Imports ASFrame.Extensions
 ''' Rule set for France under the same approval as the Polish, Italian and Dutch codes. Between
 ''' them only the attribute's middle argument, the identifiers and the country values differ.
 ''' </summary>
-<HDBDesignCode(True, 5, True)>
+<SOLRITODesignCode(True, 5, True)>
 Public Class ETAFRDesignCode
     Inherits DesignCode
 

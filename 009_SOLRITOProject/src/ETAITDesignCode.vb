@@ -7,7 +7,7 @@ Imports ASFrame.Extensions
 ''' Rule set for Italy under the same approval as the Polish, French and Dutch codes. Between
 ''' them only the attribute's middle argument, the identifiers and the country values differ.
 ''' </summary>
-<HDBDesignCode(True, 6, True)>
+<SOLRITODesignCode(True, 6, True)>
 Public Class ETAITDesignCode
     Inherits DesignCode
 

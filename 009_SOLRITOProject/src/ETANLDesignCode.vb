@@ -8,7 +8,7 @@ Imports ASFrame.Extensions
 ''' codes. Between them only the attribute's middle argument, the identifiers and the country
 ''' values differ.
 ''' </summary>
-<HDBDesignCode(True, 7, True)>
+<SOLRITODesignCode(True, 7, True)>
 Public Class ETANLDesignCode
     Inherits DesignCode
 

@@ -7,7 +7,7 @@ Imports ASFrame.Extensions
 ''' Rule set for Poland under the same approval as the French, Italian and Dutch codes. Between
 ''' them only the attribute's middle argument, the identifiers and the country values differ.
 ''' </summary>
-<HDBDesignCode(True, 4, True)>
+<SOLRITODesignCode(True, 4, True)>
 Public Class ETAPLDesignCode
     Inherits DesignCode
 

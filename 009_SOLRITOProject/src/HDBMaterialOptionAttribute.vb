@@ -19,7 +19,7 @@ Public Class HDBMaterialOptionAttribute
     MyBase.New(order)
     ' Union drops repeats, so a code given twice is stored once, and the first code always stays
     ' first.
-    DesignCodes = {designCode}.Union(designCodes).ToArray()
+    Me.DesignCodes = {designCode}.Union(designCodes).ToArray()
   End Sub
 
   Public Overrides Function IsValid(ParamArray parameters() As Object) As Boolean

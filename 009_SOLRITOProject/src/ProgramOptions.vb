@@ -28,6 +28,7 @@ Public Class ProgramOptions
     Public Sub ReadXML(xmlDoc As System.Xml.XmlDocument)
 
         Dim optionsService As IOptionsService = CType(ApplicationServices.GetInstance().GetService(GetType(IOptionsService)), IOptionsService)
+        If optionsService Is Nothing Then Return
 
         Try
 

@@ -65,15 +65,15 @@ Public MustInherit Class RhoCalculationBase
     Public Function GetRoh() As Double Implements SOLRITO.Contracts.IRho.GetRoh
         ' Rounded to 3 decimals, for example 1.23456 becomes 1.235. Exact midpoints round to
         ' even.
-        Return Math.Round(m_Roh, 3)
+        Return System.Math.Round(m_Roh, 3)
     End Function
 
     Public Function GetRohX() As Double Implements SOLRITO.Contracts.IRho.GetRohX
-        Return Math.Round(m_RohX, 3)
+        Return System.Math.Round(m_RohX, 3)
     End Function
 
     Public Function GetRohY() As Double Implements SOLRITO.Contracts.IRho.GetRohY
-        Return Math.Round(m_RohY, 3)
+        Return System.Math.Round(m_RohY, 3)
     End Function
 
     Public MustOverride Function GetXMLValues() As String Implements SellaVia.Data.IDataXMLValues.GetXMLValues

@@ -8,7 +8,7 @@ Imports Services = SellaVia.Services
 Imports UserInfo = SellaVia.UserInfo
 
 <Contracts.Service()>
-Public Class ViewController : Implements Contracts.IViewController, Contracts.IDataElementService, Services.IDataElementService
+Public Class ViewController : Implements Contracts.IViewController, Contracts.IDataElementService, Services.IDataElementService, ISerializable
 
     Public Sub New()
         MyBase.New()
@@ -175,7 +175,17 @@ Public Class ViewController : Implements Contracts.IViewController, Contracts.ID
 
     End Sub
 
-    Public Sub Detach(ByVal view As Common.IView)
+    ''' <summary>
+    ''' The view receives the controller's property changes until it is detached; a view attached
+    ''' twice is held once.
+    ''' </summary>
+    Public Sub Attach(ByVal view As Common.IView) Implements Common.IController.Attach
+        If m_AttachViews.Contains(view) Then Return
+        AddHandler PropertyChanged, AddressOf view.ModelPropertyChanged
+        m_AttachViews.Add(view)
+    End Sub
+
+    Public Sub Detach(ByVal view As Common.IView) Implements Common.IController.Detach
         If m_AttachViews.Contains(view) Then
             ' RemoveHandler for a delegate that was never added does nothing, so unknown views
             ' pass through either branch without error.
@@ -319,7 +329,7 @@ Public Class ViewController : Implements Contracts.IViewController, Contracts.ID
     ''' </summary>
     ''' <param name="element"></param>
     ''' <remarks>目前使用这个方法，但是放在这里是否更好呢。</remarks>
-    Public Sub Add(ByVal element As Data.StructureElement)
+    Public Sub Add(ByVal element As Data.StructureElement) Implements Contracts.IDataElementService.Add
         Add(element, True)
     End Sub
 
@@ -366,7 +376,7 @@ Public Class ViewController : Implements Contracts.IViewController, Contracts.ID
     ''' <summary>
     ''' 复制数据元素
     ''' </summary>
-    Public Sub CopyDataElement() Implements Contracts.IViewController.CopyDataElement
+    Public Sub CopyDataElement() Implements Contracts.IDataElementService.CopyDataElement
 
         Dim pNewElement As Data.StructureElement = DirectCast(Model, Data.StructureElement)
         Dim pCurrentComponent As Data.StructureComponent = Root.CurrentComponent
@@ -519,7 +529,7 @@ Public Class ViewController : Implements Contracts.IViewController, Contracts.ID
     ''' <summary>实现工作台改变事件</summary>
     ''' <remarks>工作区域的改变不会触发这个事件</remarks>
     Public Event WorkPlaceChanged As Common.IWorkPlace.WorkPlaceChangedEventHandler Implements Common.IWorkPlace.WorkPlaceChanged
-    Public Event PositionChangeDialogRequested As EventHandler(Of Contracts.PositionChangeEventArgs)
+    Public Event PositionChangeDialogRequested As EventHandler(Of Contracts.PositionChangeEventArgs) Implements Contracts.IViewController.PositionChangeDialogRequested
 
     Private m_AttachViews As New List(Of Common.IView)
 

@@ -9,6 +9,6 @@ namespace SOLRITO.DependencyRules {
         /// Its PropertyChanged events reach every AbstractDependencyRule through
         /// OnPositionProviderChanged.
         /// </summary>
-        Project.SOLRITOPosition Position { get; }
+        Project.HDBPosition Position { get; }
     }
 }

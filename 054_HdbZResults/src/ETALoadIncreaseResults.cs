@@ -47,8 +47,8 @@ namespace HdbZ.Results
 
                 // W1 is fetched in the display surface unit and stored with that same unit, so the
                 // value read back is unchanged as long as that unit does not change.
-                m_wx = MeasurementBase<Surface, MeasurementUnit<Surface>>.Create(loadIncrease.W1x(MeasurementService.AsSurfaceUnit), MeasurementService.AsSurfaceUnit);
-                m_wy = MeasurementBase<Surface, MeasurementUnit<Surface>>.Create(loadIncrease.W1y(MeasurementService.AsSurfaceUnit), MeasurementService.AsSurfaceUnit);
+                m_wx = MeasurementBase<Surface, MeasurementUnit<Surface>>.Create(loadIncrease[MeasurementService.AsSurfaceUnit], MeasurementService.AsSurfaceUnit);
+                m_wy = MeasurementBase<Surface, MeasurementUnit<Surface>>.Create(loadIncrease.get_W1y(MeasurementService.AsSurfaceUnit), MeasurementService.AsSurfaceUnit);
 
                 m_kx = loadIncrease.kx;
                 m_ky = loadIncrease.ky;

@@ -62,7 +62,7 @@ namespace HdbZ.Results
         public OuterPerimeterResultETA(SOLRITO.Contracts.IApplicationService serviceContainer, IOuterPerimeterResultETA<PerimeterType> perimeter)
         {
             // 源聽閉丟燴
-            this.m_measurementService = ((IServiceProvider)SOLRITO.Project.ApplicationServices.GetInstance()).GetService<SOLRITO.Project.AppMeasureUnit>();
+            this.m_measurementService = serviceContainer.GetService<SOLRITO.Project.AppMeasureUnit>();
 
             // 重奨硉潠假
             if (perimeter == null) throw new ArgumentNullException("perimeter");

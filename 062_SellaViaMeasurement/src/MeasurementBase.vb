@@ -29,6 +29,11 @@ Public MustInherit Class MeasurementBase(Of T As {MeasurementBase(Of T, U), New}
         End Set
     End Property
 
+    ''' <summary>A quantity of value 0.</summary>
+    Public Shared Function Create() As T
+        Return New T
+    End Function
+
     Public Shared Function Create(value As Double, unit As U) As T
         Return unit.Create(value)
     End Function

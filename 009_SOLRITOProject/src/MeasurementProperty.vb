@@ -1,0 +1,50 @@
+Imports System.ComponentModel
+Imports SellaVia.Measurement
+
+''' <summary>
+''' A measured value of a model; a change of more than 0.0001 in the unit given raises
+''' PropertyChanged with the property's name.
+''' </summary>
+<Serializable>
+Public Class MeasurementProperty(Of T As {MeasurementBase(Of T, MeasurementUnit(Of T)), New})
+    Implements Contracts.IMeasurementProperty(Of T)
+
+    Private ReadOnly m_name As String
+    Private ReadOnly m_value As New T
+
+    Public Sub New(name As String)
+        m_name = name
+    End Sub
+
+    <NonSerialized>
+    Private m_propertyChanged As PropertyChangedEventHandler
+
+    Public Custom Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+        AddHandler(value As PropertyChangedEventHandler)
+            m_propertyChanged = DirectCast([Delegate].Combine(m_propertyChanged, value), PropertyChangedEventHandler)
+        End AddHandler
+        RemoveHandler(value As PropertyChangedEventHandler)
+            m_propertyChanged = DirectCast([Delegate].Remove(m_propertyChanged, value), PropertyChangedEventHandler)
+        End RemoveHandler
+        RaiseEvent(sender As Object, e As PropertyChangedEventArgs)
+            If m_propertyChanged IsNot Nothing Then m_propertyChanged(sender, e)
+        End RaiseEvent
+    End Event
+
+    Default Public Property Value(unit As MeasurementUnit(Of T)) As Double Implements Contracts.IMeasurementProperty(Of T).Value
+        Get
+            Return m_value.Value(unit)
+        End Get
+        Set(value As Double)
+            If Math.Abs(m_value.Value(unit) - value) > 0.0001 Then
+                m_value.Value(unit) = value
+                RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(m_name))
+            End If
+        End Set
+    End Property
+
+    Public Overloads Function ToString(unit As MeasurementUnit(Of T)) As String Implements Contracts.IMeasurementProperty(Of T).ToString
+        Return m_value.Value(unit).ToString()
+    End Function
+
+End Class
