@@ -6,10 +6,6 @@ using SOLRITO.Contracts;
 using SOLRITO.Contracts.HDBS;
 
 using SellaVia.Common;
-using SellaVia.ComponentModel;
-using SellaVia.Contracts;
-using SellaVia.Contracts.Data;
-using SellaVia.Contracts.Item;
 
 using ASFrame.Extensions;
 
