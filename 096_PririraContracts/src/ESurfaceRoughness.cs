@@ -1,0 +1,18 @@
+namespace Pririra.Contracts
+{
+    public enum ESurfaceRoughness
+    {
+        Undefined,
+        VerySmooth,
+        Smooth,
+        Rough,
+        VeryRough,
+        Depressions,
+        Medium,
+        Plus,
+        Lowered,
+        Standard,
+        Normal,
+        Custom
+    }
+}
