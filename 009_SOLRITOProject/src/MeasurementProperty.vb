@@ -17,19 +17,7 @@ Public Class MeasurementProperty(Of T As {MeasurementBase(Of T, MeasurementUnit(
     End Sub
 
     <NonSerialized>
-    Private m_propertyChanged As PropertyChangedEventHandler
-
-    Public Custom Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
-        AddHandler(value As PropertyChangedEventHandler)
-            m_propertyChanged = DirectCast([Delegate].Combine(m_propertyChanged, value), PropertyChangedEventHandler)
-        End AddHandler
-        RemoveHandler(value As PropertyChangedEventHandler)
-            m_propertyChanged = DirectCast([Delegate].Remove(m_propertyChanged, value), PropertyChangedEventHandler)
-        End RemoveHandler
-        RaiseEvent(sender As Object, e As PropertyChangedEventArgs)
-            If m_propertyChanged IsNot Nothing Then m_propertyChanged(sender, e)
-        End RaiseEvent
-    End Event
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
     Default Public Property Value(unit As MeasurementUnit(Of T)) As Double Implements Contracts.IMeasurementProperty(Of T).Value
         Get

@@ -82,19 +82,7 @@ Public Class OpeningList
     Implements INotifyPropertyChanged
 
     <NonSerialized>
-    Private m_propertyChanged As PropertyChangedEventHandler
-
-    Public Custom Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
-        AddHandler(value As PropertyChangedEventHandler)
-            m_propertyChanged = DirectCast([Delegate].Combine(m_propertyChanged, value), PropertyChangedEventHandler)
-        End AddHandler
-        RemoveHandler(value As PropertyChangedEventHandler)
-            m_propertyChanged = DirectCast([Delegate].Remove(m_propertyChanged, value), PropertyChangedEventHandler)
-        End RemoveHandler
-        RaiseEvent(sender As Object, e As PropertyChangedEventArgs)
-            If m_propertyChanged IsNot Nothing Then m_propertyChanged(sender, e)
-        End RaiseEvent
-    End Event
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
     Protected Overrides Sub InsertItem(index As Integer, item As Opening)
         MyBase.InsertItem(index, item)

@@ -30,25 +30,9 @@ namespace Petzold.Media3D
             (obj as MeshGeneratorBase).PropertyChanged(args);
         }
 
-        /// <summary>Detaches the mesh's collections, lets Triangulate fill them and attaches them again.</summary>
         protected virtual void PropertyChanged(DependencyPropertyChangedEventArgs args)
         {
-            MeshGeometry3D mesh = Geometry;
-            Point3DCollection vertices = mesh.Positions;
-            Vector3DCollection normals = mesh.Normals;
-            Int32Collection indices = mesh.TriangleIndices;
-            PointCollection textures = mesh.TextureCoordinates;
-            mesh.Positions = null;
-            mesh.Normals = null;
-            mesh.TriangleIndices = null;
-            mesh.TextureCoordinates = null;
-
-            Triangulate(args, vertices, normals, indices, textures);
-
-            mesh.TextureCoordinates = textures;
-            mesh.TriangleIndices = indices;
-            mesh.Normals = normals;
-            mesh.Positions = vertices;
+            Mesh.Rebuild(Geometry, (vertices, normals, indices, textures) => Triangulate(args, vertices, normals, indices, textures));
         }
 
         protected abstract void Triangulate(DependencyPropertyChangedEventArgs args, Point3DCollection vertices,
