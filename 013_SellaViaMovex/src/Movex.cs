@@ -53,15 +53,37 @@ namespace SellaVia.Movex
 	}
 
 	/// <summary>
+	/// Hands the one Movex object to the program's services as its IMovexService.
+	/// </summary>
+	public class MovexServiceFactory : SellaVia.Common.IServiceFactory
+	{
+		public SellaVia.Common.IService CreateService()
+		{
+			return (SellaVia.Common.IService)MovexFactory.GetMovex();
+		}
+	}
+
+	/// <summary>
 	/// Movex Basis Objekt
 	/// </summary>
-	class Movex : IMovex
+	class Movex : IMovex, SOLRITO.Contracts.IMovexService
 	{
 		/// <summary>
 		/// Returned directly by Positions, so callers add positions to this list and GetXML writes
 		/// them in list order.
 		/// </summary>
 		private List<IMovexPosition> positions = new List<IMovexPosition>();
+
+		/// <summary>
+		/// Nothing to set up or free: the object lives as long as the program.
+		/// </summary>
+		public void OnApplicationServiceLoadFinished(SOLRITO.Contracts.IApplicationService sender)
+		{
+		}
+
+		public void Dispose()
+		{
+		}
 
 		/// <summary>
 		/// Reinitialisiert das interne Datenobjekt

@@ -1,4 +1,8 @@
+using System;
+using System.IO;
 using SellaVia.Movex;
+using SOLRITO.Contracts;
+using SOLRITO.Project;
 using Xunit;
 
 namespace SellaVia.Movex.Tests
@@ -25,6 +29,33 @@ namespace SellaVia.Movex.Tests
 
             movex.Clear();
             Assert.Equal("<MOVEX_CONFIG></MOVEX_CONFIG>", movex.GetXML());
+        }
+
+        [Fact]
+        public void ArticleXmlIsWrittenIntoTheSavedProjectFile()
+        {
+            ApplicationServices.GetInstance().LoadServices(new[] { typeof(MovexFactory).Assembly });
+            var service = (IMovexService)ApplicationServices.GetInstance().GetService(typeof(IMovexService));
+            IMovex movex = MovexFactory.GetMovex();
+            movex.Clear();
+            IMovexPosition position = MovexFactory.GetNewMovexPosition("P1");
+            position.Items.Add(MovexFactory.GetNewMovexItem("HDB 10/2-215", "4711", 2));
+            movex.Positions.Add(position);
+
+            string fileName = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".HDB");
+            try
+            {
+                var data = new ViewController().Root;
+                data.AddElement(new HDBPosition { Text = "1" });
+                data.Save(fileName);
+                Assert.Same(movex, service);
+                Assert.Contains(movex.GetXML(), File.ReadAllText(fileName));
+            }
+            finally
+            {
+                File.Delete(fileName);
+                movex.Clear();
+            }
         }
     }
 }
