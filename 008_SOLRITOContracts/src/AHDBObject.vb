@@ -15,4 +15,19 @@ Public MustInherit Class AHDBObject
         Return DependencyProperty.RegisterReadOnly(name, GetType(T), GetType(TOwner), New PropertyMetadata(defaultValue, callback))
     End Function
 
+    Protected Shared Function GetValue(Of T)(d As DependencyObject, dp As DependencyProperty) As T
+        Return CType(d.GetValue(dp), T)
+    End Function
+
+    Protected Shared Sub SetValue(d As DependencyObject, dp As DependencyProperty, value As Object)
+        d.SetValue(dp, value)
+    End Sub
+
+    ''' <summary>
+    ''' Change callback of the registered properties; the owner's OnPropertyChanged override
+    ''' receives every change itself, so nothing more is done here.
+    ''' </summary>
+    Protected Overloads Shared Sub OnPropertyChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+    End Sub
+
 End Class

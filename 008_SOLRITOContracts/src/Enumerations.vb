@@ -148,3 +148,8 @@ Public Enum EUnitCase
     Typ_11 = 11
     VectorBased = 101
 End Enum
+
+''' <summary>Inner perimeter option of a position on soil (InnerOptions); Auto, the default, is 0.</summary>
+Public Enum EInnerSoilBearing
+    Auto = 0
+End Enum

@@ -30,4 +30,6 @@ End Enum
 Public Enum YesNoRequest
     Yes = 0
     No = 1
+    ''' <summary>Default answer of a question that no one has answered yet.</summary>
+    Unknown = 2
 End Enum

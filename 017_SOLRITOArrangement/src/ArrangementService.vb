@@ -452,7 +452,7 @@ Public Class ArrangementService
         If (_StudRailList.Count = 0) Then Return
 
         For Each studRail As IStudRail In _StudRailList
-            If (studRail.RailType = StudRailType.SOLRITO) Then
+            If (studRail.RailType = StudRailType.DefaultRail) Then
 
                 Dim endPoint As New SellaVia.Math.Vector2D(studRail.Direction.X, studRail.Direction.Y)
                 endPoint.Normalize()

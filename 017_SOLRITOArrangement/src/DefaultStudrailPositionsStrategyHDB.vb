@@ -8,7 +8,7 @@ Imports SellaVia.Measurement
 ''' _ListOfStudrailPositions.
 ''' </summary>
 Public Class DefaultStudrailPositionsStrategyHDB
-    Inherits StudrailPositionsStrategyHDBBase
+    Inherits StudrailPositionsStrategySOLRITOBase
 
     ''' <summary>
     ''' This is the lower bound, in mm, for the distance from a face end to the outer rail in the

@@ -41,7 +41,7 @@ Public Class DefaultStudrailPositionsStrategyHDBS
 
 
     Select Case arrangementHDBS
-      Case EAnchorAlignment.lengthwise
+      Case EAnchorAlignment.Plumb
         Dim studrailDistance As Double = sb
         Dim count As Integer = ny
         ' Centres ny rails spaced sb around y = 0. The start is one step early because the loop
@@ -53,7 +53,7 @@ Public Class DefaultStudrailPositionsStrategyHDBS
           Dim newPosition As New StudrailPosition(New Vector2D(posX, posY), New Vector2D(1, 0))
           positions.PositionList.Add(newPosition)
         Next
-      Case EAnchorAlignment.Widthwise
+      Case EAnchorAlignment.Parallel
         Dim anchorDistance As Double = sa
         ' The count is one more than the rounded quotient and never below 1. Rails sit at t/2 +
         ' sa/2, then each next one sa further out. For example, t = 300, sa = 200 and lA = 500
@@ -76,11 +76,11 @@ Public Class DefaultStudrailPositionsStrategyHDBS
       studrailPositionService.MotionCorridors.CorridorList.Clear()
 
       Select Case arrangementHDBS
-        Case EAnchorAlignment.lengthwise
+        Case EAnchorAlignment.Plumb
           ' The corridor runs from the first rail to the last, so at least one rail is required.
           ' With ny = 0 the index lookup throws.
           studrailPositionService.MotionCorridors.CorridorList.Add(New TranslateCorridor(New Vector2D(t / 2, positions.PositionList(0).InsertPoint.Y), New Vector2D(t / 2, positions.PositionList(positions.PositionList.Count - 1).InsertPoint.Y)))
-        Case EAnchorAlignment.Widthwise
+        Case EAnchorAlignment.Parallel
 
           ' For example, beff = 1000 with 4 anchors at sb = 150 puts the line at y = 200.
           Dim linePosition As Double = (beff - sumAnchorCounts * sb) / 2
@@ -107,7 +107,7 @@ Public Class DefaultStudrailPositionsStrategyHDBS
     Dim listcount As Integer = positions.PositionList.Count
 
     Select Case arrangementHDBS
-      Case EAnchorAlignment.lengthwise
+      Case EAnchorAlignment.Plumb
         Dim studrailDistance As Double = sb
         Dim count As Integer = ny
         Dim posY As Double = -(count - 1) * studrailDistance / 2 - studrailDistance
@@ -117,7 +117,7 @@ Public Class DefaultStudrailPositionsStrategyHDBS
           Dim newPosition As New StudrailPosition(New Vector2D(posX, posY), New Vector2D(-1, 0))
           positions.PositionList.Add(newPosition)
         Next
-      Case EAnchorAlignment.Widthwise
+      Case EAnchorAlignment.Parallel
         Dim anchorDistance As Double = sa
         ' This count has no lower bound of one. The corridor step needs at least one new rail at
         ' index listcount.
@@ -136,9 +136,9 @@ Public Class DefaultStudrailPositionsStrategyHDBS
     Dim studrailPositionService As IStudrailPositionService = m_serviceContainer.GetService(Of IStudrailPositionService)
     If studrailPositionService IsNot Nothing Then
       Select Case arrangementHDBS
-        Case EAnchorAlignment.lengthwise
+        Case EAnchorAlignment.Plumb
           studrailPositionService.MotionCorridors.CorridorList.Add(New TranslateCorridor(New Vector2D(-t / 2, positions.PositionList(positions.PositionList.Count - 1).InsertPoint.Y), New Vector2D(-t / 2, positions.PositionList(listcount).InsertPoint.Y)))
-        Case EAnchorAlignment.Widthwise
+        Case EAnchorAlignment.Parallel
           Dim linePosition As Double = (beff - sumAnchorCounts * sb) / 2
           studrailPositionService.MotionCorridors.CorridorList.Add(New TranslateCorridor(New Vector2D(positions.PositionList(listcount).InsertPoint.X, linePosition), New Vector2D(positions.PositionList(positions.PositionList.Count - 1).InsertPoint.X, linePosition)))
       End Select

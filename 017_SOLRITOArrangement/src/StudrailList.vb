@@ -90,11 +90,11 @@ Public Class StudrailList
 		End Get
 	End Property
 
-	Public ReadOnly Property ConstructiveRailCount As Integer
+	Public ReadOnly Property ConstructiveRailCount As Integer Implements IRailList.ConstructiveRailCount
 		Get
 			Dim cnt As Integer = 0
 			For i As Integer = 0 To _RailList.Count - 1
-				If _RailList(i).RailType = StudRailType.ConstructionElement Then
+				If _RailList(i).RailType = StudRailType.ConstructiveRail Then
 					cnt += 1
 				End If
 			Next
@@ -102,11 +102,11 @@ Public Class StudrailList
 		End Get
 	End Property
 
-	Public ReadOnly Property DefaultRailCount As Integer
+	Public ReadOnly Property DefaultRailCount As Integer Implements IRailList.DefaultRailCount
 		Get
 			Dim cnt As Integer = 0
 			For i As Integer = 0 To _RailList.Count - 1
-				If _RailList(i).RailType = StudRailType.Default Then
+				If _RailList(i).RailType = StudRailType.DefaultRail Then
 					cnt += 1
 				End If
 			Next
@@ -114,11 +114,11 @@ Public Class StudrailList
 		End Get
 	End Property
 
-	Public ReadOnly Property IntermediateRailCount As Integer
+	Public ReadOnly Property IntermediateRailCount As Integer Implements IRailList.IntermediateRailCount
 		Get
 			Dim cnt As Integer = 0
 			For i As Integer = 0 To _RailList.Count - 1
-				If _RailList(i).RailType = StudRailType.IntermediateElement Then
+				If _RailList(i).RailType = StudRailType.IntermediateRail Then
 					cnt += 1
 				End If
 			Next
@@ -186,7 +186,7 @@ Public Class StudrailList
 		Return _RailList.GetEnumerator()
 	End Function
 
-	Public Function GetEnumeratorNonGeneric() As System.Collections.IEnumerator Implements IRailList.GetEnumeratorNonGeneric
+	Public Function GetEnumeratorNonGeneric() As System.Collections.IEnumerator
 		Return _RailList.GetEnumerator()
 	End Function
 
@@ -229,7 +229,7 @@ Public Class StudrailList
 		Return studraillist			   ' Kopierstrassenliste
 	End Function
 
-	Public Sub Sort()
+	Public Sub Sort() Implements IRailList.Sort
 		_RailList.Sort()
 	End Sub
 
@@ -403,13 +403,13 @@ Public Class StudrailPositions
 		Throw New NotImplementedException("StudrailPositions.GetMinTangentialDistance")
 	End Function
 
-	Public ReadOnly Property PositionList() As List(Of IStudrailPosition)
+	Public ReadOnly Property PositionList() As List(Of IStudrailPosition) Implements IStudrailPositions.PositionList
 		Get
 			Return Me._PositionList
 		End Get
 	End Property
 
-	Public Sub Clear() Implements IStudrailPositions.Clear
+	Public Sub Clear()
 		Me._PositionList.Clear()
 	End Sub
 

@@ -10,18 +10,18 @@ Public Class StudrailPositionsStrategieFactory
   ''' <summary>
   ''' Positioniert Kopfbolzen oberhalb des Stahlschubprofil
   ''' </summary>
-  Public Function CreateDefaultStudrailPositionsStrategy(serviceContainer As IApplicationService) As IStudrailPositionsStrategyHDB Implements IStudrailPositionsStrategieFactory.CreateDefaultStudrailPositionsStrategy
+  Public Function CreateDefaultStudrailPositionsStrategy(serviceContainer As IApplicationService) As IStudrailPositionsStrategySOLRITO Implements IStudrailPositionsStrategieFactory.CreateDefaultStudrailPositionsStrategy
     Return New DefaultStudrailPositionsStrategyHDB(serviceContainer)
   End Function
 
   ''' <summary>
   ''' Positioniert Kopfbolzen oberhalb des Stahlschubprofil
   ''' </summary>
-  Public Function CreateManualStudrailPositionsStrategy(serviceContainer As IApplicationService) As IStudrailPositionsStrategyHDB Implements IStudrailPositionsStrategieFactory.CreateManualStudrailPositionsStrategy
+  Public Function CreateManualStudrailPositionsStrategy(serviceContainer As IApplicationService) As IStudrailPositionsStrategySOLRITO Implements IStudrailPositionsStrategieFactory.CreateManualStudrailPositionsStrategy
     Return New ManuelStudrailPositionsStrategy(serviceContainer)
   End Function
 
-  Public Function CreateUserArrangementStudrailPositionsStrategy(serviceContainer As IApplicationService) As IStudrailPositionsStrategyHDB Implements IStudrailPositionsStrategieFactory.CreateUserArrangementStudrailPositionsStrategy
+  Public Function CreateUserArrangementStudrailPositionsStrategy(serviceContainer As IApplicationService) As IStudrailPositionsStrategySOLRITO Implements IStudrailPositionsStrategieFactory.CreateUserArrangementStudrailPositionsStrategy
     Return New UserArrangementStudrailPositionsStrategy(serviceContainer)
   End Function
 

@@ -8,7 +8,7 @@ Imports SellaVia.Measurement
 ''' </summary>
 Public Class ManuelStudrailPositionsStrategy
 
-	Inherits StudrailPositionsStrategyHDBBase
+	Inherits StudrailPositionsStrategySOLRITOBase
 
 #Region "Variablen"
 	''' <summary>

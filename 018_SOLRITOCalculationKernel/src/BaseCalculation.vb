@@ -3,7 +3,6 @@ Imports SOLRITO.Contracts.Calculation
 Imports SOLRITO.Contracts.Calculation.Perimeter
 Imports SellaVia.Math
 
-<Serializable>
 Partial Public Class ETACalculation
     Inherits Ec2FraCalculation
     Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis)

@@ -84,7 +84,7 @@ Public Class DIN1045_1Calculation
 
 #Region "IOuterPerimeterResultHDBDIN10451(Of PerimeterType) "
 
-    Public ReadOnly Property ACrit As Double
+    Public ReadOnly Property ACrit As Double Implements IInnerPerimeterResultBase.ACrit
         Get
             Return m_Acrit
         End Get
@@ -193,7 +193,7 @@ Public Class DIN1045_1Calculation
         End Get
     End Property
 
-    Public ReadOnly Property Nue As Double
+    Public ReadOnly Property Nue As Double Implements IDefaultResult.Nue
         Get
             Return m_nue
         End Get
@@ -211,7 +211,7 @@ Public Class DIN1045_1Calculation
         End Get
     End Property
 
-    Public ReadOnly Property VRdsydyn As Double
+    Public ReadOnly Property VRdsydyn As Double Implements IHDBDIN10451Result(Of PerimeterType, QdynBasis).VRdsydyn
         Get
             ' Capacity with the fatigue stress range 70/γs in place of fyd. Example: 1000000 with
             ' fyd = 434.8 gives about 140000.
@@ -223,7 +223,7 @@ Public Class DIN1045_1Calculation
 
     Dim m_minRohDIN4149 As Double
 
-    Public ReadOnly Property minRohDIN4149 As Double
+    Public ReadOnly Property minRohDIN4149 As Double Implements IHDBDIN10451Result(Of PerimeterType, QdynBasis).minRohDIN4149
         Get
             Return m_minRohDIN4149
         End Get
@@ -234,7 +234,7 @@ Public Class DIN1045_1Calculation
     Public m_DIN4149 As Boolean = False
     Public m_ConstructiveDIN4149 As Boolean
 
-    Public ReadOnly Property vorhRohDIN4149 As Double
+    Public ReadOnly Property vorhRohDIN4149 As Double Implements IHDBDIN10451Result(Of PerimeterType, QdynBasis).vorhRohDIN4149
         Get
             'eigentlich Achsabstand H
             Dim H As Double
@@ -271,7 +271,7 @@ Public Class DIN1045_1Calculation
         End Get
     End Property
 
-    Public Property IsConstructiveDIN4149 As Boolean
+    Public Property IsConstructiveDIN4149 As Boolean Implements IHDBDIN10451Result(Of PerimeterType, QdynBasis).IsConstructiveDIN4149
         Get
             Return m_ConstructiveDIN4149
         End Get
@@ -337,7 +337,7 @@ Public Class DIN1045_1Calculation
         End Set
     End Property
 
-    Private Property UaHDB As Double Implements IHDBDIN10451Result(Of PerimeterType, QdynBasis).UaHDB
+    Private Property UaHDB As Double Implements IHDBDIN10451Result(Of PerimeterType, QdynBasis).UaSOLRITO
         Get
             Return ua_HDB
         End Get
@@ -398,7 +398,7 @@ Public Class DIN1045_1Calculation
         End Get
     End Property
 
-    ReadOnly Property IsDynConstructiveHDB As Boolean Implements IHDBDIN10451Result(Of PerimeterType, QdynBasis).IsDynConstructive
+    ReadOnly Property IsDynConstructiveHDB As Boolean Implements IHDBDIN10451Result(Of PerimeterType, QdynBasis).IsDynConstructiveSOLRITO
         Get
             Return m_WithHDB And m_vEdcrit_m <= m_vRd_ct_m And m_VEddynMax > 0.001 And m_VEddynMax_Vrdct <= m_LimitDynSigmaMin_fcdflat
 
@@ -413,7 +413,7 @@ Public Class DIN1045_1Calculation
 
 #End Region
 
-    Public ReadOnly Property Count As Integer Implements IMultiPerimeterResultDIN10451.Count
+    Public ReadOnly Property Count As Integer Implements IMultiPerimeterResultListBase(Of IMultiPerimeterResultDIN10451).Count
         Get
             Return m_nU
         End Get
@@ -423,7 +423,7 @@ Public Class DIN1045_1Calculation
     ''' Every item is this same instance with m_perimeterIndex moved. The values of one perimeter
     ''' must therefore be read before the next index is selected. Index m_nU itself is accepted.
     ''' </summary>
-    Public ReadOnly Property IItem(index As Integer) As IMultiPerimeterResultDIN10451 Implements IMultiPerimeterResultDIN10451.Item
+    Public ReadOnly Property IItem(index As Integer) As IMultiPerimeterResultDIN10451 Implements IMultiPerimeterResultListBase(Of IMultiPerimeterResultDIN10451).Item
         Get
             If index < 0 Then
                 Throw New ArgumentOutOfRangeException
@@ -618,24 +618,24 @@ Public Class DIN1045_1Calculation
             Return m_roh
         End Get
     End Property
-    Public ReadOnly Property dui As Double
+    Public ReadOnly Property dui As Double Implements IOpeningResult.dui
         Get
             Return m_dui
         End Get
     End Property
-    Public ReadOnly Property dua As Double
+    Public ReadOnly Property dua As Double Implements IOpeningResult.dua
 
         Get
             Return m_dua
         End Get
     End Property
-    Public ReadOnly Property BoundProofIsSuccess As Boolean
+    Public ReadOnly Property BoundProofIsSuccess As Boolean Implements IBondProofResults.BoundProofIsSuccess
         Get
             Return m_BoundProofIsSuccess
         End Get
     End Property
 
-    Public ReadOnly Property BoundProofList As IList(Of IBondProofValues)
+    Public ReadOnly Property BoundProofList As IList(Of IBondProofValues) Implements IBondProofResults.BoundProofList
         Get
             Return m_BondProofValuesList
         End Get
@@ -654,6 +654,24 @@ Public Class DIN1045_1Calculation
 
 
     Private m_VRdsysGT As clsHDB_VRdsyGT = New clsHDB_VRdsyGT()
+
+    ' Per-row values of the shear reinforcement rows, index 1 .. m_nU.
+    Private m_nU As Integer
+    Private m_u() As Double
+    Private m_ua() As Double
+    Private m_du() As Double
+    Private m_lw() As Double
+    Private m_Asw() As Double
+    Private m_IsMinAsw() As Boolean
+    Private m_vEdi() As Double
+    Private m_vEdia() As Double
+    Private m_BETA_red_DIN() As Double
+    Private m_ucritGT As Double
+    Private m_AcritGT As Double
+    Private m_LiveLoad As Double
+    Private m_fctk_005 As Double
+    Private m_VEd_BetaFak_BondProof As Double
+    Private m_BoundProofIsSuccess As Boolean
 
     Public m_BondProofValuesList As List(Of IBondProofValues) = New List(Of IBondProofValues)()
 

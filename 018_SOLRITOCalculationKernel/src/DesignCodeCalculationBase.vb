@@ -11,15 +11,15 @@ Imports SOLRITO.Project
 ''' </summary>
 <Serializable>
 Public MustInherit Class DesignCodeCalculationBase
-    Implements SOLRITO.Contracts.IDesignCodeValuesCalculation, IModelForCalculationOfPerimeter
+    Implements SOLRITO.Contracts.IDesignCodeValuesCalculation, IModelForCalculationOfPerimeter, IDesignCodeCalculation, SOLRITO.Contracts.IRefresh
 
     Public Event Requesting(ByVal sender As Object, ByVal e As SOLRITO.Contracts.RequestEventArgs) Implements SOLRITO.Contracts.IRequesting.Requesting
 
-    Public Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements SOLRITO.Contracts.IRefresh.PropertyChanged
+    Public Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
     Protected m_IsRepeated As Boolean
     Protected m_IsDataWritingBack As Boolean = False
-    Protected m_WithSOLRITO As Boolean
+    Protected m_WithHDB As Boolean
     Protected m_Fall As Integer
     Protected m_Beton As String
     Protected m_fck As Double
@@ -54,10 +54,10 @@ Public MustInherit Class DesignCodeCalculationBase
     Private m_erf_rohZUL As Double
     Protected m_ucrit As Double
     Protected m_vorh_ua As Double
-    Protected m_ua_SOLRITO As Double
+    Protected m_ua_HDB As Double
     Protected m_erf_ua_Dyn As Double
     Protected m_erf_ua_Sta As Double
-    Protected m_erf_ua_SOLRITO As Double
+    Protected m_erf_ua_HDB As Double
     Protected m_swfak As Double
     Protected m_ls As Double
     Protected m_lsDyn As Double
@@ -89,7 +89,7 @@ Public MustInherit Class DesignCodeCalculationBase
     Private m_WithBondVerficationInUcrit As Boolean
     Protected m_diameterX As Double
     Protected m_diameterY As Double
-    Private m_PreFactorVRdmax As Double
+    Protected m_PreFactorVRdmax As Double
     Protected m_ConstructiveDIN4149 As Boolean
     Protected m_VEd As Double
     Protected m_VEd_BetaFak As Double
@@ -109,8 +109,8 @@ Public MustInherit Class DesignCodeCalculationBase
     ''' This array holds five elements, with indices 0 to 4.
     ''' </summary>
     Private m_DINOptions(4) As Integer
-    Private m_LimitDynSigmaMin_fcdflat As Double
-    Private m_VEddynMax_Vrdct As Double
+    Protected m_LimitDynSigmaMin_fcdflat As Double
+    Protected m_VEddynMax_Vrdct As Double
     Protected m_max_nStud As Byte
     Protected m_nds10 As Integer
     Protected m_nds12 As Integer
@@ -131,7 +131,7 @@ Public MustInherit Class DesignCodeCalculationBase
     Protected m_select24 As Boolean
     Protected m_select25 As Boolean
     Protected m_nSecoundary As Integer
-    Protected m_SOLRITOArt As EnumDictionary.eSOLRITOArt
+    Protected m_HDBArt As EnumDictionary.eHDBArt
     Protected m_HDBcompleteAs2er3er As Boolean
     Protected m_ThreeStudC_accept As Boolean
     Protected m_Small_Interval As Boolean
@@ -142,8 +142,8 @@ Public MustInherit Class DesignCodeCalculationBase
     Protected m_VRd_ct As Double
     Protected m_vRd_max_m As Double
     Protected m_VRd_ct_a() As Double
-    Protected m_VRd_ct_a_SOLRITO As Double
-    Protected m_VRd_max_SOLRITO As Double
+    Protected m_VRd_ct_a_HDB As Double
+    Protected m_VRd_max_HDB As Double
     Protected m_VRd_sy As Double
     Protected m_SlabTyp As EnumDictionary.eSlabTyp
     Protected m_kappaS As Double
@@ -375,9 +375,9 @@ Public MustInherit Class DesignCodeCalculationBase
 
     End Property
 
-    Protected ReadOnly Property PLUS() As clsSOLRITO_PLUS
+    Protected ReadOnly Property PLUS() As clsHDB_PLUS
         Get
-            If _Plus Is Nothing Then _Plus = CalculationKernelService.GetService(Of clsSOLRITO_PLUS)(GetType(clsSOLRITO_PLUS))
+            If _Plus Is Nothing Then _Plus = CalculationKernelService.GetService(Of clsHDB_PLUS)(GetType(clsHDB_PLUS))
             Return _Plus
         End Get
     End Property
@@ -400,19 +400,19 @@ Public MustInherit Class DesignCodeCalculationBase
 
     End Property
 
-    Protected ReadOnly Property Öffnungen() As clsSOLRITO_DATA_Öffnungen
+    Protected ReadOnly Property Öffnungen() As clsHDB_DATA_Öffnungen
 
         Get
-            If _Öffnungen Is Nothing Then _Öffnungen = CalculationKernelService.GetService(Of clsSOLRITO_DATA_Öffnungen)(GetType(clsSOLRITO_DATA_Öffnungen))
+            If _Öffnungen Is Nothing Then _Öffnungen = CalculationKernelService.GetService(Of clsHDB_DATA_Öffnungen)(GetType(clsHDB_DATA_Öffnungen))
             Return _Öffnungen
         End Get
 
     End Property
 
-    Protected ReadOnly Property AV() As clsSOLRITO_Availability
+    Protected ReadOnly Property AV() As clsHDB_Availability
 
         Get
-            If _AV Is Nothing Then _AV = CalculationKernelService.GetService(Of clsSOLRITO_Availability)(GetType(clsSOLRITO_Availability))
+            If _AV Is Nothing Then _AV = CalculationKernelService.GetService(Of clsHDB_Availability)(GetType(clsHDB_Availability))
             Return _AV
         End Get
 
@@ -459,10 +459,10 @@ Public MustInherit Class DesignCodeCalculationBase
 
     End Property
 
-    ReadOnly Property VRd_ct_a_SOLRITO() As Double
+    ReadOnly Property VRd_ct_a_HDB() As Double
 
         Get
-            Return m_VRd_ct_a_SOLRITO
+            Return m_VRd_ct_a_HDB
         End Get
 
     End Property
@@ -515,7 +515,7 @@ Public MustInherit Class DesignCodeCalculationBase
 
     End Property
 
-    ReadOnly Property erf_ls_SOLRITO() As Double
+    ReadOnly Property erf_ls_HDB() As Double
 
         Get
             ' The property name differs from its field, because it returns m_erf_ls.
@@ -531,19 +531,19 @@ Public MustInherit Class DesignCodeCalculationBase
 
     End Property
 
-    ReadOnly Property ua_SOLRITO() As Double
+    ReadOnly Property ua_HDB() As Double
 
         Get
-            ' This returns m_erf_ua_SOLRITO, not m_ua_SOLRITO.
-            Return m_erf_ua_SOLRITO
+            ' This returns m_erf_ua_HDB, not m_ua_HDB.
+            Return m_erf_ua_HDB
         End Get
 
     End Property
 
-    ReadOnly Property VRd_max_SOLRITO() As Double
+    ReadOnly Property VRd_max_HDB() As Double
 
         Get
-            Return m_VRd_max_SOLRITO
+            Return m_VRd_max_HDB
         End Get
 
     End Property
@@ -629,15 +629,15 @@ Public MustInherit Class DesignCodeCalculationBase
         End Set
     End Property
 
-    Public Overridable Property SOLRITOArt() As EnumDictionary.eSOLRITOArt
+    Public Overridable Property HDBArt() As EnumDictionary.eHDBArt
 
         Get
-            Return m_SOLRITOArt
+            Return m_HDBArt
         End Get
 
-        Set(ByVal value As EnumDictionary.eSOLRITOArt)
+        Set(ByVal value As EnumDictionary.eHDBArt)
 
-            m_SOLRITOArt = value
+            m_HDBArt = value
 
         End Set
 
@@ -821,12 +821,12 @@ Public MustInherit Class DesignCodeCalculationBase
         End Set
     End Property
 
-    Public Property WithSOLRITO() As Boolean
+    Public Property WithHDB() As Boolean
         Get
-            Return m_WithSOLRITO
+            Return m_WithHDB
         End Get
         Set(ByVal Value As Boolean)
-            m_WithSOLRITO = Value
+            m_WithHDB = Value
         End Set
     End Property
 
@@ -1077,10 +1077,10 @@ Public MustInherit Class DesignCodeCalculationBase
 
     Public Function IsLANLADEX3132() As Boolean
         ' This is true only for the LANLADEX_31 and LANLADEX_32 variants.
-        IsLANLADEX3132 = (SOLRITOArt = EnumDictionary.eSOLRITOArt.LANLADEX_31) Or (SOLRITOArt = EnumDictionary.eSOLRITOArt.LANLADEX_32)
+        IsLANLADEX3132 = (HDBArt = EnumDictionary.eHDBArt.LANLADEX_31) Or (HDBArt = EnumDictionary.eHDBArt.LANLADEX_32)
     End Function
 
-    Public Overridable Sub SetStudAvailable()
+    Public Overridable Sub SetStudAvailable() Implements ISetStudAvailable.SetStudAvailable
         ' A diameter stays selected only if it was already selected and AV reports true for
         ' it. This method can clear a selection but never turns one on.
         m_select10 = AV(10) And m_select10
@@ -1098,17 +1098,17 @@ Public MustInherit Class DesignCodeCalculationBase
     Protected MustOverride Sub Calculation()
     Public MustOverride Sub BladeColumnRequest()
 
-    MustOverride Sub Start()
+    MustOverride Sub Start() Implements IDesignCodeCalculation.Start
 
     ''' <summary>
     ''' MainRefresh calls this for its effect on the blade-column flags and ignores the result.
     ''' </summary>
-    Public MustOverride Function IsBladeColumn() As Boolean Implements IModelForDesignCodeCalculation.IsBladeColumn
+    Public MustOverride Function IsBladeColumn() As Boolean Implements IBladeColumn.IsBladeColumn
 
     Public Overridable Sub Refresh()
     End Sub
 
-    Public Sub MainRefresh() Implements SOLRITO.Contracts.IRefresh.Refresh
+    Public Sub MainRefresh() Implements SOLRITO.Contracts.IRefresh.Refresh, IDesignCodeCalculation.Refresh
         ' The old flags are captured before IsBladeColumn and Refresh can change them.
         Dim Oldb1LimitLinksIsVisible As Boolean = m_aIsBladeColumn
         Dim Oldb1LimitRechtsIsVisible As Boolean = m_bIsBladeColumn
@@ -1141,20 +1141,20 @@ Public MustInherit Class DesignCodeCalculationBase
         End Get
     End Property
 
-    Public ReadOnly Property StudrailTypeBetween As String Implements IModelForDesignCodeCalculation.StudrailTypeBetween
+    Public ReadOnly Property StudrailTypeBetween As String Implements ICalculationResultsHDB.StudrailTypeBetween
         Get
             ' This value is always empty in this class.
             Return String.Empty
         End Get
     End Property
 
-    Public ReadOnly Property StudrailTypeInside As String Implements IModelForDesignCodeCalculation.StudrailTypeInside
+    Public ReadOnly Property StudrailTypeInside As String Implements ICalculationResultsHDB.StudrailTypeInside
         Get
             Return TypInnen
         End Get
     End Property
 
-    Public ReadOnly Property StudrailTypeOutside As String Implements IModelForDesignCodeCalculation.StudrailTypeOutside
+    Public ReadOnly Property StudrailTypeOutside As String Implements ICalculationResultsHDB.StudrailTypeOutside
         Get
             ' This returns the outside type, which Clear resets to an empty string.
             Return TypAussen
@@ -1163,9 +1163,9 @@ Public MustInherit Class DesignCodeCalculationBase
 
     Public ReadOnly Property StudrailType As String Implements IDesignCodeCalculation.StudrailType
         Get
-            ' The enum member name of SOLRITOArt is returned as text, so renaming an enum
+            ' The enum member name of HDBArt is returned as text, so renaming an enum
             ' member changes this string.
-            Return m_SOLRITOArt.ToString()
+            Return m_HDBArt.ToString()
         End Get
     End Property
 
@@ -1240,15 +1240,15 @@ Public MustInherit Class DesignCodeCalculationBase
     ''' Cached kernel objects are excluded from serialization and rebuilt on demand.
     ''' </summary>
     <NonSerialized>
-    Private _Öffnungen As clsSOLRITO_DATA_Öffnungen = Nothing
+    Private _Öffnungen As clsHDB_DATA_Öffnungen = Nothing
     <NonSerialized>
-    Private _AV As clsSOLRITO_Availability = Nothing
+    Private _AV As clsHDB_Availability = Nothing
     <NonSerialized>
     Private _Bemess As clsBemess = Nothing
     <NonSerialized>
     Private _InRS As clsSOLRITO_u = Nothing
     <NonSerialized>
-    Private _Plus As clsSOLRITO_PLUS
+    Private _Plus As clsHDB_PLUS
     <NonSerialized>
     Private _PlusRTF As IOutText
     <NonSerialized>
@@ -1330,27 +1330,27 @@ Public MustInherit Class DesignCodeCalculationBase
         AddServices()
     End Sub
 
-    Public ReadOnly Property IsABladeColumn() As Boolean Implements IModelForDesignCodeCalculation.IsABladeColumn
+    Public ReadOnly Property IsABladeColumn() As Boolean Implements IBladeColumn.IsABladeColumn
         Get
             ' This returns the same flag as aIsBladeColumn.
             Return m_aIsBladeColumn
         End Get
     End Property
 
-    Public ReadOnly Property IsBBladeColumn() As Boolean Implements IModelForDesignCodeCalculation.IsBBladeColumn
+    Public ReadOnly Property IsBBladeColumn() As Boolean Implements IBladeColumn.IsBBladeColumn
         Get
             ' This returns the same flag as bIsBladeColumn.
             Return m_bIsBladeColumn
         End Get
     End Property
 
-    Public ReadOnly Property a1 As Double Implements IModelForDesignCodeCalculation.a1
+    Public ReadOnly Property a1 As Double Implements IBladeColumn.a1
         Get
             Return m_a1
         End Get
     End Property
 
-    Public ReadOnly Property b1 As Double Implements IModelForDesignCodeCalculation.b1
+    Public ReadOnly Property b1 As Double Implements IBladeColumn.b1
         Get
             Return m_b1
         End Get

@@ -22,6 +22,20 @@ Public MustInherit Class DesignCodeMethodBase
 
     Protected MustOverride Function Get_erfls_Dyn() As Boolean
 
+    ' Dynamic (fatigue) load check, shared by the DIN 1045-1 and ETA calculations.
+    Protected m_Basis_dyn As SOLRITO.Contracts.EnumDictionary.QdynBasis
+    Protected m_Beta_dyn As Double
+    Protected m_Beta_dynFak As Double
+    Protected m_Beta_dynRed As Double
+    Protected m_VRd_ct_a_Dyn As Double
+
+    ' Load eccentricity from the moments, read by the SWE calculation through MyBase.
+    Protected _Mx As Double
+    Protected _My As Double
+    Protected _ex As Double
+    Protected _ey As Double
+    Protected _eta As Double
+
     Public Sub New(ByVal serviceContainer As IApplicationService, ByVal calculationKernelService As CalculationKernelServices)
         MyBase.New(serviceContainer, calculationKernelService)
     End Sub
@@ -1171,7 +1185,7 @@ Anord_bestimmt:
         End If
     End Sub
 
-    Public Overrides Function IsBladeColumn() As Boolean Implements ICalculationErrorResult.IsBladeColumn
+    Public Overrides Function IsBladeColumn() As Boolean
         Dim retVal As Boolean
 
         Select Case m_Fall
@@ -1841,7 +1855,7 @@ Anord_bestimmt:
     ''' The request ID depends on the type of ratio provider, with the first option as default. For
     ''' any other provider type the result is Nothing.
     ''' </summary>
-    Public Function GetReinforcementRationOptionsRequest(ByVal id As String, ByVal minRhoX As Double, ByVal minRhoY As Double, ByVal minRho As Double, ByVal maxRho As Double) As IOptionsRequest Implements ICalculationErrorResult.GetReinforcementRationOptionsRequest
+    Public Function GetReinforcementRationOptionsRequest(ByVal id As String, ByVal minRhoX As Double, ByVal minRhoY As Double, ByVal minRho As Double, ByVal maxRho As Double) As IOptionsRequest
         Dim owr As OptionsRequest = Nothing
         Dim owrOptions = GetReinforcementRatioRequestOptions(minRhoX, minRhoY, minRho, maxRho)
         If TypeOf m_RhoProvider Is SOLRITO.Project.rhoSimple Then
@@ -1863,7 +1877,7 @@ Anord_bestimmt:
 
     End Function
 
-    Public Function GetReinforcementRatioRequestOptions(ByVal minRhoX As Double, ByVal minRhoY As Double, ByVal minRho As Double, ByVal maxRho As Double) As List(Of IRequestOption) Implements ICalculationErrorResult.GetReinforcementRatioRequestOptions
+    Public Function GetReinforcementRatioRequestOptions(ByVal minRhoX As Double, ByVal minRhoY As Double, ByVal minRho As Double, ByVal maxRho As Double) As List(Of IRequestOption)
         Dim owrOptions As List(Of IRequestOption) = Nothing
 
         Dim owrXY As New RequestOption("RhoXYOption", True)

@@ -231,7 +231,7 @@ Public Class ETAACalculation : Inherits ETACalculation
                 If m_DIN4149 Then m_VRdMaxPreFactor = 1.4
 
                 ' NA, NDP AND NCC     => ETA-12/0006 Nr. 5.5.2.4-2
-                m_VRd_max_SOLRITO = m_VRdMaxPreFactor * m_VRdc_VRdMax_m * m_ucrit
+                m_VRd_max_HDB = m_VRdMaxPreFactor * m_VRdc_VRdMax_m * m_ucrit
 
             Case EnumDictionary.eSlabTyp.SingleFoundation '2.4.3
                 m_VRdMaxPreFactor = 1.5
@@ -252,10 +252,10 @@ Public Class ETAACalculation : Inherits ETACalculation
                 ' result by 1/0.75 ≈ 1.333.
                 If m_IsSigma0Auto = True Then
                     ' NA, NDP AND NCC, Zu 6.4.5 (9)
-                    m_VRd_max_SOLRITO = m_VRdMaxPreFactor * Math.Max(FactorBtaVrd * vRdc1_m2 / m_CRdc_ucrit * m_CRdc_VRdMax, vmin_m2) * m_ucrit * m_d / (1 - m_Acrit / (m_lx * m_ly))
+                    m_VRd_max_HDB = m_VRdMaxPreFactor * Math.Max(FactorBtaVrd * vRdc1_m2 / m_CRdc_ucrit * m_CRdc_VRdMax, vmin_m2) * m_ucrit * m_d / (1 - m_Acrit / (m_lx * m_ly))
                 Else
                     ' NA, NDP AND NCC     => ETA-12/0006 Nr. 5.5.2.4-2
-                    m_VRd_max_SOLRITO = m_VRdMaxPreFactor * Math.Max(FactorBtaVrd * vRdc1_m2 / m_CRdc_ucrit * m_CRdc_VRdMax, vmin_m2) * m_ucrit * m_d + m_Acrit * m_SIGMA_0 * m_BETAfak
+                    m_VRd_max_HDB = m_VRdMaxPreFactor * Math.Max(FactorBtaVrd * vRdc1_m2 / m_CRdc_ucrit * m_CRdc_VRdMax, vmin_m2) * m_ucrit * m_d + m_Acrit * m_SIGMA_0 * m_BETAfak
                 End If
             Case EnumDictionary.eSlabTyp.BottomPlate '2.4.3, analog Einzelfundament
                 m_VRdMaxPreFactor = 1.5
@@ -269,15 +269,15 @@ Public Class ETAACalculation : Inherits ETACalculation
 
                 ' NA, NDP AND NCC     => ETA-12/0006 Nr. 5.5.2.4-1
                 If m_IsSoilPressureIterative = False Then
-                    m_VRd_max_SOLRITO = m_VRdMaxPreFactor * Math.Max(FactorBtaVrd * vRdc1_m2 / m_CRdc_ucrit * m_CRdc_VRdMax, vmin_m2) * m_ucrit * m_d + m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * m_BETAfak
+                    m_VRd_max_HDB = m_VRdMaxPreFactor * Math.Max(FactorBtaVrd * vRdc1_m2 / m_CRdc_ucrit * m_CRdc_VRdMax, vmin_m2) * m_ucrit * m_d + m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * m_BETAfak
                 Else
-                    m_VRd_max_SOLRITO = m_VRdMaxPreFactor * Math.Max(FactorBtaVrd * vRdc1_m2 / m_CRdc_ucrit * m_CRdc_VRdMax, vmin_m2) * m_ucrit * m_d + m_Acrit * m_SIGMA_0 * m_BETAfak
+                    m_VRd_max_HDB = m_VRdMaxPreFactor * Math.Max(FactorBtaVrd * vRdc1_m2 / m_CRdc_ucrit * m_CRdc_VRdMax, vmin_m2) * m_ucrit * m_d + m_Acrit * m_SIGMA_0 * m_BETAfak
                 End If
 
         End Select
 
         ' The per-length value requires a nonzero m_ucrit.
-        m_vRd_max_m = m_VRd_max_SOLRITO / m_ucrit
+        m_vRd_max_m = m_VRd_max_HDB / m_ucrit
     End Sub
     ''' <summary>
     ''' Reads m_VRdMaxPreFactor, which only Calculation_VRd_max sets, so that method must run

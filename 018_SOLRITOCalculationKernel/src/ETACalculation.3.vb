@@ -2,7 +2,6 @@ Imports SOLRITO.Contracts
 Imports SOLRITO.Contracts.Calculation
 Imports SOLRITO.Contracts.Calculation.Perimeter
 
-<Serializable>
 Partial Public Class ETACalculation
     Inherits Ec2FraCalculation
     Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis), IInnerPerimeterResultETA(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultETA(Of SOLRITO.Contracts.EnumDictionary.PerimeterType),
@@ -19,7 +18,7 @@ Partial Public Class ETACalculation
             m_ConsiderCollapseReinforcementForVRds = value
         End Set
     End Property
-    Public Property UseBottomPlateWithBETA_red As Boolean
+    Public Property UseBottomPlateWithBETA_red As Boolean Implements IOuterPerimeterResultETA(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UseBottomPlateWithBETA_red
         Get
             Return m_UseBottomPlateWithBETA_red
         End Get
@@ -28,7 +27,7 @@ Partial Public Class ETACalculation
         End Set
     End Property
 
-    Public Overridable ReadOnly Property MinRho_NA9_3_1_1 As Double
+    Public Overridable ReadOnly Property MinRho_NA9_3_1_1 As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).MinRho_NA9_3_1_1
         Get
             ' fctm is rounded to one decimal before use. For fck = 30, 0.3 * 30^(2/3) = 2.8965
             ' becomes 2.9.
@@ -142,23 +141,23 @@ Partial Public Class ETACalculation
     End Property
 
     'Nachweis der Momentenbemessung
-    Public ReadOnly Property Min_Roh_x As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).Min_Roh_x
+    Public ReadOnly Property Min_Roh_x As Double
         Get
             Return m_min_roh_Mx
         End Get
     End Property
-    Public ReadOnly Property Min_Roh_y As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).Min_Roh_y
+    Public ReadOnly Property Min_Roh_y As Double
         Get
             Return m_min_roh_My
         End Get
     End Property
 
-    Public ReadOnly Property Min_Roh As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).Min_Roh
+    Public ReadOnly Property Min_Roh As Double
         Get
             Return m_min_roh_M
         End Get
     End Property
-    Public Property VEddynMin As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).VEddynMin
+    Public Property VEddynMin As Double
         Get
             Return m_VEddynMin
         End Get
@@ -166,7 +165,7 @@ Partial Public Class ETACalculation
             m_VEddynMin = value
         End Set
     End Property
-    Public Property VEddynMax As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).VEddynMax
+    Public Property VEddynMax As Double
         Get
             Return m_VEddynMax
         End Get
@@ -174,7 +173,7 @@ Partial Public Class ETACalculation
             m_VEddynMax = value
         End Set
     End Property
-    Public Property BetaDyn As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).BetaDyn
+    Public Property BetaDyn As Double
         Get
             Return m_Beta_dyn
         End Get
@@ -182,7 +181,7 @@ Partial Public Class ETACalculation
             m_Beta_dyn = value
         End Set
     End Property
-    Public Property BasisDyn As SOLRITO.Contracts.EnumDictionary.QdynBasis Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).BasisDyn
+    Public Property BasisDyn As SOLRITO.Contracts.EnumDictionary.QdynBasis
         Get
             Return m_Basis_dyn
         End Get
@@ -190,17 +189,17 @@ Partial Public Class ETACalculation
             m_Basis_dyn = value
         End Set
     End Property
-    Public ReadOnly Property erf_ls_dyn As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).erf_ls_dyn
+    Public ReadOnly Property erf_ls_dyn As Double
         Get
             Return m_lsDyn
         End Get
     End Property
-    Public ReadOnly Property erf_ua_dyn As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).erf_ua_dyn
+    Public ReadOnly Property erf_ua_dyn As Double
         Get
             Return m_erf_ua_Dyn
         End Get
     End Property
-    Public Property DIN4149 As Boolean Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).DIN4149
+    Public Property DIN4149 As Boolean
         Get
             Return m_DIN4149
         End Get
@@ -208,7 +207,7 @@ Partial Public Class ETACalculation
             m_DIN4149 = value
         End Set
     End Property
-    Public Property SteelShearHead As SOLRITO.Contracts.ISSHProperties_DURA Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).SteelShearHead
+    Public Property SteelShearHead As SOLRITO.Contracts.ISSHProperties_DURA
         Get
             Return m_SteelShearHead
         End Get
@@ -216,7 +215,7 @@ Partial Public Class ETACalculation
             m_SteelShearHead = value
         End Set
     End Property
-    Public Property cSSH As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).cSSH
+    Public Property cSSH As Double
         Get
             Return m_cSSH
         End Get
@@ -232,7 +231,7 @@ Partial Public Class ETACalculation
             m_WithSteelShearHead = value
         End Set
     End Property
-    Public Property IsSharedCriticalSectionAllowed As Boolean Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).IsSharedCriticalSectionAllowed
+    Public Property IsSharedCriticalSectionAllowed As Boolean
         Get
             Return m_IsSharedCriticalSectionAllowed
         End Get
@@ -241,7 +240,7 @@ Partial Public Class ETACalculation
         End Set
     End Property
 
-    Public Property ShowMessage As Boolean Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).ShowMessage
+    Public Property ShowMessage As Boolean
         Get
             Return m_ShowMessage
         End Get
@@ -249,7 +248,7 @@ Partial Public Class ETACalculation
             m_ShowMessage = value
         End Set
     End Property
-    Public Property IsFirstCalculationVariant As Boolean Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).IsFirstCalculationVariant
+    Public Property IsFirstCalculationVariant As Boolean
         Get
             Return m_IsFirstCalculationVariant
         End Get
@@ -257,13 +256,13 @@ Partial Public Class ETACalculation
             m_IsFirstCalculationVariant = value
         End Set
     End Property
-    Public ReadOnly Property Costs As Double Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).Costs
+    Public ReadOnly Property Costs As Double
         Get
             Return m_Cost
         End Get
     End Property
 
-    Public ReadOnly Property ErrorCodeText As String Implements IETAResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, SOLRITO.Contracts.EnumDictionary.QdynBasis).ErrorCodeText
+    Public ReadOnly Property ErrorCodeText As String
         Get
             Select Case m_ErrorCode
                 Case 0
@@ -353,7 +352,7 @@ Partial Public Class ETACalculation
         End If
 
         'SOLRITO-Zone _C, hier geht auch L1
-        If m_SOLRITOArt <> EnumDictionary.eSOLRITOArt.Zone_B And m_LimitZoneC1_0d = False Then
+        If m_HDBArt <> EnumDictionary.eHDBArt.Zone_B And m_LimitZoneC1_0d = False Then
             ' Outside zone B, the zone C factor is 1.125 unless LimitZoneC1_0d holds it to 1.0.
             m_zcf = 1.125
         Else
@@ -575,13 +574,13 @@ Partial Public Class ETACalculation
 
         If (((m_SlabTyp <> EnumDictionary.eSlabTyp.BottomPlate) And (m_SlabTyp <> EnumDictionary.eSlabTyp.SingleFoundation)) AndAlso (m_vEdcrit_m > m_vRd_ct_m_crit)) OrElse
         (((m_SlabTyp = EnumDictionary.eSlabTyp.BottomPlate) Or (m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation)) AndAlso (m_VEd_BetaFak > m_VRd_ct)) OrElse
-        (m_VEd_BetaFak + m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * m_BETAfak > m_VRd_max_SOLRITO) OrElse
+        (m_VEd_BetaFak + m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * m_BETAfak > m_VRd_max_HDB) OrElse
         (m_VEddynMax_Vrdct > 0.0001) OrElse
        ((m_DesignCode <> "ETAD") AndAlso (m_VEdInput * m_BETAfak > m_VRd_max_u0)) OrElse m_DIN4149 Then  'a new befor u0
             ' Only one case exists. Without SOLRITO, nothing is sized, no error is set and
             ' costing still follows.
             Select Case True
-                Case m_WithSOLRITO
+                Case m_WithHDB
                     If IsVEdGreaterVRdmax() Then
                         m_ErrorCode = 10
                         Calculation_RohVRdmax()
@@ -610,13 +609,13 @@ Partial Public Class ETACalculation
                     End If
 
 
-                    If m_WithSOLRITO Then
+                    If m_WithHDB Then
                         ' The case applies when only the dynamic load triggered reinforcement and
                         ' it stays under the limit. Code 170 exists only while the request is
                         ' raised and is cleared right after.
                         If (m_VEddynMax > 0.001) And (m_VEddynMax_Vrdct <= m_LimitDynSigmaMin_fcdflat) And Not ((((m_SlabTyp <> EnumDictionary.eSlabTyp.BottomPlate) And (m_SlabTyp <> EnumDictionary.eSlabTyp.SingleFoundation)) AndAlso (m_vEdcrit_m > m_vRd_ct_m_crit)) OrElse
                         (((m_SlabTyp = EnumDictionary.eSlabTyp.BottomPlate) Or (m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation)) AndAlso (m_VEd_BetaFak > m_VRd_ct)) OrElse
-                        (m_VEd_BetaFak + m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * m_BETAfak > m_VRd_max_SOLRITO) OrElse
+                        (m_VEd_BetaFak + m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * m_BETAfak > m_VRd_max_HDB) OrElse
                         (m_DesignCode <> "ETAD") AndAlso (m_VEdInput * m_BETAfak > m_VRd_max_u0)) Then 'a new befor u0
 
                             'Static bemessungsvariante
@@ -706,7 +705,7 @@ Partial Public Class ETACalculation
             ' the bond check.
             m_Is_As_necessary = False
             If m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab Then
-                m_WithSOLRITO = False
+                m_WithHDB = False
                 BondProofCalculation()
             End If
         End If
@@ -794,7 +793,7 @@ Partial Public Class ETACalculation
         m_AsC = asw_req
 
         Dim erf_ls As Double = m_erf_ls
-        Dim erf_ua As Double = m_erf_ua_SOLRITO
+        Dim erf_ua As Double = m_erf_ua_HDB
 
         m_ls = ls_req
         m_zcf = zcf
@@ -818,7 +817,7 @@ Partial Public Class ETACalculation
         Calculation_Minimum_Bar_Length()
 
         m_erf_ls = erf_ls
-        m_erf_ua_SOLRITO = erf_ua
+        m_erf_ua_HDB = erf_ua
 
 
         ' The result is OK only when no error code remains after arranging and bar lengths.

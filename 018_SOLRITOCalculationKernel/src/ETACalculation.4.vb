@@ -9,7 +9,6 @@ Imports SellaVia.Common
 Imports SellaVia.Common.Exceptions
 Imports SellaVia.Measurement
 
-<Serializable>
 Partial Public Class ETACalculation
     Inherits Ec2FraCalculation
     Implements IETAResult(Of PerimeterType, QdynBasis), IInnerPerimeterResultETA(Of PerimeterType), IOuterPerimeterResultETA(Of PerimeterType), IAnchorDistanceZoneC
@@ -34,7 +33,7 @@ Partial Public Class ETACalculation
             m_zdf = 0.5
         End If
 
-        If m_SlabTyp = eSlabTyp.BottomPlate OrElse m_SlabTyp = eSlabTyp.SingleFoundation Then 'BodenplatteBodenplatte()
+        If m_SlabTyp = EnumDictionary.eSlabTyp.BottomPlate OrElse m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation Then 'BodenplatteBodenplatte()
             ' Element count from ls, with zcf as the first spacing factor and zdf as the
             ' spacing factor. Example: ls = 600, dm_crit = 200, zcf = 0.5, zdf = 0.75 give (3
             ' - 0.5)/0.75 + 2 = 5.33, so 6. The reverse formula below then gives ((6 - 2)·0.75
@@ -42,7 +41,7 @@ Partial Public Class ETACalculation
             m_nStud = RoundUp((m_ls / m_dm_crit - m_zcf) / m_zdf + 2)
             ' Beyond maxls, plus a 0.01 tolerance, the length is capped. The "ua" perimeter is
             ' then flagged as not required and removed from the shared list.
-            If m_SlabTyp = eSlabTyp.SingleFoundation AndAlso m_ls > m_maxls + 0.01 Then
+            If m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation AndAlso m_ls > m_maxls + 0.01 Then
                 m_nStud = RoundUp(((m_maxls + m_DistanceFactor_ua * m_d - m_dm_crit * 0.99) / m_dm_crit - m_zcf) / m_zdf + 2)
                 m_IsUaRequired = False
                 Dim ua As SOLRITO.Contracts.IPerimeter = PerimeterService.PerimeterList.Where(Function(n) n.ID = "ua").FirstOrDefault
@@ -51,12 +50,12 @@ Partial Public Class ETACalculation
                 End If
             End If
         Else
-            Select Case m_SOLRITOArt
-                Case eSOLRITOArt.SOLRITO2er3er
+            Select Case m_HDBArt
+                Case EnumDictionary.eHDBArt.HDB2er3er
                     ' Example: ls = 500 and ld = 200 give 2.5 + 0.5 = 3 elements. The reverse
                     ' formula gives (0.5 + 3 - 1)·200 = 500.
                     m_nStud = RoundUp(m_ls / m_ld + 1 / 2)
-                Case eSOLRITOArt.HDBcomplete
+                Case EnumDictionary.eHDBArt.HDBcomplete
                     ' HDBcomplete without a steel shear head is handled like 2er3er only up to
                     ' 3 elements. The flag is cleared again if the count later exceeds 3.
                     If m_WithSteelShearHead = False AndAlso RoundUp(m_ls / m_ld + 1 / 2) <= 3 Then
@@ -65,7 +64,7 @@ Partial Public Class ETACalculation
                     Else
                         m_nStud = RoundUp((m_ls / m_dm_crit - m_zcf) / m_zdf + 2)
                     End If
-                Case eSOLRITOArt.SOLRITO_F, eSOLRITOArt.LANLADEX_31, eSOLRITOArt.LANLADEX_32
+                Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                     m_nStud = RoundUp((m_ls / m_dm_crit - m_zcf) / m_zdf + 2)
             End Select
         End If
@@ -90,8 +89,8 @@ Partial Public Class ETACalculation
         ' error and sets m_IsRepeated, but the method still returns False.
         If m_nStud > m_max_nStud Or m_ls > Maxls_n_x_dm * m_dm_crit Then
             m_ErrorCode = 1020
-            If m_SOLRITOArt = eSOLRITOArt.SOLRITO2er3er And m_ls <= Maxls_n_x_dm * m_dm_crit And m_ShowMessage = True And m_IsDataWritingBack = False Then
-                Dim request As New ParameterRequest(Of YesNoRequest)("LengthSOLRITO2er3erGreaterN_x_dm", YesNoRequest.Unknown, {
+            If m_HDBArt = EnumDictionary.eHDBArt.HDB2er3er And m_ls <= Maxls_n_x_dm * m_dm_crit And m_ShowMessage = True And m_IsDataWritingBack = False Then
+                Dim request As New ParameterRequest(Of YesNoRequest)("LengthHDB2er3erGreaterN_x_dm", YesNoRequest.Unknown, {
                                 New KeyValuePair(Of String, Double)("n_x_dm", Maxls_n_x_dm)})
                 OnRequesting(request)
                 If request.Answer = YesNoRequest.No Then
@@ -103,7 +102,7 @@ Partial Public Class ETACalculation
             Return False
         Else
 
-            If m_SlabTyp = eSlabTyp.BottomPlate OrElse m_SlabTyp = eSlabTyp.SingleFoundation Then
+            If m_SlabTyp = EnumDictionary.eSlabTyp.BottomPlate OrElse m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation Then
                 If m_Is3Stud = False Then
                     m_lsExisting = ((m_nStud - 2) * m_zdf + m_zcf) * m_dm_crit
                 Else
@@ -111,29 +110,29 @@ Partial Public Class ETACalculation
                 End If
             Else
                 If m_Is3Stud = False Then
-                    Select Case m_SOLRITOArt
-                        Case eSOLRITOArt.SOLRITO2er3er
+                    Select Case m_HDBArt
+                        Case EnumDictionary.eHDBArt.HDB2er3er
                             m_lsExisting = (1 / 2 + m_nStud - 1) * m_ld
-                        Case eSOLRITOArt.HDBcomplete
+                        Case EnumDictionary.eHDBArt.HDBcomplete
                             If m_HDBcompleteAs2er3er = True Then
                                 m_lsExisting = (1 / 2 + m_nStud - 1) * m_ld
                             Else
                                 m_lsExisting = ((m_nStud - 2) * m_zdf + m_zcf) * m_dm_crit
                             End If
-                        Case eSOLRITOArt.SOLRITO_F, eSOLRITOArt.LANLADEX_RISS_31
+                        Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31
                             m_lsExisting = ((m_nStud - 2) * m_zdf + m_zcf) * m_dm_crit
                     End Select
                 Else
-                    Select Case m_SOLRITOArt
-                        Case eSOLRITOArt.SOLRITO2er3er
+                    Select Case m_HDBArt
+                        Case EnumDictionary.eHDBArt.HDB2er3er
                             m_lsExisting = (1 / 2 + m_nStud - 2) * m_ld
-                        Case eSOLRITOArt.HDBcomplete
+                        Case EnumDictionary.eHDBArt.HDBcomplete
                             If m_HDBcompleteAs2er3er = True Then
                                 m_lsExisting = (1 / 2 + m_nStud - 2) * m_ld
                             Else
                                 m_lsExisting = ((m_nStud - 3) * m_zdf + m_zcf) * m_dm_crit
                             End If
-                        Case eSOLRITOArt.SOLRITO_F, eSOLRITOArt.LANLADEX_31, eSOLRITOArt.LANLADEX_32
+                        Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                             m_lsExisting = ((m_nStud - 3) * m_zdf + m_zcf) * m_dm_crit
                     End Select
                 End If
@@ -144,7 +143,7 @@ Partial Public Class ETACalculation
             Dim _anord As Integer = m_anord
             ' Returns False without setting an error code.
             If StudrailPosition Is Nothing Then Return False
-            If m_SlabTyp = eSlabTyp.PrefabricatedSlab Then
+            If m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab Then
                 ' Four diagonals are allowed only for prefabricated slabs whose bond proof
                 ' forbids intermediate rails.
                 If m_BondProof IsNot Nothing AndAlso m_BondProof.IntermediaRailsAllow = False Then
@@ -179,7 +178,7 @@ Partial Public Class ETACalculation
             If m_Small_Interval = True And Elementteilung = 2 Then
                 m_zdf = 0.5
                 m_nStud = Math.Max(RoundUp((m_ls / m_dm_crit - m_zcf) / m_zdf + 3), 3)
-                If m_SlabTyp = eSlabTyp.SingleFoundation AndAlso m_ls > m_maxls + 0.01 Then
+                If m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation AndAlso m_ls > m_maxls + 0.01 Then
                     m_nStud = Math.Max(RoundUp(((m_maxls + m_DistanceFactor_ua * m_d - m_dm_crit * 0.99) / m_dm_crit - m_zcf) / m_zdf + 3), 3)
                 End If
                 m_lsExisting = ((m_nStud - 3) * m_zdf + m_zcf) * m_dm_crit
@@ -188,11 +187,11 @@ Partial Public Class ETACalculation
                 If m_Is3Stud = False Then m_nStud -= 1
             End If
 
-            If m_SlabTyp = eSlabTyp.PrefabricatedSlab Then
-                Select Case m_SOLRITOArt
-                    Case eSOLRITOArt.SOLRITO2er3er
+            If m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab Then
+                Select Case m_HDBArt
+                    Case EnumDictionary.eHDBArt.HDB2er3er
                         Get_Typ_Name()
-                    Case eSOLRITOArt.HDBcomplete
+                    Case EnumDictionary.eHDBArt.HDBcomplete
                         If m_WithSteelShearHead = True Then
                             Get_Typ_Name_complete_SteelShearHead()
                         ElseIf m_HDBcompleteAs2er3er = True Then
@@ -200,7 +199,7 @@ Partial Public Class ETACalculation
                         Else
                             Get_Typ_Name_complete()
                         End If
-                    Case eSOLRITOArt.SOLRITO_F, eSOLRITOArt.LANLADEX_31, eSOLRITOArt.LANLADEX_32
+                    Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                         Get_Typ_Name_complete()
                 End Select
                 ' Type names are cleared here. They are built again further below once the
@@ -209,7 +208,7 @@ Partial Public Class ETACalculation
                 m_typinnen = String.Empty
                 m_typaussen = String.Empty
 
-                If m_dA <> 0 Or m_WithSOLRITO = False Then
+                If m_dA <> 0 Or m_WithHDB = False Then
                     BondProofCalculation()
                 End If
                 ' An error code set by the bond proof stops the arrangement.
@@ -275,10 +274,10 @@ Partial Public Class ETACalculation
                 m_SK = True
             End If
 
-            Select Case m_SOLRITOArt
-                Case eSOLRITOArt.SOLRITO2er3er
+            Select Case m_HDBArt
+                Case EnumDictionary.eHDBArt.HDB2er3er
                     Get_Typ_Name()
-                Case eSOLRITOArt.HDBcomplete
+                Case EnumDictionary.eHDBArt.HDBcomplete
                     If m_WithSteelShearHead = True Then
                         Get_Typ_Name_complete_SteelShearHead()
                     ElseIf m_HDBcompleteAs2er3er = True Then
@@ -286,7 +285,7 @@ Partial Public Class ETACalculation
                     Else
                         Get_Typ_Name_complete()
                     End If
-                Case eSOLRITOArt.SOLRITO_F, eSOLRITOArt.LANLADEX_31, eSOLRITOArt.LANLADEX_32
+                Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                     Get_Typ_Name_complete()
             End Select
 
@@ -312,14 +311,14 @@ Partial Public Class ETACalculation
     End Function
 
     Private Function RailLength() As Double
-        Select Case m_SOLRITOArt
-            Case eSOLRITOArt.SOLRITO2er3er
+        Select Case m_HDBArt
+            Case EnumDictionary.eHDBArt.HDB2er3er
                 ' 2er3er-style rails add m_lu, the others a fixed 75. A type not listed
                 ' returns 0.
                 Return m_lsExisting + m_lu
-            Case eSOLRITOArt.HDBcomplete
+            Case EnumDictionary.eHDBArt.HDBcomplete
                 If m_HDBcompleteAs2er3er = True Then Return m_lsExisting + m_lu Else Return m_lsExisting + 75
-            Case eSOLRITOArt.SOLRITO_F, eSOLRITOArt.LANLADEX_31, eSOLRITOArt.LANLADEX_32
+            Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                 Return m_lsExisting + 75
         End Select
     End Function
@@ -327,9 +326,9 @@ Partial Public Class ETACalculation
     Protected Overridable Function IsVEdGreaterVRdmax() As Boolean
         Dim VRdmax As Double
         Select Case m_SlabTyp
-            Case eSlabTyp.CastInSituSlab, eSlabTyp.PrefabricatedSlab
+            Case EnumDictionary.eSlabTyp.CastInSituSlab, EnumDictionary.eSlabTyp.PrefabricatedSlab
                 VRdmax = m_VRdMaxPreFactor * (m_vRd_ct_m_crit / m_CRdc_ucrit) * m_CRdc_VRdMax * m_ucrit
-            Case eSlabTyp.SingleFoundation
+            Case EnumDictionary.eSlabTyp.SingleFoundation
                 Dim eTAD_Factor = 1.0#
                 ' For single foundations the 1.2 factor applies only when shear slenderness
                 ' exceeds 2. Bottom plates under ETAD always use it.
@@ -341,7 +340,7 @@ Partial Public Class ETACalculation
                 Else
                     VRdmax = m_VRdMaxPreFactor * (Math.Max((eTAD_Factor * vRdc1_m2), vmin_m2)) * m_ucrit * m_d + m_Acrit * m_SIGMA_0 * m_BETAfak
                 End If
-            Case eSlabTyp.BottomPlate
+            Case EnumDictionary.eSlabTyp.BottomPlate
                 Dim eTAD_Factor = 1.0#
                 If m_DesignCode = "ETAD" Then eTAD_Factor = 1.2
                 If m_IsSoilPressureIterative = False Then
@@ -365,10 +364,20 @@ Partial Public Class ETACalculation
     ''' </summary>
     Private Sub Calculation_RohVRdmax()
         Dim _roh_crit = m_roh_crit
-        Dim min_vRd_ct = m_min_vRd_ct_Factor / m_GAMMA_C * (m_kappa ^ (3 / 2)) * m_fck_Sqrt * m_dm_crit
+        Dim min_vRd_ct = m_min_vRd_ct_Factor / m_GAMMA_C * (m_kappa ^ (3 / 2)) * Math.Sqrt(m_fck) * m_dm_crit
         m_erf_roh = -1.0#
         m_roh_crit = Math.Round(max_roh, 2)
-        Dim fm = Function(roh) (m_VRdmax_roh > min_vRd_ct)
+        ' One trial: the resistances on the critical perimeter and in the anchor zone at the
+        ' ratio roh, VEd again from the input, then the VRd,max test. True when VRd,max holds.
+        Dim fm = Function(roh As Double) As Boolean
+                     m_min_vRd_ct_m_crit = min_vRd_ct
+                     m_VEd = m_VEdInput
+                     m_vRd_ct_m_crit = Math.Max(m_CRdc_ucrit * m_kappa * (roh * m_fck) ^ (1 / 3) * m_dm_crit, m_min_vRd_ct_m_crit)
+                     m_vRd_ct_m_a = Math.Max(m_CRdc_a * m_kappa_a * (roh * m_fck) ^ (1 / 3) * m_d, m_min_vRd_ct_m_a)
+                     m_vRd_ct_m = m_vRd_ct_m_crit
+                     Get_VRdct()
+                     Return Not IsVEdGreaterVRdmax()
+                 End Function
 
         If fm(m_roh_crit) Then
             Dim lowerLimit As Double = 0.0#
@@ -418,7 +427,7 @@ Partial Public Class ETACalculation
         End Select
 
         Select Case m_SlabTyp
-            Case eSlabTyp.BottomPlate
+            Case EnumDictionary.eSlabTyp.BottomPlate
                 If m_IsSoilPressureIterative = False Then
                     If WithSteelShearHead = True Then
                         m_ls_Acrit = m_dm_crit
@@ -443,7 +452,7 @@ Partial Public Class ETACalculation
                     m_VRd_ct = m_VRdc_1_1
                     m_VEd -= m_Acrit * m_SIGMA_0
                 End If
-            Case eSlabTyp.SingleFoundation
+            Case EnumDictionary.eSlabTyp.SingleFoundation
                 Get_VRdc_acrit()
                 If m_VRdc_1_1 < m_min_vRd_ct_m_crit * m_ucrit Then
                     m_VRdc_1_1 = m_min_vRd_ct_m_crit * m_ucrit
@@ -481,7 +490,7 @@ Partial Public Class ETACalculation
             If Not (PerimeterCalculation Is Nothing) Then
                 PerimeterCalculation.SetUiPerimeter(m_PerimeterID, lp, affin)
                 Dim per As SOLRITO.Contracts.IPerimeter = PerimeterService.Item(m_PerimeterID)
-                m_dui = per.deltaU(mm)
+                m_dui = per.deltaU(Linear.mm)
             End If
             If m_dui < 0 Then
                 m_dui = 0
@@ -528,7 +537,7 @@ Partial Public Class ETACalculation
                 Case 10
                     PerimeterCalculation.SetUiPerimeter(per, lp, 10)
             End Select
-            m_du0 = PerimeterService.Item(per).Gross.length(mm) - PerimeterService.Item(per).Net.length(mm)
+            m_du0 = PerimeterService.Item(per).Gross.length(Linear.mm) - PerimeterService.Item(per).Net.length(Linear.mm)
         End If
     End Sub
 
@@ -567,13 +576,13 @@ Partial Public Class ETACalculation
                 m_u0 = 2 * (m_a1 + m_b1) - m_du0
             Case 5
                 Get_du0_holes()
-                m_u0 = PI * m_A - m_du0
+                m_u0 = Math.PI * m_A - m_du0
             Case 6
                 Get_du0_holes()
-                m_u0 = PI * m_A - m_du0
+                m_u0 = Math.PI * m_A - m_du0
             Case 7
                 Get_du0_holes()
-                m_u0 = PI * m_A - m_du0
+                m_u0 = Math.PI * m_A - m_du0
             Case 8
                 m_u0 = 4 * m_A
                 Get_du0_holes()
@@ -587,9 +596,9 @@ Partial Public Class ETACalculation
                 If m_A >= m_B Then
                     ' Rounded section: π times the smaller half-dimension, plus twice the
                     ' difference of the half-dimensions.
-                    m_u0 = m_b1 * PI + 2 * (m_a1 - m_b1) - m_du0
+                    m_u0 = m_b1 * Math.PI + 2 * (m_a1 - m_b1) - m_du0
                 Else
-                    m_u0 = m_a1 * PI + 2 * (m_b1 - m_a1) - m_du0
+                    m_u0 = m_a1 * Math.PI + 2 * (m_b1 - m_a1) - m_du0
                 End If
         End Select
 
@@ -617,7 +626,7 @@ Partial Public Class ETACalculation
 
         Get_VRd_ct_a()
         ' Überprüfen, ob VRdc <VEdBeta: ls einsetzen
-        If m_VEd * m_BETA_red <= m_VRd_ct_a_SOLRITO Then
+        If m_VEd * m_BETA_red <= m_VRd_ct_a_HDB Then
             SetGet_erflsValues()
             Reporting.WriteLine($"kappa_a = {m_Ka}")
             Reporting.WriteLine($"Beta_red = {m_BETA_red}")
@@ -629,7 +638,7 @@ Partial Public Class ETACalculation
         m_ls = Maxls_n_x_dm * m_d
         Get_ua_TMP()
         Get_VRd_ct_a()
-        If m_VEd * m_BETA_red > m_VRd_ct_a_SOLRITO Then
+        If m_VEd * m_BETA_red > m_VRd_ct_a_HDB Then
             b_ls_erf = False
             m_ErrorCode = 1020
             If m_ShowMessage = True AndAlso m_IsDataWritingBack = False Then
@@ -649,7 +658,7 @@ Partial Public Class ETACalculation
         Do While (Math.Abs(upperLimit - lowerLimit) > 0.001)
             Get_ua_TMP()
             Get_VRd_ct_a()
-            If m_VEd * m_BETA_red < m_VRd_ct_a_SOLRITO Then
+            If m_VEd * m_BETA_red < m_VRd_ct_a_HDB Then
                 upperLimit = m_ls
                 m_ls -= (m_ls - lowerLimit) / 2
             Else
@@ -662,7 +671,7 @@ Partial Public Class ETACalculation
         ' is settled.
         Get_ua()
         SetGet_erflsValues()
-        m_VRdc_a_req = m_VRd_ct_a_SOLRITO
+        m_VRdc_a_req = m_VRd_ct_a_HDB
         Reporting.WriteLine($"kappa_a = {m_Ka}")
         Reporting.WriteLine($"Beta_red = {m_BETA_red}")
         Reporting.WriteLine($"{NameOf(m_d)} = {m_d}")
@@ -675,7 +684,7 @@ Partial Public Class ETACalculation
         Dim _vedBuffer = m_VEd
         Dim retVal As Boolean
         Select Case m_SlabTyp
-            Case eSlabTyp.SingleFoundation
+            Case EnumDictionary.eSlabTyp.SingleFoundation
                 If m_IsSigma0Auto Then
                     Dim storedSigma = m_SIGMA_0
                     m_SIGMA_0 = m_VEdInput / (m_lx * m_ly)
@@ -693,7 +702,7 @@ Partial Public Class ETACalculation
                     Do
                         oldSigma = m_SIGMA_0
                         retVal = Calculation_erfls()
-                        m_SIGMA_0 = (m_VRd_ct_a_SOLRITO + GetAcrit_out(m_ls) * m_SIGMA_0 * m_BETA_red) / (m_lx * m_ly) / m_BETA_red
+                        m_SIGMA_0 = (m_VRd_ct_a_HDB + GetAcrit_out(m_ls) * m_SIGMA_0 * m_BETA_red) / (m_lx * m_ly) / m_BETA_red
                     Loop While Not (Math.Abs(m_SIGMA_0 - oldSigma) < 0.000001 Or retVal = False)
                     m_VEddynMax = backupVeddynMax
                     m_VEddynMin = backupVeddynMin

@@ -9,8 +9,7 @@ Imports ASFrame.Extensions
 Imports System.Math
 Imports System.Linq
 
-<Serializable>
-Public Class ETACalculation
+Partial Public Class ETACalculation
     Inherits Ec2FraCalculation
     Implements IETAResult(Of PerimeterType, QdynBasis)
     Implements IInnerPerimeterResultETA(Of PerimeterType)
@@ -550,7 +549,7 @@ Public Class ETACalculation
     Protected Overrides Sub SetDistanceLimits()
         'Greifen, die folgenden Bedingungen?
         If (PlusService IsNot Nothing AndAlso Me.PlusService.Enabled AndAlso Me.PlusService.AnchordistanceForPrefabricatedSlabAccordingToApproval) _
-        And m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab And (m_BondProof IsNot Nothing AndAlso m_BondProof.BoundProofType <> EnumDictionary.eBoundProofType.None) _
+        And m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab And (m_BondProof IsNot Nothing AndAlso m_BondProof.BoundProofType <> Project.EBondProofTypes.none) _
         And m_Fall <> 1 And m_Fall <> 5 And m_Fall <> 10 Then
 
 
@@ -630,7 +629,7 @@ Public Class ETACalculation
         Dim nStud = m_nStud
         ' Positions containing any filter entry are dropped. If that removes all of them, the
         ' full list is used.
-        Dim mStudrailPositions = StudrailPosition.ListOfStudrailPositions.Where(Function(n) Not StudrailPositionsFilter.Where(Function(filterEntry) n.Contains(filterEntry)).Any).ToList()
+        Dim mStudrailPositions = StudrailPosition.ListOfStudrailPositions.Where(Function(n) Not StudrailPositionsFilter.Where(Function(filterEntry) n.Name.Contains(filterEntry)).Any).ToList()
 
         'Alle Reihen durchsuchen und Bewehrung suchen (Wahlweise Prüfung auf ElemAbst besteht vor oder nach dem suchen ab der eingetragenen Anzahl Stützen)
         If mStudrailPositions.Count = 0 Then

@@ -10,8 +10,7 @@ Imports SellaVia.Measurement
 ''' Shear stud rail design under the European approval. It builds type names and spacings, sets
 ''' the critical and outer perimeters, and checks the soil pressure limit.
 ''' </summary>
-<Serializable()>
-Public Class ETACalculation
+Partial Public Class ETACalculation
     Inherits Ec2FraCalculation
     Implements IETAResult(Of PerimeterType, QdynBasis), IInnerPerimeterResultETA(Of PerimeterType), IOuterPerimeterResultETA(Of PerimeterType), IAnchorDistanceZoneC
 
@@ -149,11 +148,11 @@ Public Class ETACalculation
         Dim i As Integer
         m_lu = 75.0                                                   'Länge der U-Schlaufen
 
-        Select Case SOLRITOArt
-            Case eSOLRITOArt.SOLRITO_F
+        Select Case HDBArt
+            Case EnumDictionary.eHDBArt.HDB_F
                 m_typ = "SOLRITO-F-" & m_dA & "/"
                 m_typinnen = m_typ & m_ha & "-" & m_nStud & "/"
-            Case eSOLRITOArt.LANLADEX_31
+            Case EnumDictionary.eHDBArt.LANLADEX_31
                 m_typ = "31"
                 ' Height is slab thickness less both covers and 15. CInt rounds halves to
                 ' even.
@@ -169,7 +168,7 @@ Public Class ETACalculation
                         m_lu = 50
                 End Select
 
-            Case eSOLRITOArt.LANLADEX_RISS_31
+            Case EnumDictionary.eHDBArt.LANLADEX_RISS_31
                 m_ha = CInt(m_h - co - cu - 15)
                 m_typ = "D" & m_dA & "-"
                 ' Pads the stud count to two digits, for example 7 becomes "07".
@@ -180,7 +179,7 @@ Public Class ETACalculation
                     Case 24
                         m_lu = 60
                 End Select
-            Case eSOLRITOArt.LANLADEX_32
+            Case EnumDictionary.eHDBArt.LANLADEX_32
                 m_typ = "32"
                 m_ha = CInt(m_h - co - cu - 15)
                 m_typinnen = m_typ & m_dA & "-" & m_nStud & "-" & m_ha & "-"
@@ -204,9 +203,9 @@ Public Class ETACalculation
             ' The first spacing is twice a rounded half, so it is always even. Example: zcf =
             ' 0.75, dm_crit = 250 gives 2 * 94 = 188, plus (nStud - 2) * Round(zdf * 250).
             m_lel1 = 2 * Math.Round(0.5 * m_zcf * m_dm_crit) + ((m_nStud - 2) * Math.Round(m_zdf * m_dm_crit))
-            If SOLRITOArt = eSOLRITOArt.HDBcomplete Or IsLANLADEX3132() Or SOLRITOArt = eSOLRITOArt.LANLADEX_RISS_31 Then m_lel1 = m_lel1 + m_lu
+            If HDBArt = EnumDictionary.eHDBArt.HDBcomplete Or IsLANLADEX3132() Or HDBArt = EnumDictionary.eHDBArt.LANLADEX_RISS_31 Then m_lel1 = m_lel1 + m_lu
             Select Case m_SlabTyp
-                Case eSlabTyp.PrefabricatedSlab, eSlabTyp.CastInSituSlab
+                Case EnumDictionary.eSlabTyp.PrefabricatedSlab, EnumDictionary.eSlabTyp.CastInSituSlab
                     l_landarray(1) = Math.Round(0.3 * m_dm_crit)  'maximale überstand 30% m_d
                     l_landarray(2) = Math.Round(0.5 * m_dm_crit)
                 Case Else
@@ -223,11 +222,11 @@ Public Class ETACalculation
             Next i
             ' The same extra length goes onto the first spacing and onto m_lel1, so the
             ' spacings and the element length stay consistent.
-            If SOLRITOArt = eSOLRITOArt.LANLADEX_31 Or SOLRITOArt = eSOLRITOArt.LANLADEX_32 Then
+            If HDBArt = EnumDictionary.eHDBArt.LANLADEX_31 Or HDBArt = EnumDictionary.eHDBArt.LANLADEX_32 Then
                 l_landarray(1) = l_landarray(1) + 30
                 m_lel1 = m_lel1 + 30.0
             End If
-            If SOLRITOArt = eSOLRITOArt.LANLADEX_RISS_31 Then
+            If HDBArt = EnumDictionary.eHDBArt.LANLADEX_RISS_31 Then
                 l_landarray(1) = l_landarray(1) + 20
                 m_lel1 = m_lel1 + 20.0
             End If
@@ -251,7 +250,7 @@ Public Class ETACalculation
         ElseIf Elementteilung = 2 Then
             Dim l_px As Integer = 3
             m_lel1 = Math.Round(m_zcf * m_dm_crit) + ((m_nStud - l_px) * Math.Round(m_zdf * m_dm_crit))
-            If SOLRITOArt = eSOLRITOArt.HDBcomplete Or IsLANLADEX3132() Or SOLRITOArt = eSOLRITOArt.LANLADEX_RISS_31 Then m_lel1 = m_lel1 + m_lu
+            If HDBArt = EnumDictionary.eHDBArt.HDBcomplete Or IsLANLADEX3132() Or HDBArt = EnumDictionary.eHDBArt.LANLADEX_RISS_31 Then m_lel1 = m_lel1 + m_lu
 
             ' With l_px = 3 the first three spacings share zcf * dm_crit, and the rounding
             ' remainder goes to the third. Example: dm_crit = 200, zcf = 0.75 gives l1 = 60,
@@ -272,11 +271,11 @@ Public Class ETACalculation
                 l_landarray(i) = Math.Round(m_zdf * m_dm_crit)
             Next i
 
-            If SOLRITOArt = eSOLRITOArt.LANLADEX_31 Or SOLRITOArt = eSOLRITOArt.LANLADEX_32 Then
+            If HDBArt = EnumDictionary.eHDBArt.LANLADEX_31 Or HDBArt = EnumDictionary.eHDBArt.LANLADEX_32 Then
                 l_landarray(1) = l_landarray(1) + 30
                 m_lel1 = m_lel1 + 30.0
             End If
-            If SOLRITOArt = eSOLRITOArt.LANLADEX_RISS_31 Then
+            If HDBArt = EnumDictionary.eHDBArt.LANLADEX_RISS_31 Then
                 l_landarray(1) = l_landarray(1) + 20
                 m_lel1 = m_lel1 + 20.0
             End If
@@ -297,7 +296,7 @@ Public Class ETACalculation
             If m_nStud > 3 Then m_typinnen = m_typinnen & "/" & (m_nStud - 3) & "x" & m_l4
 
         End If
-        If SOLRITOArt = eSOLRITOArt.SOLRITO_F Then
+        If HDBArt = EnumDictionary.eHDBArt.HDB_F Then
             ' SOLRITO_F shows the bottom cover instead of the loop length. cu / 10 turns mm
             ' into cm, for example 35 becomes "3.5 cm".
             m_typinnen = m_typinnen & ") cu = " & Format(cu / 10, "0.0") & " cm"
@@ -308,7 +307,7 @@ Public Class ETACalculation
         m_typinnen = Replace(m_typinnen, "1x", "")
         ' For SOLRITO_F the loop length is added only after the name is built, so the name
         ' shows the length without loops while m_l includes them.
-        If SOLRITOArt = eSOLRITOArt.SOLRITO_F Then m_lel1 = m_lel1 + m_lu
+        If HDBArt = EnumDictionary.eHDBArt.HDB_F Then m_lel1 = m_lel1 + m_lu
         m_l = m_lel1
 
     End Sub
@@ -335,7 +334,7 @@ Public Class ETACalculation
 
             l_landarray(1) = Math.Round(m_dA * 1.5)
             Select Case m_SlabTyp
-                Case eSlabTyp.PrefabricatedSlab, eSlabTyp.CastInSituSlab
+                Case EnumDictionary.eSlabTyp.PrefabricatedSlab, EnumDictionary.eSlabTyp.CastInSituSlab
                     l_landarray(2) = Math.Round(0.3 * m_dm_crit) - l_landarray(1) 'ablauf nach Exel
                     l_landarray(3) = Math.Round(0.5 * m_dm_crit)
                 Case Else
@@ -418,7 +417,7 @@ Public Class ETACalculation
 
         m_typinnen = m_typinnen & "/" & m_lu & ")"
         m_typinnen = Replace(m_typinnen, "1x", "")
-        If SOLRITOArt = eSOLRITOArt.SOLRITO_F Then m_lel1 = m_lel1 + m_lu
+        If HDBArt = EnumDictionary.eHDBArt.HDB_F Then m_lel1 = m_lel1 + m_lu
         m_l = m_lel1
 
     End Sub
@@ -436,14 +435,14 @@ Public Class ETACalculation
         'Networked or Slab with Plate or Shear Head
         If PerimeterCalculation Is Nothing Then Exit Sub
         Select Case m_SlabTyp
-            Case eSlabTyp.CastInSituSlab, eSlabTyp.PrefabricatedSlab
+            Case EnumDictionary.eSlabTyp.CastInSituSlab, EnumDictionary.eSlabTyp.PrefabricatedSlab
                 If m_WithSteelShearHead Then
                     PerimeterCalculation.SetUiPerimeter("ucrit", m_ucrit_fac * (m_d - m_cSSH), False)
                 Else
                     PerimeterCalculation.SetUiPerimeter("ucrit", m_ucrit_fac * m_d, False)
                 End If
 
-            Case eSlabTyp.SingleFoundation
+            Case EnumDictionary.eSlabTyp.SingleFoundation
                 If m_ls_Acrit > 0 Then
 
                     PerimeterCalculation.SetUiPerimeter("ucrit", m_ls_Acrit, False)
@@ -454,7 +453,7 @@ Public Class ETACalculation
                         PerimeterCalculation.SetUiPerimeter("ucrit", 0.8 * m_d, False)
                     End If
                 End If
-            Case eSlabTyp.BottomPlate
+            Case EnumDictionary.eSlabTyp.BottomPlate
                 If m_ls_Acrit > 0 Then
                     PerimeterCalculation.SetUiPerimeter("ucrit", m_ls_Acrit, False)
                 Else
@@ -487,7 +486,7 @@ Public Class ETACalculation
         ' Reset before Refresh so a single foundation falls back to the factor-based critical
         ' distance.
         m_ls_Acrit = 0
-        If m_SlabTyp = eSlabTyp.SingleFoundation Then Me.Refresh()
+        If m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation Then Me.Refresh()
         MyBase.Clear()
     End Sub
 
@@ -520,7 +519,7 @@ Public Class ETACalculation
 
         '.......................
         Dim l_dui = m_dui
-        m_ua_SOLRITO = Get_u(m_ls + m_DistanceFactor_ua * m_d)
+        m_ua_HDB = Get_u(m_ls + m_DistanceFactor_ua * m_d)
 
         m_dua = m_dui
         m_dui = l_dui
@@ -538,7 +537,7 @@ Public Class ETACalculation
 
         '.......................
         Dim l_dui = m_dui
-        m_ua_SOLRITO = Get_u(m_ls + m_DistanceFactor_ua * m_d)
+        m_ua_HDB = Get_u(m_ls + m_DistanceFactor_ua * m_d)
         m_dua = m_dui
         m_dui = l_dui
 
@@ -550,18 +549,18 @@ Public Class ETACalculation
 
     ''' <summary>
     ''' Records the outer perimeter for the required ls, then evaluates it for the existing ls.
-    ''' m_ls, m_ua_SOLRITO and m_VEd are restored so the required state stays current. Example:
+    ''' m_ls, m_ua_HDB and m_VEd are restored so the required state stays current. Example:
     ''' ls = 300, factor 1.5, d = 200 gives an outer radius of 600.
     ''' </summary>
     Protected Overrides Function Get_vorhua() As Boolean
 
         Dim l_VEd = m_VEd
         Dim l_ls = m_ls
-        Dim l_ua_SOLRITO = m_ua_SOLRITO
+        Dim l_ua_SOLRITO = m_ua_HDB
 
         '.......................
         m_r_out_req = m_ls + (m_DistanceFactor_ua * m_d)
-        m_erf_ua_SOLRITO = m_ua_SOLRITO
+        m_erf_ua_HDB = m_ua_HDB
         m_erf_ls = m_ls
         m_BETA_red_erfls = m_BETA_red
 
@@ -569,7 +568,7 @@ Public Class ETACalculation
         Get_ua_TMP()
         Get_VRd_ct_a()
         m_r_out_prov = m_ls + (m_DistanceFactor_ua * m_d)
-        m_vorh_ua = m_ua_SOLRITO
+        m_vorh_ua = m_ua_HDB
 
         m_OuterPerimeterType = m_TempPerimeterType
         '.......................
@@ -580,7 +579,7 @@ Public Class ETACalculation
 
             ' For a single foundation the outer perimeter is drawn only if it still fits
             ' inside m_ax.
-            If m_SlabTyp <> eSlabTyp.SingleFoundation OrElse m_ax > m_lsExisting + (m_DistanceFactor_ua * m_d) Then
+            If m_SlabTyp <> EnumDictionary.eSlabTyp.SingleFoundation OrElse m_ax > m_lsExisting + (m_DistanceFactor_ua * m_d) Then
 
                 Dim l_PerimeterID As String = m_PerimeterID
                 m_PerimeterID = "ua"
@@ -594,7 +593,7 @@ Public Class ETACalculation
         End If
 
         m_ls = l_ls
-        m_ua_SOLRITO = l_ua_SOLRITO
+        m_ua_HDB = l_ua_SOLRITO
         m_allowRefreshPerimeterUa = True
 
     End Function
@@ -623,7 +622,7 @@ Public Class ETACalculation
     Protected Function IsSIGMALowerLimitOK() As Boolean
         'L 16
 
-        If m_SlabTyp.Equals(eSlabTyp.SingleFoundation) AndAlso Not m_IsSigma0Auto Then
+        If m_SlabTyp.Equals(EnumDictionary.eSlabTyp.SingleFoundation) AndAlso Not m_IsSigma0Auto Then
             Dim l_limit = m_VEdInput / (m_lx * m_ly) * 0.5
             If m_SIGMA_0 < l_limit Then
                 ' While data is written back no question is asked and the check passes.
@@ -655,3 +654,10 @@ Public Class ETACalculation
 
 
 End Class
+
+''' <summary>
+''' Error codes the ETA calculation sets by name; the number is what ErrorCode reports.
+''' </summary>
+Public Enum eErrorCode
+    Sigma0LessThenVEd_Div_AFund = 1410
+End Enum

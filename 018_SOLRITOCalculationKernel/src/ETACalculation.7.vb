@@ -8,8 +8,7 @@ Imports SellaVia.Measurement
 ''' <summary> 
 ''' ETA
 ''' </summary>
-<Serializable>
-Public Class ETACalculation
+Partial Public Class ETACalculation
     Inherits Ec2FraCalculation
     Implements Contracts.Calculation.IETAResult(Of Contracts.EnumDictionary.PerimeterType, Contracts.EnumDictionary.QdynBasis), Contracts.Calculation.Perimeter.IInnerPerimeterResultETA(Of Contracts.EnumDictionary.PerimeterType), Contracts.Calculation.Perimeter.IOuterPerimeterResultETA(Of Contracts.EnumDictionary.PerimeterType),
                                                 Contracts.IAnchorDistanceZoneC
@@ -27,7 +26,7 @@ Public Class ETACalculation
                     m_ErrorCode = 1411
                     Return False
                 Else
-                    Dim r1 As New ParameterRequest(Of Contracts.OkRequest)("Sigma0MoreThenVEd_Div_AFund140", , New KeyValuePair(Of String, Double)() {New KeyValuePair(Of String, Double)("VEd_Div_AFund140", m_SIGMA_0_UpperLimit)})
+                    Dim r1 As New ParameterRequest(Of Contracts.OkRequest)("Sigma0MoreThenVEd_Div_AFund140", Contracts.OkRequest.Ok, New KeyValuePair(Of String, Double)() {New KeyValuePair(Of String, Double)("VEd_Div_AFund140", m_SIGMA_0_UpperLimit)})
                     OnRequesting(r1)
                     m_ErrorCode = 1411
                     Return False
@@ -74,32 +73,32 @@ Public Class ETACalculation
             ' (overhang - (erf_ls + d)) * slab width, and the second holds the width of the
             ' section.
             If ueberstand_x > ueberstand_y Then
-                VRdc_AA_ueberstand_x = (ueberstand_x - (m_erf_ls + .d)) * .ly
+                VRdc_AA_ueberstand_x = (ueberstand_x - (m_erf_ls + m_d)) * .ly
                 VRdc_AA_ueberstand_y = .ly
             Else
-                VRdc_AA_ueberstand_x = (ueberstand_y - (m_erf_ls + .d)) * .lx
+                VRdc_AA_ueberstand_x = (ueberstand_y - (m_erf_ls + m_d)) * .lx
                 VRdc_AA_ueberstand_y = .lx
             End If
 
             ' Soil pressure BETAfak*vEd/(lx*ly) times the loaded area beyond erf_ls + d.
-            .VEd_AA = .BETAfak * .vEd / (.lx * .ly) * VRdc_AA_ueberstand_x
+            m_VEd_AA = .BETAfak * .vEd / (.lx * .ly) * VRdc_AA_ueberstand_x
 
             'ETA_2_4_2_5_B_TM_12.22.1 e4
-            Dim vRdc1_min As Double = (.min_vRd_ct_Factor / .GAMMA_C) * .kappa ^ 1.5 * Sqrt(.fck) 'ETA20 min VRd*,ct
+            Dim vRdc1_min As Double = (m_min_vRd_ct_Factor / m_GAMMA_C) * .kappa ^ 1.5 * Sqrt(m_fck) 'ETA20 min VRd*,ct
 
             'ETA_2_4_2_5_B_TM_12.22.1 e3c
-            Dim VEddynFactor As Double = 1 + Sqrt(200 / .d)
+            Dim VEddynFactor As Double = 1 + Sqrt(200 / m_d)
 
-            .VRdc_AA = Max(0.15 / .GAMMA_C * VEddynFactor * (.roh_crit * .fck) ^ (1 / 3) * VRdc_AA_ueberstand_y * .d,
-                                vRdc1_min * VRdc_AA_ueberstand_y * .d)
+            m_VRdc_AA = Max(0.15 / m_GAMMA_C * VEddynFactor * (.roh_crit * m_fck) ^ (1 / 3) * VRdc_AA_ueberstand_y * m_d,
+                                vRdc1_min * VRdc_AA_ueberstand_y * m_d)
 
             ' VRdc_AA is still computed and stored before this, so it is reported even when
             ' edge shear is dropped. Only VEd_AA is set to zero.
-            If ueberstand_x <= m_erf_ls + m_DistanceFactor_ua * .d And ueberstand_y <= m_erf_ls + m_DistanceFactor_ua * .d Then
-                .VEd_AA = 0
+            If ueberstand_x <= m_erf_ls + m_DistanceFactor_ua * m_d And ueberstand_y <= m_erf_ls + m_DistanceFactor_ua * m_d Then
+                m_VEd_AA = 0
                 Return True
             Else
-                .VEd_AA_DIV_VRdc_AA = m_VEd_AA / m_VRdc_AA
+                m_VEd_AA_DIV_VRdc_AA = m_VEd_AA / m_VRdc_AA
                 ' The 1.0001 bound lets a ratio of exactly 1 pass despite rounding.
                 Return m_VEd_AA_DIV_VRdc_AA < 1.0001
             End If
@@ -127,45 +126,45 @@ Public Class ETACalculation
         With Me
             Select Case m_Fall
                 Case 1
-                    .u0_VRd_max = 2 * (.a1 + .b1) - .du0
-                    .ASt_u0 = .a1 * .b1
+                    m_u0_VRd_max = 2 * (.a1 + .b1) - m_du0
+                    m_ASt_u0 = .a1 * .b1
                 Case 2
-                    .u0_VRd_max = .a1 + 2 * .b1 - .du0
-                    .ASt_u0 = .a1 * .b1
+                    m_u0_VRd_max = .a1 + 2 * .b1 - m_du0
+                    m_ASt_u0 = .a1 * .b1
                 Case 3
-                    .u0_VRd_max = .b1 + 2 * .a1 - .du0
-                    .ASt_u0 = .a1 * .b1
+                    m_u0_VRd_max = .b1 + 2 * .a1 - m_du0
+                    m_ASt_u0 = .a1 * .b1
                 Case 4
-                    .u0_VRd_max = .b1 + .a1 - .du0
-                    .ASt_u0 = .a1 * .b1
+                    m_u0_VRd_max = .b1 + .a1 - m_du0
+                    m_ASt_u0 = .a1 * .b1
                 Case 5
-                    .u0_VRd_max = System.Math.Min(PI * .A - .du0 - 0, 12 * m_dm_crit)
-                    .ASt_u0 = PI / 4 * .a1 ^ 2
+                    m_u0_VRd_max = System.Math.Min(PI * .A - m_du0 - 0, 12 * m_dm_crit)
+                    m_ASt_u0 = PI / 4 * .a1 ^ 2
                 Case 6
                     ' Side of a square with the same area as the circle. For example, A = 400
                     ' gives about 354.5.
                     Dim da1 As Double = Sqrt(PI / 4 * .A ^ 2)
-                    .u0_VRd_max = da1 + 2 * da1 - .du0
-                    .ASt_u0 = da1 ^ 2
+                    m_u0_VRd_max = da1 + 2 * da1 - m_du0
+                    m_ASt_u0 = da1 ^ 2
                 Case 7
                     Dim da1 As Double = Sqrt(PI / 4 * .A ^ 2)
-                    .u0_VRd_max = (da1 + da1) - .du0
-                    .ASt_u0 = da1 ^ 2
+                    m_u0_VRd_max = (da1 + da1) - m_du0
+                    m_ASt_u0 = da1 ^ 2
                 Case 8
-                    .u0_VRd_max = 2 * .A - .du0
-                    .ASt_u0 = ((.A) ^ 2 - (.A - .B) ^ 2)
+                    m_u0_VRd_max = 2 * .A - m_du0
+                    m_ASt_u0 = ((.A) ^ 2 - (.A - .B) ^ 2)
                 Case 9
-                    .u0_VRd_max = .a1 + 2 * .b1 - .du0
-                    .ASt_u0 = .a1 * .b1
+                    m_u0_VRd_max = .a1 + 2 * .b1 - m_du0
+                    m_ASt_u0 = .a1 * .b1
                 Case 10
                     If (.A >= .B) Then
                         ' Two half circles of diameter b1 plus two straight sides. For
                         ' example, a1 = 600 and b1 = 400 give 1256.6 + 400 = 1656.6.
-                        .u0_VRd_max = .b1 * PI + 2 * (.a1 - .b1) - .du0
-                        .ASt_u0 = PI * (.b1 / 2) ^ 2 + (.a1 - .b1) * .b1
+                        m_u0_VRd_max = .b1 * PI + 2 * (.a1 - .b1) - m_du0
+                        m_ASt_u0 = PI * (.b1 / 2) ^ 2 + (.a1 - .b1) * .b1
                     Else
-                        .u0_VRd_max = .a1 * PI + 2 * (.b1 - .a1) - .du0
-                        .ASt_u0 = PI * (.a1 / 2) ^ 2 + (.b1 - .a1) * .a1
+                        m_u0_VRd_max = .a1 * PI + 2 * (.b1 - .a1) - m_du0
+                        m_ASt_u0 = PI * (.a1 / 2) ^ 2 + (.b1 - .a1) * .a1
                     End If
             End Select
         End With
@@ -180,7 +179,7 @@ Public Class ETACalculation
 
     ''' <summary>
     ''' Prefactor 1.96 for slabs and 1.5 for foundations and bottom plates; DIN4149 lowers both
-    ''' to 1.4. Other slab types leave m_VRd_max_SOLRITO unchanged.
+    ''' to 1.4. Other slab types leave m_VRd_max_HDB unchanged.
     ''' </summary>
     Protected Overridable Sub Calculation_VRd_max()
 
@@ -191,7 +190,7 @@ Public Class ETACalculation
                     If .DIN4149 Then
                         m_VRdMaxPreFactor = 1.4
                     End If
-                    m_VRd_max_SOLRITO = m_VRdMaxPreFactor * m_VRdc_VRdMax_m * .ucrit
+                    m_VRd_max_HDB = m_VRdMaxPreFactor * m_VRdc_VRdMax_m * .ucrit
 
                 Case EnumDictionary.eSlabTyp.SingleFoundation
                     m_VRdMaxPreFactor = 1.5
@@ -206,9 +205,9 @@ Public Class ETACalculation
                         ' With automatic sigma0, the soil pressure under Acrit is taken as a
                         ' divisor instead of an added term. For example, Acrit/(lx*ly) = 0.25
                         ' raises the value by 1/0.75 = 1.333. This requires Acrit < lx*ly.
-                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d / (1 - .Acrit / (.lx * .ly))
+                        m_VRd_max_HDB = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * vRdc1_m2, vmin_m2) * .ucrit * m_d / (1 - .Acrit / (.lx * .ly))
                     Else
-                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d + .Acrit * m_SIGMA_0 * .BETAfak
+                        m_VRd_max_HDB = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * vRdc1_m2, vmin_m2) * .ucrit * m_d + .Acrit * m_SIGMA_0 * .BETAfak
                     End If
                 Case EnumDictionary.eSlabTyp.BottomPlate
                     m_VRdMaxPreFactor = 1.5
@@ -218,16 +217,16 @@ Public Class ETACalculation
                     Dim vmin_Factor As Double = 1
                     If DesignCode = "ETAD" Then vmin_Factor = 1.2
                     If Not (m_IsSoilPressureIterative) Then
-                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d + m_SIGMA_0_RedFactor * .Acrit * m_SIGMA_0 * .BETAfak
+                        m_VRd_max_HDB = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * vRdc1_m2, vmin_m2) * .ucrit * m_d + m_SIGMA_0_RedFactor * .Acrit * m_SIGMA_0 * .BETAfak
                     Else
-                        m_VRd_max_SOLRITO = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * m_vRdc1_m2, m_vmin_m2) * .ucrit * m_d + .Acrit * m_SIGMA_0 * .BETAfak
+                        m_VRd_max_HDB = m_VRdMaxPreFactor * System.Math.Max(vmin_Factor * vRdc1_m2, vmin_m2) * .ucrit * m_d + .Acrit * m_SIGMA_0 * .BETAfak
                     End If
             End Select
 
         End With
 
         ' Per unit length of the critical perimeter, so m_ucrit must be nonzero.
-        m_vRd_max_m = m_VRd_max_SOLRITO / m_ucrit
+        m_vRd_max_m = m_VRd_max_HDB / m_ucrit
     End Sub
 
     Private Sub Calculation_VRd_max_u0()
@@ -242,13 +241,13 @@ Public Class ETACalculation
 
         With Me
             ' For example, fck = 30 gives 0.6*(1 - 0.12) = 0.528.
-            Dim red_f_ck As Double = 0.6 * (1 - .fck / 250)
+            Dim red_f_ck As Double = 0.6 * (1 - m_fck / 250)
             If .SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation And
                 .IsSigma0Auto Then
 
-                m_VRd_max_u0 = 0.4 * red_f_ck * .fcd * m_u0_VRd_max * m_dm_crit / (1 - m_ASt_u0 / (.lx * .ly))
+                m_VRd_max_u0 = 0.4 * red_f_ck * m_fcd * m_u0_VRd_max * m_dm_crit / (1 - m_ASt_u0 / (.lx * .ly))
             Else
-                m_VRd_max_u0 = 0.4 * red_f_ck * .fcd * m_u0_VRd_max * m_dm_crit + m_ASt_u0 * .SIGMA_0 * .BETAfak
+                m_VRd_max_u0 = 0.4 * red_f_ck * m_fcd * m_u0_VRd_max * m_dm_crit + m_ASt_u0 * .SIGMA_0 * .BETAfak
             End If
         End With
 
@@ -257,7 +256,7 @@ Public Class ETACalculation
     Protected Overrides Sub Get_Is3Stud()
         With Me
             Dim ASt As Double
-            Select Case .Fall
+            Select Case m_Fall
                 Case 1, 2, 3, 4,
                      9
                     ' For example, A = B = 400 gives 452. Fall values not listed leave ASt at
@@ -273,22 +272,22 @@ Public Class ETACalculation
 
             End Select
 
-            If .d > 500 And
+            If m_d > 500 And
                 ASt < 500 And
-                .VEd_BetaFak > 0.85 * .VRd_max_SOLRITO Then
-                .Is3Stud = True
+                m_VEd_BetaFak > 0.85 * m_VRd_max_HDB Then
+                m_Is3Stud = True
             Else
-                .Is3Stud = False
+                m_Is3Stud = False
             End If
 
             ' Foundations and bottom plates never use three studs, whatever the test above
             ' gave.
-            If .SlabTyp = EnumDictionary.eSlabTyp.BottomPlate Or .SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation Then .Is3Stud = False
+            If .SlabTyp = EnumDictionary.eSlabTyp.BottomPlate Or .SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation Then m_Is3Stud = False
         End With
     End Sub
 
     ' Bestimmt die MaXimale und Minimale Länge eines Perimeters NICHT für u0
-    Public Overrides Function GetInnerPerimeterType() As Contracts.EnumDictionary.PerimeterType Implements Contracts.Calculation.Perimeter.IInnerPerimeterResultETA(Of Contracts.EnumDictionary.PerimeterType).GetInnerPerimeterType
+    Public Overrides Function GetInnerPerimeterType() As Contracts.EnumDictionary.PerimeterType
         ' Uses the distance ucrit_fac*d, or ls + DistanceFactor_ua*d for "ua". Each
         ' SetUiPerimeter call overwrites the perimeter in PerimeterService, so afterwards it
         ' holds the last variant set, not necessarily the chosen one.
@@ -492,7 +491,7 @@ Public Class ETACalculation
         ' must reach minRoh.
         Dim eps As Double = 0.0001
 
-        If Ec2FraCalculation.m_RohGreaterEqualMinRohIsError And (minRoh > m_roh + eps Or minRoh > m_roh_crit + eps) Then
+        If Ec2FraCalculation.RohGreaterEqualMinRohIsError And (minRoh > m_roh + eps Or minRoh > m_roh_crit + eps) Then
             If minRoh > max_roh Then
                 m_ErrorCode = 100
             End If
@@ -516,7 +515,7 @@ Public Class ETACalculation
             Else
                 ' Above max_roh only a yes/no notice is shown, and the check fails regardless
                 ' of the answer.
-                Dim r1 As New ParameterRequest(Of Contracts.YesNoRequest)("RohGreaterEqualMinRoh")
+                Dim r1 As New ParameterRequest(Of Contracts.YesNoRequest)("RohGreaterEqualMinRoh", Contracts.YesNoRequest.Unknown)
                 r1.Params.Add("min_roh_Mx", m_min_roh_Mx)
                 r1.Params.Add("min_roh_My", m_min_roh_My)
                 r1.Params.Add("min_roh_M", minRoh)
@@ -576,7 +575,7 @@ Public Class ETACalculation
         If (SlabTyp = EnumDictionary.eSlabTyp.BottomPlate Or SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation) And
             IsItPossibleToSwitchToHDBZ Then
 
-            Dim r1 As New ParameterRequest(Of Contracts.YesNoRequest)("VEdGreaterVRdmaxSwitchToHDBZ")
+            Dim r1 As New ParameterRequest(Of Contracts.YesNoRequest)("VEdGreaterVRdmaxSwitchToHDBZ", Contracts.YesNoRequest.Unknown)
             OnRequesting(r1)
 
             Select Case r1.Answer
@@ -595,7 +594,7 @@ Public Class ETACalculation
 
         End If
         If IsItPossibleToSwitchToSteelShearHead Then
-            Dim r1 As New ParameterRequest(Of Contracts.YesNoRequest)("VEdGreaterVRdmaxSwitchToSteelShearHead")
+            Dim r1 As New ParameterRequest(Of Contracts.YesNoRequest)("VEdGreaterVRdmaxSwitchToSteelShearHead", Contracts.YesNoRequest.Unknown)
             OnRequesting(r1)
             Select Case r1.Answer
                 Case Contracts.YesNoRequest.Yes
@@ -631,7 +630,7 @@ Public Class ETACalculation
         If m_Beta_dynRed * m_VEddynMax / m_VRd_ct_a_Dyn <= System.Math.Min(0.9, 0.5 + 0.45 * m_Beta_dynRed * m_VEddynMin / m_VRd_ct_a_Dyn) Then
             PlusRTF.OutText("ls,dyn = " & Format(m_lsDyn, "0.00") & " mm")
 
-            m_erf_ua_Dyn = m_ua_SOLRITO
+            m_erf_ua_Dyn = m_ua_HDB
         Else
             ' Next try the largest allowed length, Maxls_n_x_dm*d. If even that fails, error
             ' 1020 is set and no search runs.
@@ -640,12 +639,12 @@ Public Class ETACalculation
             Get_ua_TMP()
             Get_VRd_ct_a_Dyn()
             If m_Beta_dynRed * m_VEddynMax / m_VRd_ct_a_Dyn > System.Math.Min(0.9, 0.5 + 0.45 * m_Beta_dynRed * m_VEddynMin / m_VRd_ct_a_Dyn) Then
-                m_erf_ua_Dyn = m_ua_SOLRITO
+                m_erf_ua_Dyn = m_ua_HDB
                 m_lsDyn_OK = False
 
                 m_ErrorCode = 1020
                 If (m_ShowMessage And Not m_IsDataWritingBack) Then
-                    OnRequesting(New ParameterRequest(Of Contracts.OkRequest)("lsGreaterMaxls", ,
+                    OnRequesting(New ParameterRequest(Of Contracts.OkRequest)("lsGreaterMaxls", Contracts.OkRequest.Ok,
                                                       New KeyValuePair(Of String, Double)() {
                                                       New KeyValuePair(Of String, Double)("n_x_dm", Maxls_n_x_dm)}))
                 End If
@@ -676,7 +675,7 @@ Public Class ETACalculation
                 ' on.
                 Get_ua()
                 m_lsDyn = m_ls
-                m_erf_ua_Dyn = m_ua_SOLRITO
+                m_erf_ua_Dyn = m_ua_HDB
                 PlusRTF.OutText("ls,dyn = " & Format(m_lsDyn, "0.00") & " mm")
             End If
 
@@ -688,7 +687,7 @@ Public Class ETACalculation
 
     ''' <summary>
     ''' Must run after Get_ua_TMP or Get_ua, because VRd_ct_a_Dyn is built from the current
-    ''' m_ua_SOLRITO.
+    ''' m_ua_HDB.
     ''' </summary>
     Private Sub Get_VRd_ct_a_Dyn()
 
@@ -710,7 +709,7 @@ Public Class ETACalculation
                 m_Beta_dynRed = m_Beta_dynFak
         End Select
 
-        m_VRd_ct_a_Dyn = m_vRd_ct_m_a * m_ua_SOLRITO
+        m_VRd_ct_a_Dyn = m_vRd_ct_m_a * m_ua_HDB
 
     End Sub
 

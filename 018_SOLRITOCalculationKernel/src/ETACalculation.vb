@@ -10,7 +10,7 @@ Imports SellaVia.Measurement
 ''' stored with a serialized result and always take their current process-wide values.
 ''' </summary>
 <Serializable()>
-Public Class ETACalculation
+Partial Public Class ETACalculation
     Inherits SOLRITO.Calculation.Kernel.Ec2FraCalculation
     Implements Contracts.Calculation.IETAResult(Of PerimeterType, QdynBasis)
     Implements IInnerPerimeterResultETA(Of PerimeterType)
@@ -80,9 +80,9 @@ Public Class ETACalculation
             Select Case m_SlabTyp
                 ' Slabs add the soil or load share over Acrit without a reduction factor. A slab
                 ' type not listed in this Select falls through, and the property returns 0.
-                Case eSlabTyp.CastInSituSlab, eSlabTyp.PrefabricatedSlab
+                Case EnumDictionary.eSlabTyp.CastInSituSlab, EnumDictionary.eSlabTyp.PrefabricatedSlab
                     Return m_VRd_sy + Me.m_Acrit * m_SIGMA_0 * m_BETAfak
-                Case eSlabTyp.SingleFoundation
+                Case EnumDictionary.eSlabTyp.SingleFoundation
 
                     'Anpassungen für Einzelfundament:
                     If m_IsSigma0Auto Then
@@ -94,7 +94,7 @@ Public Class ETACalculation
                     Else
                         Return m_VRd_sy + Me.m_Acrit * m_SIGMA_0 * m_BETAfak
                     End If
-                Case eSlabTyp.BottomPlate
+                Case EnumDictionary.eSlabTyp.BottomPlate
                     ' Only bottom plates apply m_SIGMA_0_RedFactor to the σ0 share.
                     Return m_VRd_sy + Me.m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * m_BETAfak
             End Select
@@ -136,11 +136,11 @@ Public Class ETACalculation
             ' The automatic-σ0 foundation case is tested first, so the next branch sees single
             ' foundations only with manual σ0. The branches follow the same split as
             ' VRdSyAddDeltaVEd.
-            If m_SlabTyp = eSlabTyp.SingleFoundation And m_IsSigma0Auto Then
+            If m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation And m_IsSigma0Auto Then
                 'Änderung für Einzelfundament
                 Return String.Format("V</BOT/Rd,max,u0/> = {0:0.0} {1} </SYM/n/> {1} f</BOT/cd/> {1} u</BOT/0/> {1} d / (1 - A</BOT/St,u0/> / (l</BOT/x/> {1} l</BOT/y/>))", 0.4, ChrW(183))
 
-            ElseIf m_SlabTyp = eSlabTyp.BottomPlate Or m_SlabTyp = eSlabTyp.SingleFoundation Then
+            ElseIf m_SlabTyp = EnumDictionary.eSlabTyp.BottomPlate Or m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation Then
                 Return String.Format("V</BOT/Rd,max,u0/> = {0:0.0} {1} </SYM/n/> {1} f</BOT/cd/> {1} u</BOT/0/> {1} d + A</BOT/St,u0/> {1} </SYM/s/></BOT/0/>", 0.4, ChrW(183))
             Else
                 Return String.Format("V</BOT/Rd,max,u0/> = {0:0.0} {1} </SYM/n/> {1} f</BOT/cd/> {1} u</BOT/0/> {1} d", 0.4, ChrW(183))
@@ -185,7 +185,7 @@ Public Class ETACalculation
             ' Spacing depends on element layout: one element uses m_ld for HALFENSTEIN and 0.75·d
             ' otherwise; more than one element uses 0.5·d.
             If Elementteilung = 1 Then
-                If m_HDBArt = eHDBArt.HALFENSTEIN Then
+                If m_HDBArt = EnumDictionary.eHDBArt.HALFENSTEIN Then
                     Abstand = m_ld / 1 ' Eigentlich r_el
                 Else
                     Abstand = 0.75 * m_d / 1 ' Eigentlich r_el
@@ -259,7 +259,7 @@ Public Class ETACalculation
 
     Public ReadOnly Property vmin_m2() As Double Implements IInnerPerimeterResultETA(Of PerimeterType).vmin_m2
         Get
-            If Me.m_SlabTyp = eSlabTyp.BottomPlate Then
+            If Me.m_SlabTyp = EnumDictionary.eSlabTyp.BottomPlate Then
                 If m_IsSoilPressureIterative Then
                     ' With iterative soil pressure the value is used as it is; otherwise bottom
                     ' plates double it.
@@ -284,7 +284,7 @@ Public Class ETACalculation
             'gemäß 4.3.2.4(1) ist kein Gamma_C und kein 1/Gamma_C vorhanden! vRdc = CRdc*k*(100*ro_le*fck)^(1/3)
             dblResult = m_CRdc_ucrit * m_kappa * (m_roh_crit * m_fck) ^ (1 / 3)
 
-            If Me.m_SlabTyp = eSlabTyp.BottomPlate Or Me.m_SlabTyp = eSlabTyp.SingleFoundation Then
+            If Me.m_SlabTyp = EnumDictionary.eSlabTyp.BottomPlate Or Me.m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation Then
                 ' Foundations scale by 2d / a_crit. Example: d = 0.5 and ls_Acrit = 0.75 give a
                 ' factor of 1.333. ls_Acrit must be non-zero here.
                 dblResult *= 2 * m_dm_crit / m_ls_Acrit
@@ -308,13 +308,13 @@ Public Class ETACalculation
         Get
 
             Select Case m_SlabTyp
-                Case eSlabTyp.CastInSituSlab, eSlabTyp.PrefabricatedSlab
+                Case EnumDictionary.eSlabTyp.CastInSituSlab, EnumDictionary.eSlabTyp.PrefabricatedSlab
                     Return m_VRd_ct + Me.m_Acrit * m_SIGMA_0 * m_BETAfak
-                Case eSlabTyp.SingleFoundation
+                Case EnumDictionary.eSlabTyp.SingleFoundation
                     ' Single foundations start from m_VRdc_1_1 instead of m_VRd_ct and get no
                     ' reduction factor on the σ0 share.
                     Return m_VRdc_1_1 + Me.m_Acrit * m_SIGMA_0 * m_BETAfak
-                Case eSlabTyp.BottomPlate
+                Case EnumDictionary.eSlabTyp.BottomPlate
                     ' As on the shear-reinforcement side, only bottom plates apply
                     ' m_SIGMA_0_RedFactor.
                     Return m_VRd_ct + Me.m_SIGMA_0_RedFactor * Me.m_Acrit * m_SIGMA_0 * m_BETAfak
@@ -345,12 +345,6 @@ Public Class ETACalculation
     Private ReadOnly Property OuterPerimeterType_Acrit As PerimeterType Implements IOuterPerimeterResultETA(Of PerimeterType).PerimeterType_Acrit
         Get
             Return m_OuterPerimeterType_Acrit
-        End Get
-    End Property
-
-    Private ReadOnly Property UseBottomPlateWithBETA_red As Boolean Implements IOuterPerimeterResultETA(Of PerimeterType).UseBottomPlateWithBETA_red
-        Get
-            Return m_UseBottomPlateWithBETA_red
         End Get
     End Property
 
@@ -459,9 +453,9 @@ Public Class ETACalculation
         Get
 
             Select Case m_SlabTyp
-                Case eSlabTyp.CastInSituSlab, eSlabTyp.PrefabricatedSlab
+                Case EnumDictionary.eSlabTyp.CastInSituSlab, EnumDictionary.eSlabTyp.PrefabricatedSlab
                     Return m_VRd_ct_a_HDB
-                Case eSlabTyp.SingleFoundation
+                Case EnumDictionary.eSlabTyp.SingleFoundation
                     'Anpassungen für Einzelfundament:
                     If m_IsSigma0Auto Then
                         ' On the outer perimeter, the same automatic-σ0 scaling is used with
@@ -472,7 +466,7 @@ Public Class ETACalculation
                         ' by m_BETAfak.
                         Return m_VRd_ct_a_HDB + Me.m_Acrit_lsw * m_SIGMA_0
                     End If
-                Case eSlabTyp.BottomPlate
+                Case EnumDictionary.eSlabTyp.BottomPlate
                     If UseBottomPlateWithBETA_red Then
                         ' β_red applies only when the bottom-plate flag is set; otherwise the full
                         ' σ0 share is added.
@@ -585,14 +579,7 @@ Public Class ETACalculation
         End Get
     End Property
 
-    Private ReadOnly Property WithSteelShearHead As Boolean Implements IETAResult(Of PerimeterType, QdynBasis).WithSteelShearHead
-        Get
-            Return m_WithSteelShearHead
-        End Get
-    End Property
-
-
-    Private ReadOnly Property SteelShearHead As ISSHProperties Implements ISteelShearHeadResults.SteelShearHead
+    Private ReadOnly Property ISteelShearHeadResults_SteelShearHead As ISSHProperties Implements ISteelShearHeadResults.SteelShearHead
         Get
             Return Me.m_SteelShearHead
         End Get
@@ -651,7 +638,7 @@ Public Class ETACalculation
 
 
             ' Foundations report ls_Acrit; slabs report m_ucrit_fac times d.
-            If Me.m_SlabTyp = eSlabTyp.BottomPlate Or Me.m_SlabTyp = eSlabTyp.SingleFoundation Then
+            If Me.m_SlabTyp = EnumDictionary.eSlabTyp.BottomPlate Or Me.m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation Then
 
                 Return m_ls_Acrit
             Else
@@ -669,10 +656,9 @@ Public Class ETACalculation
 
 
     ''' <summary>
-    ''' Same value as VRd_s_HDS, read in N, but not part of the interface. Returns 0 when there is
-    ''' no steel shear head.
+    ''' Same value as VRd_s_HDS, read in N. Returns 0 when there is no steel shear head.
     ''' </summary>
-    Public ReadOnly Property VRd_HDS As Double
+    Public ReadOnly Property VRd_HDS As Double Implements IETAResult(Of PerimeterType, QdynBasis).VRd_HDS
         Get
             If Me.m_SteelShearHead IsNot Nothing Then
                 Return Me.m_SteelShearHead.Rd.Value(Pointload.N)
@@ -681,7 +667,7 @@ Public Class ETACalculation
             End If
         End Get
     End Property
-    Public ReadOnly Property VRd_s_HDS() As Double Implements IETAResult(Of PerimeterType, QdynBasis).VRd_s_HDS
+    Public ReadOnly Property VRd_s_HDS() As Double
         Get
             If Me.m_SteelShearHead IsNot Nothing Then
                 Return Me.m_SteelShearHead.Rd.Value(Pointload.N)
@@ -691,14 +677,14 @@ Public Class ETACalculation
         End Get
     End Property
 
-    Public ReadOnly Property VRdc_a_req() As Double Implements IETAResult(Of PerimeterType, QdynBasis).VRdc_a_req
+    Public ReadOnly Property VRdc_a_req() As Double
         Get
 
             Return m_VRdc_a_req
         End Get
     End Property
 
-    Public ReadOnly Property SteelShearHeadName() As String Implements IETAResult(Of PerimeterType, QdynBasis).SteelShearHeadName
+    Public ReadOnly Property SteelShearHeadName() As String
         Get
             If m_SteelShearHead IsNot Nothing Then
                 Return m_SteelShearHead.Name

@@ -9,6 +9,10 @@ Imports SellaVia.Math
 Public Class ETANORCalculation
     Inherits ETACalculation
 
+    Private m_IsMaximumAggregateSizeD_maxLittle16mm As Boolean
+    Private m_IsCourseAggregateAmountLittle50Procent As Boolean
+    Private m_IsSoftRockAsCoarseAggregate As Boolean
+
     ''' <summary>
     ''' Formel 471
     ''' </summary>

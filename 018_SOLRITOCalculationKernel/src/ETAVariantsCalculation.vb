@@ -109,7 +109,7 @@ Public Class ETAVariantsCalculation
     ''' Only the selected variant keeps subscriptions to this object, so only its events are
     ''' forwarded. The value must be an ETACalculation; Nothing fails at RefreshPerimeters.
     ''' </summary>
-    Public Property SelectedVariant As IDesignCodeCalculation
+    Public Property SelectedVariant As IDesignCodeCalculation Implements IDesignCodeVariantsCalculation.SelectedVariant
         Get
             Return m_SelectedVariant
         End Get
@@ -138,7 +138,7 @@ Public Class ETAVariantsCalculation
         End Set
     End Property
 
-    Public Property SelectedVariantIndex As Integer
+    Public Property SelectedVariantIndex As Integer Implements IDesignCodeVariantsCalculation.SelectedVariantIndex
 
         Get
             ' This returns -1 when nothing is selected. IndexOf also gives -1 if the selected
@@ -158,7 +158,7 @@ Public Class ETAVariantsCalculation
     End Property
 
 
-    Public ReadOnly Property Variants As IList(Of IDesignCodeCalculation)
+    Public ReadOnly Property Variants As IList(Of IDesignCodeCalculation) Implements IDesignCodeVariantsCalculation.Variants
         Get
             Return m_Variants
         End Get
@@ -252,7 +252,7 @@ Public Class ETAVariantsCalculation
 #End Region
 
 
-    Public Property ServiceContainer As IApplicationService
+    Public Property ServiceContainer As IApplicationService Implements IDesignCodeVariantsCalculation.ServiceContainer
         <System.Diagnostics.DebuggerStepThrough> Get
             Return m_applicationService
         End Get
@@ -601,6 +601,18 @@ Public Class ETAVariantsCalculation
             End If
             ' Returns -1 when no variant is selected.
             Return -1
+        End Get
+    End Property
+
+    Public ReadOnly Property zcf As Double Implements IAnchorDistanceZoneC.zcf
+        Get
+            Return DirectCast(SelectedVariant, IAnchorDistanceZoneC).zcf
+        End Get
+    End Property
+
+    Public ReadOnly Property zdf As Double Implements IAnchorDistanceZoneC.zdf
+        Get
+            Return DirectCast(SelectedVariant, IAnchorDistanceZoneC).zdf
         End Get
     End Property
 

@@ -34,7 +34,7 @@ Partial Public Class Ec2FraCalculation
       End Get
    End Property
 
-   Public ReadOnly Property PerimeterType As Contracts.EnumDictionary.PerimeterType
+   Public ReadOnly Property PerimeterType As Contracts.EnumDictionary.PerimeterType Implements Contracts.Calculation.Perimeter.IPerimeterResultBase(Of Contracts.EnumDictionary.PerimeterType, Contracts.Calculation.Perimeter.IInnerPerimeterResultEC2(Of Contracts.EnumDictionary.PerimeterType), Contracts.Calculation.Perimeter.IOuterPerimeterResultEC2(Of Contracts.EnumDictionary.PerimeterType)).PerimeterType
       Get
          Return m_PerimeterType
       End Get
@@ -72,7 +72,7 @@ Partial Public Class Ec2FraCalculation
       End Get
    End Property
 
-   Public ReadOnly Property U0 As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).u0
+   Public ReadOnly Property U0 As Double Implements Contracts.Calculation.Perimeter.IInnerPerimeterResultEC2(Of Contracts.EnumDictionary.PerimeterType).U0
       Get
          Return m_u0
       End Get
@@ -158,7 +158,7 @@ Partial Public Class Ec2FraCalculation
       End Get
    End Property
 
-   Public ReadOnly Property VRdCt As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).VRdCt
+   Private ReadOnly Property VRdCt1 As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).VRdCt
       Get
          Return VRd_ct
       End Get
@@ -213,7 +213,7 @@ Partial Public Class Ec2FraCalculation
       End Get
    End Property
 
-   Public ReadOnly Property VEd_BetaFak_VRdsy As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).VEdBetaFactorVRdSy
+   Public ReadOnly Property VEd_BetaFak_VRdsy As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).VEd_BetaFak_VRdsy
       Get
          Return m_VEd_BetaFak_VRdsy
       End Get
@@ -225,25 +225,25 @@ Partial Public Class Ec2FraCalculation
       End Get
    End Property
 
-   Public ReadOnly Property A0 As Double
+   Public ReadOnly Property A0 As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).A0
       Get
          Return m_A0
       End Get
    End Property
 
-   Public ReadOnly Property ACrit As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).Acrit
+   Public ReadOnly Property ACrit As Double Implements Contracts.Calculation.Perimeter.IInnerPerimeterResultBase.ACrit
       Get
          Return m_Acrit
       End Get
    End Property
 
-   Public ReadOnly Property ls_ACrit As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).ls_Acrit
+   Public ReadOnly Property ls_ACrit As Double Implements Contracts.Calculation.Perimeter.IInnerPerimeterResultEC2(Of Contracts.EnumDictionary.PerimeterType).ls_ACrit
       Get
          Return m_ls_Acrit
       End Get
    End Property
 
-   Public ReadOnly Property ucrit_ls_ACrit As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).ucrit_ls_ACrit
+   Public ReadOnly Property ucrit_ls_ACrit As Double Implements Contracts.Calculation.Perimeter.IInnerPerimeterResultEC2(Of Contracts.EnumDictionary.PerimeterType).ucrit_ls_ACrit
       Get
          Return m_ucrit_ls_Acrit
       End Get
@@ -302,6 +302,30 @@ Partial Public Class Ec2FraCalculation
          Return m_BondProofValuesList
       End Get
    End Property
+
+   Private Shared m_RohGreaterEqualMinRohIsError As Boolean
+   Protected m_A0 As Double
+   Protected m_u0 As Double
+   Protected m_du0 As Double
+   Protected m_dm_crit As Double
+   Protected m_alpha_ct As Double
+   Protected m_fctk_005 As Double
+   Protected m_lx As Double
+   Protected m_ly As Double
+   Protected m_hA_PenetrationDepth As Double
+   Protected m_ShowMessage As Boolean
+   Protected m_Acrit_VRd_sy As Double
+   Protected m_ls_Acrit As Double
+   Protected m_ucrit_ls_Acrit As Double
+   Protected m_vRd_ct_m_a As Double
+   Protected m_VRdc_1_1 As Double
+   Protected m_VRdMaxPreFactor As Double
+   Protected m_VEd_BetaFak_A0 As Double
+   Protected m_VEd_BetaFak_VRdsy As Double
+   Protected m_VEd_BetaFak_BondProof As Double
+   Protected m_BondProof As Project.BondProof
+   Protected m_BondProofValuesList As List(Of Contracts.IBondProofValues)
+   Protected m_BoundProofIsSuccess As Boolean
 
    Public Shared Property RohGreaterEqualMinRohIsError As Boolean
       Get
@@ -1624,7 +1648,7 @@ Partial Public Class Ec2FraCalculation
       Dim eps As Double = 0.0001
       If maxroh < m_roh - eps Or maxroh < m_roh_crit - eps Then
          If Not m_IsDataWritingBack Then
-            OnRequesting(New ParameterRequest(Of Contracts.OkRequest)("RohGreaterMaxRoh", ,
+            OnRequesting(New ParameterRequest(Of Contracts.OkRequest)("RohGreaterMaxRoh", Nothing,
                                                                      New KeyValuePair(Of String, Double)("roh", m_roh),
                                                                      New KeyValuePair(Of String, Double)("maxRoh", maxroh)))
          End If
@@ -1856,7 +1880,7 @@ Partial Public Class Ec2FraCalculation
                      If m_nStud > m_max_nStud Or m_ls > Maxls_n_x_dm * m_dm_crit Then
                         m_ErrorCode = 1020
                         If m_HDBArt = EnumDictionary.eHDBArt.HDB2er3er And m_ls <= Maxls_n_x_dm * m_dm_crit AndAlso Not m_IsDataWritingBack Then
-                           Dim vP As New ParameterRequest(Of Contracts.YesNoRequest)("LengthHDB2er3erGreaterN_x_dm", ,
+                           Dim vP As New ParameterRequest(Of Contracts.YesNoRequest)("LengthHDB2er3erGreaterN_x_dm", Nothing,
                                                                                      New KeyValuePair(Of String, Double)("n_x_dm", Maxls_n_x_dm))
                            OnRequesting(vP)
                            If vP.Answer = Contracts.YesNoRequest.NO Then
@@ -1997,7 +2021,7 @@ Partial Public Class Ec2FraCalculation
                            If Bemess.ElemabstDaus > zulElemabst_Aussen Then
                               m_ErrorCode = 160
                               If Not m_IsDataWritingBack Then
-                                 Dim vP As New ParameterRequest(Of Contracts.YesNoRequest)("AnchorDistanceOuterPerimeterTooLarge", ,
+                                 Dim vP As New ParameterRequest(Of Contracts.YesNoRequest)("AnchorDistanceOuterPerimeterTooLarge", Nothing,
                                                                                            New KeyValuePair(Of String, Double)("ElemabstDaus", Bemess.ElemabstDaus),
                                                                                            New KeyValuePair(Of String, Double)("zulElemabst_Aussen", zulElemabst_Aussen))
 

@@ -32,6 +32,10 @@ Public Class EnumDictionary
         ETA
         SIA_262_2013_03 'hier und in campare Norm only
         SIA_262_2013
+        SIA_ZUL_2017
+        SIA_ZUL_2021
+        ACI318
+        ACI318_93
     End Enum
 
     ''' <summary>
@@ -93,19 +97,34 @@ Public Class EnumDictionary
         PrefabricatedSlab
         BottomPlate
         SingleFoundation
+        Balcony
+        RidgePlate
+        HD
+        HQN
     End Enum
     Public Enum eHDBArt
         HDB2er3er
         HDBcomplete
         HDB_F
-        DEHA_RISS_31
-        DEHA_31
-        DEHA_32
+        LANLADEX_RISS_31
+        LANLADEX_31
+        LANLADEX_32
         RISS_STERN
         ''' <summary>
         ''' Typ für Druckzulage, Steelshear_MUW. Caracterisitic moment in DEHA COM
         ''' </summary>
         HDB_SteelShearHead
+        HDBD
+        HDBDM
+        HDBKD
+        HDBKK
+        HDBM
+        HDBsDA
+        HALFENSTEIN
+        ST
+        BA
+        ESLD
+        Zone_B
     End Enum
 #End Region
 End Class

@@ -327,7 +327,7 @@ Public Class HUNG2006Calculation
             Select Case m_Beta_From
                 Case EnumDictionary.eLEF_InputCalculation.LEF_Input
                     Select Case m_Abmin_ua
-                        Case EnumDictionary.eLEF_Abmin_ua.LEF_ua_SOLRITO
+                        Case EnumDictionary.eLEF_Abmin_ua.LEF_ua_HDB
                             Select Case m_Fall
                                 Case 4, 7
                                     ' These texts must mirror the coefficients in
@@ -565,7 +565,7 @@ Public Class HUNG2006Calculation
         Select Case m_Beta_From
             Case EnumDictionary.eLEF_InputCalculation.LEF_Input
                 Select Case m_Abmin_ua
-                    Case EnumDictionary.eLEF_Abmin_ua.LEF_ua_SOLRITO
+                    Case EnumDictionary.eLEF_Abmin_ua.LEF_ua_HDB
                         Select Case m_Fall
                             Case 4, 7
                                 ' Corner cases (4, 7) use 0.2 and all other cases use 0.15.
@@ -600,7 +600,7 @@ Public Class HUNG2006Calculation
             Case EnumDictionary.eLEF_InputCalculation.LEF_Cal_H525
                 m_BETA_red = Math.Max(m_BETAfak / (1 + 0.1 * m_ls / m_d), 1.1)  '2012-08-08: (1+0,1*..)
         End Select
-        m_VRd_ct_a_SOLRITO = m_Ka * m_vRd_ct_m * m_ua_SOLRITO
+        m_VRd_ct_a_HDB = m_Ka * m_vRd_ct_m * m_ua_HDB
     End Sub
     Protected Overrides Sub Calculation()
         Dim withSOLRITO As Boolean = True
@@ -650,7 +650,7 @@ Public Class HUNG2006Calculation
         ' The per-length limit is 1.5 × vRd_ct. The system limit is 1.9 × vRd_ct times ucrit,
         ' which makes it a force.
         m_vRd_max_m = 1.5 * m_vRd_ct_m_crit
-        m_VRd_max_SOLRITO = 1.9 * m_vRd_ct_m_crit * m_ucrit   '^2011-09-16
+        m_VRd_max_HDB = 1.9 * m_vRd_ct_m_crit * m_ucrit   '^2011-09-16
 
         '2006-07-21
         m_Beta_dynFak = 1 + m_Beta_dyn / 100.0#
@@ -666,11 +666,11 @@ Public Class HUNG2006Calculation
         ' dynamic ratio is above 0.001. Otherwise the slab needs no punching reinforcement and
         ' only m_Is_As_necessary is cleared.
         If m_vEdcrit_m > m_vRd_ct_m_crit Or VEddynMax_Vrdct > 1.0E-03 Then
-            Select Case m_WithSOLRITO
+            Select Case m_WithHDB
                 ' The local withSOLRITO is always True, so this Select acts as an If/Else on
-                ' m_WithSOLRITO.
+                ' m_WithHDB.
                 Case withSOLRITO
-                    If m_VEd_BetaFak > m_VRd_max_SOLRITO Then
+                    If m_VEd_BetaFak > m_VRd_max_HDB Then
                         m_ErrorCode = ErrorCode.VRd_max_Error
                         ' Solves the capped resistance 1.9 × 0.14 × kappa × (rho × fck)^(1/3)
                         ' × ucrit × d for rho, since 0.266 = 1.9 × 0.14, then rounds up to two
@@ -703,7 +703,7 @@ Public Class HUNG2006Calculation
                         m_ErrorCode = ErrorCode.VRd_max_Error
                         ' The error for exceeding the system maximum takes precedence over the
                         ' H525 ratio warning.
-                        If m_VEd_BetaFak > m_VRd_max_SOLRITO Then
+                        If m_VEd_BetaFak > m_VRd_max_HDB Then
                             Call OnErrorMsg(m_ErrorCode)
                             Exit Sub
                         ElseIf m_erf_roh > max_rohH525 Then
@@ -735,7 +735,7 @@ Public Class HUNG2006Calculation
             '2006-01-23
             '2015-12-29
             m_nU = 0
-            If Not m_WithSOLRITO Then
+            If Not m_WithHDB Then
                 ' Adds perimeters one by one until the shear on the outer perimeter no longer
                 ' exceeds its resistance. The arrays therefore grow with m_nU, starting at
                 ' index 1.
@@ -805,11 +805,11 @@ Public Class HUNG2006Calculation
                     m_ErrorCode = ErrorCode.Unknown_Error
                     Exit Sub
                 End If
-                Select Case m_SOLRITOArt
-                    Case EnumDictionary.eSOLRITOArt.SOLRITO2er3er
+                Select Case m_HDBArt
+                    Case EnumDictionary.eHDBArt.HDB2er3er
                         ' ls = 600 and ld = 200 give 3.5, which becomes 4 studs.
                         m_nStud = MathPlus.RoundUp(Of Integer)(m_ls / m_ld + 0.5)
-                    Case EnumDictionary.eSOLRITOArt.HDBcomplete
+                    Case EnumDictionary.eHDBArt.HDBcomplete
                         If MathPlus.RoundUp(Of Integer)(m_ls / m_ld + 0.5) <= 3 Then
                             If PLUS.active And PLUS.HDBcompleteAs2er3er = False Then
                                 ' ls = 2.5 d gives (2.5 − 1) / 0.75 + 2 = 4 studs.
@@ -821,7 +821,7 @@ Public Class HUNG2006Calculation
                         Else
                             m_nStud = MathPlus.RoundUp(Of Integer)((m_ls / m_d - 1) / 0.75 + 2)
                         End If
-                    Case EnumDictionary.eSOLRITOArt.SOLRITO_F, EnumDictionary.eSOLRITOArt.LANLADEX_31, EnumDictionary.eSOLRITOArt.LANLADEX_32
+                    Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                         m_nStud = MathPlus.RoundUp(Of Integer)((m_ls / m_d - 1) / 0.75 + 2)
                 End Select
 
@@ -841,7 +841,7 @@ Public Class HUNG2006Calculation
                 ' within the length limit, which only warns and stops.
                 If m_nStud > m_max_nStud Or m_ls > Maxls_n_x_dm * m_d Then
                     m_ErrorCode = ErrorCode.Lange_Stud
-                    If m_SOLRITOArt = EnumDictionary.eSOLRITOArt.SOLRITO2er3er And m_ls <= Maxls_n_x_dm * m_d Then
+                    If m_HDBArt = EnumDictionary.eHDBArt.HDB2er3er And m_ls <= Maxls_n_x_dm * m_d Then
                         Call OnWaringMsg(WaringCode.n_x_dm_zu_gross)
                         Exit Sub
                     Else
@@ -850,31 +850,31 @@ Public Class HUNG2006Calculation
                 End If
 
                 If m_Is3Stud = False Then
-                    Select Case m_SOLRITOArt
-                        Case EnumDictionary.eSOLRITOArt.SOLRITO2er3er
+                    Select Case m_HDBArt
+                        Case EnumDictionary.eHDBArt.HDB2er3er
                             ' Existing stud length inverts the count formulas. Example: 4
                             ' studs with ld = 200 give 700.
                             m_lsExisting = (0.5 + m_nStud - 1) * m_ld
-                        Case EnumDictionary.eSOLRITOArt.HDBcomplete
+                        Case EnumDictionary.eHDBArt.HDBcomplete
                             If m_HDBcompleteAs2er3er = True Then
                                 m_lsExisting = (0.5 + m_nStud - 1) * m_ld
                             Else
                                 m_lsExisting = ((m_nStud - 2) * 0.75 + 1) * m_d
                             End If
-                        Case EnumDictionary.eSOLRITOArt.SOLRITO_F, EnumDictionary.eSOLRITOArt.LANLADEX_RISS_31
+                        Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31
                             m_lsExisting = ((m_nStud - 2) * 0.75 + 1) * m_d
                     End Select
                 Else
-                    Select Case m_SOLRITOArt
-                        Case EnumDictionary.eSOLRITOArt.SOLRITO2er3er
+                    Select Case m_HDBArt
+                        Case EnumDictionary.eHDBArt.HDB2er3er
                             m_lsExisting = (0.5 + m_nStud - 2) * m_ld
-                        Case EnumDictionary.eSOLRITOArt.HDBcomplete
+                        Case EnumDictionary.eHDBArt.HDBcomplete
                             If m_HDBcompleteAs2er3er = True Then
                                 m_lsExisting = (0.5 + m_nStud - 2) * m_ld
                             Else
                                 m_lsExisting = ((m_nStud - 3) * 0.75 + 1) * m_d
                             End If
-                        Case EnumDictionary.eSOLRITOArt.SOLRITO_F, EnumDictionary.eSOLRITOArt.LANLADEX_31, EnumDictionary.eSOLRITOArt.LANLADEX_32
+                        Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                             m_lsExisting = ((m_nStud - 3) * 0.75 + 1) * m_d
                     End Select
                 End If
@@ -944,16 +944,16 @@ Public Class HUNG2006Calculation
                     m_SK = True
                 End If
 
-                Select Case m_SOLRITOArt
-                    Case EnumDictionary.eSOLRITOArt.SOLRITO2er3er
+                Select Case m_HDBArt
+                    Case EnumDictionary.eHDBArt.HDB2er3er
                         Call Get_Typ_Name()
-                    Case EnumDictionary.eSOLRITOArt.HDBcomplete
+                    Case EnumDictionary.eHDBArt.HDBcomplete
                         If m_HDBcompleteAs2er3er = True Then
                             Call Get_Typ_Name()
                         Else
                             Call Get_Typ_Name_complete()
                         End If
-                    Case EnumDictionary.eSOLRITOArt.SOLRITO_F, EnumDictionary.eSOLRITOArt.LANLADEX_31, EnumDictionary.eSOLRITOArt.LANLADEX_32
+                    Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                         Call Get_Typ_Name_complete()
                 End Select
 

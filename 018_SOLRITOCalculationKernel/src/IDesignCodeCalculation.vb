@@ -2,11 +2,14 @@ Imports SOLRITO.Contracts
 
 ''' <summary>
 ''' Implementers must also satisfy every inherited contract, including raising PropertyChanged.
+''' Start, Status and Refresh come from ICalculationStrategy.
 ''' </summary>
 Public Interface IDesignCodeCalculation
-    Inherits IRefresh, ICalculationStrategy, ISetStudAvailable, System.ComponentModel.INotifyPropertyChanged
+    Inherits ICalculationStrategy, ICalculationResultsHDB, IBladeColumn, ISetStudAvailable, IRequesting, System.ComponentModel.INotifyPropertyChanged
 
-    Sub Start()
+    ReadOnly Property IsRepeated As Boolean
+
+    Property IsDataWritingBack As Boolean
 
 End Interface
 

@@ -6,7 +6,7 @@ Public Class OpeningFunctions
     Private _St As clsSOLRITO_Stütze = Nothing
     Private _PL As clsSOLRITO_Platte = Nothing
     Private _InRS As clsSOLRITO_u = Nothing
-    Private _Öffnungen As clsSOLRITO_DATA_Öffnungen
+    Private _Öffnungen As clsHDB_DATA_Öffnungen
     Private m_serviceContainer As IApplicationService
     Private m_calculationKernelService As CalculationKernelServices
 
@@ -31,9 +31,9 @@ Public Class OpeningFunctions
         End Get
     End Property
 
-    Private ReadOnly Property Öffnungen As clsSOLRITO_DATA_Öffnungen
+    Private ReadOnly Property Öffnungen As clsHDB_DATA_Öffnungen
         Get
-            _Öffnungen = If(_Öffnungen, m_calculationKernelService.GetService(Of clsSOLRITO_DATA_Öffnungen)(GetType(clsSOLRITO_DATA_Öffnungen)))
+            _Öffnungen = If(_Öffnungen, m_calculationKernelService.GetService(Of clsHDB_DATA_Öffnungen)(GetType(clsHDB_DATA_Öffnungen)))
             Return _Öffnungen
         End Get
     End Property

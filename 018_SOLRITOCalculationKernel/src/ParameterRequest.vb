@@ -6,7 +6,7 @@ Public Class ParameterRequest(Of T)
     ''' <summary>
     ''' Sets Answer through its backing field.
     ''' </summary>
-    Public Sub New(id As String, defaultAnswer As T)
+    Public Sub New(id As String, Optional defaultAnswer As T = Nothing)
         _ID = id
         _Answer = defaultAnswer
     End Sub

@@ -9,7 +9,6 @@ Imports SellaVia.Math
 ''' <summary>
 ''' ISIA2622013Result: Diese Schnittstelle wird als Berechnungsergebnis zurück geliefert
 ''' </summary>
-<Serializable()>
 Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IAnchorDistanceZoneC
 
@@ -46,7 +45,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     End Property
 
     Private _e_ux As Double
-    Public Property e_ux As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).e_ux
+    Public Property e_ux As Double
         Get
             Return _e_ux
         End Get
@@ -56,7 +55,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     End Property
 
     Private _e_uy As Double
-    Public Property e_uy As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).e_uy
+    Public Property e_uy As Double
         Get
             Return _e_uy
         End Get
@@ -66,7 +65,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     End Property
 
     Private _e_u As Double
-    Property e_u As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).e_u
+    Property e_u As Double
         Get
             Return _e_u
         End Get
@@ -75,7 +74,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property rsx_Input As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).rsx_Input
+    Public Property rsx_Input As Double
         Get
             Return m_rsx_Input
         End Get
@@ -84,7 +83,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property rsy_Input As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).rsy_Input
+    Public Property rsy_Input As Double
         Get
             Return m_rsy_Input
         End Get
@@ -93,7 +92,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property msdx_Input As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).msdx_Input
+    Public Property msdx_Input As Double
         Get
             Return m_mSd_x_Input
         End Get
@@ -102,7 +101,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property msdy_Input As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).msdy_Input
+    Public Property msdy_Input As Double
         Get
             Return m_mSd_y_Input
         End Get
@@ -120,7 +119,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property cSSH As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).cSSH
+    Public Property cSSH As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).CSSH
         Get
             Return m_cSSH
         End Get
@@ -139,7 +138,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property IsSharedCriticalSectionAllowed As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).IsSharedCriticalSectionAllowed
+    Public Property IsSharedCriticalSectionAllowed As Boolean
         Get
             Return m_IsSharedCriticalSectionAllowed
         End Get
@@ -152,7 +151,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     ''' Art. 3.4.6.5.2 The maximum plastic hinge moments acting on the column
     ''' </summary>
     ''' <returns></returns>
-    Public Property IsArt03 As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).IsArt03
+    Public Property IsArt03 As Boolean
         Get
             Return m_IsArt03
         End Get
@@ -161,7 +160,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property dm_x As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).dm_x
+    Public Property dm_x As Double
         Get
             Return m_dm_x
         End Get
@@ -176,7 +175,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property dm_y As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).dm_y
+    Public Property dm_y As Double
         Get
             Return m_dm_y
         End Get
@@ -187,7 +186,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property ShowMessage As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ShowMessage
+    Public Property ShowMessage As Boolean
         Get
             Return m_ShowMessage
         End Get
@@ -199,13 +198,13 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     ''' <summary>
     ''' The cost is reset to zero by InitValues.
     ''' </summary>
-    Public ReadOnly Property Costs As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Costs
+    Public ReadOnly Property Costs As Double
         Get
             Return m_Cost
         End Get
     End Property
 
-    Public Property hA_PenetrationDepth As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).hA_PenetrationDepth
+    Public Property hA_PenetrationDepth As Double
         Get
             Return m_hA_PenetrationDepth
         End Get
@@ -214,7 +213,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property lx As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).lx
+    Public Property lx As Double
         Get
             Return m_lx
         End Get
@@ -224,7 +223,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     End Property
 
 
-    Public Property ly As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ly
+    Public Property ly As Double
         Get
             Return m_ly
         End Get
@@ -233,7 +232,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property lx_SingleFundation As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).lx_SingleFundation
+    Public Property lx_SingleFundation As Double
         Get
             Return m_lx_SingleFundation
         End Get
@@ -243,7 +242,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     End Property
 
 
-    Public Property ly_SingleFundation As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ly_SingleFundation
+    Public Property ly_SingleFundation As Double
         Get
             Return m_ly_SingleFundation
         End Get
@@ -252,7 +251,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property IsSigma0Auto As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).IsSigma0Auto
+    Public Property IsSigma0Auto As Boolean
         Get
             Return m_IsSigma0Auto
         End Get
@@ -261,17 +260,17 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public ReadOnly Property VRdc_AA As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).VRdc_AA
+    Public ReadOnly Property VRdc_AA As Double
         Get
             Return m_VRdc_AA
         End Get
     End Property
-    Public ReadOnly Property VEd_AA As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).VEd_AA
+    Public ReadOnly Property VEd_AA As Double
         Get
             Return m_VEd_AA
         End Get
     End Property
-    Public ReadOnly Property IsSection_AA_OK As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).IsSection_AA_OK
+    Public ReadOnly Property IsSection_AA_OK As Boolean
         Get
             If m_SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation Then
                 ' The small tolerance lets a ratio that is 1 up to rounding still count as
@@ -284,13 +283,13 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Get
     End Property
 
-    Public ReadOnly Property ax As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ax
+    Public ReadOnly Property ax As Double
         Get
             Return m_ax
         End Get
     End Property
 
-    Public Property ke As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ke
+    Public Property ke As Double
         Get
             Return m_ke
         End Get
@@ -304,7 +303,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     End Property
 
 
-    Public Property roh_x As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).roh_x
+    Public Property roh_x As Double
         Get
             Return m_roh_x
         End Get
@@ -315,7 +314,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property roh_y As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).roh_y
+    Public Property roh_y As Double
         Get
             Return m_roh_y
         End Get
@@ -325,7 +324,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property MostGrainSize As Integer Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).MostGrainSize
+    Public Property MostGrainSize As Integer
         Get
             Return m_MostGrainSize
         End Get
@@ -353,7 +352,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property ApproximationLevel As Integer Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ApproximationLevel
+    Public Property ApproximationLevel As Integer
         Get
             Return m_ApproximationLevel
         End Get
@@ -400,7 +399,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public ReadOnly Property ErrorCodeText As String Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).ErrorCodeText
+    Public ReadOnly Property ErrorCodeText As String
         Get
             Select Case m_ErrorCode
                 Case 0 : ErrorCodeText = "-"
@@ -428,8 +427,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Get
     End Property
 
-    Public Property InnerPerimeterOptions As SIA2622013CalcOption.InnerPerimeterOptions _
-        Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).InnerPerimeterOptions
+    Public Property InnerPerimeterOptions As SIA2622013CalcOption.InnerPerimeterOptions
         Get
             Return m_InnerPerimeterOptions
         End Get
@@ -438,7 +436,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property InnerPerimeterOption_IsMoment As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).InnerPerimeterOption_IsMoment
+    Public Property InnerPerimeterOption_IsMoment As Boolean
         Get
             Return m_InnerPerimeterOption_IsMoment
         End Get
@@ -447,7 +445,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property InnerPerimeterOption_eOutOfCenterX As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).InnerPerimeterOption_eOutOfCenterX
+    Public Property InnerPerimeterOption_eOutOfCenterX As Double
         Get
             Return m_InnerPerimeterOption_eOutOfCenterX
         End Get
@@ -456,7 +454,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property InnerPerimeterOption_eOutOfCenterY As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).InnerPerimeterOption_eOutOfCenterY
+    Public Property InnerPerimeterOption_eOutOfCenterY As Double
         Get
             Return m_InnerPerimeterOption_eOutOfCenterY
         End Get
@@ -466,7 +464,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     End Property
 
 
-    Public Property InnerPerimeterOption_MEdx As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).InnerPerimeterOption_MEdx
+    Public Property InnerPerimeterOption_MEdx As Double
         Get
             Return m_InnerPerimeterOption_MEdx
         End Get
@@ -475,7 +473,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
-    Public Property InnerPerimeterOption_MEdy As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).InnerPerimeterOption_MEdy
+    Public Property InnerPerimeterOption_MEdy As Double
         Get
             Return m_InnerPerimeterOption_MEdy
         End Get
@@ -488,11 +486,11 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     ''' The manual a0d values and minimum distances are used only while IsCompareMoments_Manual
     ''' is True.
     ''' </summary>
-    Public Property IsCompareMoments_Manual As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).IsCompareMoments_Manual
-    Public Property a0dx_Manual As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).a0dx_Manual
-    Public Property a0dy_Manual As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).a0dy_Manual
-    Public Property a0dx_Min_Manual As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).a0dx_Min_Manual
-    Public Property a0dy_Min_Manual As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).a0dy_Min_Manual
+    Public Property IsCompareMoments_Manual As Boolean
+    Public Property a0dx_Manual As Double
+    Public Property a0dy_Manual As Double
+    Public Property a0dx_Min_Manual As Double
+    Public Property a0dy_Min_Manual As Double
 #End Region
 
 #End Region

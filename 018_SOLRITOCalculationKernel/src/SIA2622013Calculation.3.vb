@@ -9,8 +9,7 @@ Imports SOLRITO.Contracts.Loads
 Imports SOLRITO.Contracts.SlabStack
 Imports SellaVia.Measurement.UnitsExtension
 
-<Serializable()>
-Public Class SIA2622013Calculation
+Partial Public Class SIA2622013Calculation
     Inherits DesignCodeMethodBase
     Implements ISIA2622013Result(Of PerimeterType), IInnerPerimeterResultSIA2622013(Of PerimeterType), IOuterPerimeterResultSIA2622013(Of PerimeterType), IAnchorDistanceZoneC
 

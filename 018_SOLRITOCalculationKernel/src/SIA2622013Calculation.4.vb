@@ -8,7 +8,6 @@ Imports SellaVia.Common.Helper
 Imports SellaVia.Math
 Imports SellaVia.Measurement
 
-<Serializable()>
 Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Implements ISIA2622013Result(Of PerimeterType), IInnerPerimeterResultSIA2622013(Of PerimeterType), IOuterPerimeterResultSIA2622013(Of PerimeterType), IAnchorDistanceZoneC
 #Region "Private methods"
     ''' <summary>
@@ -555,7 +554,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Imp
                     ' dv 450 and zdf 0.611 give ceil(450/275) = 2. A value above 2 moves
                     ' SOLRITO2er3er to HDBcomplete.
                     m_nc = Math.Max(m_nc, MathPlus.RoundUp(Of Integer)(m_zcf * m_dv / Math.Min(300, m_zdf * m_dv)))
-                    If m_nc > 2 AndAlso m_SOLRITOArt = SOLRITOArt.SOLRITO2er3er Then m_SOLRITOArt = SOLRITOArt.HDBcomplete
+                    If m_nc > 2 AndAlso m_HDBArt = eHDBArt.HDB2er3er Then m_HDBArt = eHDBArt.HDBcomplete
                 End If
                 'Gamma_d anpassen Bug 10247
                 If m_VEddynMax > 0.1 Then
@@ -608,7 +607,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Imp
                 ' For 2er3er the spacings follow the anchor length: zcf = 1.5·ld/dv and zdf =
                 ' ld/dv, capped at the limit. Outside Art03, ld/dv may exceed the limit by at
                 ' most 2% (0.765 for 0.75); beyond that the type switches to HDBcomplete.
-                If m_SOLRITOArt = SOLRITOArt.SOLRITO2er3er Then 'SOLRITO2er3er; Bug 10905
+                If m_HDBArt = eHDBArt.HDB2er3er Then 'SOLRITO2er3er; Bug 10905
                     If m_IsArt03 Then
                         m_zcf = 1.5 * m_ld / m_dv
                         m_zdf = Math.Min(m_ld / m_dv, m_zdf_Limit)
@@ -618,7 +617,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Imp
                             m_zcf = 1.5 * m_ld / m_dv
                             m_zdf = Math.Min(m_ld / m_dv, m_zdf_Limit)
                         Else
-                            m_SOLRITOArt = SOLRITOArt.HDBcomplete
+                            m_HDBArt = eHDBArt.HDBcomplete
                         End If
                     End If
                 End If
@@ -674,7 +673,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Imp
                 If m_nStud > m_max_nStud Or m_ls > Maxls_n_x_dm * m_dv Then
                     Dim _ErrorCode As Integer = m_ErrorCode
                     m_ErrorCode = 1020
-                    If m_SOLRITOArt = SOLRITOArt.SOLRITO2er3er And m_ls <= Maxls_n_x_dm * m_dv AndAlso m_ShowMessage And Not m_IsDataWritingBack Then 'show message for increasing Ra requirement
+                    If m_HDBArt = eHDBArt.HDB2er3er And m_ls <= Maxls_n_x_dm * m_dv AndAlso m_ShowMessage And Not m_IsDataWritingBack Then 'show message for increasing Ra requirement
                         Dim pairs As KeyValuePair(Of String, Double)() = {New KeyValuePair(Of String, Double)("n_x_dm", Maxls_n_x_dm)}
                         Dim request As New ParameterRequest(Of YesNoRequest)("LengthSOLRITO2er3erGreaterN_x_dm", YesNoRequest.No, pairs)
                         OnRequesting(request)
@@ -853,12 +852,12 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Imp
                     End If
                 End If
                 If AV.IsSpecialHa(m_dA) Then m_SK = True
-                Select Case m_SOLRITOArt
-                    Case SOLRITOArt.SOLRITO2er3er
+                Select Case m_HDBArt
+                    Case eHDBArt.HDB2er3er
                         Get_Typ_Name()
-                    Case SOLRITOArt.SOLRITO_F, SOLRITOArt.LANLADEX_RISS_31
+                    Case eHDBArt.HDB_F, eHDBArt.LANLADEX_RISS_31
                         Get_Typ_Name_complete()
-                    Case SOLRITOArt.HDBcomplete
+                    Case eHDBArt.HDBcomplete
                         If m_WithSteelShearHead Then
                             Call Get_Typ_Name_complete_SteelShearHead()
                         Else

@@ -3,7 +3,6 @@ Imports SOLRITO.Contracts.EnumDictionary
 Imports SOLRITO.Contracts.Calculation.Perimeter
 Imports SellaVia.Math
 Imports SellaVia.Math.MathPlus
-<Serializable>
 Partial Public Class SIA2622013Calculation
     Inherits DesignCodeMethodBase
     Implements Contracts.Calculation.ISIA2622013Result(Of PerimeterType)
@@ -565,7 +564,7 @@ Partial Public Class SIA2622013Calculation
     ''' Options 0 and 1, and column positions other than 1, 5 and 10, keep ke. Any other option
     ''' value falls through and returns 0.
     ''' </summary>
-    Public Function Calculation_ke_red() As Double Implements IInnerPerimeterResultSIA2622013(Of PerimeterType).Calculation_ke_red
+    Public Function Calculation_ke_red() As Double
         '############################
         'Check ke_red
         '############################

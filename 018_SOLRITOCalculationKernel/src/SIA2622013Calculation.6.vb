@@ -12,8 +12,7 @@ Imports SellaVia.Measurement.Linear
 ''' Punching-shear design to the Swiss concrete standard. Geometry is handled in mm, while
 ''' values written to ST are in cm.
 ''' </summary>
-<Serializable>
-Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Implements ISIA2622013Result(Of PerimeterType), IAnchorDistanceZoneC, IInnerPerimeterResultSIA2622013(Of PerimeterType), IOuterPerimeterResultSIA2622013(Of PerimeterType)
+Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Implements ISIA2622013Result(Of PerimeterType), IAnchorDistanceZoneC, IInnerPerimeterResultSIA2622013(Of PerimeterType), IOuterPerimeterResultSIA2622013(Of PerimeterType)
 
 #Region "Mengen und Elementpositionierung"
 
@@ -709,7 +708,7 @@ Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Implements 
 
         m_dA = 0
         Dim m_nStudMerker As Integer = m_nStud
-        Dim StudrailPositions As List(Of IStudrailPositions) = StudrailPosition.ListOfStudrailPositions.Where(Of IStudrailPositions)(Function(Bl) (Not StudrailPositionsFilter.Where(Of String)(Function(path) bl.GetType().FullName.ToString(CultureInfo.InvariantCulture) = path).Any)).ToList
+        Dim StudrailPositions As List(Of IStudrailPositions) = StudrailPosition.ListOfStudrailPositions.Where(Function(Bl) (Not StudrailPositionsFilter.Where(Function(path) bl.GetType().FullName.ToString(CultureInfo.InvariantCulture) = path).Any)).ToList
         ' If the filter removes every arrangement, the unfiltered list is used, so the loop
         ' always has candidates.
         If StudrailPositions.Count = 0 Then StudrailPositions = StudrailPosition.ListOfStudrailPositions  'if ListOfStudrailPositions is empty because blade column is too small

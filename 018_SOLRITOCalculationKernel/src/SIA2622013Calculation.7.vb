@@ -11,8 +11,7 @@ Imports SOLRITO.Project
 ''' SIA 262:2013 design code method. It is serializable, so every field it holds must be
 ''' serializable too.
 ''' </summary>
-<Serializable>
-Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
+Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
     Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IAnchorDistanceZoneC
 
 

@@ -2,7 +2,6 @@ Imports SOLRITO.Contracts
 Imports SOLRITO.Contracts.Calculation
 Imports SOLRITO.Contracts.Calculation.Perimeter
 
-<Serializable>
 Partial Public Class SIA2622013Calculation
     Inherits DesignCodeMethodBase
     Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)

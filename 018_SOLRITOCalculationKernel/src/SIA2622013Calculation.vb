@@ -18,13 +18,13 @@ Partial Public Class SIA2622013Calculation
     ''' reference, so callers see, and can alter, the live calculation state.
     ''' </summary>
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property Psi_x As Double() Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Psi_x
+    Public ReadOnly Property Psi_x As Double()
         Get
             Return m_Psi_x
         End Get
     End Property
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property Psi_y As Double() Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Psi_y
+    Public ReadOnly Property Psi_y As Double()
         Get
             Return m_Psi_y
         End Get
@@ -68,13 +68,13 @@ Partial Public Class SIA2622013Calculation
             Return m_VRdc_y
         End Get
     End Property
-    Public ReadOnly Property Omega_x As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Omega_x, ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Omega_x
+    Public ReadOnly Property Omega_x As Double
         Get
             Return m_Omega_x
         End Get
     End Property
 
-    Public ReadOnly Property Omega_y As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Omega_y, ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Omega_y
+    Public ReadOnly Property Omega_y As Double
         Get
             Return m_Omega_y
         End Get
@@ -84,7 +84,7 @@ Partial Public Class SIA2622013Calculation
     ''' array behind the public msd_x property.
     ''' </summary>
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property mRd_x As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).MSd_x
+    Public ReadOnly Property mRd_x As Double
         Get
             Return m_mRd_x
         End Get
@@ -93,7 +93,7 @@ Partial Public Class SIA2622013Calculation
     ''' The interface member msd_y is answered by m_mRd_y, as with mRd_x above.
     ''' </summary>
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property mRd_y As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).MSd_y
+    Public ReadOnly Property mRd_y As Double
         Get
             Return m_mRd_y
         End Get
@@ -106,13 +106,13 @@ Partial Public Class SIA2622013Calculation
     End Property
 
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property min_roh_x As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).min_roh_x
+    Public ReadOnly Property min_roh_x As Double
         Get
             Return m_min_roh_x
         End Get
     End Property
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property min_roh_y As Double Implements IInnerPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).min_roh_y
+    Public ReadOnly Property min_roh_y As Double
         Get
             Return m_min_roh_y
         End Get
@@ -134,12 +134,6 @@ Partial Public Class SIA2622013Calculation
         End Get
     End Property
 
-
-    Private ReadOnly Property IsReinforcementToEnsureTheDeformationCapacity As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).IsReinforcementToEnsureTheDeformationCapacity
-        Get
-            Return m_IsReinforcementToEnsureTheDeformationCapacity
-        End Get
-    End Property
 
     Private ReadOnly Property IsReinforcementInsteadSecuring_1 As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).IsReinforcementInsteadSecuring
         Get
@@ -177,7 +171,7 @@ Partial Public Class SIA2622013Calculation
     <System.ComponentModel.Browsable(True)>
     Public ReadOnly Property LsReq As Double Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).LsReq
         Get
-            Return erf_ls_SOLRITO
+            Return erf_ls_HDB
         End Get
     End Property
     Private ReadOnly Property PerimeterType_1 As SOLRITO.Contracts.EnumDictionary.PerimeterType Implements IOuterPerimeterResultSIA2622013(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).PerimeterType
@@ -240,7 +234,7 @@ Partial Public Class SIA2622013Calculation
     End Property
     <System.ComponentModel.Browsable(False)> Private ReadOnly Property SOLRITOArt_1 As SOLRITO.Contracts.EnumDictionary.HDBArt Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).HDBArt
         Get
-            Return SOLRITOArt
+            Return HDBArt
         End Get
     End Property
     <System.ComponentModel.Browsable(False)> Private ReadOnly Property WidthSteelShearHead As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).WidthSteelShearHead
@@ -250,34 +244,34 @@ Partial Public Class SIA2622013Calculation
     End Property
 
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property RsX As Double
+    Public ReadOnly Property RsX As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).RsX
         Get
             Return m_rs_x
         End Get
     End Property
     <System.ComponentModel.Browsable(True)>
-    Public ReadOnly Property RsY As Double
+    Public ReadOnly Property RsY As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).RsY
         Get
             Return m_rs_y
         End Get
     End Property
-    Public ReadOnly Property Bs As Double
+    Public ReadOnly Property Bs As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Bs
         Get
             Return m_bs
         End Get
     End Property
-    Public ReadOnly Property bsx As Double
+    Public ReadOnly Property bsx As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).bsx
         Get
             Return m_bsx
         End Get
     End Property
-    Public ReadOnly Property bsy As Double
+    Public ReadOnly Property bsy As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).bsy
         Get
             Return m_bsy
         End Get
     End Property
 
-    Public ReadOnly Property VRdc As Double()
+    Public ReadOnly Property VRdc As Double() Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).VRdc
         Get
             Return m_VRdc
         End Get
@@ -286,12 +280,12 @@ Partial Public Class SIA2622013Calculation
     ''' <summary>
     ''' Negative steel shares are reported as 0.
     ''' </summary>
-    Public ReadOnly Property Vds As Double
+    Public ReadOnly Property Vds As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Vds
         Get
             Return Math.Max(0, m_Vd_s)
         End Get
     End Property
-    Public ReadOnly Property AsErf As Double
+    Public ReadOnly Property AsErf As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).AsErf
         Get
             Return 0.0
         End Get
@@ -301,54 +295,49 @@ Partial Public Class SIA2622013Calculation
             Return m_fsd
         End Get
     End Property
-    Public ReadOnly Property FsdSolrito As Double
+    Public ReadOnly Property FsdSolrito As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).FsdSolrito
         Get
             Return m_HDBfsd
         End Get
     End Property
-    Public ReadOnly Property CSSH As Double
-        Get
-            Return m_cSSH
-        End Get
-    End Property
 
-    Public ReadOnly Property L As Double
+    Public ReadOnly Property L As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).L
         Get
             Return m_l
         End Get
     End Property
-    Public ReadOnly Property Lu As Double
+    Public ReadOnly Property Lu As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Lu
         Get
             Return m_lu
         End Get
     End Property
-    Public ReadOnly Property deltaVEdSigma0_qD As Double
+    Public ReadOnly Property deltaVEdSigma0_qD As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).deltaVEdSigma0_qD
         Get
             Return m_deltaVEdSigma0_qD
         End Get
     End Property
-    Public ReadOnly Property deltaVEdSlab As Double
+    Public ReadOnly Property deltaVEdSlab As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).deltaVEdSlab
         Get
             Return m_deltaVEdSlab
         End Get
     End Property
 
-    Public ReadOnly Property deltaVEdSigma0_qD_a As Double
+    Public ReadOnly Property deltaVEdSigma0_qD_a As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).deltaVEdSigma0_qD_a
         Get
             Return m_deltaVEdSigma0_qD_a
         End Get
     End Property
-    Public ReadOnly Property deltaVEdSlab_a As Double
+    Public ReadOnly Property deltaVEdSlab_a As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).deltaVEdSlab_a
         Get
             Return m_deltaVEdSlab_a
         End Get
     End Property
-    Public ReadOnly Property TauCd As Double
+    Public ReadOnly Property TauCd As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).TauCd
         Get
             Return m_tau_cd
         End Get
     End Property
-    Public ReadOnly Property VRdc_max_Formula As String
+    Public ReadOnly Property VRdc_max_Formula As String Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).VRdc_max_Formula
         Get
             Dim formula As String = String.Empty
             Dim BL As Func(Of String) = Function() " "
@@ -375,7 +364,7 @@ Partial Public Class SIA2622013Calculation
             Return formula
         End Get
     End Property
-    Public ReadOnly Property VRds_Formula As String
+    Public ReadOnly Property VRds_Formula As String Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).VRds_Formula
         Get
 
             Dim formula As String = String.Empty
@@ -414,7 +403,7 @@ Partial Public Class SIA2622013Calculation
             End If
         End Get
     End Property
-    Public ReadOnly Property Vd_Minus_deltaVd As Double
+    Public ReadOnly Property Vd_Minus_deltaVd As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Vd_Minus_deltaVd
         Get
             ' Bottom plates subtract only the soil-pressure deduction. Single foundations with
             ' automatic σ0 return m_VEd unchanged. Every other slab type falls to Case Else
@@ -433,7 +422,7 @@ Partial Public Class SIA2622013Calculation
             End Select
         End Get
     End Property
-    Public ReadOnly Property Vd_Minus_deltaVd_a As Double
+    Public ReadOnly Property Vd_Minus_deltaVd_a As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Vd_Minus_deltaVd_a
         Get
             ' This mirrors Vd_Minus_deltaVd with the "_a" deductions for the outer perimeter.
             ' Both must stay in step when a slab type is added.
@@ -463,7 +452,7 @@ Partial Public Class SIA2622013Calculation
             Return m_PsiY
         End Get
     End Property
-    Public ReadOnly Property IsUaRequired As Boolean
+    Public ReadOnly Property IsUaRequired As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).IsUaRequired
         Get
             Return m_IsUaRequired
         End Get
@@ -473,50 +462,50 @@ Partial Public Class SIA2622013Calculation
             Return m_IsAsres_necessary
         End Get
     End Property
-    Public ReadOnly Property Asres As Double
+    Public ReadOnly Property Asres As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Asres
         Get
             Return m_Asres
         End Get
     End Property
-    Public ReadOnly Property maxVRdres As Double
+    Public ReadOnly Property maxVRdres As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).maxVRdres
         Get
             Return m_maxVRdres
         End Get
     End Property
 
-    Public ReadOnly Property Uintres As Double
+    Public ReadOnly Property Uintres As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Uintres
         Get
             Return m_uint
         End Get
     End Property
-    Public ReadOnly Property Vdres As Double
+    Public ReadOnly Property Vdres As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).Vdres
         Get
             Return m_Vdres
         End Get
     End Property
-    Public ReadOnly Property kBeta As Double
+    Public ReadOnly Property kBeta As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).kBeta
         Get
             Return m_k_beta
         End Get
     End Property
-    Public ReadOnly Property BetaFactor As Double
+    Public ReadOnly Property BetaFactor As Double Implements IDefaultResult.BetaFactor
         Get
             Return BetaFak
         End Get
     End Property
-    Public ReadOnly Property BetaRed As Double
+    Public ReadOnly Property BetaRed As Double Implements IDefaultResult.BetaRed
         Get
             Return BETA_red
         End Get
     End Property
 
-    Public ReadOnly Property IsInternColumn As Boolean
+    Public ReadOnly Property IsInternColumn As Boolean Implements IDefaultResult.IsInternColumn
         Get
             Dim isIntern As Boolean
             Return isIntern
         End Get
     End Property
-    Public ReadOnly Property IsReinforcementRequired As Boolean
+    Public ReadOnly Property IsReinforcementRequired As Boolean Implements IDefaultResult.IsReinforcementRequired
         Get
             Return IsReinforcementNessessary
         End Get
@@ -526,7 +515,7 @@ Partial Public Class SIA2622013Calculation
             Return kappa
         End Get
     End Property
-    Public ReadOnly Property Nue As Double
+    Public ReadOnly Property Nue As Double Implements IDefaultResult.Nue
         Get
             Return m_nue
         End Get
@@ -552,65 +541,65 @@ Partial Public Class SIA2622013Calculation
 
     Private ReadOnly Property VRdCtAHDB As Double Implements IDefaultResult.VRdCtAHDB
         Get
-            Return m_VRd_ct_a_SOLRITO
+            Return m_VRd_ct_a_HDB
         End Get
     End Property
 
-    Public ReadOnly Property VRdMaxSOLRITO As Double
+    Public ReadOnly Property VRdMaxSOLRITO As Double Implements IDefaultResult.VRdMaxHDB
         Get
-            Return m_VRd_max_SOLRITO
+            Return m_VRd_max_HDB
         End Get
     End Property
 
-    Public ReadOnly Property VRdSy As Double
+    Public ReadOnly Property VRdSy As Double Implements IDefaultResult.VRdSy
         Get
             Return m_VRd_sy
         End Get
     End Property
 
 
-    Private ReadOnly Property SteelShearHead_1 As ISSHProperties Implements ISteelShearHeadResults.SteelShearHead
+    Private ReadOnly Property SteelShearHead_1 As ISSHProperties
         Get
             Return SteelShearHead
         End Get
     End Property
 
-    Public ReadOnly Property dua As Double
+    Public ReadOnly Property dua As Double Implements IOpeningResult.dua
         Get
             Return m_dua
         End Get
     End Property
 
-    Public ReadOnly Property dui As Double
+    Public ReadOnly Property dui As Double Implements IOpeningResult.dui
         Get
             Return m_dui
         End Get
     End Property
 
 
-    Public ReadOnly Property MaxRho As Double
+    Public ReadOnly Property MaxRho As Double Implements IReinforcementRatioResult.MaxRho
         Get
             Return MyBase.max_roh
         End Get
     End Property
 
-    Public ReadOnly Property MinRhoMoments As Double
+    Public ReadOnly Property MinRhoMoments As Double Implements IReinforcementRatioResult.MinRhoMoments
         Get
             Return m_min_roh_M
         End Get
     End Property
-    Public ReadOnly Property MinRhoMomentsX As Double
+    Public ReadOnly Property MinRhoMomentsX As Double Implements IReinforcementRatioResult.MinRhoMomentsX
         Get
             Return m_min_roh_Mx
         End Get
     End Property
-    Public ReadOnly Property MinRhoMomentsY As Double
+    Public ReadOnly Property MinRhoMomentsY As Double Implements IReinforcementRatioResult.MinRhoMomentsY
         Get
             Return m_min_roh_My
         End Get
     End Property
 
-    Public ReadOnly Property Rho As Double
+    Public ReadOnly Property Rho As Double Implements IReinforcementRatioResult.Rho
         Get
             Return m_roh
         End Get
@@ -790,7 +779,7 @@ Partial Public Class SIA2622013Calculation
         End Get
     End Property
 
-    Public ReadOnly Property IsMinimumReinforcement As Boolean
+    Public ReadOnly Property IsMinimumReinforcement As Boolean Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).IsMinimumReinforcement
         Get
             Return m_IsMinimumReinforcement
         End Get
@@ -873,25 +862,25 @@ Partial Public Class SIA2622013Calculation
         End Get
     End Property
 
-    Public ReadOnly Property l_bar_x As Double
+    Public ReadOnly Property l_bar_x As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).l_bar_x
         Get
             Return m_l_bar_x
         End Get
     End Property
 
-    Public ReadOnly Property l_bar_x_Formula As String
+    Public ReadOnly Property l_bar_x_Formula As String Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).l_bar_x_Formula
         Get
             Return m_l_bar_x_Formula
         End Get
     End Property
 
-    Public ReadOnly Property l_bar_y As Double
+    Public ReadOnly Property l_bar_y As Double Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).l_bar_y
         Get
             Return m_l_bar_y
         End Get
     End Property
 
-    Public ReadOnly Property l_bar_y_Formula As String
+    Public ReadOnly Property l_bar_y_Formula As String Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).l_bar_y_Formula
         Get
             Return m_l_bar_y_Formula
         End Get
@@ -911,13 +900,13 @@ Partial Public Class SIA2622013Calculation
         End Get
     End Property
 
-    Public ReadOnly Property l_bar_x_Slablength_Formula As String
+    Public ReadOnly Property l_bar_x_Slablength_Formula As String Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).l_bar_x_Slablength_Formula
         Get
             Return m_l_bar_x_Slablength_Formula
         End Get
     End Property
 
-    Public ReadOnly Property l_bar_y_Slablength_Formula As String
+    Public ReadOnly Property l_bar_y_Slablength_Formula As String Implements ISIA2622013Result(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).l_bar_y_Slablength_Formula
         Get
             Return m_l_bar_y_Slablength_Formula
         End Get

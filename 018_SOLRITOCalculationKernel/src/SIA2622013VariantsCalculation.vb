@@ -15,6 +15,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 Public Class SIA2622013VariantsCalculation
   Implements IDesignCodeVariantsCalculation
   Implements IAnchorDistanceZoneC
+  Implements IRefresh
 
   Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
   Public Event Requesting(sender As Object, e As RequestEventArgs) Implements IRequesting.Requesting
@@ -423,7 +424,7 @@ Public Class SIA2622013VariantsCalculation
   End Function
 #End Region
 
-  Public Sub Refresh() Implements Contracts.IRefresh.Refresh
+  Public Sub Refresh() Implements Contracts.IRefresh.Refresh, IDesignCodeCalculation.Refresh
     ' Resets the selection to variant 0 without raising a SelectedVariant change, then refreshes
     ' it.
     If (m_SelectedVariant Is m_Variants(0)) = False Then
@@ -475,6 +476,25 @@ Public Class SIA2622013VariantsCalculation
       Return -1
     End Get
   End Property
+
+  Public ReadOnly Property zcf As Double Implements IAnchorDistanceZoneC.zcf
+    Get
+      Return DirectCast(Me.SelectedVariant, IAnchorDistanceZoneC).zcf
+    End Get
+  End Property
+
+  Public ReadOnly Property zdf As Double Implements IAnchorDistanceZoneC.zdf
+    Get
+      Return DirectCast(Me.SelectedVariant, IAnchorDistanceZoneC).zdf
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' Answered by the selected variant, like the results.
+  ''' </summary>
+  Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
+    Return DirectCast(m_SelectedVariant, IServiceProvider).GetService(serviceType)
+  End Function
 
   Private Sub CalculationMessagesRefresh()
     Dim m_ValidationService = ServiceContainer.GetService(Of IValidationService)()

@@ -4,6 +4,7 @@ Imports SOLRITO.Contracts
 Imports SellaVia.Common
 Imports SellaVia.Measurement
 Imports SellaVia.Math
+Imports SOLRITO.Calculation.Kernel.HDB974
 
 ''' <summary>
 ''' Holds one SIA262 calculation per allowed steel shear head next to the base calculation. Every
@@ -14,6 +15,7 @@ Public Class SIA262VariantsCalculation
     Implements IPerimeterDimensions
     Implements IRequesting
     Implements INotifyPropertyChanged
+    Implements IRefresh
 
 #Region "Events"
     Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
@@ -120,7 +122,7 @@ Public Class SIA262VariantsCalculation
     ''' <summary>
     ''' Returns -1 when nothing is selected.
     ''' </summary>
-    Public Property SelectedVariantIndex As Integer
+    Public Property SelectedVariantIndex As Integer Implements IDesignCodeVariantsCalculation.SelectedVariantIndex
         Get
             If m_SelectedVariant Is Nothing Then
                 Return -1
@@ -149,31 +151,31 @@ Public Class SIA262VariantsCalculation
     ''' These pass-throughs cast the selected variant, so it must implement IBladeColumn,
     ''' ICalculationResults and ICalculationResultsHDB and be a SIA262Calculation.
     ''' </summary>
-    Public ReadOnly Property a1 As Double Implements ICalculationResults.a1
+    Public ReadOnly Property a1 As Double Implements IBladeColumn.a1
         Get
             Return CType(m_SelectedVariant, IBladeColumn).a1
         End Get
     End Property
 
-    Public ReadOnly Property b1 As Double Implements ICalculationResults.b1
+    Public ReadOnly Property b1 As Double Implements IBladeColumn.b1
         Get
             Return CType(m_SelectedVariant, IBladeColumn).b1
         End Get
     End Property
 
-    Public ReadOnly Property a0 As Double Implements ICalculationResults.a0
+    Public ReadOnly Property a0 As Double Implements IPerimeterDimensions.a0
         Get
             Return CType(m_SelectedVariant, SIA262Calculation).a0
         End Get
     End Property
 
-    Public ReadOnly Property b0 As Double Implements ICalculationResults.b0
+    Public ReadOnly Property b0 As Double Implements IPerimeterDimensions.b0
         Get
             Return CType(m_SelectedVariant, SIA262Calculation).b0
         End Get
     End Property
 
-    Public ReadOnly Property roundAngle As Double Implements ICalculationResults.roundAngle
+    Public ReadOnly Property roundAngle As Double Implements IPerimeterDimensions.roundAngle
         Get
             Return CType(m_SelectedVariant, SIA262Calculation).delta
         End Get
@@ -243,7 +245,7 @@ Public Class SIA262VariantsCalculation
     End Property
 #End Region
 
-    Public Property ServiceContainer As IApplicationService
+    Public Property ServiceContainer As IApplicationService Implements IDesignCodeVariantsCalculation.ServiceContainer
         <DebuggerStepThrough()>
         Get
             Return m_applicationService
@@ -303,7 +305,7 @@ Public Class SIA262VariantsCalculation
 #End Region
 
 #Region "Public Methods"
-    Public Sub Start() Implements IStart.Start
+    Public Sub Start() Implements IDesignCodeCalculation.Start
         m_SteelShearHeadService = ServiceContainer.GetService(Of ISteelShearHeadService)()
         ViewController = ServiceContainer.GetService(Of IViewController)()
         ' Clones from an earlier Start are dropped. Only the currently selected variant is kept,
@@ -490,7 +492,7 @@ Public Class SIA262VariantsCalculation
     ''' Refresh always returns the selection to the first variant before refreshing it, moving the
     ''' handlers with it.
     ''' </summary>
-    Public Sub Refresh() Implements IRefresh.Refresh
+    Public Sub Refresh() Implements IRefresh.Refresh, IDesignCodeCalculation.Refresh
         If Not m_SelectedVariant Is m_Variants(0) Then
             If m_SelectedVariant IsNot Nothing Then
 
@@ -537,6 +539,13 @@ Public Class SIA262VariantsCalculation
     Protected Sub OnPropertyChanged(info As String)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs($"{Me.GetType().Name}.{info}"))
     End Sub
+
+    ''' <summary>
+    ''' Answered by the selected variant, like the results.
+    ''' </summary>
+    Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
+        Return DirectCast(m_SelectedVariant, IServiceProvider).GetService(serviceType)
+    End Function
 #End Region
 
     ''' <summary>

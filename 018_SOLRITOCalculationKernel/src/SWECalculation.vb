@@ -18,6 +18,19 @@ Public Class SWECalculation
 
 #Region "4149-2015"
 
+    Private _B_id As Double
+    Private _fctk As Double
+    Private _fst As Double
+    Private _fv1 As Double
+    Private _fv1_a As Double
+    Private _fv1_id As Double
+    Private _rs As Double
+    Private _u1 As Double
+    Private _VRd_BHB As Double
+    Private _x1 As Double
+    Private _y1 As Double
+    Private m_fcc As Double
+
     Public ReadOnly Property PerimeterType As SOLRITO.Contracts.EnumDictionary.PerimeterType Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).PerimeterType
         Get
             Return m_InnerPerimeterType
@@ -40,7 +53,7 @@ Public Class SWECalculation
             Return _fv1_id
         End Get
     End Property
-    Public ReadOnly Property UBHB As Double Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).U
+    Public ReadOnly Property UBHB As Double Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UBHB
         Get
             Return _u1
         End Get
@@ -252,7 +265,7 @@ Public Class SWECalculation
     End Property
 
 
-    Public ReadOnly Property dui As Double
+    Public ReadOnly Property dui As Double Implements IOpeningResult.dui
         Get
             Return m_dui
         End Get
@@ -265,19 +278,19 @@ Public Class SWECalculation
         End Get
     End Property
 
-    Public ReadOnly Property BetaFactor As Double
+    Public ReadOnly Property BetaFactor As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).BetaFactor
         Get
             Return m_BETAfak
         End Get
     End Property
 
-    Public ReadOnly Property BetaRed As Double
+    Public ReadOnly Property BetaRed As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).BetaRed
         Get
             Return m_BETA_red
         End Get
     End Property
 
-    Public ReadOnly Property Kappa_a As Double
+    Public ReadOnly Property Kappa_a As Double Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).Kappa_a
         Get
             Return m_Ka
         End Get
@@ -442,7 +455,7 @@ Public Class SWECalculation
     ''' Studs per element in zone C: 2 for division 1, 3 for division 2, and 0 for any other
     ''' value.
     ''' </summary>
-    Public ReadOnly Property CountAnchorInZoneC() As Integer
+    Public ReadOnly Property CountAnchorInZoneC() As Integer Implements ISWEResult(Of SOLRITO.Contracts.EnumDictionary.PerimeterType, IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType), IOuterPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType)).CountAnchorInZoneC
         Get
             Select Case Elementteilung
                 Case 1 : Return 2

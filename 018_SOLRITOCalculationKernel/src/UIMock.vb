@@ -11,7 +11,7 @@ Public Class UIMock
     ''' <summary>
     ''' Calculations see these defaults until a caller assigns another value.
     ''' </summary>
-    Private m_SOLRITOArt As EnumDictionary.eSOLRITOArt = EnumDictionary.eSOLRITOArt.SOLRITO2er3er
+    Private m_SOLRITOArt As EnumDictionary.eHDBArt = EnumDictionary.eHDBArt.HDB2er3er
     Private m_SlabTyp As EnumDictionary.eSlabTyp = EnumDictionary.eSlabTyp.CastInSituSlab
     Private m_DIN4149 As Boolean = False
     Private m_ManualElenemtCount As Integer = 0
@@ -83,11 +83,11 @@ Public Class UIMock
         End Get
     End Property
 
-    Public Property SOLRITOArt As EnumDictionary.eSOLRITOArt
+    Public Property SOLRITOArt As EnumDictionary.eHDBArt
         Get
             Return m_SOLRITOArt
         End Get
-        Set(value As EnumDictionary.eSOLRITOArt)
+        Set(value As EnumDictionary.eHDBArt)
             m_SOLRITOArt = value
         End Set
     End Property

@@ -15,7 +15,7 @@ Public Class clsBemess
     ''' </summary>
     Public ElemabstD, ElemabstB, ElemabstDaus, ElemabstBaus As Double
 
-    Private _St As clsHDB_Stütze = Nothing
+    Private _St As clsSOLRITO_Stütze = Nothing
     Private _Anordnung As clsHDB_Anordnung = Nothing
     Private _Anordnungsgruppe As String
     Private _anord As Integer
@@ -59,10 +59,10 @@ Public Class clsBemess
     ''' <summary>
     ''' Resolved on first use and kept in the field, so later reads do not ask the service again.
     ''' </summary>
-    Private ReadOnly Property ST As clsHDB_Stütze
+    Private ReadOnly Property ST As clsSOLRITO_Stütze
         Get
             If _St Is Nothing Then
-                _St = m_calculationKernelService.GetService(Of clsHDB_Stütze)(GetType(clsHDB_Stütze))
+                _St = m_calculationKernelService.GetService(Of clsSOLRITO_Stütze)(GetType(clsSOLRITO_Stütze))
             End If
 
             Return _St

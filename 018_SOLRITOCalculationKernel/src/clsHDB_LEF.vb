@@ -2,8 +2,8 @@ Imports System.Runtime.CompilerServices
 Imports SOLRITO.Contracts
 
 Public Class clsHDB_LEF
-    Private _ST As clsHDB_Stütze
-    Private _PL As clsHDB_Platte
+    Private _ST As clsSOLRITO_Stütze
+    Private _PL As clsSOLRITO_Platte
     Private m_BETA As Double
     Private m_E As Double
     Private m_Vd As Double
@@ -56,16 +56,16 @@ Public Class clsHDB_LEF
 
     End Sub
     '''der get_Property darf nicht im Konstruktor der Klasse geholt werden, da sonst Kreisbezug
-    Public ReadOnly Property PL As clsHDB_Platte
+    Public ReadOnly Property PL As clsSOLRITO_Platte
         Get
-            If _PL Is Nothing Then _PL = m_calculationKernelService.GetService(Of clsHDB_Platte)(GetType(clsHDB_Platte))
+            If _PL Is Nothing Then _PL = m_calculationKernelService.GetService(Of clsSOLRITO_Platte)(GetType(clsSOLRITO_Platte))
             Return _PL
         End Get
     End Property
-    Protected ReadOnly Property ST As clsHDB_Stütze
+    Protected ReadOnly Property ST As clsSOLRITO_Stütze
         Get
             ' The column is fetched from the service on first use and then cached.
-            If _ST Is Nothing Then _ST = m_calculationKernelService.GetService(Of clsHDB_Stütze)(GetType(clsHDB_Stütze))
+            If _ST Is Nothing Then _ST = m_calculationKernelService.GetService(Of clsSOLRITO_Stütze)(GetType(clsSOLRITO_Stütze))
             Return _ST
         End Get
     End Property

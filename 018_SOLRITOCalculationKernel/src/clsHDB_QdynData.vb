@@ -36,8 +36,8 @@ Public Class clsHDB_QdynData
     Public Property basis() As SOLRITO.Contracts.EnumDictionary.QdynBasis
         Get
             ' The column is fetched from the service on every read.
-            Dim ST As clsHDB_Stütze
-            ST = CType(m_calculationKernelService.GetService(GetType(clsHDB_Stütze)), clsHDB_Stütze)
+            Dim ST As clsSOLRITO_Stütze
+            ST = CType(m_calculationKernelService.GetService(GetType(clsSOLRITO_Stütze)), clsSOLRITO_Stütze)
             ' For fall1 and fall5 the basis is always DIN 1045-1. The stored choice is kept and
             ' returns for the other cases.
             If ST.Fall = "fall1" Or ST.Fall = "fall5" Then

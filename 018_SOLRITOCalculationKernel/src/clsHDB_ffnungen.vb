@@ -41,8 +41,8 @@ Public Class clsHDB_DATA_Öffnungen
     ''' </summary>
     ''' <param name="Position">Pos der Öffnung</param>
     ''' <returns>neue Öffnung</returns>
-    Public Function add(ByVal Position As String) As clsHDB_Öffnung
-        Dim aOpening As New clsHDB_Öffnung(m_serviceContainer, m_calculationKernelService)
+    Public Function add(ByVal Position As String) As clsSOLRITO_Öffnung
+        Dim aOpening As New clsSOLRITO_Öffnung(m_serviceContainer, m_calculationKernelService)
         aOpening.pos = Position
         aOpening.ID = DatenID
         ' Str puts a leading space before positive numbers, e.g. Str(3) = " 3", so string-key
@@ -60,7 +60,7 @@ Public Class clsHDB_DATA_Öffnungen
     ''' </summary>
     ''' <param name="ItemNr">ItemNr</param>
     ''' <returns>Datenöffnung item</returns>
-    Default Public ReadOnly Property Item(ByVal ItemNr As Object) As clsHDB_Öffnung
+    Default Public ReadOnly Property Item(ByVal ItemNr As Object) As clsSOLRITO_Öffnung
         Get
             'ItemNr ist entweder die Index-Nummer (Integer) oder der Key (String) in der Collection
             Return DatenCol.Item(ItemNr)
@@ -99,7 +99,7 @@ Public Class clsHDB_DATA_Öffnungen
 
     Public Sub Restore_Save()
         RestoreDatenCol = New Collection
-        Dim aOpening As clsHDB_Öffnung
+        Dim aOpening As clsSOLRITO_Öffnung
         For n As Integer = 1 To DatenCol.Count
             aOpening = DatenCol.Item(n)
             ' Clones are kept so later edits to the openings do not alter the snapshot.

@@ -4,12 +4,9 @@ Option Explicit On
 Imports SOLRITO.Calculation.Contracts
 
 
-Partial Public Class clsHDB_u
+Partial Public Class clsSOLRITO_u
 
 
-    Private mBeta() As Double 'Speichert die Sektoren(Absolutwerte)
-
-    Private mFall_Old As String
 
 #Region " Cutsection Circle/Rectangle"
 
@@ -18,7 +15,7 @@ Partial Public Class clsHDB_u
     ''' left/right) mirrors all points, and edge position is read from the class member PL, not
     ''' passed in.
     ''' </summary>
-    Private Function getCornerCutSectionLength(ByVal XWertHV1PA As Double, ByVal YWertHV1PA As Double, ByVal XWertRand As Double, ByVal YWertRand As Double, ByVal Schnittwinkel As clsHDB_Schnittwinkel) As Double
+    Private Function getCornerCutSectionLength(ByVal XWertHV1PA As Double, ByVal YWertHV1PA As Double, ByVal XWertRand As Double, ByVal YWertRand As Double, ByVal Schnittwinkel As clsSOLRITO_Schnittwinkel) As Double
 
         Dim pntAL, pntAR As SellaVia.Math.PointD
         Dim pntLL, pntLR As SellaVia.Math.PointD
@@ -100,9 +97,9 @@ Partial Public Class clsHDB_u
     ''' Kennung must be 1 or 2; otherwise Schnittwinkel stays Nothing and the Alpha1/Alpha2 reads
     ''' below fail.
     ''' </summary>
-    Private Sub Get_delta_ui_SWE(ByVal Kennung As Byte, ByVal Öff As clsHDB_Öffnung, ByVal St As clsHDB_Stütze, ByVal PL As clsHDB_Platte, ByVal ls As Double, ByVal affin As Boolean)
+    Private Sub Get_delta_ui_SWE(ByVal Kennung As Byte, ByVal Öff As clsSOLRITO_Öffnung, ByVal St As clsSOLRITO_Stütze, ByVal PL As clsSOLRITO_Platte, ByVal ls As Double, ByVal affin As Boolean)
 
-        Dim Schnittwinkel As clsHDB_Schnittwinkel = Nothing
+        Dim Schnittwinkel As clsSOLRITO_Schnittwinkel = Nothing
         Dim ux(2) As Double
 
         Select Case Kennung
@@ -111,7 +108,7 @@ Partial Public Class clsHDB_u
             Case 2
                 Schnittwinkel = Öff.effSchnittwinkel
         End Select
-        SetValue_BS8110HDB(St, PL, ls, affin) 'Muss vor dem CASE stehen.
+        SetValue_BS8110SOLRITO(St, PL, ls, affin) 'Muss vor dem CASE stehen.
         If affin Then
             ' An mFall not listed here, such as fall9 when affin is False, leaves Öff.dui
             ' unchanged from its previous value.
@@ -185,9 +182,9 @@ Partial Public Class clsHDB_u
         End If
     End Sub
 
-    Private Sub Get_delta_ui_BS8110HDB(ByVal Kennung As Byte, ByVal Öff As clsHDB_Öffnung, ByVal St As clsHDB_Stütze, ByVal PL As clsHDB_Platte, ByVal ls As Double, ByVal affin As Boolean)
+    Private Sub Get_delta_ui_BS8110HDB(ByVal Kennung As Byte, ByVal Öff As clsSOLRITO_Öffnung, ByVal St As clsSOLRITO_Stütze, ByVal PL As clsSOLRITO_Platte, ByVal ls As Double, ByVal affin As Boolean)
 
-        Dim Schnittwinkel As clsHDB_Schnittwinkel = Nothing
+        Dim Schnittwinkel As clsSOLRITO_Schnittwinkel = Nothing
         Dim ux(2) As Double
 
         Select Case Kennung
@@ -196,7 +193,7 @@ Partial Public Class clsHDB_u
             Case 2
                 Schnittwinkel = Öff.effSchnittwinkel
         End Select
-        SetValue_BS8110HDB(St, PL, ls, affin)
+        SetValue_BS8110SOLRITO(St, PL, ls, affin)
         ' The affine path returns here, so the non-affine Select below only runs when affin is
         ' False.
         If affin Then
@@ -238,8 +235,8 @@ Partial Public Class clsHDB_u
     End Sub
 
 
-    Private Sub Get_delta_ui_SIA(ByVal Kennung As Byte, ByVal Öff As clsHDB_Öffnung, ByVal St As clsHDB_Stütze, ByVal PL As clsHDB_Platte, ByVal ls As Double)
-        Dim Schnittwinkel As clsHDB_Schnittwinkel = Nothing
+    Private Sub Get_delta_ui_SIA(ByVal Kennung As Byte, ByVal Öff As clsSOLRITO_Öffnung, ByVal St As clsSOLRITO_Stütze, ByVal PL As clsSOLRITO_Platte, ByVal ls As Double)
+        Dim Schnittwinkel As clsSOLRITO_Schnittwinkel = Nothing
         Dim ux(2) As Double
         Dim SIA As ISIAClass = Nothing
 
@@ -334,8 +331,8 @@ Partial Public Class clsHDB_u
     ''' leave their result in Öff.dui, so dui is saved first and put back at the end to keep the
     ''' inner value.
     ''' </summary>
-    Private Sub Get_delta_ua_SIA(ByVal Kennung As Byte, ByVal Öff As clsHDB_Öffnung, ByVal St As clsHDB_Stütze, ByVal PL As clsHDB_Platte, ByVal ls As Double)
-        Dim Schnittwinkel As clsHDB_Schnittwinkel = Nothing
+    Private Sub Get_delta_ua_SIA(ByVal Kennung As Byte, ByVal Öff As clsSOLRITO_Öffnung, ByVal St As clsSOLRITO_Stütze, ByVal PL As clsSOLRITO_Platte, ByVal ls As Double)
+        Dim Schnittwinkel As clsSOLRITO_Schnittwinkel = Nothing
         Dim ux(2) As Double
         Dim dui As Double
         Dim SIA As ISIAClass = Nothing
@@ -441,10 +438,10 @@ Partial Public Class clsHDB_u
     ''' <summary>
     ''' Selects on St.Fall rather than mFall and evaluates every sector at distance 0.
     ''' </summary>
-    Private Sub Get_delta_u0_EC2(ByVal Kennung As Byte, ByVal Öff As clsHDB_Öffnung, ByVal St As clsHDB_Stütze, ByVal PL As clsHDB_Platte, ByVal ls As Double, ByVal affin As Boolean)
+    Private Sub Get_delta_u0_EC2(ByVal Kennung As Byte, ByVal Öff As clsSOLRITO_Öffnung, ByVal St As clsSOLRITO_Stütze, ByVal PL As clsSOLRITO_Platte, ByVal ls As Double, ByVal affin As Boolean)
 
         Dim dx(2) As Double
-        Dim Schnittwinkel As clsHDB_Schnittwinkel = Nothing
+        Dim Schnittwinkel As clsSOLRITO_Schnittwinkel = Nothing
         Dim i As Integer
 
         Select Case Kennung
@@ -492,7 +489,7 @@ Partial Public Class clsHDB_u
             ' Sector radius is half the column dimension d. Any other St.Fall leaves Öff.dui
             ' unchanged.
             Case "fall6", "fall7" 'Stützen aus dem Lexikon (Keine Bestimmung der Schnittwinkel)
-                SetValue_BS8110HDB(St, PL, 0.0#, affin)
+                SetValue_BS8110SOLRITO(St, PL, 0.0#, affin)
                 Get_Sektor_ui(Öff, Schnittwinkel, St.d / 2)
 
         End Select

@@ -7,17 +7,8 @@ Imports ASFrame.Extensions
 Imports SellaVia.Measurement
 Imports SOLRITO.Contracts.Interfaces
 
-Partial Public Class clsHDB_u
+Partial Public Class clsSOLRITO_u
 
-    Dim mAlfa() As Double
-    Dim mAlfa_A() As Double
-    Dim mAlfa_E() As Double
-    Dim mWhS_A As Double
-    Dim mWhS_E As Double
-    Dim mSektor() As Boolean
-    Dim mFall As String
-    Dim mSa As Double
-    Dim mSb As Double
 
 #Region "Überlagerungen:"
 
@@ -25,7 +16,7 @@ Partial Public Class clsHDB_u
     ''' Fills the sector tables for the BS 8110 check; angles are in degrees and ls is added to the
     ''' column half-sizes to give the spans mSa and mSb.
     ''' </summary>
-    Private Sub SetValue_BS8110(ByVal St As clsHDB_Stütze, ByVal PL As clsHDB_Platte, ByVal ls As Double, ByVal affin As Boolean)
+    Private Sub SetValue_BS8110(ByVal St As clsSOLRITO_Stütze, ByVal PL As clsSOLRITO_Platte, ByVal ls As Double, ByVal affin As Boolean)
 
         Dim i As Integer
         Dim sb As Double

@@ -303,17 +303,17 @@ Public Class clsSOLRITO_Platte
     'Definition der String-Bezeichungen SOLRITOArt
 #End Region
 #Region "Property HDBart"
-    Public ReadOnly Property SOLRITOArtString(ByVal SOLRITOArt As EnumDictionary.eSOLRITOArt) As String
+    Public ReadOnly Property SOLRITOArtString(ByVal SOLRITOArt As EnumDictionary.eHDBArt) As String
         Get
             Select Case SOLRITOArt
-                Case EnumDictionary.eSOLRITOArt.SOLRITO2er3er : Return "2er + 3er Elemente"
-                Case EnumDictionary.eSOLRITOArt.HDBcomplete : Return "Komplettelemente"
-                Case EnumDictionary.eSOLRITOArt.SOLRITO_F : Return "SOLRITO-F-Elemente2"
-                Case EnumDictionary.eSOLRITOArt.LANLADEX_RISS_31 : Return "LANLADEX-RISS Dübelleiste 31"
-                Case EnumDictionary.eSOLRITOArt.LANLADEX_31 : Return "LANLADEX Dübelleiste Typ 31"
-                Case EnumDictionary.eSOLRITOArt.LANLADEX_32 : Return "LANLADEX Dübelleiste Typ 32"
-                Case EnumDictionary.eSOLRITOArt.RISS_STERN : Return "RISS-Stern"
-                Case EnumDictionary.eSOLRITOArt.SOLRITO_SteelShearHead : Return "SOLRITO + Stahlpilz"
+                Case EnumDictionary.eHDBArt.HDB2er3er : Return "2er + 3er Elemente"
+                Case EnumDictionary.eHDBArt.HDBcomplete : Return "Komplettelemente"
+                Case EnumDictionary.eHDBArt.HDB_F : Return "SOLRITO-F-Elemente2"
+                Case EnumDictionary.eHDBArt.LANLADEX_RISS_31 : Return "LANLADEX-RISS Dübelleiste 31"
+                Case EnumDictionary.eHDBArt.LANLADEX_31 : Return "LANLADEX Dübelleiste Typ 31"
+                Case EnumDictionary.eHDBArt.LANLADEX_32 : Return "LANLADEX Dübelleiste Typ 32"
+                Case EnumDictionary.eHDBArt.RISS_STERN : Return "RISS-Stern"
+                Case EnumDictionary.eHDBArt.HDB_SteelShearHead : Return "SOLRITO + Stahlpilz"
                 Case Else : Return "unbekannt!?"
             End Select
         End Get

@@ -264,18 +264,18 @@ Err_Get_Kreis_Sektor:
                 If ls <= 0.01 Then
                     ls = 1.5 * PL.hm
                 End If
-                Get_delta_ui_BS8110SOLRITO(Kennung, Öff, St, PL, ls, affin)
+                Get_delta_ui_BS8110HDB(Kennung, Öff, St, PL, ls, affin)
             Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_FRA, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_GER, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_ITA, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_A, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.EC2_SWE, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.ETA
                 If ls <= 0.01 Then
                     ls = 2 * PL.hm
                 End If
-                Get_delta_ui_BS8110SOLRITO(Kennung, Öff, St, PL, ls, affin)
+                Get_delta_ui_BS8110HDB(Kennung, Öff, St, PL, ls, affin)
             Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262_2013_03, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262_2013
 
                 If ls <= 0.01 Then
                     ls = 0.5 * PL.hm
                 End If
-                Get_delta_ui_BS8110SOLRITO(Kennung, Öff, St, PL, ls, affin)
+                Get_delta_ui_BS8110HDB(Kennung, Öff, St, PL, ls, affin)
 
             Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_ZUL               'SIA
 
@@ -287,7 +287,7 @@ Err_Get_Kreis_Sektor:
                     If ls <= 0.01 Then
                         ls = 0.5 * PL.hm
                     End If
-                    Get_delta_ui_BS8110SOLRITO(Kennung, Öff, St, PL, ls, affin)
+                    Get_delta_ui_BS8110HDB(Kennung, Öff, St, PL, ls, affin)
                 End If
 
             Case SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262_ZUL, SOLRITO.Calculation.Kernel.EnumDictionary.eNorm.SIA_262
@@ -308,7 +308,7 @@ Err_Get_Kreis_Sektor:
                             If ls <= 0.01 Then
                                 ls = 0.5 * PL.hm
                             End If
-                            Get_delta_ui_BS8110SOLRITO(Kennung, Öff, St, PL, ls, affin)
+                            Get_delta_ui_BS8110HDB(Kennung, Öff, St, PL, ls, affin)
                         End If
 
                 End Select

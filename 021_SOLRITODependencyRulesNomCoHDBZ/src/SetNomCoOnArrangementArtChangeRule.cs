@@ -1,3 +1,4 @@
+using SOLRITO.Contracts;
 using SellaVia.Measurement;
 using System.ComponentModel;
 using System.ComponentModel.Composition;

@@ -9,7 +9,6 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
-using static SOLRITO.Contracts.EnumDictionary;
 
 namespace SOLRITO.Excel
 {
@@ -178,13 +177,13 @@ namespace SOLRITO.Excel
                 // Column reads restart from fixed offsets rather than continuing from the case
                 // readers, because each case reads a different set of cells.
                 upTo = startColumnIndex + 8;
-                position.Geometry.Slab.h.set_Value(Linear.cm, row[upTo].ToDouble());
-                position.Geometry.Slab.dm.set_Value(Linear.cm, row[++upTo].ToDouble());
+                position.Geometry.Slab.h[Linear.cm] = row[upTo].ToDouble();
+                position.Geometry.Slab.dm[Linear.cm] = row[++upTo].ToDouble();
                 // DmY takes the same cell as dm, so both directions start with one effective
                 // depth.
-                position.Geometry.Slab.DmY.set_Value(Linear.cm, row[upTo].ToDouble());
-                position.Geometry.Slab.Co.set_Value(Linear.cm, row[++upTo].ToDouble());
-                position.Geometry.Slab.Cu.set_Value(Linear.cm, row[++upTo].ToDouble());
+                position.Geometry.Slab.DmY[Linear.cm] = row[upTo].ToDouble();
+                position.Geometry.Slab.Co[Linear.cm] = row[++upTo].ToDouble();
+                position.Geometry.Slab.Cu[Linear.cm] = row[++upTo].ToDouble();
                 position.Geometry.Slab.Concrete = row[++upTo].ToString();
 
                 // Only the first reinforcement group with a positive value in its leading cell is
@@ -206,8 +205,8 @@ namespace SOLRITO.Excel
                 {
                     position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Area;
                     var reinfprovider = position.Geometry.Slab.RhoProvider as reinfArea;
-                    reinfprovider.set_dm(Linear.mm, position.Geometry.Slab.dm.get_Value(Linear.mm));
-                    reinfprovider.set_dmY(Linear.mm, position.Geometry.Slab.DmY.get_Value(Linear.mm));
+                    reinfprovider[Linear.mm] = position.Geometry.Slab.dm[Linear.mm];
+                    reinfprovider.set_dmY(Linear.mm, position.Geometry.Slab.DmY[Linear.mm]);
                     reinfprovider.set_asX(Surface.cm2, row[upTo].ToDouble());
                     reinfprovider.set_asY(Surface.cm2, row[++upTo].ToDouble());
                 }
@@ -216,8 +215,8 @@ namespace SOLRITO.Excel
                     position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.BarCountAndDiameter;
 
                     var reinfprovider = position.Geometry.Slab.RhoProvider as BarCountAndDiameter;
-                    reinfprovider.set_dm(Linear.mm, position.Geometry.Slab.dm.get_Value(Linear.mm));
-                    reinfprovider.set_dmY(Linear.mm, position.Geometry.Slab.DmY.get_Value(Linear.mm));
+                    reinfprovider[Linear.mm] = position.Geometry.Slab.dm[Linear.mm];
+                    reinfprovider.set_dmY(Linear.mm, position.Geometry.Slab.DmY[Linear.mm]);
 
 
                     upTo += 2;
@@ -231,8 +230,8 @@ namespace SOLRITO.Excel
                     position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.BarDistanceAndDiameter;
 
                     var reinfprovider = position.Geometry.Slab.RhoProvider as BarDistanceAndDiameter;
-                    reinfprovider.set_dm(Linear.mm, position.Geometry.Slab.dm.get_Value(Linear.mm));
-                    reinfprovider.set_dmY(Linear.mm, position.Geometry.Slab.DmY.get_Value(Linear.mm));
+                    reinfprovider[Linear.mm] = position.Geometry.Slab.dm[Linear.mm];
+                    reinfprovider.set_dmY(Linear.mm, position.Geometry.Slab.DmY[Linear.mm]);
 
                     upTo += 6;
                     reinfprovider.set_BarDistanceX(Linear.cm, row[upTo].ToDouble());
@@ -272,7 +271,7 @@ namespace SOLRITO.Excel
             int upTo = startColumnIndex + 3;
             try
             {
-                position.Geometry.Column.set_b(Linear.cm, row[upTo].ToDouble());
+                position.Geometry.Column[Linear.cm] = row[upTo].ToDouble();
                 position.Geometry.Column.set_a(Linear.cm, row[++upTo].ToDouble());
             }
             catch (Exception ex)
@@ -286,7 +285,7 @@ namespace SOLRITO.Excel
             int upTo = startColumnIndex + 3;
             try
             {
-                position.Geometry.Column.set_b(Linear.cm, row[upTo].ToDouble());
+                position.Geometry.Column[Linear.cm] = row[upTo].ToDouble();
                 position.Geometry.Column.set_a(Linear.cm, row[++upTo].ToDouble());
                 position.Geometry.Column.set_e(Linear.cm, row[upTo + 2].ToDouble());
             }
@@ -301,7 +300,7 @@ namespace SOLRITO.Excel
             int upTo = startColumnIndex + 3;
             try
             {
-                position.Geometry.Column.set_b(Linear.cm, row[upTo].ToDouble());
+                position.Geometry.Column[Linear.cm] = row[upTo].ToDouble();
                 position.Geometry.Column.set_a(Linear.cm, row[++upTo].ToDouble());
                 position.Geometry.Column.set_c(Linear.cm, row[upTo + 3].ToDouble());
             }
@@ -316,7 +315,7 @@ namespace SOLRITO.Excel
             int upTo = startColumnIndex + 3;
             try
             {
-                position.Geometry.Column.set_b(Linear.cm, row[upTo].ToDouble());
+                position.Geometry.Column[Linear.cm] = row[upTo].ToDouble();
                 position.Geometry.Column.set_a(Linear.cm, row[++upTo].ToDouble());
                 position.Geometry.Column.set_e(Linear.cm, row[upTo + 2].ToDouble());
                 position.Geometry.Column.set_c(Linear.cm, row[upTo + 3].ToDouble());
@@ -333,7 +332,7 @@ namespace SOLRITO.Excel
             try
             {
                 // Cases 5 to 7 read a single dimension from index 6 and use it for both b and a.
-                position.Geometry.Column.set_b(Linear.cm, row[upTo].ToDouble());
+                position.Geometry.Column[Linear.cm] = row[upTo].ToDouble();
                 position.Geometry.Column.set_a(Linear.cm, row[upTo].ToDouble());
             }
             catch (Exception ex)
@@ -347,7 +346,7 @@ namespace SOLRITO.Excel
             int upTo = startColumnIndex + 5;
             try
             {
-                position.Geometry.Column.set_b(Linear.cm, row[upTo].ToDouble());
+                position.Geometry.Column[Linear.cm] = row[upTo].ToDouble();
                 position.Geometry.Column.set_a(Linear.cm, row[upTo].ToDouble());
                 position.Geometry.Column.set_e(Linear.cm, row[++upTo].ToDouble());
             }
@@ -362,7 +361,7 @@ namespace SOLRITO.Excel
             int upTo = startColumnIndex + 5;
             try
             {
-                position.Geometry.Column.set_b(Linear.cm, row[upTo].ToDouble());
+                position.Geometry.Column[Linear.cm] = row[upTo].ToDouble();
                 position.Geometry.Column.set_a(Linear.cm, row[upTo].ToDouble());
                 position.Geometry.Column.set_e(Linear.cm, row[++upTo].ToDouble());
                 position.Geometry.Column.set_c(Linear.cm, row[++upTo].ToDouble());
@@ -378,7 +377,7 @@ namespace SOLRITO.Excel
             int upTo = startColumnIndex + 3;
             try
             {
-                position.Geometry.Column.set_b(Linear.cm, row[upTo].ToDouble());
+                position.Geometry.Column[Linear.cm] = row[upTo].ToDouble();
                 // A positive a is taken as given; zero or blank switches the column to automatic
                 // influence.
                 if (row[++upTo].ToDouble() > 0)
@@ -413,7 +412,7 @@ namespace SOLRITO.Excel
                     position.Geometry.Column.IsAutoInfluence = true;
                 }
 
-                position.Geometry.Column.set_b(Linear.cm, row[++upTo].ToDouble());
+                position.Geometry.Column[Linear.cm] = row[++upTo].ToDouble();
             }
             catch (Exception ex)
             {

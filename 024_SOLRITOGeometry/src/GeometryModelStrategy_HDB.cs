@@ -1,5 +1,6 @@
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.Geometry;
+using IOpening = SOLRITO.Perimeter.Contracs.IOpening;
 using SOLRITO.Project;
 using SellaVia.Measurement;
 using System;

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.Geometry;
-using HDBS.Contracts;
 using ASFrame.Extensions;
 using SOLRITO.Contracts.HDBS;
 using SellaVia.Math;

@@ -518,7 +518,7 @@ Public Class SpecificPrintingHDBDIN10451
                 End If
                 PrintComment133212(g)
 
-                If r.IsDynConstructiveHDB Then
+                If r.IsDynConstructiveSOLRITO Then
                     .OutTextRow(False)
                     .OutTextMultiRowf(g, My.Resources.InputRessource.AccordingToDIN10451Para1084IsAfterFatigeDesign)
                 End If

@@ -4,6 +4,7 @@ namespace SOLRITO.Project.Update
     using SOLRITO.Contracts;
     using SellaVia.Common;
     using IDesignCodeService = SOLRITO.Contracts.IDesignCodeService;
+    using IViewController = SOLRITO.Contracts.IViewController;
     using SellaVia.Data;
     using SellaVia.Data.Update;
     using System;

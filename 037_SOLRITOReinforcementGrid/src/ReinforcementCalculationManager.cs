@@ -15,6 +15,7 @@ using SellaVia.Log;
 using SellaVia.Measurement;
 using SellaVia.ViewGraphic;
 using Slab = SOLRITO.Project.Slab;
+using Vector3D = System.Windows.Media.Media3D.Vector3D;
 
 namespace SOLRITO.ReinforcementGrid
 {

@@ -131,7 +131,7 @@ namespace SOLRITO.SteelShearHead
                 case 1:
                 case 10:
                     Col_a = position.Geometry.Column.get_a(Linear.mm);
-                    Col_b = position.Geometry.Column.get_b(Linear.mm);
+                    Col_b = position.Geometry.Column[Linear.mm];
                     break;
                 case 5:
                     Col_a = position.Geometry.Column.get_a(Linear.mm);
@@ -148,22 +148,22 @@ namespace SOLRITO.SteelShearHead
                     {
                         // The effective depth passed on is the mean of the two directions.
                         // Example: dm = 200 and DmY = 180 give 190.
-                        return Selection_Europilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) / position.Loads.StaticLoad.LoadIncreasePercent, Col_a, Col_b, position.Geometry.Slab.h.get_Value(Linear.mm),
-                            (position.Geometry.Slab.dm.get_Value(Linear.mm) + position.Geometry.Slab.DmY.get_Value(Linear.mm)) / 2d, position.StealShearHead.get_c(Linear.mm), position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
+                        return Selection_Europilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) / position.Loads.StaticLoad.LoadIncreasePercent, Col_a, Col_b, position.Geometry.Slab.h[Linear.mm],
+                            (position.Geometry.Slab.dm[Linear.mm] + position.Geometry.Slab.DmY[Linear.mm]) / 2d, position.StealShearHead[Linear.mm], position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
                             position.StealShearHead.IsOpeningBottom, position.StealShearHead.Type);
                     }
                 case HDBArt.Halfenpilz:
                     {
-                        return Selection_Halfenpilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) / position.Loads.StaticLoad.LoadIncreasePercent, Col_a, Col_b, position.Geometry.Slab.h.get_Value(Linear.mm),
-                            (position.Geometry.Slab.dm.get_Value(Linear.mm) + position.Geometry.Slab.DmY.get_Value(Linear.mm)) / 2d, position.StealShearHead.get_c(Linear.mm), position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
+                        return Selection_Halfenpilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) / position.Loads.StaticLoad.LoadIncreasePercent, Col_a, Col_b, position.Geometry.Slab.h[Linear.mm],
+                            (position.Geometry.Slab.dm[Linear.mm] + position.Geometry.Slab.DmY[Linear.mm]) / 2d, position.StealShearHead[Linear.mm], position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
                             position.StealShearHead.IsOpeningBottom, position.StealShearHead.Type);
                     }
                 case HDBArt.Durapilz:
                     {
                         // Durapilz raises the load by the percentage. Example: VEd = 500 kN at 10
                         // % gives 550 kN.
-                        return Selection_Durapilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) * (1 + position.Loads.StaticLoad.LoadIncreasePercent / 100), Col_a, Col_b, position.Geometry.Slab.h.get_Value(Linear.mm),
-                            (position.Geometry.Slab.dm.get_Value(Linear.mm) + position.Geometry.Slab.DmY.get_Value(Linear.mm)) / 2d, position.StealShearHead.get_c(Linear.mm), position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
+                        return Selection_Durapilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) * (1 + position.Loads.StaticLoad.LoadIncreasePercent / 100), Col_a, Col_b, position.Geometry.Slab.h[Linear.mm],
+                            (position.Geometry.Slab.dm[Linear.mm] + position.Geometry.Slab.DmY[Linear.mm]) / 2d, position.StealShearHead[Linear.mm], position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
                             position.StealShearHead.IsOpeningBottom, position.StealShearHead.Type);
                     }
                 default: return false;
@@ -275,13 +275,13 @@ namespace SOLRITO.SteelShearHead
             string FileName = null;
 
             m_XMLDoc = new XmlDocument();
-            FileName = string.Format("{0}\\SOLRITO\\SteelShearHead\\DataSSH.xml",
-                Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData));
+            FileName = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData),
+                "SOLRITO", "SteelShearHead", "DataSSH.xml");
             // A copy of the data file in the user's local application-data folder takes precedence
             // over the one shipped beside the assembly.
             if (!File.Exists(FileName))
             {
-                FileName = new FileInfo(typeof(SteelShearHeadService).Assembly.Location).DirectoryName + "\\DataSSH.xml";
+                FileName = Path.Combine(new FileInfo(typeof(SteelShearHeadService).Assembly.Location).DirectoryName, "DataSSH.xml");
             }
 
             if (File.Exists(FileName))
@@ -590,11 +590,11 @@ namespace SOLRITO.SteelShearHead
             string FileName = null;
 
             m_XMLDoc = new XmlDocument();
-            FileName = string.Format("{0}\\SOLRITO\\SteelShearHead\\DataHSP.xml",
-                Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData));
+            FileName = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData),
+                "SOLRITO", "SteelShearHead", "DataHSP.xml");
             if (!File.Exists(FileName))
             {
-                FileName = new FileInfo(typeof(SteelShearHeadService).Assembly.Location).DirectoryName + "\\DataHSP.xml";
+                FileName = Path.Combine(new FileInfo(typeof(SteelShearHeadService).Assembly.Location).DirectoryName, "DataHSP.xml");
             }
 
             if (File.Exists(FileName))
@@ -822,11 +822,11 @@ namespace SOLRITO.SteelShearHead
             string FileName = null;
 
             m_XMLDoc = new XmlDocument();
-            FileName = string.Format("{0}\\SOLRITO\\SteelShearHead\\DataDURA.xml",
-                Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData));
+            FileName = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData),
+                "SOLRITO", "SteelShearHead", "DataDURA.xml");
             if (!File.Exists(FileName))
             {
-                FileName = new FileInfo(typeof(SteelShearHeadService).Assembly.Location).DirectoryName + "\\DataDURA.xml";
+                FileName = Path.Combine(new FileInfo(typeof(SteelShearHeadService).Assembly.Location).DirectoryName, "DataDURA.xml");
             }
 
             if (File.Exists(FileName))
@@ -1064,23 +1064,23 @@ namespace SOLRITO.SteelShearHead
                 var RhoProvider = position.Geometry.Slab.RhoProvider as BarCountAndDiameter;
                 var DiameterX = RhoProvider.get_DiameterX(Linear.mm);
                 var DiameterY = RhoProvider.get_DiameterY(Linear.mm);
-                var d_bu = this.d_bu(RhoProvider.get_dm(Linear.mm));
+                var d_bu = this.d_bu(RhoProvider[Linear.mm]);
 
                 // The minimum depth is the cover plus 1.15·(Øx + Øy + 2·d_bu). Edge and corner
                 // slabs use the bottom cover Cu; all other slab types use the top cover Co.
                 // Example: Co = 25, Øx = Øy = 12 and d_bu = 16 give 25 + 1.15·56 = 89.4 mm.
-                return (position.Geometry.Slab.SlabType == SlabTyp.Edge || position.Geometry.Slab.SlabType == SlabTyp.Corner ? position.Geometry.Slab.Cu.get_Value(Linear.mm) :
-                    position.Geometry.Slab.Co.get_Value(Linear.mm)) + 1.15 * (DiameterX + DiameterY + 2 * d_bu);
+                return (position.Geometry.Slab.SlabType == SlabTyp.Edge || position.Geometry.Slab.SlabType == SlabTyp.Corner ? position.Geometry.Slab.Cu[Linear.mm] :
+                    position.Geometry.Slab.Co[Linear.mm]) + 1.15 * (DiameterX + DiameterY + 2 * d_bu);
             }
             else if (position.Geometry.Slab.RhoProvider is BarDistanceAndDiameter)
             {
                 var RhoProvider = position.Geometry.Slab.RhoProvider as BarDistanceAndDiameter;
                 var DiameterX = RhoProvider.get_DiameterX(Linear.mm);
                 var DiameterY = RhoProvider.get_DiameterY(Linear.mm);
-                var d_bu = this.d_bu(RhoProvider.get_dm(Linear.mm));
+                var d_bu = this.d_bu(RhoProvider[Linear.mm]);
 
-                return (position.Geometry.Slab.SlabType == SlabTyp.Edge || position.Geometry.Slab.SlabType == SlabTyp.Corner ? position.Geometry.Slab.Cu.get_Value(Linear.mm) :
-                    position.Geometry.Slab.Co.get_Value(Linear.mm)) + 1.15 * (DiameterX + DiameterY + 2 * d_bu);
+                return (position.Geometry.Slab.SlabType == SlabTyp.Edge || position.Geometry.Slab.SlabType == SlabTyp.Corner ? position.Geometry.Slab.Cu[Linear.mm] :
+                    position.Geometry.Slab.Co[Linear.mm]) + 1.15 * (DiameterX + DiameterY + 2 * d_bu);
             }
 
             // Reinforcement given in any other form falls back to the same 80 mm used by the other

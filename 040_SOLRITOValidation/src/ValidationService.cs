@@ -20,6 +20,7 @@ using IDesignCodeService = SOLRITO.Contracts.IDesignCodeService;
 
 namespace SOLRITO.Validation
 {
+    [Service]
     internal class ValidationService : AHDBObject, IValidationService
     {
         #region Fields

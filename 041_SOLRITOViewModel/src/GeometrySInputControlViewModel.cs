@@ -467,7 +467,7 @@ namespace SOLRITO.ViewModel
                 // Writing the current state again leaves the flags and notifications untouched.
                 if (value != IsOptionBlanketZ_Value)
                 {
-                    ISlab slab = ((IPositionHDBS)Position).Geometry.Slab;
+                    SOLRITO.Contracts.HDBS.ISlab slab = ((IPositionHDBS)Position).Geometry.Slab;
                     // Toggling Blanket also clears Input, so the two lever-arm options never both
                     // stay set. Example: Input (0x02) switched to blanket gives 0x01.
                     slab.InputOptions = (slab.InputOptions ^ ESlabInputOption.Blanket) & ~ESlabInputOption.Input;
@@ -505,7 +505,7 @@ namespace SOLRITO.ViewModel
             {
                 if (value != IsOptionInputZ_Value)
                 {
-                    ISlab slab = ((IPositionHDBS)Position).Geometry.Slab;
+                    SOLRITO.Contracts.HDBS.ISlab slab = ((IPositionHDBS)Position).Geometry.Slab;
                     // Mirror of the blanket setter: Input is toggled and Blanket cleared, keeping
                     // the options exclusive.
                     slab.InputOptions = (slab.InputOptions ^ ESlabInputOption.Input) & ~ESlabInputOption.Blanket;

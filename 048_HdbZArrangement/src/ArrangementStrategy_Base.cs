@@ -935,16 +935,14 @@ namespace HdbZ.Arrangement
 
         private void ConstructiveElements(IArrangementModel model)
         {
-            // Profile edges, wall ends and internal corners keep the element types they already
-            // have.
-            if (model.GeometryModel.EdgeType == EEdgeType.Profile ||
-                model is IColumnWallendModel || model is IColumnInternalCornerModel)
+            // Wall ends and internal corners keep the element types they already have.
+            if (model.GeometryModel is IColumnWallendModel || model.GeometryModel is InternalCornerModel)
                 return;
 
             Arrangements.OfType<IHDBZArrangement>().ToList().ForEach(arrangement =>
             {
                 foreach (IHDBZPosition element in arrangement.Elements)
-                    element.Element.ElementType = EElementType.BasicElement;
+                    element.Element.ElementType = EElementType.MainElement;
 
                 // The column bounds are enlarged on each side by 0.8 times dm plus 1.
                 double offsetColumn = 0.8 * model.GeometryModel.dm + 1;

@@ -2,7 +2,6 @@ using System;
 using SOLRITO.Contracts;
 using HdbZ.Contracts;
 using HdbZ.Project;
-using HdbZ.Project.Collision;
 using SOLRITO.Perimeter.Contracs;
 using SellaVia.Math;
 

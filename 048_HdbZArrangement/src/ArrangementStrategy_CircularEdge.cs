@@ -187,8 +187,8 @@ namespace HdbZ.Arrangement
             m.Rotate(90);
             foreach (var item in arrangement.Elements)
             {
-                var il = m.TransformVector2D(((ISimpleHDBZPosition)item).InsertPoint);
-                var ili = m.TransformVector2D((Vector2D)((ISimpleHDBZPosition)item).Direction);
+                m.TransformVector2D(((ISimpleHDBZPosition)item).InsertPoint);
+                m.TransformVector2D((Vector2D)((ISimpleHDBZPosition)item).Direction);
                 item.Refresh();
             }
             // The motion corridors get the same matrix so they stay in line with the elements.
@@ -221,8 +221,8 @@ namespace HdbZ.Arrangement
             m = new Matrix(-1, 0, 0, -1, 0, 0) * m;
             foreach (var item in arrangement.Elements)
             {
-                var il = m.TransformVector2D(((ISimpleHDBZPosition)item).InsertPoint);
-                var ili = m.TransformVector2D((Vector2D)((ISimpleHDBZPosition)item).Direction);
+                m.TransformVector2D(((ISimpleHDBZPosition)item).InsertPoint);
+                m.TransformVector2D((Vector2D)((ISimpleHDBZPosition)item).Direction);
                 item.Refresh();
             }
             motionCorridorStrategy.TransformMotionCorridors(m, arrangement);

@@ -1,6 +1,5 @@
 using HdbZ.Contracts;
 using HdbZ.Project;
-using HdbZ.Project.IO;
 using SOLRITO.Perimeter.Contracs;
 using SellaVia.Math;
 

@@ -3,7 +3,6 @@ using System.Linq;
 using SOLRITO.Contracts;
 using HdbZ.Contracts;
 using HdbZ.Project;
-using HdbZ.Project.Collision;
 using SOLRITO.Perimeter.Contracs;
 using SellaVia.Math;
 
@@ -96,7 +95,7 @@ namespace HdbZ.Arrangement
             {
                 IColumnRectangleModel baseModel = gm is IColumnRectangleModel
                     ? (IColumnRectangleModel)gm
-                    : ((IPerimeterModel_HDBZ_ua)gm).BaseModel;
+                    : ((IPerimeterModel_HDBZ_ua)gm).BaseModel as IColumnRectangleModel;
 
                 var delta = DeltaXBladeColumn(gm);
 
@@ -199,7 +198,7 @@ namespace HdbZ.Arrangement
             {
                 IColumnRectangleModel baseModel = gm is IColumnRectangleModel
                     ? (IColumnRectangleModel)gm
-                    : ((IPerimeterModel_HDBZ_ua)gm).BaseModel;
+                    : ((IPerimeterModel_HDBZ_ua)gm).BaseModel as IColumnRectangleModel;
 
                 var delta = DeltaYBladeColumn(gm);
 
@@ -297,7 +296,7 @@ namespace HdbZ.Arrangement
             {
                 IColumnRectangleModel baseModel = gm is IColumnRectangleModel
                     ? (IColumnRectangleModel)gm
-                    : ((IPerimeterModel_HDBZ_ua)gm).BaseModel;
+                    : ((IPerimeterModel_HDBZ_ua)gm).BaseModel as IColumnRectangleModel;
                 var delta = DeltaXBladeColumn(gm);
 
                 #region outer lines
@@ -380,7 +379,7 @@ namespace HdbZ.Arrangement
             {
                 IColumnRectangleModel baseModel = gm is IColumnRectangleModel
                     ? (IColumnRectangleModel)gm
-                    : ((IPerimeterModel_HDBZ_ua)gm).BaseModel;
+                    : ((IPerimeterModel_HDBZ_ua)gm).BaseModel as IColumnRectangleModel;
                 var delta = DeltaYBladeColumn(gm);
 
                 #region outer lines

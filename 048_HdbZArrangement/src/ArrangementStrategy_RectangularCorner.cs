@@ -33,7 +33,7 @@ namespace HdbZ.Arrangement
 
             // Only models whose EdgeType is NotCutting get a layout. Any other edge type leaves
             // Arrangements unchanged.
-            if (perimeterModel.EdgeType != EEdgeType.NotCutting)
+            if (perimeterModel.EdgeType != EEdgeType.Corner)
             {
                 return;
             }
@@ -44,7 +44,7 @@ namespace HdbZ.Arrangement
 
             Arrangements.Add(arrangement);
 
-            if (perimeterModel.EdgeX != null && perimeterModel.EdgeY != null && perimeterModel.EdgeX.Direction == EMathDirection.onPositiveX && perimeterModel.EdgeY.Direction == EMathDirection.onPositiveY)
+            if (perimeterModel.EdgeX != null && perimeterModel.EdgeY != null && perimeterModel.EdgeX.Direction == EMathDirection.Positive && perimeterModel.EdgeY.Direction == EMathDirection.Negative)
             {
                 BuildArrangements_CornerTopLeft(arrangementModel, arrangement);
                 // Sorting runs after all elements are placed and, for mirrored corners, after the
@@ -53,21 +53,21 @@ namespace HdbZ.Arrangement
                 return;
             }
 
-            if (perimeterModel.EdgeX != null && perimeterModel.EdgeY != null && perimeterModel.EdgeX.Direction == EMathDirection.onPositiveX && perimeterModel.EdgeY.Direction == EMathDirection.onNegativeY)
+            if (perimeterModel.EdgeX != null && perimeterModel.EdgeY != null && perimeterModel.EdgeX.Direction == EMathDirection.Positive && perimeterModel.EdgeY.Direction == EMathDirection.Positive)
             {
                 BuildArrangements_CornerTopRight(arrangementModel, arrangement);
                 arrangement.Elements.Sort();
                 return;
             }
 
-            if (perimeterModel.EdgeY != null && perimeterModel.EdgeX != null && perimeterModel.EdgeX.Direction == EMathDirection.onNegativeX && perimeterModel.EdgeY.Direction == EMathDirection.onPositiveY)
+            if (perimeterModel.EdgeY != null && perimeterModel.EdgeX != null && perimeterModel.EdgeX.Direction == EMathDirection.Negative && perimeterModel.EdgeY.Direction == EMathDirection.Negative)
             {
                 BuildArrangements_CornerBottomLeft(arrangementModel, arrangement);
                 arrangement.Elements.Sort();
                 return;
             }
 
-            if (perimeterModel.EdgeY != null && perimeterModel.EdgeX != null && perimeterModel.EdgeX.Direction == EMathDirection.onNegativeX && perimeterModel.EdgeY.Direction == EMathDirection.onNegativeY)
+            if (perimeterModel.EdgeY != null && perimeterModel.EdgeX != null && perimeterModel.EdgeX.Direction == EMathDirection.Negative && perimeterModel.EdgeY.Direction == EMathDirection.Positive)
             {
                 BuildArrangements_CornerBottomRight(arrangementModel, arrangement);
                 arrangement.Elements.Sort();

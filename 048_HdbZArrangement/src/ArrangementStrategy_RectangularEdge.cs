@@ -29,14 +29,14 @@ namespace HdbZ.Arrangement
         protected override void BuildArrangements(IArrangementModel arrangementModel)
         {
             var model = arrangementModel.GeometryModel;
-            if (model is null || model.EdgeType != EEdgeType.Rectangular) return;
+            if (model is null || model.EdgeType != EEdgeType.Edge) return;
 
             var arrangement = new Arrangement();
             Arrangements.Add(arrangement);
 
             // The top edge is the base case. Every other edge position builds this layout and then
             // transforms it.
-            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.TopDown)
+            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.Positive)
             { // Standardfall
                 BuildArrangements_TopEdge(arrangementModel, arrangement);
                 // Sorted once the whole layout is built, because the builders insert and append in
@@ -46,7 +46,7 @@ namespace HdbZ.Arrangement
             }
 
             // A bottom edge is the top layout mirrored through the origin.
-            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.BottomUp)
+            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.Negative)
             { // Sonderfall Edgestütze mit Haupanordnung am gespiegelten Grundmotiv
                 BuildArrangements_EdgeBottom(arrangementModel, arrangement);
 
@@ -55,7 +55,7 @@ namespace HdbZ.Arrangement
             }
 
             // A left edge is the top layout built on swapped axes and then rotated by 90 degrees.
-            if (model.EdgeY is not null && model.EdgeX is null && model.EdgeY.Direction == EMathDirection.BottomUp)
+            if (model.EdgeY is not null && model.EdgeX is null && model.EdgeY.Direction == EMathDirection.Negative)
             {
                 BuildArrangements_EdgeLeft(arrangementModel, arrangement);
 
@@ -65,7 +65,7 @@ namespace HdbZ.Arrangement
 
             // A right edge is built the same way as the left edge, but with the combined transform
             // from BuildArrangements_EdgeRight.
-            if (model.EdgeY is not null && model.EdgeX is null && model.EdgeY.Direction == EMathDirection.TopDown)
+            if (model.EdgeY is not null && model.EdgeX is null && model.EdgeY.Direction == EMathDirection.Positive)
             {
                 BuildArrangements_EdgeRight(arrangementModel, arrangement);
 

@@ -123,11 +123,11 @@ namespace HdbZ.Arrangement
             // intermediate fill runs between explicit anchor pairs instead of over the whole side.
             if (geometryModel.bIsBladeColumn)
             {
-                IBladeColumnModel model;
+                IColumnRectangleModel model;
                 // The blade model comes either from the geometry itself or from the BaseModel of
                 // the wrapper. It is not used below.
-                if (geometryModel is IColumnRectangleModel) model = (IBladeColumnModel)geometryModel;
-                else model = (geometryModel as IPerimeterModel_HDBZ_ua).BaseModel as IBladeColumnModel;
+                if (geometryModel is IColumnRectangleModel) model = (IColumnRectangleModel)geometryModel;
+                else model = (geometryModel as IPerimeterModel_HDBZ_ua).BaseModel as IColumnRectangleModel;
                 double deltaY = DeltaYBladeColumn(geometryModel);
 
                 // Placed deltaY below the top of the column face.
@@ -296,15 +296,15 @@ namespace HdbZ.Arrangement
 
             if (geometryModel.bIsBladeColumn)
             {
-                IBladeColumnModel model;
+                IColumnRectangleModel model;
 
                 if (geometryModel is IColumnRectangleModel)
                 {
-                    model = (IBladeColumnModel)geometryModel;
+                    model = (IColumnRectangleModel)geometryModel;
                 }
                 else
                 {
-                    model = (geometryModel as IPerimeterModel_HDBZ_ua).BaseModel as IBladeColumnModel;
+                    model = (geometryModel as IPerimeterModel_HDBZ_ua).BaseModel as IColumnRectangleModel;
                 }
                 
 

@@ -7,7 +7,6 @@ using SOLRITO.Perimeter.Contracs;
 using IPerimeterModel = SOLRITO.Perimeter.Contracs.IPerimeterModel;
 using IHDBZPosition = HdbZ.Contracts.IHDBZPosition;
 using ProductFactory = HdbZ.Project.ProductFactory;
-using MotionCorridorStrategies.MCS_Rectangular;
 using SOLRITO.Contracts;
 
 namespace  HdbZ.Arrangement

@@ -19,7 +19,7 @@ namespace HdbZ.Arrangement
 
 
         protected override void AddIntermediateElements(
-            HdbZ.Contracts.Arrangement arrangement,
+            Arrangement arrangement,
             double st,
             string hdbzName,
             double angle,

@@ -24,10 +24,10 @@ namespace HdbZ.Arrangement
                 // Rectangular and circular columns differ only in the corridor strategy; the
                 // strategy class depends on whether the column is internal, on an edge or at a
                 // corner.
-                case EColumnType.Rectangular:
+                case EColumnType.Rectangle:
                     switch (model.GeometryModel.EdgeType)
                     {
-                        case EEdgeType.Internal:
+                        case EEdgeType.None:
                             instance = new ArrangementStrategy_WithGivenArrangement(
                                 motionCorridorStrategy: new MotionCorridorStrategy_RectangularInternal());
                             break;
@@ -45,10 +45,10 @@ namespace HdbZ.Arrangement
                             break;
                     }
                     break;
-                case EColumnType.Circular:
+                case EColumnType.Circle:
                     switch (model.GeometryModel.EdgeType)
                     {
-                        case EEdgeType.Internal:
+                        case EEdgeType.None:
                             instance = new ArrangementStrategy_WithGivenArrangement(
                                 motionCorridorStrategy: new MotionCorridorStrategy_CircularInternal());
                             break;
@@ -112,10 +112,10 @@ namespace HdbZ.Arrangement
             // style. Oval, internal corner and wall end skip the edge level.
             switch (model.GeometryModel.ColumnType)
             {
-                case EColumnType.Rectangular:
+                case EColumnType.Rectangle:
                     switch (model.GeometryModel.EdgeType)
                     {
-                        case EEdgeType.Internal:
+                        case EEdgeType.None:
                             // A layout style with no case here leaves instance null, so no
                             // arrangement is produced.
                             switch (model.ArrangementType)
@@ -184,10 +184,10 @@ namespace HdbZ.Arrangement
                     break;
                 // This branch mirrors the rectangular one, with circular strategies and corridors
                 // in each of the twelve combinations.
-                case EColumnType.Circular:
+                case EColumnType.Circle:
                     switch (model.GeometryModel.EdgeType)
                     {
-                        case EEdgeType.Internal:
+                        case EEdgeType.None:
                             switch (model.ArrangementType)
                             {
                                 case SOLRITO.Contracts.EHdbZArrangement.简约:

@@ -1,5 +1,6 @@
 using HdbZ.Contracts;
 using HdbZ.Project;
+using SellaVia.Measurement;
 using System;
 using System.Linq;
 

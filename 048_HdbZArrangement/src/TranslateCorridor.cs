@@ -6,7 +6,7 @@ namespace HdbZ.Arrangement
     /// <summary>
     /// A straight segment; the rail direction is the normal of StartVec→EndVec.
     /// </summary>
-    internal class TranslateCorridor : ITranslateCorridor
+    internal class TranslateCorridor : ITranslateCorridor, ICorridor
     {
         private Vector2D _studRailDirection;
 

@@ -60,7 +60,7 @@ namespace HdbZ.Calculation.ETA
                         items[i] = new KeyValuePair<string, double>(string.Format("Ring_{0}", i + 1), dis[i]);
                     }
 
-                    var request = new ParameterRequest<OkRequest>("HDBZDistanceTooLarge", OkRequest.Abort, items);
+                    var request = new ParameterRequest<OkRequest>("HDBZDistanceTooLarge", OkRequest.Ok, items);
                     OnRequesting(request);
                 }
                 
@@ -241,8 +241,8 @@ namespace HdbZ.Calculation.ETA
         {
             if (arrangement != null && arrangement.Elements.Count > 0)
             {
-                n1 = arrangement.Elements.Where(n => n.RingNumber == 1 && n.Element.ElementType == EElementType.Bar).Count();
-                n2 = arrangement.Elements.Where(n => n.RingNumber == 2 && n.Element.ElementType == EElementType.Bar).Count();
+                n1 = arrangement.Elements.Where(n => n.RingNumber == 1 && n.Element.ElementType == EElementType.MainElement).Count();
+                n2 = arrangement.Elements.Where(n => n.RingNumber == 2 && n.Element.ElementType == EElementType.MainElement).Count();
                 //f=500 Mpa
                 double fyd_zkr = 500 / m_GAMMA_S;
                 // The concrete share is 0.9 up to dm 1000 and goes linearly to 0.574 at dm 1600,

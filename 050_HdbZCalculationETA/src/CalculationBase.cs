@@ -918,7 +918,7 @@ namespace HdbZ.Calculation.ETA
                 reinfArea rhoNxNy = (reinfArea)RhoProvider;
                 // Percent times d times 1000 mm over 100 gives mm² per metre. Example: 0.52 % at d
                 // = 250 gives 1300.
-                roOptionAsxAsy.Params.Add("asx", MathPlus.RoundUp<double>(rhoNxNy.get_dm(Linear.mm) * minRhoX * 10.0, -1));
+                roOptionAsxAsy.Params.Add("asx", MathPlus.RoundUp<double>(rhoNxNy[Linear.mm] * minRhoX * 10.0, -1));
                 roOptionAsxAsy.Params.Add("asy", MathPlus.RoundUp<double>(rhoNxNy.get_dmY(Linear.mm) * minRhoY * 10.0, -1));
             }
 
@@ -926,7 +926,7 @@ namespace HdbZ.Calculation.ETA
             {
                 BarCountAndDiameter rhoNxNy = (BarCountAndDiameter)RhoProvider;
 
-                double asx_ist = MathPlus.RoundUp<double>(rhoNxNy.get_dm(Linear.mm) * minRhoX * 10.0, -1);
+                double asx_ist = MathPlus.RoundUp<double>(rhoNxNy[Linear.mm] * minRhoX * 10.0, -1);
                 double asy_ist = MathPlus.RoundUp<double>(rhoNxNy.get_dmY(Linear.mm) * minRhoY * 10.0, -1);
 
                 // Example: 1300 mm² with 12 mm bars (113.1 mm² each) gives 11.5, rounded up to 12.
@@ -963,7 +963,7 @@ namespace HdbZ.Calculation.ETA
             {
                 BarDistanceAndDiameter rhoDxDy = (BarDistanceAndDiameter)RhoProvider;
 
-                double asx_ist = MathPlus.RoundUp<double>(rhoDxDy.get_dm(Linear.mm) * minRhoX * 10.0, -1);
+                double asx_ist = MathPlus.RoundUp<double>(rhoDxDy[Linear.mm] * minRhoX * 10.0, -1);
                 double asy_ist = MathPlus.RoundUp<double>(rhoDxDy.get_dmY(Linear.mm) * minRhoY * 10.0, -1);
 
                 // The spacing is 1000 mm over the number of bars per metre, rounded down.
@@ -1452,9 +1452,9 @@ namespace HdbZ.Calculation.ETA
         protected double Calculation_u(double ls)
         {
             PerimeterCalculation.SetUiPerimeter(m_PerimeterID, ls, false);
-            m_dui = PerimeterService[m_PerimeterID].Gross.get_length(Linear.mm) - PerimeterService[m_PerimeterID].Net.get_length(Linear.mm);
+            m_dui = PerimeterService[m_PerimeterID].Gross[Linear.mm] - PerimeterService[m_PerimeterID].Net[Linear.mm];
 
-            return (PerimeterService[m_PerimeterID].Net.get_length(Linear.mm));
+            return (PerimeterService[m_PerimeterID].Net[Linear.mm]);
         }
 
         /// <summary>
@@ -1939,7 +1939,7 @@ namespace HdbZ.Calculation.ETA
 
                 PerimeterModel_ua.DistanceToUout = 1.5 * d;
                 PerimeterCalculation.SetUiPerimeter(m_PerimeterID, m_erf_ls, false);
-                m_ua = PerimeterService[m_PerimeterID].Net.get_length(Linear.mm);
+                m_ua = PerimeterService[m_PerimeterID].Net[Linear.mm];
 
                 Calculation_VRdc_a();
                 if (SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft)
@@ -1980,7 +1980,7 @@ namespace HdbZ.Calculation.ETA
 
             PerimeterModel_ua.DistanceToUout = 1.5 * d;
             PerimeterCalculation.SetUiPerimeter(m_PerimeterID, m_erf_ls, false);
-            m_ua = PerimeterService[m_PerimeterID].Net.get_length(Linear.mm);
+            m_ua = PerimeterService[m_PerimeterID].Net[Linear.mm];
 
             Calculation_VRdc_a();
 
@@ -2188,34 +2188,34 @@ namespace HdbZ.Calculation.ETA
                 switch (GeoCase)
                 {
                     case 1:
-                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, iObject: 1);
+                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, unitCase: 1);
                         break;
                     case 2:
                     case 3:
                     case 4:
-                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, iObject: 1);
+                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, unitCase: 1);
                         break;
                     case 5:
                     case 6:
                     case 7:
-                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, iObject: 5);
+                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, unitCase: 5);
                         break;
                     case 8:
                         // Case 8 builds the perimeter with b equal to a, and b is put back right
                         // after.
                         double bxhelp = b;
                         b = a;
-                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, iObject: 1);
+                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, unitCase: 1);
                         b = bxhelp;
                         break;
                     case 9:
-                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, iObject: 1);
+                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, unitCase: 1);
                         break;
                     case 10:
-                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, iObject: 10);
+                        PerimeterCalculation.SetUiPerimeter(perimeterID, tempLength, unitCase: 10);
                         break;
                 }
-                m_du0 = PerimeterService[perimeterID].Gross.get_length(Linear.mm) - PerimeterService[perimeterID].Net.get_length(Linear.mm);
+                m_du0 = PerimeterService[perimeterID].Gross[Linear.mm] - PerimeterService[perimeterID].Net[Linear.mm];
             }
         }
 
@@ -2712,7 +2712,7 @@ namespace HdbZ.Calculation.ETA
                     this.PerimeterModel = new RectangleModel(a, b)
                     {
                         DesignCode = this.DesignCode,
-                        EdgeType = EEdgeType.Interior,
+                        EdgeType = EEdgeType.None,
                         x1 = this.a1,
                         y1 = this.b1
                     };
@@ -2721,36 +2721,36 @@ namespace HdbZ.Calculation.ETA
                     this.PerimeterModel = new RectangleModel(a, b)
                     {
                         DesignCode = DesignCode,
-                        EdgeType = EEdgeType.X_Edge,
+                        EdgeType = EEdgeType.Edge,
                         x1 = a1,
                         y1 = b1,
                         EdgeX = new EdgeModel() { r = e, Angle = e_AngleDEG }
                     };
                     if (!IsEdgeUp)
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Positive;
                     }
                     break;
                 case 3:
                     this.PerimeterModel = new RectangleModel(a, b)
                     {
                         DesignCode = DesignCode,
-                        EdgeType = EEdgeType.X_Edge,
+                        EdgeType = EEdgeType.Edge,
                         x1 = a1,
                         y1 = b1,
                         EdgeY = new EdgeModel() { r = c, Angle = c_AngleDEG }
                     };
                     if (!IsEdgeRight)
                     {
-                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Positive;
                     }
                     break;
                 case 4:
@@ -2765,42 +2765,42 @@ namespace HdbZ.Calculation.ETA
                     };
                     if (!IsEdgeUp)
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Positive;
                     }
                     if (!IsEdgeRight)
                     {
-                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Positive;
                     }
                     break;
                 case 5:
                 this.PerimeterModel = new CircleModel(a)
                 {
                     DesignCode = DesignCode,
-                    EdgeType = EEdgeType.Interior
+                    EdgeType = EEdgeType.None
                 };
                     break;
                 case 6:
                     this.PerimeterModel = new CircleModel(a)
                     {
                         DesignCode = DesignCode,
-                        EdgeType = EEdgeType.X_Edge,
+                        EdgeType = EEdgeType.Edge,
                         EdgeX = new EdgeModel() { r = e, Angle = e_AngleDEG }
                     };
                     if (!IsEdgeUp)
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Positive;
                     }
                     break;
                 case 7:
@@ -2813,19 +2813,19 @@ namespace HdbZ.Calculation.ETA
                     };
                     if (!IsEdgeUp)
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Positive;
                     }
                     if (!IsEdgeRight)
                     {
-                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Positive;
                     }
                     break;
                 case 8:
@@ -2838,19 +2838,19 @@ namespace HdbZ.Calculation.ETA
                     };
                     if (!IsEdgeUp)
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Positive;
                     }
                     if (!IsEdgeRight)
                     {
-                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeY.Direction = EMathDirection.Positive;
                     }
                     break;
                 case 9:
@@ -2858,23 +2858,23 @@ namespace HdbZ.Calculation.ETA
                     {
                         DesignCode = DesignCode,
                         ReducedWallthickness = a1,
-                        EdgeType = EEdgeType.X_Edge,
+                        EdgeType = EEdgeType.Edge,
                         EdgeX = new EdgeModel() { r = 0, Angle = 0 }
                     };
                     if (!IsEdgeUp)
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Right;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Negative;
                     }
                     else
                     {
-                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Left;
+                        this.PerimeterModel.EdgeX.Direction = EMathDirection.Positive;
                     }
                     break;
                 case 10:
                     this.PerimeterModel = new OvalModel(a, b)
                     {
                         DesignCode = DesignCode,
-                        EdgeType = EEdgeType.Interior,
+                        EdgeType = EEdgeType.None,
                         x1 = a1,
                         y1 = b1
                     };
@@ -3140,7 +3140,7 @@ namespace HdbZ.Calculation.ETA
 
             PerimeterModel_ua.DistanceToUout = 1.5 * d;
             PerimeterCalculation.SetUiPerimeter(m_PerimeterID, m_erf_ls, false);
-            m_ua = PerimeterService[m_PerimeterID].Net.get_length(Linear.mm);
+            m_ua = PerimeterService[m_PerimeterID].Net[Linear.mm];
 
             Calculation_VRdc_a();
 

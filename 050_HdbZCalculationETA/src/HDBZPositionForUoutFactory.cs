@@ -51,13 +51,12 @@ namespace HdbZ.Calculation.ETA
             // case leaves the strategy null and the list empty.
             switch (model.ColumnType)
             {
-                case EColumnType.InternalColumn:
-                case EColumnType.Blade:
-                case EColumnType.Wall:
+                // Blade and wall columns are rectangle models with blade sides.
+                case EColumnType.Rectangle:
 
                     switch (model.EdgeType)
                     {
-                        case EEdgeType.Internal:
+                        case EEdgeType.None:
                             strategy = this.strategy_Internal;
                             break;
                         case EEdgeType.Edge:
@@ -69,10 +68,10 @@ namespace HdbZ.Calculation.ETA
                     }
                     break;
 
-                case EColumnType.Corner:
+                case EColumnType.InternalCorner:
                     strategy = this.strategy_Corner;
                     break;
-                case EColumnType.EndColumn:
+                case EColumnType.Wallend:
                     strategy = this.strategy_Edge;
                     break;
             }

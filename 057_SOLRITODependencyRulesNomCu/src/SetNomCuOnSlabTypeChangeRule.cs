@@ -1,6 +1,7 @@
 using System;
 using System.ComponentModel.Composition;
 using System.ComponentModel;
+using SOLRITO.Contracts;
 using SOLRITO.Project;
 
 namespace SOLRITO.DependencyRules.NomCu
@@ -9,7 +10,7 @@ namespace SOLRITO.DependencyRules.NomCu
   /// Raises the lower concrete cover of the slab to 35 mm for slab types that require it
   /// and restores the original value when the slab type changes back.
   /// </summary>
-  [DependencyRuleMetaAttribute(new string[] { "Slab.SlabType", "Slab.cu" })]
+  [DependencyRuleMeta(new string[] { "Slab.SlabType", "Slab.cu" })]
   class SetNomCuOnSlabTypeChangeRule : AbstractDependencyRule
   {
     // NaN means no saved value.

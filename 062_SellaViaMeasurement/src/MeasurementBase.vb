@@ -9,6 +9,7 @@ End Class
 Public MustInherit Class MeasurementBase(Of T As {MeasurementBase(Of T, U), New}, U As MeasurementUnit(Of T))
     Inherits MeasurementBase
     Implements ICloneable
+    Implements IComparable(Of T)
 
     Public Property Value(unit As U) As Double
         Get
@@ -66,6 +67,11 @@ Public MustInherit Class MeasurementBase(Of T As {MeasurementBase(Of T, U), New}
 
     Private Function ICloneable_Clone() As Object Implements ICloneable.Clone
         Return Clone()
+    End Function
+
+    ''' <summary>Orders two quantities of the same kind by their value.</summary>
+    Public Function CompareTo(other As T) As Integer Implements IComparable(Of T).CompareTo
+        Return m_Value.CompareTo(other.m_Value)
     End Function
 
 End Class

@@ -19,6 +19,17 @@ namespace ASFrame.Extensions
         }
 
         /// <summary>
+        /// As GetService&lt;T&gt;; with required true a missing service throws instead.
+        /// </summary>
+        public static T GetService<T>(this IServiceProvider provider, bool required)
+        {
+            T service = provider.GetService<T>();
+            if (required && service == null)
+                throw new InvalidOperationException(typeof(T).FullName + " is not registered.");
+            return service;
+        }
+
+        /// <summary>
         /// Registers the service under T, not under its runtime type. The container throws if T
         /// is already registered.
         /// </summary>

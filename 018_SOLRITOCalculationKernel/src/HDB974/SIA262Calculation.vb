@@ -23,7 +23,7 @@ Namespace HDB974
         ''' Set from m_Fall at the start of each DoCalculation run, using the same mapping as
         ''' GetInnerPerimeterType. Before the first run it holds the enum's default value.
         ''' </summary>
-        Public ReadOnly Property PerimeterType As PerimeterType
+        Public ReadOnly Property PerimeterType As PerimeterType Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).PerimeterType
             Get
                 Return m_PerimeterType
             End Get
@@ -161,7 +161,7 @@ Namespace HDB974
         End Property
 
 
-        Public ReadOnly Property ISteelShearHead As ISSHProperties Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).ISteelShearHead
+        Public ReadOnly Property ISteelShearHead As ISSHProperties
             Get
                 Return m_SteelShearHead
             End Get
@@ -295,7 +295,7 @@ Namespace HDB974
             End Get
         End Property
 
-        Public ReadOnly Property UCrit As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).UCrit
+        Public ReadOnly Property UCrit As Double Implements IInnerPerimeterResultSIA262(Of PerimeterType).UCrit
             Get
                 Return m_ucrit
             End Get
@@ -321,7 +321,7 @@ Namespace HDB974
         ''' <summary>
         ''' Same value as erf_ua: the perimeter at the required rail length m_ls.
         ''' </summary>
-        Public ReadOnly Property UReq As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).UReq
+        Public ReadOnly Property UReq As Double Implements IOuterPerimeterResultSIA262(Of PerimeterType).UReq
             Get
                 Return m_ua
             End Get
@@ -331,17 +331,17 @@ Namespace HDB974
         ''' Perimeter at the built rail length m_lsExisting, computed by Get_vorhua. It differs from
         ''' UReq whenever the stud spacing rounds the length up.
         ''' </summary>
-        Public ReadOnly Property UAvailable As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).UAvailable
+        Public ReadOnly Property UAvailable As Double Implements IOuterPerimeterResultSIA262(Of PerimeterType).UAvailable
             Get
                 Return m_vorh_ua
             End Get
         End Property
-        Public ReadOnly Property LsAvailable As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).LsAvailable
+        Public ReadOnly Property LsAvailable As Double Implements IOuterPerimeterResultSIA262(Of PerimeterType).LsAvailable
             Get
                 Return m_lsExisting
             End Get
         End Property
-        Public ReadOnly Property LsReq As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).LsReq
+        Public ReadOnly Property LsReq As Double Implements IOuterPerimeterResultSIA262(Of PerimeterType).LsReq
             Get
                 Return erf_ls_HDB
             End Get
@@ -430,7 +430,7 @@ Namespace HDB974
         ''' Not every prompt honours this. RohGreaterMaxRoh, RohGreaterEqualMinRoh and Get_erflw_HDB
         ''' ask whenever data is not being written back, whatever ShowMessage says.
         ''' </summary>
-        Public Property ShowMessage As Boolean Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).ShowMessage
+        Public Property ShowMessage As Boolean
             Set(ByVal value As Boolean)
                 m_ShowMessage = value
             End Set
@@ -439,7 +439,7 @@ Namespace HDB974
             End Get
         End Property
 
-        Public ReadOnly Property Costs As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).Costs
+        Public ReadOnly Property Costs As Double
             Get
                 Return m_Cost
             End Get
@@ -447,7 +447,7 @@ Namespace HDB974
 
 #Region "Steel Shear Head "
 
-        Public Property cSSH As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).cSSH
+        Public Property cSSH As Double
             Set(ByVal Value As Double)
                 m_cSSH = Value
             End Set
@@ -487,7 +487,7 @@ Namespace HDB974
             End Set
         End Property
 
-        Public Overrides Property Beton As String Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).Beton
+        Public Overrides Property Beton As String
             Get
                 Return m_Beton
             End Get
@@ -526,13 +526,13 @@ Namespace HDB974
             End Set
         End Property
 
-        Public ReadOnly Property fsd As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).fsd
+        Public ReadOnly Property fsd As Double
             Get
                 Return m_fsd
             End Get
         End Property
 
-        Public ReadOnly Property tau_cd As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).tau_cd
+        Public ReadOnly Property tau_cd As Double
             Get
                 Return m_tau_cd
             End Get
@@ -542,67 +542,67 @@ Namespace HDB974
         ''' Default property, so calc(i) means m0d_x(i). An index outside 0 to 4 throws
         ''' IndexOutOfRangeException.
         ''' </summary>
-        Default Public ReadOnly Property m0d_x(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).m0d_x
+        Default Public ReadOnly Property m0d_x(ByVal index As Integer) As Double
             Get
                 Return m_m0d_x(index)
             End Get
         End Property
 
-        Public ReadOnly Property m0d_y(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).m0d_y
+        Public ReadOnly Property m0d_y(ByVal index As Integer) As Double
             Get
                 Return m_m0d_y(index)
             End Get
         End Property
 
-        Public ReadOnly Property mRd_x(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).mRd_x
+        Public ReadOnly Property mRd_x(ByVal index As Integer) As Double
             Get
                 Return m_mRd_x(index)
             End Get
         End Property
 
-        Public ReadOnly Property mRd_y(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).mRd_y
+        Public ReadOnly Property mRd_y(ByVal index As Integer) As Double
             Get
                 Return m_mRd_y(index)
             End Get
         End Property
 
-        Public ReadOnly Property ry_x(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).ry_x
+        Public ReadOnly Property ry_x(ByVal index As Integer) As Double
             Get
                 Return m_ry_x(index)
             End Get
         End Property
 
-        Public ReadOnly Property ry_y(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).ry_y
+        Public ReadOnly Property ry_y(ByVal index As Integer) As Double
             Get
                 Return m_ry_y(index)
             End Get
         End Property
 
-        Public ReadOnly Property kr(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).kr
+        Public ReadOnly Property kr(ByVal index As Integer) As Double
             Get
                 Return m_kr(index)
             End Get
         End Property
 
-        Public ReadOnly Property VRd_x(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).VRd_x
+        Public ReadOnly Property VRd_x(ByVal index As Integer) As Double
             Get
                 Return m_VRd_x(index)
             End Get
         End Property
 
-        Public ReadOnly Property VRd_y(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).VRd_y
+        Public ReadOnly Property VRd_y(ByVal index As Integer) As Double
             Get
                 Return m_VRd_y(index)
             End Get
         End Property
 
-        Public ReadOnly Property V_Rd(ByVal index As Integer) As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).VRd
+        Public ReadOnly Property V_Rd(ByVal index As Integer) As Double
             Get
                 Return m_VRd(index)
             End Get
         End Property
 
-        Public Property ke As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).ke
+        Public Property ke As Double
             Set(ByVal Value As Double)
                 m_ke = Value
             End Set
@@ -611,7 +611,7 @@ Namespace HDB974
             End Get
         End Property
 
-        Public Property ke_From As EnumDictionary.eLEF_InputCalculation Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).ke_From
+        Public Property ke_From As EnumDictionary.eLEF_InputCalculation Implements ISIAClass.ke_From
             Set(ByVal Value As EnumDictionary.eLEF_InputCalculation)
                 m_ke_From = Value
                 ' LEF_SIA_43627 selects the reduced perimeter and every other source the critical
@@ -629,13 +629,13 @@ Namespace HDB974
             End Get
         End Property
 
-        Public ReadOnly Property ke_u As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).ke_u
+        Public ReadOnly Property ke_u As Double
             Get
                 Return m_ke_u
             End Get
         End Property
 
-        Public Property roh_x As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).roh_x
+        Public Property roh_x As Double
             Set(ByVal Value As Double)
                 m_roh_x = Value
             End Set
@@ -644,7 +644,7 @@ Namespace HDB974
             End Get
         End Property
 
-        Public Property roh_y As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).roh_y
+        Public Property roh_y As Double
             Set(ByVal Value As Double)
                 m_roh_y = Value
             End Set
@@ -662,7 +662,7 @@ Namespace HDB974
             End Get
         End Property
 
-        Public Property hA_PenetrationDepth As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).hA_PenetrationDepth
+        Public Property hA_PenetrationDepth As Double
             Set(ByVal Value As Double)
                 m_hA_PenetrationDepth = Value
             End Set
@@ -671,7 +671,7 @@ Namespace HDB974
             End Get
         End Property
 
-        Public Property dm_x As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).dmx
+        Public Property dm_x As Double
             Set(ByVal Value As Double)
                 m_dm_x_Input = Value
                 ' The setter subtracts the penetration depth in effect at that moment, so
@@ -685,7 +685,7 @@ Namespace HDB974
             End Get
         End Property
 
-        Public Property dm_y As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).dmy
+        Public Property dm_y As Double
             Set(ByVal Value As Double)
                 m_dm_y_input = Value
                 m_dm_y = Value - m_hA_PenetrationDepth
@@ -697,7 +697,7 @@ Namespace HDB974
         End Property
 
 
-        Public Property lx As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).lx
+        Public Property lx As Double
             Set(ByVal Value As Double)
                 m_lx = Value
             End Set
@@ -707,7 +707,7 @@ Namespace HDB974
         End Property
 
 
-        Public Property ly As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).ly
+        Public Property ly As Double
             Set(ByVal Value As Double)
                 m_ly = Value
             End Set
@@ -716,7 +716,7 @@ Namespace HDB974
             End Get
         End Property
 
-        Public Property MostGrainSize As Integer Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).MostGrainSize
+        Public Property MostGrainSize As Integer
             Set(ByVal Value As Integer)
                 m_MostGrainSize = Value
             End Set
@@ -725,30 +725,30 @@ Namespace HDB974
             End Get
         End Property
 
-        Public ReadOnly Property erf_ua As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).erf_ua
+        Public ReadOnly Property erf_ua As Double
             Get
                 Return m_ua
             End Get
         End Property
 
-        Public ReadOnly Property a0 As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).a0
+        Public ReadOnly Property a0 As Double Implements ISIAClass.a0
             Get
                 Return m_a0
             End Get
         End Property
 
-        Public ReadOnly Property b0 As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).b0
+        Public ReadOnly Property b0 As Double Implements ISIAClass.b0
             Get
                 Return m_b0
             End Get
         End Property
-        Public ReadOnly Property delta As Double Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).delta
+        Public ReadOnly Property delta As Double Implements ISIAClass.delta
             Get
                 Return m_delta
             End Get
         End Property
 
-        Public ReadOnly Property ErrorCodeText As String Implements ISIA262Result(Of PerimeterType, eVRdmaxLimitType, eU_TYP_SIA, IInnerPerimeterResultSIA262(Of PerimeterType), IOuterPerimeterResultSIA262(Of PerimeterType)).ErrorCodeText
+        Public ReadOnly Property ErrorCodeText As String
             Get
                 ' Codes that are set in this class but have no case here, such as 80, 1020 and
                 ' 1300, come back as their number.

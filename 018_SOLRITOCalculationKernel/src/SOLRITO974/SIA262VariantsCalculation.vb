@@ -8,14 +8,14 @@ Imports SOLRITO.Perimeter.Contracs
 Imports SellaVia.Measurement
 Imports SOLRITO.DependencyRules.Contracts
 
-Namespace SOLRITO974
+Namespace HDB974
 
 ''' <summary>
 ''' Klasse, die einen Variantenvergleich durchführt um die Basisplatte SOLRITO_974 zu berechnen.
 ''' </summary>
 ''' <remarks></remarks>
 Public Class SIA262VariantsCalculation
-    Implements IDesignCodeVariantsCalculation, Global.SOLRITO.Contracts.IPerimeterDimensions
+    Implements IDesignCodeVariantsCalculation, Global.SOLRITO.Contracts.IPerimeterDimensions, IRefresh
 
 
     'Working Members
@@ -262,7 +262,7 @@ Public Class SIA262VariantsCalculation
 #Region "Implementation of SOLRITO.Contracts.IViewkontroller or others"
 
     Private m_applicationService As IApplicationService
-    Public Property ServiceContainer() As IApplicationService
+    Public Property ServiceContainer() As IApplicationService Implements IDesignCodeVariantsCalculation.ServiceContainer
         <DebuggerStepThrough()>
         Get
             Return m_applicationService
@@ -355,7 +355,7 @@ Public Class SIA262VariantsCalculation
         If m_Position.Arrangement.Art = Global.SOLRITO.Contracts.EnumDictionary.HDBArt.HDB2er3er Then
 
 
-            DirectCast(m_SelectedVariant, SIA262Calculation).SOLRITOArt = EnumDictionary.eSOLRITOArt.SOLRITO2er3er
+            DirectCast(m_SelectedVariant, SIA262Calculation).HDBArt = EnumDictionary.eHDBArt.HDB2er3er
 
             If m_SteelShearHeadService.Selection Then
 
@@ -373,7 +373,7 @@ Public Class SIA262VariantsCalculation
                     cloneModel.a = cloneModel.SteelShearHead.X.Value(Linear.mm)
                     cloneModel.b = cloneModel.SteelShearHead.X.Value(Linear.mm)
                     cloneModel.WithSteelShearHead = True
-                    cloneModel.SOLRITOArt = EnumDictionary.eSOLRITOArt.HDBcomplete
+                    cloneModel.HDBArt = EnumDictionary.eHDBArt.HDBcomplete
 
                     Me.m_Variants.Add(cloneModel)
 
@@ -503,7 +503,7 @@ Public Class SIA262VariantsCalculation
                 ' The user is asked to confirm that a shear head cannot be used, unless the
                 ' variant writes its data back.
                 If DirectCast(m_SelectedVariant, SIA262Calculation).IsDataWritingBack = False Then
-                    OnRequesting(Me, New RequestEventArgs(New ParameterRequest(Of OkRequest)("SelectionOfAnEuropilzIsNotPossible", OkRequest.Yes)))
+                    OnRequesting(Me, New RequestEventArgs(New ParameterRequest(Of OkRequest)("SelectionOfAnEuropilzIsNotPossible", OkRequest.Ok)))
                 End If
             End If
 
@@ -518,7 +518,7 @@ Public Class SIA262VariantsCalculation
     End Function
 
 
-    Public Sub Refresh() Implements IRefresh.Refresh
+    Public Sub Refresh() Implements IRefresh.Refresh, IDesignCodeCalculation.Refresh
 
         ' Refresh always returns the selection to the first list entry without raising a
         ' SelectedVariant change. It needs a non-empty list.
@@ -564,6 +564,13 @@ Public Class SIA262VariantsCalculation
         ' "SIA262VariantsCalculation.SelectedVariant".
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(String.Format("{0}.{1}", Me.GetType().Name, info)))
     End Sub
+
+    ''' <summary>
+    ''' Answered by the selected variant, like the results.
+    ''' </summary>
+    Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
+        Return DirectCast(m_SelectedVariant, IServiceProvider).GetService(serviceType)
+    End Function
 
 
 End Class

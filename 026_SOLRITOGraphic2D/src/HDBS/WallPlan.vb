@@ -44,7 +44,7 @@ Namespace HDBS
         ''' </summary>
         Private Sub InitWall()
             Dim support As Contracts.HDBS.ISupport = pos.Geometry.Support
-            Dim slab As Contracts.ISlab = pos.Geometry.Slab
+            Dim slab As Contracts.HDBS.ISlab = pos.Geometry.Slab
             Dim slabwidth As Double = SlabHelper.GetSlabWidth(ServiceContainer, pos)
             If rectangle Is Nothing Then
                 rectangle = New vp_Rectangle

@@ -1,16 +1,30 @@
 using SOLRITO.Contracts;
 using SOLRITO.OrderList.Properties;
 using SOLRITO.Project;
+using SellaVia.Measurement;
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Xml;
+using SOLRITO.OrderList.AddressData;
+using SellaVia.Data;
 
 namespace SOLRITO.OrderList.OrderList
 {
-    internal class OrderList
+    /// <summary>
+    /// The order list of the project: its rows are made from the chosen positions, its address
+    /// data is kept in the project file (ORDERLIST after the data).
+    /// </summary>
+    [Service]
+    internal class OrderList : IOrderListService
     {
         private List<HDBPosition> _positionList = new List<HDBPosition>();
         private List<IOrderListElement> _elementList = new List<IOrderListElement>();
+        private OrderListAddressData _addressData = new OrderListAddressData();
+
+        public OrderList()
+        {
+        }
 
         public OrderList(List<HDBPosition> positions)
         {
@@ -19,6 +33,58 @@ namespace SOLRITO.OrderList.OrderList
         }
 
         public List<IOrderListElement> Elements { get { return _elementList; } }
+
+        IList<IOrderListElement> IOrderListService.Elements { get { return _elementList; } }
+
+        public IOrderListAddressData AddressData { get { return _addressData; } }
+
+        public string GetXML()
+        {
+            return "<ORDERLIST>" + _addressData.GetXMLValues() + "</ORDERLIST>";
+        }
+
+        /// <summary>
+        /// A project without an order list gives empty address data.
+        /// </summary>
+        public void ReadXML(XmlDocument xmlDoc)
+        {
+            _addressData = new OrderListAddressData();
+            _addressData.SetXMLValues(xmlDoc.DocumentElement.SelectSingleNode("ORDERLIST"));
+        }
+
+        /// <summary>
+        /// Makes the rows from the positions checked in the project explorer (all positions when
+        /// none is checked, as the parts list does) and shows the order list's print preview.
+        /// </summary>
+        public void Show(object parameter)
+        {
+            var checkedElements = parameter as List<DataElement>;
+            var data = ApplicationServices.getSingletonService<IDataElementService>().Root;
+            _positionList = AllPositions(data.RootComponent)
+                .Where(p => checkedElements == null || checkedElements.Count == 0 || checkedElements.Contains(p)).ToList();
+            CreateElementList();
+            (ApplicationServices.GetInstance().GetService(typeof(IPrintingService)) as IPrintingService)?.PreView(EPrintSubject.OrderList);
+        }
+
+        public void OnApplicationServiceLoadFinished(IApplicationService sender)
+        {
+        }
+
+        public void Dispose()
+        {
+        }
+
+        private static IEnumerable<HDBPosition> AllPositions(StructureComponent component)
+        {
+            foreach (StructureElement element in component.List)
+            {
+                if (element is StructureComponent child)
+                    foreach (var position in AllPositions(child))
+                        yield return position;
+                else if (element is HDBPosition position)
+                    yield return position;
+            }
+        }
 
         private void CreateElementList()
         {
@@ -44,7 +110,7 @@ namespace SOLRITO.OrderList.OrderList
 
                 #region LatticeGirdeList
 
-                var latticeGridList = position.LatticeGirderList;
+                var latticeGridList = position.CAD.LatticeGirderList;
                 if (latticeGridList != null)
                     foreach (var stud in latticeGridList.OrderBy(n => n.Length))
                         AddStudRailElement(positionName, position.Common.DesignCode,
@@ -54,7 +120,7 @@ namespace SOLRITO.OrderList.OrderList
 
                 #region HdbZList
 
-                var hdbZPositions = position.HdbZPositions;
+                var hdbZPositions = position.CAD.HdbZPositions;
                 if (hdbZPositions != null)
 
                     foreach (var hdbZ in hdbZPositions.OrderBy(n => n.ElementName))
@@ -68,7 +134,7 @@ namespace SOLRITO.OrderList.OrderList
                 {
                     string marking = position.StealShearHead.Marking;
                     //Prüft, ob der Antirost-Schnitt abgesetzt ist. Zusatztext wird angehängt.
-                    if (position.StealShearHead.TTotalScissors < 0.0001)
+                    if (position.StealShearHead[Linear.mm] < 0.0001)
                     {
                         marking = string.Format("{0} {1}", marking, Resources.WithAntirustCoating);
                     }

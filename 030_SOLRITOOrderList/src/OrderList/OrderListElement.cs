@@ -133,7 +133,7 @@ namespace SOLRITO.OrderList.OrderList
                             {
                                 // For a steel shear head only an info line is added, and only when
                                 // the measured value exceeds 1 mm; no counted accessory results.
-                                if (_hdbPos.StealShearHead.c(Linear.mm) > 1)
+                                if (_hdbPos.StealShearHead[Linear.mm] > 1)
                                     _accessories.Add(new Accessories.AccessoryInfoText(
                                         Properties.Resources.ProvidedSpacer));
                             }

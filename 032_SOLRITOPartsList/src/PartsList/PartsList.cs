@@ -6,7 +6,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using SOLRITO.PartsList.Properties;
-using SOLRITO.PartsList.Printing;
 using Microsoft.Win32;
 
 namespace SOLRITO.PartsList.PartsList
@@ -129,7 +128,7 @@ namespace SOLRITO.PartsList.PartsList
                 }
             }
 
-            var latticeGirderList = pos.LatticeGirderList;
+            var latticeGirderList = pos.CAD.LatticeGirderList;
 
             if (latticeGirderList != null)
             {
@@ -144,7 +143,7 @@ namespace SOLRITO.PartsList.PartsList
                 
             }
 
-            var hdbzPositionList = pos.SolritoZPositions;
+            var hdbzPositionList = pos.CAD.HdbZPositions;
 
             if (hdbzPositionList != null)
             {
@@ -163,7 +162,7 @@ namespace SOLRITO.PartsList.PartsList
                 string stealShearHeadMarking = pos.StealShearHead.Marking;
                 // A c value below 0.0001 mm counts as zero and marks the shear head as having the
                 // anti-rust coating.
-                if (pos.StealShearHead.get_c(SellaVia.Measurement.Linear.mm) < 0.0001)
+                if (pos.StealShearHead[SellaVia.Measurement.Linear.mm] < 0.0001)
                 {
                     stealShearHeadMarking = string.Format("{0} {1}", stealShearHeadMarking, Resources.WithAntirustCoating);
                 }

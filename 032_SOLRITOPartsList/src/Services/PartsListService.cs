@@ -6,6 +6,7 @@ using Microsoft.Win32;
 
 namespace SOLRITO.PartsList.Services
 {
+    [Service]
     internal class PartsListService : IPartsListManager
     {
         private IPartsLists partsListy;
@@ -54,7 +55,7 @@ namespace SOLRITO.PartsList.Services
             if (wizard.ShowDialog() == true)
             {
                 // Any wizard result other than ExcelExport opens the print preview.
-                if (((ViewModel.PartsListWizardViewModel)wizard.DataContext).Result == Pages.EWizardResult.ExcelExport)
+                if (((ViewModel.PartsListWizardViewModel)wizard.DataContext).Result == SOLRITO.OrderList.EWizardResult.ExcelExport)
                 {
                     var service = applicationService.GetService<IExportService>();
                     // If the export service or an exporter for this manager is missing, or the

@@ -71,29 +71,29 @@ namespace SOLRITO.Validation.Default
         protected virtual bool checkVEdMax(HDBPosition position)
         {
             var name = string.Empty;
-            return position.Loads.DynamicLoad.VEdMax[MeasurementService.PointloadUnit] < 0;
+            return position.Loads.DynamicLoad.get_VEdMax(MeasurementService.PointloadUnit) < 0;
         }
 
         protected virtual bool checkVEdMaxGreaterVEd(HDBPosition position)
         {
-            var dynVEdMax = position.Loads.DynamicLoad.VEdMax[MeasurementService.PointloadUnit];
-            var staticVEd = position.Loads.StaticLoad.VEd[MeasurementService.PointloadUnit];
+            var dynVEdMax = position.Loads.DynamicLoad.get_VEdMax(MeasurementService.PointloadUnit);
+            var staticVEd = position.Loads.StaticLoad.get_VEd(MeasurementService.PointloadUnit);
             // No tolerance is used here, unlike the VEdMin comparison.
             return dynVEdMax > staticVEd;
         }
 
         protected virtual bool checkVEdMinGreaterVEdMax(HDBPosition position)
         {
-            var dynVEdMax = position.Loads.DynamicLoad.VEdMax[MeasurementService.PointloadUnit];
+            var dynVEdMax = position.Loads.DynamicLoad.get_VEdMax(MeasurementService.PointloadUnit);
             // Using double.Epsilon means any positive difference counts, so equal values do not
             // raise an error.
-            return position.Loads.DynamicLoad.VEdMin[MeasurementService.PointloadUnit] - dynVEdMax > double.Epsilon;
+            return position.Loads.DynamicLoad.get_VEdMin(MeasurementService.PointloadUnit) - dynVEdMax > double.Epsilon;
         }
 
         protected virtual bool checkVEdMin(HDBPosition position)
         {
             var name = string.Empty;
-            return position.Loads.DynamicLoad.VEdMin[MeasurementService.PointloadUnit] < 0;
+            return position.Loads.DynamicLoad.get_VEdMin(MeasurementService.PointloadUnit) < 0;
         }
 
         #endregion ProtectedMethodsVEd
@@ -133,7 +133,7 @@ namespace SOLRITO.Validation.Default
 
         protected virtual bool checkVEd(HDBPosition position)
         {
-            return position.Loads.StaticLoad.VEd[MeasurementService.PointloadUnit] < 0;
+            return position.Loads.StaticLoad.get_VEd(MeasurementService.PointloadUnit) < 0;
         }
 
         protected virtual bool checkVd_Greater_Vd(HDBPosition position)
@@ -143,8 +143,8 @@ namespace SOLRITO.Validation.Default
             if (!position.Loads.StaticLoad.IsLoadDin4149)
                 return false;
 
-            var staticVEd = position.Loads.StaticLoad.VEd[MeasurementService.PointloadUnit];
-            var earthquakeVEd = position.Loads.StaticLoad.PunchingShearforceEarthquake.Value[MeasurementService.PointloadUnit];
+            var staticVEd = position.Loads.StaticLoad.get_VEd(MeasurementService.PointloadUnit);
+            var earthquakeVEd = position.Loads.StaticLoad.PunchingShearforceEarthquake[MeasurementService.PointloadUnit];
             return staticVEd < earthquakeVEd;
         }
 
@@ -199,7 +199,7 @@ namespace SOLRITO.Validation.Default
             var name = string.Empty;
 
             // For example, h = 300 requires dm >= 150.
-            if (Position.Geometry.Slab.dm.Value[Linear.mm] < Position.Geometry.Slab.h.Value[Linear.mm] * 0.5)
+            if (Position.Geometry.Slab.dm[Linear.mm] < Position.Geometry.Slab.h[Linear.mm] * 0.5)
                 Add(EValidationType.Error,
                                                EValidationMessageID.ERR_Dm50PH,
                                                "Slab.dm",
@@ -209,7 +209,7 @@ namespace SOLRITO.Validation.Default
                 Remove(EValidationMessageID.ERR_Dm50PH);
 
             // The Y depth is only checked when the depth is split, which happens for SIA codes.
-            if (DmIsSplitted() && Position.Geometry.Slab.DmY.Value[Linear.mm] < Position.Geometry.Slab.h.Value[Linear.mm] * 0.5)
+            if (DmIsSplitted() && Position.Geometry.Slab.DmY[Linear.mm] < Position.Geometry.Slab.h[Linear.mm] * 0.5)
                 Add(EValidationType.Error,
                                                EValidationMessageID.ERR_Dm50PH_Y,
                                                "Slab.DmY",
@@ -299,9 +299,9 @@ namespace SOLRITO.Validation.Default
         protected virtual bool checkDmHC(HDBPosition position)
         {
             var name = string.Empty;
-            double hStatic = position.GetStaticHeightX().Value[MeasurementService.MainLinearUnit];
-            double h = position.GetHeight().Value[MeasurementService.MainLinearUnit];
-            double co = position.GetValueBySlabPosition(position.GetCo(), position.GetCu()).Value[MeasurementService.MainLinearUnit];
+            double hStatic = position.GetStaticHeightX()[MeasurementService.MainLinearUnit];
+            double h = position.GetHeight()[MeasurementService.MainLinearUnit];
+            double co = position.GetValueBySlabPosition(position.GetCo(), position.GetCu())[MeasurementService.MainLinearUnit];
             // A static height that reaches h minus the relevant cover leaves no room for the cover
             // layer, so an error is raised. The relevant cover (co or cu) depends on the slab
             // position.
@@ -316,9 +316,9 @@ namespace SOLRITO.Validation.Default
             // For split depths this reports true only when both depths are below h / 2, unlike
             // setMessageDmMin50PercentHeight, which reports each depth separately.
             return !DmIsSplitted()
-                        ? position.Geometry.Slab.dm.Value[Linear.mm] < position.Geometry.Slab.h.Value[Linear.mm] * 0.5
-                        : position.Geometry.Slab.dm.Value[Linear.mm] < position.Geometry.Slab.h.Value[Linear.mm] * 0.5 &&
-                            position.Geometry.Slab.DmY.Value[Linear.mm] < position.Geometry.Slab.h.Value[Linear.mm] * 0.5;
+                        ? position.Geometry.Slab.dm[Linear.mm] < position.Geometry.Slab.h[Linear.mm] * 0.5
+                        : position.Geometry.Slab.dm[Linear.mm] < position.Geometry.Slab.h[Linear.mm] * 0.5 &&
+                            position.Geometry.Slab.DmY[Linear.mm] < position.Geometry.Slab.h[Linear.mm] * 0.5;
         }
 
         protected virtual bool checkMinConcreteCoverUpForSolritoZ(HDBPosition position)
@@ -326,14 +326,14 @@ namespace SOLRITO.Validation.Default
             var isSolritoZ = position.Arrangement.Art == HDBArt.HDBZ;
             // The 0.001 mm tolerance keeps a cover of exactly 30 mm from failing because of unit
             // conversion rounding.
-            var co = position.GetCo().Value[Linear.mm] < 30 - 0.001;
+            var co = position.GetCo()[Linear.mm] < 30 - 0.001;
             return isSolritoZ && co;
         }
 
         protected virtual bool checkMinConcreteCoverBottomForSolritoZ(HDBPosition position)
         {
             var isSolritoZ = position.Arrangement.Art == HDBArt.HDBZ;
-            var cu = position.GetCu().Value[Linear.mm] < 30 - 0.001;
+            var cu = position.GetCu()[Linear.mm] < 30 - 0.001;
             return isSolritoZ && cu;
         }
 
@@ -341,14 +341,14 @@ namespace SOLRITO.Validation.Default
         {
             var isSolritoZ = position.Arrangement.Art == HDBArt.HDBZ;
             // The allowed cover range for HDBZ is 30 to 55 mm, with the same 0.001 mm tolerance.
-            var co = position.GetCo().Value[Linear.mm] > 55 + 0.001; ;
+            var co = position.GetCo()[Linear.mm] > 55 + 0.001; ;
             return isSolritoZ && co;
         }
 
         protected virtual bool checkMaxConcreteCoverBottomForSolritoZ(HDBPosition position)
         {
             var isSolritoZ = position.Arrangement.Art == HDBArt.HDBZ;
-            var cu = position.GetCu().Value[Linear.mm] > 55 + 0.001;
+            var cu = position.GetCu()[Linear.mm] > 55 + 0.001;
             return isSolritoZ && cu;
         }
         #endregion Dm
@@ -378,7 +378,7 @@ namespace SOLRITO.Validation.Default
         {
             bool isError = checkBgreaterFactorA(Position);
             double factor = getBgreaterFactorA(Position.Common.UnitCase);
-            double a = Position.Geometry.Column.a[MeasurementService.MainLinearUnit];
+            double a = Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
 
             if (isError)
                 Add(EValidationType.Error,
@@ -394,7 +394,7 @@ namespace SOLRITO.Validation.Default
         {
             bool isError = checkAgreaterFactorB(Position);
             double factor = getAgreaterFactorB(Position.Common.UnitCase);
-            double b = Position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+            double b = Position.Geometry.Column[MeasurementService.MainLinearUnit];
 
             if (isError)
                 Add(EValidationType.Error,
@@ -522,7 +522,7 @@ namespace SOLRITO.Validation.Default
                         // uses Max(dm, DmY).
                         if (designCode == "SIA 262" || designCode == "SIA 262 03" || designCode == "SIA 262:2013" || designCode == "SIA 262:2013 03")
                         {
-                            if (Position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit] < Position.Geometry.Slab.DmY.Value[MeasurementService.MainLinearUnit])
+                            if (Position.Geometry.Slab.dm[MeasurementService.MainLinearUnit] < Position.Geometry.Slab.DmY[MeasurementService.MainLinearUnit])
                                 dmProperty = "Slab.DmY";
                         }
 
@@ -548,7 +548,7 @@ namespace SOLRITO.Validation.Default
                         designCode = Position.Common.DesignCode;
                         if (designCode == "SIA 262" || designCode == "SIA 262 03" || designCode == "SIA 262:2013" || designCode == "SIA 262:2013 03")
                         {
-                            if (Position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit] < Position.Geometry.Slab.DmY.Value[MeasurementService.MainLinearUnit])
+                            if (Position.Geometry.Slab.dm[MeasurementService.MainLinearUnit] < Position.Geometry.Slab.DmY[MeasurementService.MainLinearUnit])
                                 dmProperty = "Slab.DmY";
                         }
 
@@ -655,7 +655,7 @@ namespace SOLRITO.Validation.Default
             string propertyName;
             bool isError = checkEdgeDistanceParallelGap(Position, out propertyName);
             string message = string.Format(DepencyRessource.FDBII_EdgeDistanceParallelJoint_Format,
-                                           MeasurementBase<Linear, MeasurementUnit<Linear>>.Create(44, Linear.cm).Value[MeasurementService.MainLinearUnit],
+                                           MeasurementBase<Linear, MeasurementUnit<Linear>>.Create(44, Linear.cm)[MeasurementService.MainLinearUnit],
                                            MeasurementService.MainLinearUnit.Symbol);
 
             // Always removed first, so the text is rebuilt from current values whenever the error
@@ -677,8 +677,8 @@ namespace SOLRITO.Validation.Default
         protected virtual bool checkBgreaterFactorA(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
-            double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-            double b = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+            double a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+            double b = position.Geometry.Column[MeasurementService.MainLinearUnit];
 
             // Without a perimeter service, or for a blade column, no ratio error is raised.
             if (PerimeterService != null && !PerimeterService.PerimeterCalculation.bIsBladeColumn)
@@ -699,8 +699,8 @@ namespace SOLRITO.Validation.Default
         protected virtual bool checkAgreaterFactorB(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
-            double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-            double b = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+            double a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+            double b = position.Geometry.Column[MeasurementService.MainLinearUnit];
 
             if (PerimeterService != null && !PerimeterService.PerimeterCalculation.aIsBladeColumn)
             {
@@ -718,8 +718,8 @@ namespace SOLRITO.Validation.Default
         protected virtual bool checkAgreaterD(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
-            double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-            double dm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
+            double a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+            double dm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
 
 
             if (unitCase >= 5 && unitCase <= 7)
@@ -735,27 +735,27 @@ namespace SOLRITO.Validation.Default
         protected virtual EResultSpreadOfInfluence checkDgreaterSpreadOfInfluence(HDBPosition position)
         {
             var unitCase = position.Common.UnitCase;
-            double dmm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
-            double hmm = position.Geometry.Slab.h.Value[MeasurementService.MainLinearUnit];
+            double dmm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
+            double hmm = position.Geometry.Slab.h[MeasurementService.MainLinearUnit];
 
             double v = 0;
             switch (unitCase)
             {
                 case 4:
                     // greater a and b greater
-                    v = Math.Max(position.Geometry.Column.a[MeasurementService.MainLinearUnit], position.Geometry.Column.b[MeasurementService.MainLinearUnit]);
+                    v = Math.Max(position.Geometry.Column.get_a(MeasurementService.MainLinearUnit), position.Geometry.Column[MeasurementService.MainLinearUnit]);
                     break;
 
                 case 3:
                 case 8:
                     // greater a
-                    v = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
+                    v = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
                     break;
 
                 case 2:
                 case 9:
                     // greater b
-                    v = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+                    v = position.Geometry.Column[MeasurementService.MainLinearUnit];
                     break;
 
                 default:
@@ -813,7 +813,7 @@ namespace SOLRITO.Validation.Default
                     // static depths.
                     if (unitCase == 8 || unitCase == 9)
                     {
-                        double dmYmm = position.Geometry.Slab.DmY.Value[MeasurementService.MainLinearUnit];
+                        double dmYmm = position.Geometry.Slab.DmY[MeasurementService.MainLinearUnit];
                         if (v > 1.5 * Math.Max(dmm, dmYmm))
                         {
                             return EResultSpreadOfInfluence.Dm15;
@@ -832,8 +832,8 @@ namespace SOLRITO.Validation.Default
             var epsilon = 0.001;
             // Rounding to 5 decimals together with the 0.001 tolerance keeps a side that lies
             // exactly on the limit from raising an error after unit conversion.
-            var a = Math.Round(position.Geometry.Column.a[MeasurementService.MainLinearUnit], 5);
-            var b = Math.Round(position.Geometry.Column.b[MeasurementService.MainLinearUnit], 5);
+            var a = Math.Round(position.Geometry.Column.get_a(MeasurementService.MainLinearUnit), 5);
+            var b = Math.Round(position.Geometry.Column[MeasurementService.MainLinearUnit], 5);
             switch (unitCase)
             {
                 case 3:
@@ -892,9 +892,9 @@ namespace SOLRITO.Validation.Default
         {
             var unitCase = position.Common.UnitCase;
             var epsilon = 0.001;
-            var dm = Math.Round(position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit], 5);
-            var a = Math.Round(position.Geometry.Column.a[MeasurementService.MainLinearUnit], 5);
-            var b = Math.Round(position.Geometry.Column.b[MeasurementService.MainLinearUnit], 5);
+            var dm = Math.Round(position.Geometry.Slab.dm[MeasurementService.MainLinearUnit], 5);
+            var a = Math.Round(position.Geometry.Column.get_a(MeasurementService.MainLinearUnit), 5);
+            var b = Math.Round(position.Geometry.Column[MeasurementService.MainLinearUnit], 5);
             switch (unitCase)
             {
                 case 8:
@@ -958,9 +958,9 @@ namespace SOLRITO.Validation.Default
                     int unitCase = position.Common.UnitCase;
                     if ((unitCase >= 1 && unitCase <= 4) || unitCase == 9) // circle, quad, rect, rect90)
                     {
-                        double columnA = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-                        double columnB = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
-                        double slabDm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
+                        double columnA = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+                        double columnB = position.Geometry.Column[MeasurementService.MainLinearUnit];
+                        double slabDm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
                         // Column perimeter against 11 * dm. For example, a = b = 600 gives 2400 >
                         // 11 * 200 = 2200, which is true.
                         return ((2 * columnA + 2 * columnB) > 11 * slabDm);
@@ -985,8 +985,8 @@ namespace SOLRITO.Validation.Default
                 case "SIA 262:2013 03":
 
                     int unitCase = position.Common.UnitCase;
-                    columnA = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-                    slabDm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
+                    columnA = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+                    slabDm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
 
                     return columnA > getSIADmAFactor(position) * slabDm;
             }
@@ -1006,7 +1006,7 @@ namespace SOLRITO.Validation.Default
                 case "SIA 262:2013":
                 case "SIA 262:2013 03":
 
-                    columnB = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+                    columnB = position.Geometry.Column[MeasurementService.MainLinearUnit];
 
                     // for *.UnitCase == 5|6|7 its not [B]
                     int unitCase = Position.Common.UnitCase;
@@ -1015,7 +1015,7 @@ namespace SOLRITO.Validation.Default
                     if (unitCase >= 5 && unitCase <= 7)
                         columnB = 1.0;
 
-                    slabDm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
+                    slabDm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
 
                     // For example, unit case 3 gives factor 3, so with dm = 200 an error is raised
                     // when b > 600.
@@ -1028,8 +1028,8 @@ namespace SOLRITO.Validation.Default
         protected virtual bool checkEdgeDistanceC(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
-            double c = position.Geometry.Column.c[MeasurementService.MainLinearUnit];
-            double dm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
+            double c = position.Geometry.Column.get_c(MeasurementService.MainLinearUnit);
+            double dm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
 
             // Edge distance c applies only to unit cases 3, 4 and 7; with dm = 200 under DIN, a
             // hint is shown when c > 600.
@@ -1042,8 +1042,8 @@ namespace SOLRITO.Validation.Default
         protected virtual bool checkEdgeDistanceE(HDBPosition position)
         {
             int unitCase = position.Common.UnitCase;
-            double e = position.Geometry.Column.e[MeasurementService.MainLinearUnit];
-            double dm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
+            double e = position.Geometry.Column.get_e(MeasurementService.MainLinearUnit);
+            double dm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
 
             switch (unitCase)
             {
@@ -1076,8 +1076,8 @@ namespace SOLRITO.Validation.Default
                 case 3:// Rechteckig
                 case 4:// Rechteckig 90°
                     {
-                        double b285 = picColumn.a[MeasurementService.MainLinearUnit] - thickness;
-                        double b900 = picColumn.b[MeasurementService.MainLinearUnit] - thickness;
+                        double b285 = picColumn.get_a(MeasurementService.MainLinearUnit) - thickness;
+                        double b900 = picColumn[MeasurementService.MainLinearUnit] - thickness;
                         PolygonColumn.Add(new PointD(-b285 / 2, -b900 / 2));
                         PolygonColumn.Add(new PointD(b285 / 2, -b900 / 2));
                         PolygonColumn.Add(new PointD(b285 / 2, b900 / 2));
@@ -1089,7 +1089,7 @@ namespace SOLRITO.Validation.Default
                 case 6: // Randsäule 2
                 case 7: // Eckstütze
                     {
-                        double d11 = (picColumn.a[MeasurementService.MainLinearUnit] - thickness) / 2;
+                        double d11 = (picColumn.get_a(MeasurementService.MainLinearUnit) - thickness) / 2;
                         // A step of 11° gives 33 points (0° to 352°), which approximates the
                         // circle without closing exactly at 360°.
                         for (int angle = 0; angle < 360; angle += 11)
@@ -1101,8 +1101,8 @@ namespace SOLRITO.Validation.Default
 
                 case 8: // Wandreiter
                     {
-                        double douter_450 = picColumn.a[MeasurementService.MainLinearUnit] - thickness;
-                        double dinner_450 = (Math.Min(picColumn.a[MeasurementService.MainLinearUnit], picColumn.b[MeasurementService.MainLinearUnit]) - thickness);
+                        double douter_450 = picColumn.get_a(MeasurementService.MainLinearUnit) - thickness;
+                        double dinner_450 = (Math.Min(picColumn.get_a(MeasurementService.MainLinearUnit), picColumn[MeasurementService.MainLinearUnit]) - thickness);
 
                         PolygonColumn.Add(new PointD(douter_450 / 2, douter_450 / 2));
                         // An L-shaped outline: a square with side douter, with a corner notch of
@@ -1133,8 +1133,8 @@ namespace SOLRITO.Validation.Default
 
                 case 9: // Randbalken 2
                     {
-                        double b900 = picColumn.a[MeasurementService.MainLinearUnit] - thickness;
-                        double b285 = picColumn.b[MeasurementService.MainLinearUnit] - thickness;
+                        double b900 = picColumn.get_a(MeasurementService.MainLinearUnit) - thickness;
+                        double b285 = picColumn[MeasurementService.MainLinearUnit] - thickness;
 
                         // For a beam along a left or right edge, the outline's x and y extents are
                         // swapped.
@@ -1154,8 +1154,8 @@ namespace SOLRITO.Validation.Default
 
                 case 10: // Rundstütze
                     {
-                        double widthColumn = (picColumn.a[MeasurementService.MainLinearUnit] - thickness);
-                        double depthColumn = (picColumn.b[MeasurementService.MainLinearUnit] - thickness);
+                        double widthColumn = (picColumn.get_a(MeasurementService.MainLinearUnit) - thickness);
+                        double depthColumn = (picColumn[MeasurementService.MainLinearUnit] - thickness);
                         // it have to be a >= b -> "swap" if b>a 
                         if (depthColumn > widthColumn)
                         {
@@ -1193,8 +1193,8 @@ namespace SOLRITO.Validation.Default
                         }
 
                         // rotate to show farming for FLG900
-                        widthColumn = (picColumn.a[MeasurementService.MainLinearUnit] - thickness);
-                        depthColumn = (picColumn.b[MeasurementService.MainLinearUnit] - thickness);
+                        widthColumn = (picColumn.get_a(MeasurementService.MainLinearUnit) - thickness);
+                        depthColumn = (picColumn[MeasurementService.MainLinearUnit] - thickness);
                         if (depthColumn > widthColumn)
                         {
                             var zeroPoint = new PointD();
@@ -1219,8 +1219,8 @@ namespace SOLRITO.Validation.Default
                 // Create Needed Data Classes
                 List<PointD> OpeningPolygon = new List<PointD>();
                 Opening opening = list_of_openings[openingNr];
-                PointD openingMesurePoint = new PointD(opening.xs[MeasurementService.MainLinearUnit],
-                                                       opening.ys[MeasurementService.MainLinearUnit]);
+                PointD openingMesurePoint = new PointD(opening.get_xs(MeasurementService.MainLinearUnit),
+                                                       opening.get_ys(MeasurementService.MainLinearUnit));
 
                 // An opening whose center lies inside the column counts at once; otherwise its
                 // outline is tested for overlap.
@@ -1229,10 +1229,10 @@ namespace SOLRITO.Validation.Default
                 {
                     // A zero dy marks a circular opening with diameter dx; any other value means a
                     // dx by dy rectangle.
-                    if (opening.dy[MeasurementService.MainLinearUnit] != 0)
+                    if (opening.get_dy(MeasurementService.MainLinearUnit) != 0)
                     {
-                        double rectw = opening.dx[MeasurementService.MainLinearUnit];
-                        double recth = opening.dy[MeasurementService.MainLinearUnit];
+                        double rectw = opening.get_dx(MeasurementService.MainLinearUnit);
+                        double recth = opening.get_dy(MeasurementService.MainLinearUnit);
                         OpeningPolygon.Add(new PointD(-rectw / 2 + openingMesurePoint.X, -recth / 2 + openingMesurePoint.Y));
                         OpeningPolygon.Add(new PointD(rectw / 2 + openingMesurePoint.X, -recth / 2 + openingMesurePoint.Y));
                         OpeningPolygon.Add(new PointD(rectw / 2 + openingMesurePoint.X, recth / 2 + openingMesurePoint.Y));
@@ -1240,7 +1240,7 @@ namespace SOLRITO.Validation.Default
                     }
                     else
                     {
-                        double radisX = opening.dx[MeasurementService.MainLinearUnit] / 2;
+                        double radisX = opening.get_dx(MeasurementService.MainLinearUnit) / 2;
                         for (int angle = 0; angle < 360; angle += 11)
                         {
                             OpeningPolygon.Add(new PointD(Math.Cos(fun(angle)) * radisX + openingMesurePoint.X,
@@ -1275,7 +1275,7 @@ namespace SOLRITO.Validation.Default
                     result = position.Common.Product == EProduct.Slab &&
                              position.Pririra.JointPerpendicularToFDB &&
                              position.Pririra.DirectionOfFDB == ELatticeGirderDirection.A &&
-                             position.Geometry.Column.e[Linear.mm] < 440;
+                             position.Geometry.Column.get_e(Linear.mm) < 440;
                     edgeDistancePropertyname = "Column.e";
                     break;
 
@@ -1283,7 +1283,7 @@ namespace SOLRITO.Validation.Default
                     result = position.Common.Product == EProduct.Slab &&
                              position.Pririra.JointPerpendicularToFDB &&
                              position.Pririra.DirectionOfFDB == ELatticeGirderDirection.B &&
-                             position.Geometry.Column.c[Linear.mm] < 440;
+                             position.Geometry.Column.get_c(Linear.mm) < 440;
                     edgeDistancePropertyname = "Column.c";
                     break;
 
@@ -1291,8 +1291,8 @@ namespace SOLRITO.Validation.Default
                 case 7: // corner support
                     result = position.Common.Product == EProduct.Slab &&
                              position.Pririra.JointPerpendicularToFDB &&
-                             ((position.Pririra.DirectionOfFDB == ELatticeGirderDirection.B && position.Geometry.Column.c[Linear.mm] < 440) ||
-                              (position.Pririra.DirectionOfFDB == ELatticeGirderDirection.A && position.Geometry.Column.e[Linear.mm] < 440));
+                             ((position.Pririra.DirectionOfFDB == ELatticeGirderDirection.B && position.Geometry.Column.get_c(Linear.mm) < 440) ||
+                              (position.Pririra.DirectionOfFDB == ELatticeGirderDirection.A && position.Geometry.Column.get_e(Linear.mm) < 440));
                     // The property name follows the direction even when the error came from the
                     // other distance, or when there is no error.
                     edgeDistancePropertyname = (position.Pririra.DirectionOfFDB == ELatticeGirderDirection.B) ? "Column.c" : "Column.e";
@@ -1427,10 +1427,10 @@ namespace SOLRITO.Validation.Default
 
         protected virtual double getMaxDOnSpreadOfInfluence(HDBPosition position)
         {
-            double dm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
-            double h = position.Geometry.Slab.h.Value[MeasurementService.MainLinearUnit];
-            double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-            double b = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+            double dm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
+            double h = position.Geometry.Slab.h[MeasurementService.MainLinearUnit];
+            double a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+            double b = position.Geometry.Column[MeasurementService.MainLinearUnit];
 
             // abfrage des tools/income config design code
             switch (Position.Common.DesignCode)
@@ -1477,7 +1477,7 @@ namespace SOLRITO.Validation.Default
                 case "SIA 262:2013":
                 case "SIA 262:2013 03":
                     {
-                        double dmY = position.Geometry.Slab.DmY.Value[MeasurementService.MainLinearUnit];
+                        double dmY = position.Geometry.Slab.DmY[MeasurementService.MainLinearUnit];
                         return 1.5 * Math.Max(dm, dmY);
                     }
 
@@ -1490,9 +1490,9 @@ namespace SOLRITO.Validation.Default
 
         protected virtual double getMaxSpreadOfInfluenceDIN(HDBPosition position)
         {
-            double dmmm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
-            double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-            double b = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+            double dmmm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
+            double a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+            double b = position.Geometry.Column[MeasurementService.MainLinearUnit];
 
             switch (position.Common.UnitCase)
             {
@@ -1522,9 +1522,9 @@ namespace SOLRITO.Validation.Default
 
         protected virtual void getMaxSpreadOfInfluenceDINCase4(HDBPosition position, out double maxA, out double maxB)
         {
-            double dmmm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
-            double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-            double b = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+            double dmmm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
+            double a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+            double b = position.Geometry.Column[MeasurementService.MainLinearUnit];
 
             maxA = double.NaN;
             maxB = double.NaN;
@@ -1540,16 +1540,16 @@ namespace SOLRITO.Validation.Default
 
         protected virtual string getMaxSpreadOfInfluencePropertyCase4(HDBPosition position)
         {
-            double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-            double b = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+            double a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+            double b = position.Geometry.Column[MeasurementService.MainLinearUnit];
 
             return a > b ? "Column.a" : "Column.b";
         }
 
         protected virtual string getMinSpreadOfInfluencePropertyCase4(HDBPosition position)
         {
-            double a = position.Geometry.Column.a[MeasurementService.MainLinearUnit];
-            double b = position.Geometry.Column.b[MeasurementService.MainLinearUnit];
+            double a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+            double b = position.Geometry.Column[MeasurementService.MainLinearUnit];
 
             return a > b ? "Column.b" : "Column.a";
         }
@@ -1594,8 +1594,8 @@ namespace SOLRITO.Validation.Default
                         case "SIA 262:2013":
                         case "SIA 262:2013 03":
                             {
-                                var slabDm = position.Geometry.Slab.dm.Value[MeasurementService.MainLinearUnit];
-                                var slabDmY = position.Geometry.Slab.DmY.Value[MeasurementService.MainLinearUnit];
+                                var slabDm = position.Geometry.Slab.dm[MeasurementService.MainLinearUnit];
+                                var slabDmY = position.Geometry.Slab.DmY[MeasurementService.MainLinearUnit];
 
                                 valAsStr += ((slabDm < slabDmY) ? " (1.5 * Slab.DmY)" : " (1.5 * Slab.dm)");
                             }
@@ -1909,7 +1909,7 @@ namespace SOLRITO.Validation.Default
             }
         }
 
-        protected bool IsTop(SlabTyp slapType)
+        protected internal static bool IsTop(SlabTyp slapType)
         {
             // Top is false only for alveolar and TJoist slabs.
             return slapType != SlabTyp.AlveolarSlab && !(slapType == SlabTyp.TJoist);

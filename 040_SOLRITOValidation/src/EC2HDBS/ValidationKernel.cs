@@ -7,7 +7,6 @@ using SellaVia.Math;
 using SellaVia.Measurement;
 using SOLRITO.Project;
 using SOLRITO.Validation.Default;
-using SOLRITO.Validation.HDBS;
 using SOLRITO.Validation.SIA262HDBS;
 
 namespace SOLRITO.Validation.EC2HDBS
@@ -158,10 +157,10 @@ namespace SOLRITO.Validation.EC2HDBS
 
         private void setMessageABgreaterD()
         {
-            bool flag = checkABgreaterD(Position, Math.Min(Position.Geometry.Column.a(MeasurementService.MainLinearUnit), Position.Geometry.Column.b(MeasurementService.MainLinearUnit)));
+            bool flag = checkABgreaterD(Position, Math.Min(Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit), Position.Geometry.Column[MeasurementService.MainLinearUnit]));
             var dFactorRound = getDFactorRound(Position.Common.UnitCase);
             // The error is attached to the smaller column side, since that is the one tested.
-            var propertyName = ((Position.Geometry.Column.a(MeasurementService.MainLinearUnit) > Position.Geometry.Column.b(MeasurementService.MainLinearUnit)) ? "Column.b" : "Column.a");
+            var propertyName = ((Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit) > Position.Geometry.Column[MeasurementService.MainLinearUnit]) ? "Column.b" : "Column.a");
             if (flag)
             {
                 Add(EValidationType.Error, EValidationMessageID.ERR_ABgreaterD, propertyName, "Slab.dm", Ressource.ValueRangeRessource.IsGreaterThan + " Slab.dm * " + dFactorRound.ToString("0.0#"));

@@ -16,8 +16,8 @@ namespace SOLRITO.Validation.ETA
 		protected override double getMaxSpreadOfInfluenceDIN(HDBPosition position)
 		{
 			var dm = position.Geometry.Slab.dm.Value(MeasurementService.MainLinearUnit);
-			var a = position.Geometry.Column.a(MeasurementService.MainLinearUnit);
-			var b = position.Geometry.Column.b(MeasurementService.MainLinearUnit);
+			var a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+			var b = position.Geometry.Column[MeasurementService.MainLinearUnit];
 			double num;
 			double num2;
 			double num4;
@@ -36,7 +36,7 @@ namespace SOLRITO.Validation.ETA
 			// before any limit is formed.
 			if (position.Common.DesignCode != "ETAD")
 			{
-				dm -= position.Geometry.Column.PenetrationDepth(MeasurementService.MainLinearUnit);
+				dm -= position.Geometry.Column.get_PenetrationDepth(MeasurementService.MainLinearUnit);
 			}
 			switch (position.Common.UnitCase)
 			{
@@ -65,8 +65,8 @@ namespace SOLRITO.Validation.ETA
 		protected override void getMaxSpreadOfInfluenceDINCase4(HDBPosition position, out double maxA, out double maxB)
 		{
 			var dm = position.Geometry.Slab.dm.Value(MeasurementService.MainLinearUnit);
-			var a = position.Geometry.Column.a(MeasurementService.MainLinearUnit);
-			var b = position.Geometry.Column.b(MeasurementService.MainLinearUnit);
+			var a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
+			var b = position.Geometry.Column[MeasurementService.MainLinearUnit];
 			// Both outputs stay NaN unless the unit case is 4.
 			maxA = (maxB = double.NaN);
 			double num;
@@ -83,7 +83,7 @@ namespace SOLRITO.Validation.ETA
 			}
 			if (position.Common.DesignCode != "ETAD")
 			{
-				dm -= position.Geometry.Column.PenetrationDepth(MeasurementService.MainLinearUnit);
+				dm -= position.Geometry.Column.get_PenetrationDepth(MeasurementService.MainLinearUnit);
 			}
 			if (position.Common.UnitCase == 4)
 			{
@@ -197,7 +197,7 @@ namespace SOLRITO.Validation.ETA
 				// throws NullReferenceException.
 				var rhoProvider = Position.Geometry.Slab.RhoProvider as BarDistanceAndDiameter;
 				// The 119.999 tolerance keeps a spacing of exactly 120 mm from being flagged.
-				var flag = Math.Min(rhoProvider.BarDistanceX(Linear.mm), rhoProvider.BarDistanceY(Linear.mm)) < 119.999;
+				var flag = Math.Min(rhoProvider.get_BarDistanceX(Linear.mm), rhoProvider.get_BarDistanceY(Linear.mm)) < 119.999;
 				return Position.Arrangement.Art == Contracts.EnumDictionary.HDBArt.Inside && flag;
 			}
 			case EInputOptionsReinforcement.BarCountAndDiameter:
@@ -223,14 +223,14 @@ namespace SOLRITO.Validation.ETA
 			Remove(EValidationMessageID.ERR_SingleFoundationLambdaLittle1_25);
 			// Overhang in x, e.g. LX = 2000 and a = 400 give 800. The smaller of the two
 			// directions is used.
-			var val = (Position.Geometry.Slab.SingleFoundationLX(MeasurementService.MainLinearUnit) - Position.Geometry.Column.a(MeasurementService.MainLinearUnit)) / 2.0;
+			var val = (Position.Geometry.Slab.SingleFoundationLX[MeasurementService.MainLinearUnit] - Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit)) / 2.0;
 			switch (Position.Common.UnitCase)
 			{
 			case 1:
-				val = Math.Min(val, (Position.Geometry.Slab.SingleFoundationLY(MeasurementService.MainLinearUnit) - Position.Geometry.Column.b(MeasurementService.MainLinearUnit)) / 2.0);
+				val = Math.Min(val, (Position.Geometry.Slab.SingleFoundationLY[MeasurementService.MainLinearUnit] - Position.Geometry.Column[MeasurementService.MainLinearUnit]) / 2.0);
 				break;
 			case 5:
-				val = Math.Min(val, (Position.Geometry.Slab.SingleFoundationLY(MeasurementService.MainLinearUnit) - Position.Geometry.Column.a(MeasurementService.MainLinearUnit)) / 2.0);
+				val = Math.Min(val, (Position.Geometry.Slab.SingleFoundationLY[MeasurementService.MainLinearUnit] - Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit)) / 2.0);
 				break;
 			default:
 				// Other unit cases are not checked, and the error stays cleared.
@@ -253,15 +253,15 @@ namespace SOLRITO.Validation.ETA
 				return;
 			}
 			Remove(EValidationMessageID.ERR_SingleFoundationLambdaGreater4_5);
-			var val = (Position.Geometry.Slab.SingleFoundationLX(MeasurementService.MainLinearUnit) - Position.Geometry.Column.a(MeasurementService.MainLinearUnit)) / 2.0;
+			var val = (Position.Geometry.Slab.SingleFoundationLX[MeasurementService.MainLinearUnit] - Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit)) / 2.0;
 			switch (Position.Common.UnitCase)
 			{
 			case 1:
 				// Here the larger overhang is used, because it is the upper slenderness bound.
-				val = Math.Max(val, (Position.Geometry.Slab.SingleFoundationLY(MeasurementService.MainLinearUnit) - Position.Geometry.Column.b(MeasurementService.MainLinearUnit)) / 2.0);
+				val = Math.Max(val, (Position.Geometry.Slab.SingleFoundationLY[MeasurementService.MainLinearUnit] - Position.Geometry.Column[MeasurementService.MainLinearUnit]) / 2.0);
 				break;
 			case 5:
-				val = Math.Max(val, (Position.Geometry.Slab.SingleFoundationLY(MeasurementService.MainLinearUnit) - Position.Geometry.Column.a(MeasurementService.MainLinearUnit)) / 2.0);
+				val = Math.Max(val, (Position.Geometry.Slab.SingleFoundationLY[MeasurementService.MainLinearUnit] - Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit)) / 2.0);
 				break;
 			default:
 				return;
@@ -278,7 +278,7 @@ namespace SOLRITO.Validation.ETA
 		{
 			// Effective depth minus penetration must be at least 120 mm. The Y variant of the
 			// message is always cleared here.
-			if (Position.Geometry.Slab.dm.Value(Linear.mm) - Position.Geometry.Column.PenetrationDepth(Linear.mm) < 119.999)
+			if (Position.Geometry.Slab.dm.Value(Linear.mm) - Position.Geometry.Column.get_PenetrationDepth(Linear.mm) < 119.999)
 			{
 				Add(EValidationType.Error, EValidationMessageID.ERR_DmHa120, "Slab.dm", "Column.PenetrationDepth", $"{"Slab.dm"} - {"Column.PenetrationDepth"} {Ressource.ValueRangeRessource.IsLowerThan} {"120 mm"}");
 			}

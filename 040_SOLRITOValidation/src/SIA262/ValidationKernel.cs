@@ -75,7 +75,7 @@ namespace SOLRITO.Validation.SIA262
         {
             int unitCase = position.Common.UnitCase;
             double a = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
-            double b = position.Geometry.Column.get_b(MeasurementService.MainLinearUnit);
+            double b = position.Geometry.Column[MeasurementService.MainLinearUnit];
             if (PerimeterService.PerimeterCalculation != null && !PerimeterService.PerimeterCalculation.aIsBladeColumn)
             {
                 if (unitCase < 5 || unitCase > 7)
@@ -96,7 +96,7 @@ namespace SOLRITO.Validation.SIA262
                     return;
                 }
                 double Column_a = this.Position.Geometry.Column.get_a(Linear.mm);
-                double Column_b = this.Position.Geometry.Column.get_b(Linear.mm);
+                double Column_b = this.Position.Geometry.Column[Linear.mm];
                 double num = Math.Max(this.Position.Geometry.Slab.dm.get_Value(Linear.mm), this.Position.Geometry.Slab.DmY.get_Value(Linear.mm));
                 if (1.5 * num - 2.0 * Column_a > -1E-05)
                     this.Remove(EValidationMessageID.ERR_BgreaterA);
@@ -120,7 +120,7 @@ namespace SOLRITO.Validation.SIA262
                 return;
             }
             double Column_a1 = this.Position.Geometry.Column.get_a(Linear.mm);
-            double Column_b1 = this.Position.Geometry.Column.get_b(Linear.mm);
+            double Column_b1 = this.Position.Geometry.Column[Linear.mm];
             double num1 = Math.Max(this.Position.Geometry.Slab.dm.get_Value(Linear.mm), this.Position.Geometry.Slab.DmY.get_Value(Linear.mm));
             if (1.5 * num1 - 2.0 * Column_b1 > -1E-05)
                 this.Remove(EValidationMessageID.ERR_AgreaterB);
@@ -164,7 +164,7 @@ namespace SOLRITO.Validation.SIA262
                 return false;
             if (this.Position.Arrangement.Art != HDBArt.e_IsSteelShearHead)
                 return false;
-            double mm1 = position.StealShearHead.get_c(Linear.mm);
+            double mm1 = position.StealShearHead[Linear.mm];
             double mm2 = position.Geometry.Column.get_PenetrationDepth(Linear.mm);
             return mm1 - mm2 < -0.0001;
         }
@@ -204,9 +204,9 @@ namespace SOLRITO.Validation.SIA262
 
         protected virtual void setMessageABgreaterD()
         {
-            int num = this.checkABgreaterD(this.Position, Math.Min(this.Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit), this.Position.Geometry.Column.get_b(MeasurementService.MainLinearUnit))) ? 1 : 0;
+            int num = this.checkABgreaterD(this.Position, Math.Min(this.Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit), this.Position.Geometry.Column[MeasurementService.MainLinearUnit])) ? 1 : 0;
             double num2 = this.getDFactorRound(this.Position.Common.UnitCase);
-            string str = this.Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit) > this.Position.Geometry.Column.get_b(MeasurementService.MainLinearUnit) ? "Column.b" : "Column.a";
+            string str = this.Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit) > this.Position.Geometry.Column[MeasurementService.MainLinearUnit] ? "Column.b" : "Column.a";
             if (num != 0)
                 this.Add(EValidationType.Error, EValidationMessageID.ERR_ABgreaterD, str, "Slab.dm", string.Concat(new object[]
                 {
@@ -365,7 +365,7 @@ namespace SOLRITO.Validation.SIA262
 
         protected virtual bool checkSintYB(HDBPosition position, double sInt)
         {
-            double num = position.Geometry.Column.get_b(MeasurementService.MainLinearUnit);
+            double num = position.Geometry.Column[MeasurementService.MainLinearUnit];
             int unitCase = position.Common.UnitCase;
             if (unitCase >= 5 && unitCase <= 8)
                 num = position.Geometry.Column.get_a(MeasurementService.MainLinearUnit);
@@ -426,7 +426,7 @@ namespace SOLRITO.Validation.SIA262
                 return false;
             if (this.Position.Arrangement.Art != HDBArt.e_IsSteelShearHead)
                 return false;
-            double mm1 = position.StealShearHead.get_c(MeasurementService.MainLinearUnit);
+            double mm1 = position.StealShearHead[MeasurementService.MainLinearUnit];
             double mm2 = position.Geometry.Slab.dm.get_Value(MeasurementService.MainLinearUnit);
             double mm3 = position.Geometry.Slab.DmY.get_Value(MeasurementService.MainLinearUnit);
             return mm1 > Math.Max(mm2, mm3) / 6.0;

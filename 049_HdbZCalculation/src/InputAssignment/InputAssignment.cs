@@ -11,7 +11,7 @@ using SellaVia.Measurement;
 using System;
 using System.ComponentModel;
 using System.Linq;
-using static SOLRITO.Contracts.EnumDictionary;
+using SOLRITO.Contracts.EnumDictionary;
 using static System.Math;
 
 namespace HdbZ.Calculation.InputAssignment
@@ -94,33 +94,33 @@ namespace HdbZ.Calculation.InputAssignment
         {
             eta.DesignCode = position.Common.DesignCode;
             eta.GeoCase = position.Common.UnitCase;
-            eta.a = position.Geometry.Column.a.mm;
-            eta.b = position.Geometry.Column.b.mm;
-            eta.c = position.Geometry.Column.c.mm;
-            eta.e = position.Geometry.Column.e.mm;
+            eta.a = position.Geometry.Column.get_a(Linear.mm);
+            eta.b = position.Geometry.Column[Linear.mm];
+            eta.c = position.Geometry.Column.get_c(Linear.mm);
+            eta.e = position.Geometry.Column.get_e(Linear.mm);
             eta.IsEdgeDown = position.Geometry.Column.IsEdgeDown;
             eta.IsEdgeLeft = position.Geometry.Column.IsEdgeLeft;
             eta.IsEdgeRight = position.Geometry.Column.IsEdgeRight;
             eta.IsEdgeUp = position.Geometry.Column.IsEdgeUp;
             // Under ETAD the penetration depth is always passed as 0, whatever the column holds.
-            eta.hA_PenetrationDepth = (position.Common.DesignCode == "ETAD") ? 0 : position.Geometry.Column.PenetrationDepth.mm;
-            eta.c_AngleDEG = position.Geometry.Column.c_Angle.DEG;
-            eta.e_AngleDEG = position.Geometry.Column.e_Angle.DEG;
+            eta.hA_PenetrationDepth = (position.Common.DesignCode == "ETAD") ? 0 : position.Geometry.Column.get_PenetrationDepth(Linear.mm);
+            eta.c_AngleDEG = position.Geometry.Column.get_c_Angle(Degree.DEG);
+            eta.e_AngleDEG = position.Geometry.Column.get_e_Angle(Degree.DEG);
             eta.PositionOfEdge = GetPositionOfEdge();
-            eta.h = position.Geometry.Slab.h.Value.mm;
+            eta.h = position.Geometry.Slab.h[Linear.mm];
 
-            eta.d = position.Geometry.Slab.dm.Value.mm;
-            eta.co = position.Geometry.Slab.Co.Value.mm;
-            eta.cu = position.Geometry.Slab.Cu.Value.mm;
+            eta.d = position.Geometry.Slab.dm[Linear.mm];
+            eta.co = position.Geometry.Slab.Co[Linear.mm];
+            eta.cu = position.Geometry.Slab.Cu[Linear.mm];
 
             eta.SlabType = position.Geometry.Slab.SlabType;
             eta.HasOpenings = position.Geometry.OpeningsList.Count > 0;
             eta.Openings = position.Geometry.OpeningsList;
             eta.Beta = position.Loads.StaticLoad.LoadIncreasePercent;
-            eta.VEd = position.Loads.StaticLoad.VEd.N;
+            eta.VEd = position.Loads.StaticLoad.get_VEd(Pointload.N);
             // The DIN 4149 flag is only ever true under ETAD.
             eta.DIN4149 = (position.Common.DesignCode == "ETAD") && position.Loads.StaticLoad.IsLoadDin4149;
-            eta.SIGMA_0 = position.Loads.StaticLoad.Sigma0.N_mm2;
+            eta.SIGMA_0 = position.Loads.StaticLoad.get_Sigma0(Distributedload.N_mm2);
             eta.IsSigma0Auto = position.Loads.StaticLoad.IsSigma0Auto;
 
 
@@ -128,8 +128,8 @@ namespace HdbZ.Calculation.InputAssignment
             // whatever values it already had.
             if (position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
             {
-                eta.lx = position.Geometry.Slab.SingleFoundationLX.mm;
-                eta.ly = position.Geometry.Slab.SingleFoundationLY.mm;
+                eta.lx = position.Geometry.Slab.SingleFoundationLX[Linear.mm];
+                eta.ly = position.Geometry.Slab.SingleFoundationLY[Linear.mm];
             }
 
 
@@ -143,8 +143,8 @@ namespace HdbZ.Calculation.InputAssignment
             // the calculation.
             if (position.Geometry.Slab.SlabType != SlabTyp.CSD)
             {
-                eta.VEddynMax = position.Loads.DynamicLoad.VEdMax.N;
-                eta.VEddynMin = position.Loads.DynamicLoad.VEdMin.N;
+                eta.VEddynMax = position.Loads.DynamicLoad.get_VEdMax(Pointload.N);
+                eta.VEddynMin = position.Loads.DynamicLoad.get_VEdMin(Pointload.N);
                 eta.BetaDyn = position.Loads.DynamicLoad.dynLoadIncreasePercent;
                 eta.BasisDyn = QdynBasis.Nqu;
             }
@@ -247,8 +247,8 @@ namespace HdbZ.Calculation.InputAssignment
 
         /// <summary>
         /// Unit cases 2/6/9 map to a horizontal edge, 3 to a vertical edge, 4/7/8 to a corner. For
-        /// example, case 7 with IsEdgeDown and IsEdgeRight gives HORIZONTAL_UNTEN |
-        /// VERTIKAL_RECHTS.
+        /// example, case 7 with IsEdgeDown and IsEdgeRight gives Bottom |
+        /// Right.
         /// </summary>
         private EPositionOfEdge GetPositionOfEdge()
         {
@@ -257,26 +257,26 @@ namespace HdbZ.Calculation.InputAssignment
                 case 2:
 				case 6:
 				case 9:
-					return position.Geometry.Column.IsEdgeDown ? EPositionOfEdge.AUSSENRAND_HORIZONTAL_UNTEN : EPositionOfEdge.AUSSENRAND_HORIZONTAL_OBEN;
+					return position.Geometry.Column.IsEdgeDown ? EPositionOfEdge.Bottom : EPositionOfEdge.Top;
 
 				case 3:
-					return position.Geometry.Column.IsEdgeRight ? EPositionOfEdge.AUSSENRAND_VERTIKAL_RECHTS : EPositionOfEdge.AUSSENRAND_VERTIKAL_LINKS;
+					return position.Geometry.Column.IsEdgeRight ? EPositionOfEdge.Right : EPositionOfEdge.Left;
 				case 4:
                 case 7:
                 case 8:
-					// Starting from OBEN, the later |= combines one horizontal and one vertical
+					// Starting from Top, the later |= combines one horizontal and one vertical
 					// flag, so the result is a corner value.
-					var result = EPositionOfEdge.AUSSENRAND_HORIZONTAL_OBEN;
+					var result = EPositionOfEdge.Top;
 					if (position.Geometry.Column.IsEdgeDown)
-					    result = EPositionOfEdge.AUSSENRAND_HORIZONTAL_UNTEN;
+					    result = EPositionOfEdge.Bottom;
 					if (position.Geometry.Column.IsEdgeRight)
-						result |= EPositionOfEdge.AUSSENRAND_VERTIKAL_RECHTS;
+						result |= EPositionOfEdge.Right;
 					else
-						result |= EPositionOfEdge.AUSSENRAND_VERTIKAL_LINKS;
+						result |= EPositionOfEdge.Left;
 					return result;
 
 				default:
-                    return EPositionOfEdge.NONE;
+                    return EPositionOfEdge.None;
             }
         }
 

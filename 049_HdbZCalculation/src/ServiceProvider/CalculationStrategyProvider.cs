@@ -12,13 +12,13 @@ namespace HdbZ.Calculation.ServiceProvider
     /// Selects the design check for the project's design code, refreshes it when the model or code
     /// changes, and forwards its requests and change notices.
     /// </summary>
-    internal class CalculationStrategyProvider : ICalculationStrategyProvider
+    internal class CalculationStrategyProvider : ICalculationStrategyProvider, IView
     {
         public event IRequesting.RequestingEventHandler Requesting;
         public event PropertyChangedEventHandler PropertyChanged;
 
         private IApplicationService serviceContainer;
-        private IPosition position;
+        private SOLRITO.Project.HDBPosition position;
 
         private IDesignCodeCalculation designCodeCalculation;
         private IViewController viewController;
@@ -208,7 +208,7 @@ namespace HdbZ.Calculation.ServiceProvider
             {
                 // Position must be set first, because selecting the calculation reads its design
                 // code.
-                position = ViewController.Model as IPosition;
+                position = ViewController.Model as SOLRITO.Project.HDBPosition;
                 SetDesignCodeCalculation();
 
                 ((IController)ViewController).Attach(this);
@@ -271,7 +271,7 @@ namespace HdbZ.Calculation.ServiceProvider
                     {
                         // A new model can carry a different design code, so the position is read
                         // again before reselecting.
-                        position = ViewController.Model as IPosition;
+                        position = ViewController.Model as SOLRITO.Project.HDBPosition;
                         SetDesignCodeCalculation();
                     }
                     break;

@@ -40,7 +40,7 @@ namespace HdbZ.Calculation.ETA.Strategies
             // The edge directions choose the corner; if neither edge matches one of the four
             // pairs, or an edge is null, nothing is created.
             if (model.EdgeX != null && model.EdgeY != null &&
-                model.EdgeX.Direction == EMathDirection.UP && model.EdgeY.Direction == EMathDirection.RIGHT)
+                model.EdgeX.Direction == EMathDirection.Positive && model.EdgeY.Direction == EMathDirection.Negative)
             {
                 //Eckstütze an der oberen linken Kante angesetzt
                 // Flug-/Balkonplatte:
@@ -49,7 +49,7 @@ namespace HdbZ.Calculation.ETA.Strategies
                 model.hDBZPositions.Sort();
             }
             else if (model.EdgeX != null && model.EdgeY != null &&
-                model.EdgeX.Direction == EMathDirection.UP && model.EdgeY.Direction == EMathDirection.LEFT)
+                model.EdgeX.Direction == EMathDirection.Positive && model.EdgeY.Direction == EMathDirection.Positive)
             {   //Eckstütze an der oberen rechten Kante angesetzt
                 // Flug-/Balkonplatte:
                 CreatePerimeter_CornerTopRight(hdbzName, model, distanceToColumn);
@@ -57,7 +57,7 @@ namespace HdbZ.Calculation.ETA.Strategies
                 model.hDBZPositions.Sort();
             }
             else if (model.EdgeY != null && model.EdgeX != null &&
-                model.EdgeX.Direction == EMathDirection.DOWN && model.EdgeY.Direction == EMathDirection.RIGHT)
+                model.EdgeX.Direction == EMathDirection.Negative && model.EdgeY.Direction == EMathDirection.Negative)
             {   //Eckstütze an der unteren linken Kante angesetzt
                 // Flug-/Balkonplatte:
                 CreatePerimeter_CornerBottomLeft(hdbzName, model, distanceToColumn);
@@ -65,7 +65,7 @@ namespace HdbZ.Calculation.ETA.Strategies
                 model.hDBZPositions.Sort();
             }
             else if (model.EdgeY != null && model.EdgeX != null &&
-                model.EdgeX.Direction == EMathDirection.DOWN && model.EdgeY.Direction == EMathDirection.LEFT)
+                model.EdgeX.Direction == EMathDirection.Negative && model.EdgeY.Direction == EMathDirection.Positive)
             {   //Eckstütze an der unteren rechten Kante angesetzt
                 // Flug-/Balkonplatte:
                 CreatePerimeter_CornerBottomRight(hdbzName, model, distanceToColumn);

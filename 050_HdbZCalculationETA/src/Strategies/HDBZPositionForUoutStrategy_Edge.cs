@@ -29,28 +29,28 @@ namespace HdbZ.Calculation.ETA.Strategies
 
             // A clockwise X edge is treated as the top edge; each branch sorts the list after
             // placing the elements.
-            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.clockwise)
+            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.Positive)
             {
                 CreateHDBZPositions_EdgeTop(hdbzName, model, distanceToColumn);
                 model.hDBZPositions.Sort();
                 return;
             }
 
-            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.counterclockwise)
+            if (model.EdgeX != null && model.EdgeY == null && model.EdgeX.Direction == EMathDirection.Negative)
             {
                 CreateHDBZPositions_EdgeBottom(hdbzName, model, distanceToColumn);
                 model.hDBZPositions.Sort();
                 return;
             }
 
-            if (model.EdgeY != null && model.EdgeX == null && model.EdgeY.Direction == EMathDirection.counterclockwise)
+            if (model.EdgeY != null && model.EdgeX == null && model.EdgeY.Direction == EMathDirection.Negative)
             {
                 CreateHDBZPositions_EdgeLeft(hdbzName, model, distanceToColumn);
                 model.hDBZPositions.Sort();
                 return;
             }
 
-            if (model.EdgeY != null && model.EdgeX == null && model.EdgeY.Direction == EMathDirection.clockwise)
+            if (model.EdgeY != null && model.EdgeX == null && model.EdgeY.Direction == EMathDirection.Positive)
             {
                 CreateHDBZPositions_EdgeRight(hdbzName, model, distanceToColumn);
                 model.hDBZPositions.Sort();

@@ -1,6 +1,13 @@
 using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
 using HdbZ.Contracts;
 using SellaVia.Math;
+using SellaVia.Measurement;
 
 namespace HdbZ.Project
 {
@@ -10,6 +17,72 @@ namespace HdbZ.Project
     /// </summary>
     public static class ProductFactory
     {
+        /// <summary>The product data beside HdbZ.dll: one row per bar diameter dA.</summary>
+        public const string ProductFileName = "HdbZProducts.xml";
+
+        // Slope of the middle leg in the element as 044 places it in space (the 40 degree bends
+        // of 052's bar outline turn it to 80 degrees).
+        private const double MiddleLegAngle = 80.0;
+
+        private static Dictionary<int, XElement> products;
+
+        /// <summary>
+        /// One element of the product named "HDB-Z dA/h/co/cu" (050's SetHdbzName) for the static
+        /// height dm in mm, at the origin and pointing along +X. Its insert point is where the
+        /// clamping plate holds the two bars; the middle leg spans dm.
+        /// </summary>
+        public static IHDBZPosition CreateHdbZPosition(string name, double dm)
+        {
+            int dA = int.Parse(name.Substring(name.IndexOf(' ') + 1).Split('/')[0], CultureInfo.InvariantCulture);
+            XElement row;
+            if (!Products.TryGetValue(dA, out row))
+                throw new ArgumentException(string.Format("{0} holds no HDB-Z product with dA = {1}.", ProductFileName, dA), nameof(name));
+
+            double barDistance = Read(row, "BarDistance");
+            double a = Read(row, "a");
+            double c = Read(row, "c");
+            double anchorDiameter = Read(row, "AnchorDiameter");
+
+            double slope = MiddleLegAngle * System.Math.PI / 180.0;
+            double b = dm / System.Math.Sin(slope);
+            double halfPlanB = dm / System.Math.Tan(slope) / 2;
+
+            var hdbz = new HdbZ { Name = name, BarDistance = Linear.Create(barDistance, Linear.mm) };
+            hdbz.Bar.a = Linear.Create(a, Linear.mm);
+            hdbz.Bar.b = Linear.Create(b, Linear.mm);
+            hdbz.Bar.c = Linear.Create(c, Linear.mm);
+            hdbz.Bar.Diameter = Linear.Create(dA, Linear.mm);
+            // 052's bar outline bends with radius 1.5 ds.
+            hdbz.Bar.BendingDiameter = Linear.Create(3 * dA, Linear.mm);
+            hdbz.Bar.Anchor.Diameter = Linear.Create(anchorDiameter, Linear.mm);
+            hdbz.Bar.ConstructionPoints["StartPointPlan"] = new Vector2D(-(c + halfPlanB), 0);
+            hdbz.Bar.ConstructionPoints["EndPointPlan"] = new Vector2D(a + halfPlanB, 0);
+            hdbz.Bar.ConstructionPoints["T"] = new Vector2D();
+
+            double width = barDistance + anchorDiameter;
+            hdbz.Bounds = new RectangleF((float)-(c + halfPlanB), (float)(-width / 2), (float)(a + c + 2 * halfPlanB), (float)width);
+
+            return new HdbZPosition(hdbz, new Vector2D(), new UnitVector2D(1, 0));
+        }
+
+        private static Dictionary<int, XElement> Products
+        {
+            get
+            {
+                if (products == null)
+                {
+                    string file = Path.Combine(Path.GetDirectoryName(typeof(ProductFactory).Assembly.Location), ProductFileName);
+                    products = XDocument.Load(file).Root.Elements("Product").ToDictionary(n => (int)Read(n, "dA"));
+                }
+                return products;
+            }
+        }
+
+        private static double Read(XElement row, string attribute)
+        {
+            return double.Parse(row.Attribute(attribute).Value, CultureInfo.InvariantCulture);
+        }
+
         public static ISimpleHDBZPosition CreateHdbZPosition(Vector2D insertPoint, double angle, string elementName)
         {
             double rad = angle * Math.PI / 180.0;

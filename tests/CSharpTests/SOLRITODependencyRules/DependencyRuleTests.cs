@@ -1,58 +1,88 @@
-using System.Collections.Generic;
-using System.ComponentModel;
-using System.ComponentModel.Composition;
-using System.ComponentModel.Composition.Hosting;
+using System;
 using System.Linq;
+using ASFrame.Extensions;
+using SellaVia.Measurement;
+using SOLRITO.Contracts;
+using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using Xunit;
 
 namespace SOLRITO.DependencyRules.Tests
 {
-    [Export(CompositionPoints.PositionProvider, typeof(IPositionProvider))]
-    public class TestPositionProvider : IPositionProvider
-    {
-        public HDBPosition Position => null;
-
-        public event PropertyChangedEventHandler PropertyChanged;
-
-        public void Raise(string name) => PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(name));
-    }
-
-    [DependencyRuleMeta("Slab.h", "Slab.SlabType")]
-    public class TestRule : AbstractDependencyRule
-    {
-        public readonly List<string> Seen = new List<string>();
-        public readonly List<string> Executed = new List<string>();
-
-        public override bool CanExecute(PropertyChangedEventArgs parameter) => parameter.PropertyName == "Slab.h";
-
-        public override void Execute(PropertyChangedEventArgs parameter) => Executed.Add(parameter.PropertyName);
-
-        protected override void OnPositionProviderChanged(object sender, PropertyChangedEventArgs e) => Seen.Add(e.PropertyName);
-    }
-
     public class DependencyRuleTests
     {
-        [Fact]
-        public void RuleIsExportedWithItsTriggersAndHearsTheImportedPositionProvider()
+        private readonly IDependencyService service;
+        private readonly HDBPosition position;
+
+        // The dependency service as the program registers it, composing the rules it finds in the
+        // program folder, and the position of the view controller it attaches them to.
+        public DependencyRuleTests()
         {
-            var container = new CompositionContainer(new TypeCatalog(typeof(TestPositionProvider), typeof(TestRule)));
+            var services = new ApplicationServices(ApplicationRuntime.Production);
+            services.LoadServices(new[] { typeof(ApplicationServices).Assembly, typeof(DependencyService).Assembly });
+            service = ((IServiceProvider)services).GetService<IDependencyService>();
+            position = (HDBPosition)((IServiceProvider)services).GetService<IViewController>().Model;
+            position.Common.DesignCode = "ETA";
+        }
 
-            var export = container.GetExports<IDependencyRule, IDependencyRuleMeta>(ExtensionPoints.Rules).Single();
-            Assert.Equal(new[] { "Slab.h", "Slab.SlabType" }, export.Metadata.Triggers);
+        [Fact]
+        public void ASlabTypeChangeSetsTheSlabHeightThroughTheRuleTheServiceFound()
+        {
+            Assert.Equal(5, service.Rules.Cast<IDependencyRule>().Count());
+            position.Geometry.Slab.h[Linear.mm] = 320;
 
-            var rule = (TestRule)export.Value;
-            var provider = (TestPositionProvider)container.GetExportedValue<IPositionProvider>(CompositionPoints.PositionProvider);
-            provider.Raise("Slab.SlabType");
-            Assert.Equal(new[] { "Slab.SlabType" }, rule.Seen);
+            position.Geometry.Slab.SlabType = SlabTyp.Angled_Slab;
+            Assert.Equal(500, position.Geometry.Slab.h[Linear.mm], 6);
+            var message = service.Single();
+            Assert.Equal(1002, message.ID);
+            Assert.Equal(EValidationType.Warning, message.Type);
+            Assert.Equal("The slab height was set to 500 mm for this slab type.", message.Text);
 
-            // what a host does for each trigger: ask the rule, then run it
-            foreach (var trigger in export.Metadata.Triggers)
-            {
-                var e = new PropertyChangedEventArgs(trigger);
-                if (rule.CanExecute(e)) rule.Execute(e);
-            }
-            Assert.Equal(new[] { "Slab.h" }, rule.Executed);
+            // Back to a plain slab: the remembered height returns and the warning goes.
+            position.Geometry.Slab.SlabType = SlabTyp.CastInSituSlab;
+            Assert.Equal(320, position.Geometry.Slab.h[Linear.mm], 6);
+            Assert.Empty(service);
+        }
+
+        [Fact]
+        public void AnHdbZArrangementChangeRaisesTheUpperCoverToItsMinimumWithItsMessage()
+        {
+            var changes = 0;
+            service.Changed += (s, e) => changes++;
+
+            position.Arrangement.Art = HDBArt.HS;
+            Assert.Equal(35, position.Geometry.Slab.Co[Linear.mm], 6);
+            var message = service.Single();
+            Assert.Equal(1001, message.ID);
+            Assert.Equal("Slab.co", message.PropertyName);
+            Assert.Equal("The upper concrete cover was increased to 35 mm for the HDB-Z arrangement.", message.Text);
+            Assert.Equal(1, changes);
+
+            // A cover typed by hand is kept: the notice goes and leaving HS restores nothing.
+            position.Geometry.Slab.Co[Linear.mm] = 40;
+            Assert.Empty(service);
+            position.Arrangement.Art = HDBArt.HDB;
+            Assert.Equal(40, position.Geometry.Slab.Co[Linear.mm], 6);
+        }
+
+        [Fact]
+        public void RulesLeaveThePositionAloneUnderOtherDesignCodes()
+        {
+            position.Common.DesignCode = "DIN 1045-1";
+            position.Arrangement.Art = HDBArt.HS;
+            position.Geometry.Slab.SlabType = SlabTyp.Grade3;
+            Assert.Equal(30, position.Geometry.Slab.Co[Linear.mm], 6);
+            Assert.Equal(30, position.Geometry.Slab.Cu[Linear.mm], 6);
+            Assert.Empty(service);
+        }
+
+        [Fact]
+        public void StaticHeightsFollowTheSlabTypeOnlyInXUnderEta()
+        {
+            position.Geometry.Slab.SlabType = SlabTyp.hollowCore;
+            Assert.Equal(455, position.Geometry.Slab.dm[Linear.mm], 6);
+            Assert.Equal(250, position.Geometry.Slab.DmY[Linear.mm], 6);
+            Assert.Equal(new[] { 1003 }, service.Select(m => m.ID));
         }
     }
 }

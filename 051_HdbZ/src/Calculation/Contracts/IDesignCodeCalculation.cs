@@ -11,6 +11,9 @@ namespace HdbZ.Calculation.Contracts
     {
 
         void Start();
+
+        /// <summary>One Refresh for both ICalculationStrategy and IRefresh.</summary>
+        new void Refresh();
         
         IStatus Status { get;}
 
