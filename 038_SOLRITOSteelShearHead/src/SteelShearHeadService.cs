@@ -148,13 +148,13 @@ namespace SOLRITO.SteelShearHead
                     {
                         // The effective depth passed on is the mean of the two directions.
                         // Example: dm = 200 and DmY = 180 give 190.
-                        return Selection_Europilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) / position.Loads.StaticLoad.LoadIncreasePercent, Col_a, Col_b, position.Geometry.Slab.h[Linear.mm],
+                        return Selection_Europilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) * (1 + position.Loads.StaticLoad.LoadIncreasePercent / 100), Col_a, Col_b, position.Geometry.Slab.h[Linear.mm],
                             (position.Geometry.Slab.dm[Linear.mm] + position.Geometry.Slab.DmY[Linear.mm]) / 2d, position.StealShearHead[Linear.mm], position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
                             position.StealShearHead.IsOpeningBottom, position.StealShearHead.Type);
                     }
                 case HDBArt.Halfenpilz:
                     {
-                        return Selection_Halfenpilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) / position.Loads.StaticLoad.LoadIncreasePercent, Col_a, Col_b, position.Geometry.Slab.h[Linear.mm],
+                        return Selection_Halfenpilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) * (1 + position.Loads.StaticLoad.LoadIncreasePercent / 100), Col_a, Col_b, position.Geometry.Slab.h[Linear.mm],
                             (position.Geometry.Slab.dm[Linear.mm] + position.Geometry.Slab.DmY[Linear.mm]) / 2d, position.StealShearHead[Linear.mm], position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
                             position.StealShearHead.IsOpeningBottom, position.StealShearHead.Type);
                     }

@@ -31,7 +31,6 @@ namespace SOLRITO.SteelShearHead.Tests
             position.Geometry.Slab.dm[Linear.mm] = 200;
             position.Geometry.Slab.DmY[Linear.mm] = 200;
             position.StealShearHead[Linear.mm] = 30;
-            position.Loads.StaticLoad.LoadIncreasePercent = 1;
         }
 
         private string[] Select(HDBArt art, double vEd)
