@@ -7,6 +7,9 @@ Public Interface IViewController
 
     ReadOnly Property IsDataWritingBack As Boolean
 
+    ''' <summary>True while position data is being copied; the calculation then shows no messages.</summary>
+    ReadOnly Property IsDataCopying As Boolean
+
     Sub SetModel(model As SellaVia.Common.IModel, setWritingBack As Boolean)
 
     Sub StartCalculation()

@@ -48,13 +48,21 @@ Public Class BondProof
         End Set
     End Property
 
+    ''' <summary>The lattice girder for the serviceability check of the joint.</summary>
+    Public ReadOnly Property LatticeGriderServiceability As New LatticeGrider("LatticeGriderServiceability")
+
+    ''' <summary>The lattice girder taken against shear in the joint.</summary>
+    Public ReadOnly Property LatticeGriderAgainstShear As New LatticeGrider("LatticeGriderAgainstShear")
+
     Public Overloads Function Equals(bondProof As IBondProof) As Boolean Implements IBondProof.Equals
         Return MyBase.Equals(TryCast(bondProof, PositionPart))
     End Function
 
     Public Overrides Function GetXMLValues() As String
         Return ValueString("BoundProofType", m_boundProofType) & ValueString("DeductibleLoad", m_deductibleLoad.Value(Distributedload.N_mm2)) &
-               ValueString("IntermediaRailsAllow", m_intermediaRailsAllow)
+               ValueString("IntermediaRailsAllow", m_intermediaRailsAllow) &
+               "<LatticeGriderServiceability>" & LatticeGriderServiceability.GetXMLValues() & "</LatticeGriderServiceability>" &
+               "<LatticeGriderAgainstShear>" & LatticeGriderAgainstShear.GetXMLValues() & "</LatticeGriderAgainstShear>"
     End Function
 
     Public Overrides Sub SetXMLValues(xmlNode As XmlNode)
@@ -62,6 +70,8 @@ Public Class BondProof
         m_boundProofType = ReadValue(xmlNode, "BoundProofType", m_boundProofType)
         m_deductibleLoad.Value(Distributedload.N_mm2) = ReadValue(xmlNode, "DeductibleLoad", m_deductibleLoad.Value(Distributedload.N_mm2))
         m_intermediaRailsAllow = ReadValue(xmlNode, "IntermediaRailsAllow", m_intermediaRailsAllow)
+        LatticeGriderServiceability.SetXMLValues(xmlNode.SelectSingleNode("LatticeGriderServiceability"))
+        LatticeGriderAgainstShear.SetXMLValues(xmlNode.SelectSingleNode("LatticeGriderAgainstShear"))
     End Sub
 
 End Class

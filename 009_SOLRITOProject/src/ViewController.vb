@@ -84,9 +84,18 @@ Public Class ViewController : Implements Contracts.IViewController, Contracts.ID
         End Get
     End Property
 
+    ''' <summary>Nothing in the program copies position data through the controller yet, so this stays False.</summary>
+    Public ReadOnly Property IsDataCopying As Boolean Implements Contracts.IViewController.IsDataCopying
+        Get
+            Return m_isDataCopying
+        End Get
+    End Property
+
     ''' <summary>
     ''' 元素树根节点，数据结构树
     ''' </summary>
+    Private m_isDataCopying As Boolean
+
     Public ReadOnly Property Root As Data.StructureData Implements Contracts.IDataElementService.Root, Services.IDataElementService.Root
         Get
             Return m_dataControler

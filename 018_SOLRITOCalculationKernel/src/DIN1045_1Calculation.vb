@@ -1268,7 +1268,7 @@ Public Class DIN1045_1Calculation
 
     Protected Overrides Sub SetDistanceLimits()
         If m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab And
-               (m_BondProof IsNot Nothing AndAlso m_BondProof.BoundProofType <> SOLRITO.Project.EBondProofTypes.NoBondProofing) And
+               (m_BondProof IsNot Nothing AndAlso m_BondProof.BoundProofType <> SOLRITO.Project.EBondProofTypes.LatticeGridersOnly) And
                (m_Fall <> 1 And m_Fall <> 5) Then
             ' For precast slabs with a bond proof outside Fall 1 and 5, the limits depend on h and
             ' are then capped by d. Example: h = 250 and d = 210 give 357 inside and 500 outside.
@@ -1953,7 +1953,7 @@ Public Class DIN1045_1Calculation
 
         If Not m_WithHDB Then
             'ZT nicht erforderlich
-            m_BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.NoBondProofing
+            m_BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.LatticeGridersOnly
         End If
 
         ' Rails longer than 1.5d are checked stud by stud along the spacings m_l1 to m_l12.
@@ -2047,7 +2047,7 @@ Public Class DIN1045_1Calculation
 
                     ' The HDB hint is shown only when rails are in use and no bond proof type is
                     ' set.
-                    If m_BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.NoBondProofing And Me.m_WithHDB Then
+                    If m_BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.LatticeGridersOnly And Me.m_WithHDB Then
                         pr.Params.Add("showHDBInfo", 1.0)
                     Else
                         pr.Params.Add("showHDBInfo", 0.0)
@@ -2074,7 +2074,7 @@ Public Class DIN1045_1Calculation
             With Me.m_BondProofValuesList(System.Math.Max(0, Me.m_BondProofValuesList.Count - 1))
                 If PerimeterCalculation IsNot Nothing Then
                     PerimeterCalculationSetUiPerimeter("uGTS", .lu.Value(SellaVia.Measurement.Linear.mm))
-                    If m_BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.LatticeGrider_sS_m_vEd Then
+                    If m_BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.HdbWithoutLatticeGriders Then
                         PerimeterCalculationSetUiPerimeter("uGTSi", m_l)
                     Else
                         PerimeterCalculationSetUiPerimeter("uGTSi", 0.625 * m_d)
@@ -2094,7 +2094,7 @@ Public Class DIN1045_1Calculation
 
         ' Only LatticeGrider_sS_m_vEd can ask for more anchor resistance. Any other type, an empty
         ' list, or no shortfall in the first section returns True.
-        If m_BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.LatticeGrider_sS_m_vEd Then
+        If m_BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.HdbWithoutLatticeGriders Then
             If m_BondProofValuesList.Count > 0 And
                m_BondProofValuesList(0).req_ExtravRd_sy_HDB.Value(SellaVia.Measurement.Distributedload.N_mm2) > 0.0001 Then
 
@@ -2350,7 +2350,7 @@ Public Class DIN1045_1Calculation
         um = (ui + uo) / 2
         Acrit_um = GetAcrit(lu + la / 2) - GetAcrit(lu - la / 2)
 
-        If BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.LatticeGrider_sS_m_vEd Then
+        If BondProof.BoundProofType = SOLRITO.Project.EBondProofTypes.HdbWithoutLatticeGriders Then
             scp = 0.9 * m_d
         Else
             scp = Math.Min(0.9 * m_d, m_d - m_cu - Math.Min(m_cu, 30)) 'Abstand Druckgurt
@@ -2405,7 +2405,7 @@ Public Class DIN1045_1Calculation
 
         Select Case BondProof.BoundProofType
 
-            Case SOLRITO.Project.EBondProofTypes.NoBondProofing
+            Case SOLRITO.Project.EBondProofTypes.LatticeGridersOnly
 
                 v = 0
                 AEin = Math.Max(0,
@@ -2429,7 +2429,7 @@ Public Class DIN1045_1Calculation
 
                 End If
 
-            Case SOLRITO.Project.EBondProofTypes.Lattice_sS_m_vEd
+            Case SOLRITO.Project.EBondProofTypes.HdbOptionalLatticeGriders
 
                 AEin = Math.Max(0,
                                 SKrit4m_u -
@@ -2450,7 +2450,7 @@ Public Class DIN1045_1Calculation
 
                 End If
 
-            Case SOLRITO.Project.EBondProofTypes.LatticeGrider_sS_m_vEd
+            Case SOLRITO.Project.EBondProofTypes.HdbWithoutLatticeGriders
 
                 If isAnker Then
                     req_VRdsyGT = Math.Max(0, SKrit4m_u - tmin_4d_u - vRd_ct_a_bond)

@@ -146,7 +146,7 @@ Partial Public Class Ec2FraCalculation
       End Get
    End Property
 
-   Public Shadows ReadOnly Property VEd As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).VEd
+   Private ReadOnly Property VEd1 As Double Implements Contracts.Calculation.IEC2Result(Of Contracts.EnumDictionary.PerimeterType).VEd
       Get
          Return m_VEd
       End Get
@@ -1367,7 +1367,7 @@ Partial Public Class Ec2FraCalculation
    ''' </summary>
    Protected Overrides Sub SetDistanceLimits()
 
-      If m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab And (m_BondProof IsNot Nothing AndAlso m_BondProof.BoundProofType <> Project.EBondProofTypes.none) And
+      If m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab And (m_BondProof IsNot Nothing AndAlso m_BondProof.BoundProofType <> Project.EBondProofTypes.LatticeGridersOnly) And
               (m_Fall <> 1 And m_Fall <> 5) Then
          Select Case m_h
             Case Is <= 300
@@ -2154,7 +2154,7 @@ Partial Public Class Ec2FraCalculation
 
       Dim lsGrederger As Double = GetLengthWithBondProofReinforcement()
       If Not m_WithHDB Then
-         m_BondProof.BoundProofType = Project.EBondProofTypes.none
+         m_BondProof.BoundProofType = Project.EBondProofTypes.LatticeGridersOnly
       End If
 
       ' Rows are checked stud by stud only when the provided length exceeds 1.5 d. Otherwise
@@ -2248,7 +2248,7 @@ Partial Public Class Ec2FraCalculation
             Case 210
                m_StudrailPositions = Nothing
                Dim vOkRequest = New ParameterRequest(Of Contracts.OkRequest)("BondProofLatticeGriderDistanceToSmall")
-               If m_BondProof.BoundProofType = Project.EBondProofTypes.none And m_WithHDB Then
+               If m_BondProof.BoundProofType = Project.EBondProofTypes.LatticeGridersOnly And m_WithHDB Then
                   vOkRequest.Params.Add("showHDBInfo", 1.0)
                Else
                   vOkRequest.Params.Add("showHDBInfo", 0.0)
@@ -2276,7 +2276,7 @@ Partial Public Class Ec2FraCalculation
          bListe = m_BondProofValuesList(Math.Max(0, m_BondProofValuesList.Count - 1))
          If PerimeterCalculation IsNot Nothing Then
             PerimeterCalculationSetUiPerimeter("uGTS", bListe.lu.Value(SellaVia.Measurement.Linear.mm))
-            If m_BondProof.BoundProofType = Project.EBondProofTypes.vDEHATARISS Then
+            If m_BondProof.BoundProofType = Project.EBondProofTypes.HdbWithoutLatticeGriders Then
                PerimeterCalculationSetUiPerimeter("uGTSi", m_l)
             Else
                ' uGTSi is m_l for vDEHATARISS and 0.625 d for the other proof types.
@@ -2295,7 +2295,7 @@ Partial Public Class Ec2FraCalculation
    ''' </summary>
    Private Function HDBBondProofOk() As Boolean
 
-      If m_BondProof.BoundProofType = Project.EBondProofTypes.vDEHATARISS AndAlso (m_BondProofValuesList.Count > 0 And
+      If m_BondProof.BoundProofType = Project.EBondProofTypes.HdbWithoutLatticeGriders AndAlso (m_BondProofValuesList.Count > 0 And
                m_BondProofValuesList.Item(0).req_ExtravRd_sy_HDB.Value(SellaVia.Measurement.Distributedload.N_mm2) > 0.0001) Then
          Dim lLastBondProofValues = m_BondProofValuesList.Item(0)
          Dim lDiameter As Double
@@ -2516,7 +2516,7 @@ Partial Public Class Ec2FraCalculation
       Dim AcPrime As Double = GetAcrit_Au(lu - la / 2, lu + la / 2)
       Dim dprime As Double
       Dim ratioInnerAndVequeze As Integer
-      If m_BondProof.BoundProofType = Project.EBondProofTypes.vDEHATARISS Then
+      If m_BondProof.BoundProofType = Project.EBondProofTypes.HdbWithoutLatticeGriders Then
          dprime = 0.9 * m_d
       Else
          dprime = Math.Min(0.9 * m_d, m_d - m_cu - Math.Min(m_cu, 30))
@@ -2569,7 +2569,7 @@ Partial Public Class Ec2FraCalculation
       Dim lUpperRand As Integer
       Select Case m_BondProof.BoundProofType
 
-         Case Project.EBondProofTypes.none
+         Case Project.EBondProofTypes.LatticeGridersOnly
             erf_asw_pro_uGTS = 0
             vEd_sy_i = Math.Max(0, vEdPrime - vRd_ct_prime - VRd_sy_prime_Anker)
             If vEd_sy_i > 0.001 Then
@@ -2586,7 +2586,7 @@ Partial Public Class Ec2FraCalculation
                      vEd_sy_i_a = Math.Min(vEd_sy_i_a, 2 * m_h)
                End Select
             End If
-         Case Project.EBondProofTypes.vHDB
+         Case Project.EBondProofTypes.HdbOptionalLatticeGriders
             vEd_sy_i = Math.Max(0, vEdPrime - vRd_ct_prime - VRd_sy_prime_Anker - erf_asw_pro_uGTS)
             If vEd_sy_i > 0.001 Then
                vEd_sy_i_a = VRd_sy_prime_Anker_a / vEd_sy_i * 1000
@@ -2599,7 +2599,7 @@ Partial Public Class Ec2FraCalculation
                      vEd_sy_i_a = Math.Min(vEd_sy_i_a, 2 * m_h)
                End Select
             End If
-         Case Project.EBondProofTypes.vDEHATARISS
+         Case Project.EBondProofTypes.HdbWithoutLatticeGriders
             If isAnker Then
                vEd_sy_a = Math.Max(0, vEdPrime - vRd_ct_prime - VRd_sy_prime_Anker)
                vEd_sy_a_a = Math.Max(0, vEd_sy_a - erf_asw_pro_uGTS)
