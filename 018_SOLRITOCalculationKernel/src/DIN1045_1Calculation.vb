@@ -232,7 +232,6 @@ Public Class DIN1045_1Calculation
     Private m_As2DIN4149 As Double
     Private m_As3DIN4149 As Double
     Public m_DIN4149 As Boolean = False
-    Public m_ConstructiveDIN4149 As Boolean
 
     Public ReadOnly Property vorhRohDIN4149 As Double Implements IHDBDIN10451Result(Of PerimeterType, QdynBasis).vorhRohDIN4149
         Get
@@ -736,39 +735,29 @@ Public Class DIN1045_1Calculation
         End Set
     End Property
 
-    Dim m_ucrit_fac As Double = 1.5
-
-    Dim m_n1 As Integer = 1
-
-    Dim m_Alfa As Double = 0.85
-
-    Dim m_GAMMA_C As Double = 1.5
-
-    Dim m_SIGMA_cp As Double = 0
-
-    Private m_Accept_Secoundary As Boolean = False
 
 
-    ''' <summary>
-    ''' Radial row spacing as a multiple of d. It also scales the area of rows after the first.
-    ''' </summary>
-    Dim m_swfak As Double = 0.75
 
     Dim m_GammaG As Double = 1.35
 
     Dim m_GammaQ As Double = 1.5
 
-    Dim m_fyk As Double = 500
 
-    Dim m_GAMMA_S As Double = 1.15
-
-
-    Private m_Small_Interval As Boolean = True
-
-    Public m_WithImputRoh_a As Boolean = False
 
     Public Sub New(serviceContainer As IApplicationService, calculationKernelService As CalculationKernelServices)
         MyBase.New(serviceContainer, calculationKernelService)
+        m_ucrit_fac = 1.5
+        m_n1 = 1
+        m_Alfa = 0.85
+        m_GAMMA_C = 1.5
+        m_SIGMA_cp = 0
+        m_Accept_Secoundary = False
+        ' Radial row spacing as a multiple of d. It also scales the area of rows after the first.
+        m_swfak = 0.75
+        m_fyk = 500
+        m_GAMMA_S = 1.15
+        m_Small_Interval = True
+        m_WithImputRoh_a = False
     End Sub
 
     Private m_WithBondVerficationInUcrit As Boolean = True

@@ -36,7 +36,6 @@ Public Class SWECalculation
             Return m_InnerPerimeterType
         End Get
     End Property
-    Private m_dui As Double
 
     Public ReadOnly Property DIdBHB As Double Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).DIdBHB
         Get
@@ -60,7 +59,6 @@ Public Class SWECalculation
     End Property
 
 
-    Private m_ucrit As Double
     Public ReadOnly Property UCrit As Double Implements IInnerPerimeterResultSWE(Of SOLRITO.Contracts.EnumDictionary.PerimeterType).UCrit
         Get
             Return m_ucrit
@@ -442,6 +440,8 @@ Public Class SWECalculation
         m_Alfa = 0.85
         m_GAMMA_C = 1.5
         m_swfak = 0.75
+        m_fyk = 500        'Bewehrungsstahl-Streckgrenze [N/mm²]
+        m_GAMMA_S = 1.15    'Teilsicherheitsbeiwert
         m_Accept_Secoundary = False
         m_Small_Interval = True
         _Mx = 0
@@ -473,8 +473,6 @@ Public Class SWECalculation
     Public Property TestWithoutVrdMax As Boolean
 
 
-    Private m_fyk As Double = 500        'Bewehrungsstahl-Streckgrenze [N/mm²]
-    Private m_GAMMA_S As Double = 1.15    'Teilsicherheitsbeiwert
     Private _fsw As Double = 300
 
     ''' <summary>

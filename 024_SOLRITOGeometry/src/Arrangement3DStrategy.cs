@@ -144,11 +144,11 @@ namespace SOLRITO.Geometry
                     studRailElement3DGeometry.AnchorOffsetZ = pos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm)
                          - position.Geometry.Slab.Co.get_Value(SellaVia.Measurement.Linear.mm);
 
-                    // On a grout pad the strip sits below the anchors, lowered by one anchor
+                    // Placed DOWN (on a grout pad), the strip sits below the anchors, lowered by one anchor
                     // height and one strip thickness. Otherwise it shares the anchor offset. The
                     // anchor height always comes from the first shared anchor shape. Example: 220
                     // - 125 - 5 = 90.
-                    studRailElement3DGeometry.SheetOffsetZ = pos.Arrangement.Combinations.Site == EElementPlacing.GroutPad
+                    studRailElement3DGeometry.SheetOffsetZ = pos.Arrangement.Combinations.Site == EElementPlacing.DOWN
                         ? studRailElement3DGeometry.AnchorOffsetZ - arrangement3DGeometry.AnchorGeometries[0].AnchorHeight - studRailElement3DGeometry.SheetThickness
                         : studRailElement3DGeometry.AnchorOffsetZ;
 
@@ -205,11 +205,11 @@ namespace SOLRITO.Geometry
             // use the cover c directly as the offset.
             if (solritoPos.Geometry.Slab.SlabType == SlabTyp.Mehrschichtplatte || solritoPos.Geometry.Slab.SlabType == SlabTyp.Hourdi)
             {
-                pssh3d.OffsetZ = solritoPos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm) - steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm) - solritoPos.StealShearHead.get_c(SellaVia.Measurement.Linear.mm);
+                pssh3d.OffsetZ = solritoPos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm) - steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm) - solritoPos.StealShearHead[SellaVia.Measurement.Linear.mm];
             }
             else
             {
-                pssh3d.OffsetZ = solritoPos.StealShearHead.get_c(SellaVia.Measurement.Linear.mm);
+                pssh3d.OffsetZ = solritoPos.StealShearHead[SellaVia.Measurement.Linear.mm];
             }
 
             SteelShearHeadUProfileModel profileU = (SteelShearHeadUProfileModel)profile;
@@ -554,11 +554,11 @@ namespace SOLRITO.Geometry
             // the offset is h_slab - h - c; otherwise it is c.
             if (solritoPos.Geometry.Slab.SlabType == SlabTyp.Mehrschichtplatte || solritoPos.Geometry.Slab.SlabType == SlabTyp.Hourdi)
             {
-                pssh3d.OffsetZ = solritoPos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm) - steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm) - solritoPos.StealShearHead.get_c(SellaVia.Measurement.Linear.mm);
+                pssh3d.OffsetZ = solritoPos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm) - steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm) - solritoPos.StealShearHead[SellaVia.Measurement.Linear.mm];
             }
             else
             {
-                pssh3d.OffsetZ = solritoPos.StealShearHead.get_c(SellaVia.Measurement.Linear.mm);
+                pssh3d.OffsetZ = solritoPos.StealShearHead[SellaVia.Measurement.Linear.mm];
             }
 
             // The channel arms repeat the old builder's geometry exactly: same directions, corner
@@ -1072,11 +1072,11 @@ namespace SOLRITO.Geometry
             // slab types use c.
             if (solritoPos.Geometry.Slab.SlabType == SlabTyp.Mehrschichtplatte || solritoPos.Geometry.Slab.SlabType == SlabTyp.Hourdi)
             {
-                pssh3d.OffsetZ = solritoPos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm) - steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm) - solritoPos.StealShearHead.get_c(SellaVia.Measurement.Linear.mm);
+                pssh3d.OffsetZ = solritoPos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm) - steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm) - solritoPos.StealShearHead[SellaVia.Measurement.Linear.mm];
             }
             else
             {
-                pssh3d.OffsetZ = solritoPos.StealShearHead.get_c(SellaVia.Measurement.Linear.mm);
+                pssh3d.OffsetZ = solritoPos.StealShearHead[SellaVia.Measurement.Linear.mm];
             }
 
             // Channel arms: corner insert points at ±E/2, counterclockwise directions, and length

@@ -14,7 +14,7 @@ namespace SOLRITO.Geometry
             this.d = d;
         }
 
-        public override EColumnShape ColumnType => EColumnShape.Circle;
+        public override EColumnShape ColumnType => EColumnShape.Circular;
 
         public double d
         {

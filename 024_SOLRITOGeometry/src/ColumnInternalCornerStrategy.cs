@@ -47,8 +47,8 @@ namespace SOLRITO.Geometry
             if (columnRectangle.EdgeX == null && columnRectangle.EdgeY == null) { return; }
             // A Left edge in Y, or no Y edge, keeps x; otherwise x is negated. For example, a
             // Right EdgeY with no EdgeX gives the matrix (-1, 0, 0, 1).
-            var x = (columnRectangle.EdgeY == null || columnRectangle.EdgeY.Direction == EMathDirection.Left) ? 1 : -1;
-            var y = (columnRectangle.EdgeX == null || columnRectangle.EdgeX.Direction == EMathDirection.Right) ? 1 : -1;
+            var x = (columnRectangle.EdgeY == null || columnRectangle.EdgeY.Direction == EMathDirection.Negative) ? 1 : -1;
+            var y = (columnRectangle.EdgeX == null || columnRectangle.EdgeX.Direction == EMathDirection.Positive) ? 1 : -1;
             var rotateMatrix = new Matrix(x, 0, 0, y, 0, 0);
             foreach (var point in geo.Contour.Points)
             {

@@ -24,7 +24,7 @@ namespace SOLRITO.Geometry
             y1 = y;
         }
 
-        public override EColumnShape ColumnType => EColumnShape.Rectangle;
+        public override EColumnShape ColumnType => EColumnShape.Rectangular;
 
         public double x
         {

@@ -19,7 +19,7 @@ namespace SOLRITO.Geometry
             LengthOfInfluence = lengthOfInfluence;
             Wallthickness = wallthickness;
         }
-        public override EColumnShape ColumnType => EColumnShape.Rectangle;
+        public override EColumnShape ColumnType => EColumnShape.Rectangular;
 
         public double LengthOfInfluence
         {

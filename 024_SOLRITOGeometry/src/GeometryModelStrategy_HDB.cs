@@ -34,50 +34,50 @@ namespace SOLRITO.Geometry
             {
                 case 1:
                     model = new ColumnRectangleModel(
-                        hdbPos.Geometry.Column.a.Value(Linear.mm), hdbPos.Geometry.Column.b.Value(Linear.mm));
-                    model.EdgeType = EColumnLocation.Local;
+                        hdbPos.Geometry.Column.get_a(Linear.mm), hdbPos.Geometry.Column[Linear.mm]);
+                    model.EdgeType = EColumnLocation.Internal;
                     break;
                 case 2:
                 case 3:
                     model = new ColumnRectangleModel(
-                        hdbPos.Geometry.Column.a.Value(Linear.mm), hdbPos.Geometry.Column.b.Value(Linear.mm));
-                    model.EdgeType = EColumnLocation.EdgeNoneCorner;
+                        hdbPos.Geometry.Column.get_a(Linear.mm), hdbPos.Geometry.Column[Linear.mm]);
+                    model.EdgeType = EColumnLocation.Edge;
                     break;
                 case 4:
                     model = new ColumnRectangleModel(
-                        hdbPos.Geometry.Column.a.Value(Linear.mm), hdbPos.Geometry.Column.b.Value(Linear.mm));
+                        hdbPos.Geometry.Column.get_a(Linear.mm), hdbPos.Geometry.Column[Linear.mm]);
                     model.EdgeType = EColumnLocation.Corner;
                     break;
                 case 5:
                     model = new ColumnCircleModel(
-                        hdbPos.Geometry.Column.a.Value(Linear.mm));
-                    model.EdgeType = EColumnLocation.Local;
+                        hdbPos.Geometry.Column.get_a(Linear.mm));
+                    model.EdgeType = EColumnLocation.Internal;
                     break;
                 case 6:
                     model = new ColumnCircleModel(
-                        hdbPos.Geometry.Column.a.Value(Linear.mm));
-                    model.EdgeType = EColumnLocation.EdgeNoneCorner;
+                        hdbPos.Geometry.Column.get_a(Linear.mm));
+                    model.EdgeType = EColumnLocation.Edge;
                     break;
                 case 7:
                     model = new ColumnCircleModel(
-                        hdbPos.Geometry.Column.a.Value(Linear.mm));
+                        hdbPos.Geometry.Column.get_a(Linear.mm));
                     model.EdgeType = EColumnLocation.Corner;
                     break;
                 case 8:
                     // Note the argument order: b is passed before a here, unlike the other cases.
                     model = new ColumnInternalCornerModel(
-                        hdbPos.Geometry.Column.b.Value(Linear.mm), hdbPos.Geometry.Column.a.Value(Linear.mm));
-                    model.EdgeType = EColumnLocation.InternalCorner;
+                        hdbPos.Geometry.Column[Linear.mm], hdbPos.Geometry.Column.get_a(Linear.mm));
+                    model.EdgeType = EColumnLocation.WallCorner;
                     break;
                 case 9:
                     model = new ColumnWallendModel(
-                        hdbPos.Geometry.Column.a.Value(Linear.mm), hdbPos.Geometry.Column.b.Value(Linear.mm));
-                    model.EdgeType = EColumnLocation.ExternalWallend;
+                        hdbPos.Geometry.Column.get_a(Linear.mm), hdbPos.Geometry.Column[Linear.mm]);
+                    model.EdgeType = EColumnLocation.WallEnd;
                     break;
                 case 10:
                     model = new ColumnOvalModel(
-                        hdbPos.Geometry.Column.a.Value(Linear.mm), hdbPos.Geometry.Column.b.Value(Linear.mm));
-                    model.EdgeType = EColumnLocation.Local;
+                        hdbPos.Geometry.Column.get_a(Linear.mm), hdbPos.Geometry.Column[Linear.mm]);
+                    model.EdgeType = EColumnLocation.Internal;
                     break;
                 // Any other UnitCase leaves model null, and the next line then throws.
                 default:
@@ -96,7 +96,7 @@ namespace SOLRITO.Geometry
 
         /// <summary>
         /// Sets edges to match UnitCase. EdgeX follows IsEdgeUp and distance e; EdgeY follows
-        /// IsEdgeRight and distance c. Right means the edge lies on that side.
+        /// IsEdgeRight and distance c. Positive means the edge lies on that side (up or right).
         /// </summary>
         private void SetEdges(HDBPosition position, ColumnBaseModel model)
         {
@@ -113,20 +113,20 @@ namespace SOLRITO.Geometry
                     {   // 上边柱
                         model.EdgeX = new EdgeModel
                         {
-                            Direction = position.Geometry.Column.IsEdgeUp ? EMathDirection.Right : EMathDirection.Left,
+                            Direction = position.Geometry.Column.IsEdgeUp ? EMathDirection.Positive : EMathDirection.Negative,
                         };
-                        model.EdgeX.r = position.Geometry.Column.e.Value(Linear.mm);
-                        model.EdgeX.Angle = position.Geometry.Column.e_Angle.Value(Degree.DEG);
+                        model.EdgeX.r = position.Geometry.Column.get_e(Linear.mm);
+                        model.EdgeX.Angle = position.Geometry.Column.get_e_Angle(Degree.DEG);
                         return;
                     }
                 case 3:
                     {   // 左边柱
                         model.EdgeY = new EdgeModel
                         {
-                            Direction = position.Geometry.Column.IsEdgeRight ? EMathDirection.Right : EMathDirection.Left,
+                            Direction = position.Geometry.Column.IsEdgeRight ? EMathDirection.Positive : EMathDirection.Negative,
                         };
-                        model.EdgeY.r = position.Geometry.Column.c.Value(Linear.mm);
-                        model.EdgeY.Angle = position.Geometry.Column.c_Angle.Value(Degree.DEG);
+                        model.EdgeY.r = position.Geometry.Column.get_c(Linear.mm);
+                        model.EdgeY.Angle = position.Geometry.Column.get_c_Angle(Degree.DEG);
                         return;
                     }
                 case 4:
@@ -134,37 +134,37 @@ namespace SOLRITO.Geometry
                     {   // 角柱
                         model.EdgeX = new EdgeModel
                         {
-                            Direction = position.Geometry.Column.IsEdgeUp ? EMathDirection.Right : EMathDirection.Left,
+                            Direction = position.Geometry.Column.IsEdgeUp ? EMathDirection.Positive : EMathDirection.Negative,
                         };
-                        model.EdgeX.r = position.Geometry.Column.e.Value(Linear.mm);
-                        model.EdgeX.Angle = position.Geometry.Column.e_Angle.Value(Degree.DEG);
+                        model.EdgeX.r = position.Geometry.Column.get_e(Linear.mm);
+                        model.EdgeX.Angle = position.Geometry.Column.get_e_Angle(Degree.DEG);
                         model.EdgeY = new EdgeModel
                         {
-                            Direction = position.Geometry.Column.IsEdgeRight ? EMathDirection.Right : EMathDirection.Left
+                            Direction = position.Geometry.Column.IsEdgeRight ? EMathDirection.Positive : EMathDirection.Negative
                         };
-                        model.EdgeY.r = position.Geometry.Column.c.Value(Linear.mm);
-                        model.EdgeY.Angle = position.Geometry.Column.c_Angle.Value(Degree.DEG);
+                        model.EdgeY.r = position.Geometry.Column.get_c(Linear.mm);
+                        model.EdgeY.Angle = position.Geometry.Column.get_c_Angle(Degree.DEG);
                         return;
                     }
                 case 8:
                     {   // 内角柱
                         model.EdgeX = new EdgeModel
                         {
-                            Direction = position.Geometry.Column.IsEdgeUp ? EMathDirection.Right : EMathDirection.Left,
+                            Direction = position.Geometry.Column.IsEdgeUp ? EMathDirection.Positive : EMathDirection.Negative,
                         };
-                        model.EdgeX.r = position.Geometry.Column.e.Value(Linear.mm);
+                        model.EdgeX.r = position.Geometry.Column.get_e(Linear.mm);
                         model.EdgeY = new EdgeModel
                         {
-                            Direction = position.Geometry.Column.IsEdgeRight ? EMathDirection.Right : EMathDirection.Left
+                            Direction = position.Geometry.Column.IsEdgeRight ? EMathDirection.Positive : EMathDirection.Negative
                         };
-                        model.EdgeY.r = position.Geometry.Column.c.Value(Linear.mm);
+                        model.EdgeY.r = position.Geometry.Column.get_c(Linear.mm);
                         return;
                     }
                 case 9:
                     {   // 封墙端
                         model.EdgeX = new EdgeModel
                         {
-                            Direction = position.Geometry.Column.IsEdgeUp ? EMathDirection.Right : EMathDirection.Left,
+                            Direction = position.Geometry.Column.IsEdgeUp ? EMathDirection.Positive : EMathDirection.Negative,
                         };
                         // A wall end gets only a direction for its edge; its distance is zero.
                         model.EdgeX.r = 0;
@@ -199,11 +199,11 @@ namespace SOLRITO.Geometry
                 var opening = position.Geometry.OpeningsList[i];
                 // An opening whose dy is at most 0.0001 counts as circular, with dx as its
                 // diameter.
-                if (opening.dy(Linear.mm) <= 0.0001)
+                if (opening.get_dy(Linear.mm) <= 0.0001)
                 {
                     var circularOpeningModel = new OpeningModel(EOpeningShape.Circular, ++holeIndex);
-                    circularOpeningModel.Center = new SellaVia.Math.Vector2D(opening.xs(Linear.mm), opening.ys(Linear.mm));
-                    circularOpeningModel.dx = opening.dx(Linear.mm);
+                    circularOpeningModel.Center = new SellaVia.Math.Vector2D(opening.get_xs(Linear.mm), opening.get_ys(Linear.mm));
+                    circularOpeningModel.dx = opening.get_dx(Linear.mm);
                     circularOpeningModel.Opening = opening as IOpening;
                     model.Openings.Add(circularOpeningModel);
                 }
@@ -215,12 +215,12 @@ namespace SOLRITO.Geometry
                 var opening = position.Geometry.OpeningsList[i];
                 // Any nonzero dy counts as rectangular. A dy between 0 and 0.0001 therefore passes
                 // both tests and is added twice.
-                if (opening.dy(Linear.mm) != 0)
+                if (opening.get_dy(Linear.mm) != 0)
                 {
                     var rectangularOpeningModel = new OpeningModel(EOpeningShape.Rectangular, ++holeIndex);
-                    rectangularOpeningModel.Center = new SellaVia.Math.Vector2D(opening.xs(Linear.mm), opening.ys(Linear.mm));
-                    rectangularOpeningModel.dx = opening.dx(Linear.mm);
-                    rectangularOpeningModel.dy = opening.dy(Linear.mm);
+                    rectangularOpeningModel.Center = new SellaVia.Math.Vector2D(opening.get_xs(Linear.mm), opening.get_ys(Linear.mm));
+                    rectangularOpeningModel.dx = opening.get_dx(Linear.mm);
+                    rectangularOpeningModel.dy = opening.get_dy(Linear.mm);
                     rectangularOpeningModel.Opening = opening as IOpening;
                     model.Openings.Add(rectangularOpeningModel);
                 }

@@ -43,7 +43,7 @@ namespace SOLRITO.Geometry
                            posHDBS.Geometry.Slab.H.Value(Linear.mm),
                             posHDBS.Geometry.Slab.SlabWidthOption);
                         break;
-                    case ESupportType.IntermediateSupport:
+                    case ESupportType.IntermediatesSupports:
                         model = new IntermediateSupportHDBSModel(posHDBS.Geometry.Slab.Beff.Value(Linear.mm),
                          posHDBS.Geometry.Support.T.Value(Linear.mm),
                            posHDBS.Geometry.Slab.H.Value(Linear.mm),

@@ -18,7 +18,7 @@ namespace SOLRITO.Geometry
     /// Owns the geometry model, the plan and the 3D scene for the current position, and rebuilds
     /// them on model edits, on calculation and clear events, and on reinforcement grid changes.
     /// </summary>
-    internal class GeometryService : IGeometryService
+    internal class GeometryService : IGeometryService, SellaVia.Common.IView
     {
         /// <summary>
         /// The event args are cached once and reused, so each notification does not allocate new

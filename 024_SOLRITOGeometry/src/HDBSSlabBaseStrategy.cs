@@ -14,6 +14,7 @@ namespace SOLRITO.Geometry
         protected int _minHeight = -25;
         protected int _maxHeight = 25;
         protected int _slicesLength = 100;
+        protected double m_dm_x_4 = 4;
         public HDBSSlabBaseStrategy(ISlabSupportGeometryModel geometryModel)
         {
             m_GeometryModel = geometryModel;

@@ -76,15 +76,15 @@ namespace SOLRITO.Geometry
                 var column = m_model as IColumnGeometryModel;
                 switch (column.EdgeType)
                 {
-                    case EColumnLocation.Rectangle:
-                    case EColumnLocation.EdgeX:
-                    case EColumnLocation.EdgeY:
+                    case EColumnLocation.Internal:
+                    case EColumnLocation.Edge:
+                    case EColumnLocation.Corner:
                         switch (column.ColumnType)
                         {
-                            case EColumnShape.Rectangle:
+                            case EColumnShape.Rectangular:
                                 strategy = new ColumnRectangleStrategy(column);
                                 break;
-                            case EColumnShape.Circle:
+                            case EColumnShape.Circular:
                                 strategy = new ColumnCircleStrategy(column);
                                 break;
                             case EColumnShape.Oval:
@@ -92,10 +92,10 @@ namespace SOLRITO.Geometry
                                 break;
                         }
                         break;
-                    case EColumnLocation.InternalCorner:
+                    case EColumnLocation.WallCorner:
                         strategy = new ColumnInternalCornerStrategy(column);
                         break;
-                    case EColumnLocation.Wallend:
+                    case EColumnLocation.WallEnd:
                         strategy = new ColumnWallendStrategy(column);
                         break;
                 }
@@ -111,12 +111,12 @@ namespace SOLRITO.Geometry
             HDBSSupportBaseStrategy strategyHDBS = null;
             var hdbs = model as HDBPosition;
             var geometryModelHDBS = m_model as ISlabSupportGeometryModel;
-            if(hdbs != null && hdbs.IsHDBS && hdbs.Common.SupportType == SOLRITO.Contracts.HDBS.ESupportType.CES_EndSupport)
+            if(hdbs != null && hdbs.IsHDBS && hdbs.Common.SupportType == SOLRITO.Contracts.HDBS.ESupportType.EndSupport)
             {
                 strategyHDBS = new EndSupportHDBSStrategy(geometryModelHDBS);
             }
 
-            if (hdbs != null && hdbs.IsHDBS && hdbs.Common.SupportType == SOLRITO.Contracts.HDBS.ESupportType.CES_IntermediateSupport)
+            if (hdbs != null && hdbs.IsHDBS && hdbs.Common.SupportType == SOLRITO.Contracts.HDBS.ESupportType.IntermediatesSupports)
             {
                 strategyHDBS = new IntermediateSupportHDBSStrategy(geometryModelHDBS);
             }
@@ -125,7 +125,7 @@ namespace SOLRITO.Geometry
         }
 
         /// <summary>
-        /// Chooses the slab outline from the edge type; for EdgeX and EdgeY it uses the strategy
+        /// Chooses the slab outline from the edge type; for edge and corner columns it uses the strategy
         /// that handles oblique edges.
         /// </summary>
         private void CreateSlab()
@@ -139,17 +139,17 @@ namespace SOLRITO.Geometry
                 var column = m_model as IColumnGeometryModel;
                 switch (column.EdgeType)
                 {
-                    case EColumnLocation.Rectangle:
+                    case EColumnLocation.Internal:
                         strategy = new SlabRectangleStrategy(column);
                         break;
-                    case EColumnLocation.EdgeX:
-                    case EColumnLocation.EdgeY:
+                    case EColumnLocation.Edge:
+                    case EColumnLocation.Corner:
                         strategy = new SlabRectangleWithObliqueEdgesStrategy(column);
                         break;
-                    case EColumnLocation.InternalCorner:
+                    case EColumnLocation.WallCorner:
                         strategy = new SlabInternalCornerStrategy(column);
                         break;
-                    case EColumnLocation.Wallend:
+                    case EColumnLocation.WallEnd:
                         strategy = new SlabWallendStrategy(column);
                         break;
                 }
@@ -161,12 +161,12 @@ namespace SOLRITO.Geometry
             HDBSSlabBaseStrategy strategyHDBSSlab = null;
             var hdbs = model as HDBPosition;
             var geometryModelHDBSSlab = m_model as ISlabSupportGeometryModel;
-            if (hdbs != null && hdbs.IsHDBS && hdbs.Common.SupportType == SOLRITO.Contracts.HDBS.ESupportType.CES_EndSupport)
+            if (hdbs != null && hdbs.IsHDBS && hdbs.Common.SupportType == SOLRITO.Contracts.HDBS.ESupportType.EndSupport)
             {
                 strategyHDBSSlab = new SlabEndSupportHDBSStrategy(geometryModelHDBSSlab,m_container);  
             }
 
-            if (hdbs != null && hdbs.IsHDBS && hdbs.Common.SupportType == SOLRITO.Contracts.HDBS.ESupportType.CES_IntermediateSupport)
+            if (hdbs != null && hdbs.IsHDBS && hdbs.Common.SupportType == SOLRITO.Contracts.HDBS.ESupportType.IntermediatesSupports)
             {
                 strategyHDBSSlab = new SlabIntermediateSupportHDBSStrategy(geometryModelHDBSSlab, m_container);
             }

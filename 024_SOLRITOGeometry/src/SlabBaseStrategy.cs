@@ -45,8 +45,8 @@ namespace SOLRITO.Geometry
 
         private void CreateOpeningsGeometries(SlabPlanGeometry geo)
         {
-            // Openings of type NO_LoadAction are not drawn.
-            foreach (var opening in m_GeometryModel.Openings.Where(n => n.OpeningType != EOpeningType.NO_LoadAction))
+            // Openings of type Virtual are not drawn.
+            foreach (var opening in m_GeometryModel.Openings.Where(n => n.OpeningType != EOpeningType.Virtual))
             {
                 switch (opening.Shape)
                 {
@@ -71,7 +71,7 @@ namespace SOLRITO.Geometry
                 Model = opening
             };
 
-            if (opening.OpeningType != EOpeningType.NO_LoadAction)
+            if (opening.OpeningType != EOpeningType.Virtual)
             {
                 openingGeo.Opening = opening.Opening;
             }
@@ -121,7 +121,7 @@ namespace SOLRITO.Geometry
                 Model = opening
             };
 
-            if (opening.OpeningType != EOpeningType.NO_LoadAction)
+            if (opening.OpeningType != EOpeningType.Virtual)
             {
                 openingGeo.Opening = opening.Opening;
             }

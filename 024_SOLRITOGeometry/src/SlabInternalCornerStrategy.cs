@@ -197,8 +197,8 @@ namespace SOLRITO.Geometry
                 return;
             }
 
-            var scaleY = (m_GeometryModel.EdgeY == null || m_GeometryModel.EdgeY.Direction == EMathDirection.Right) ? 1 : -1;
-            var scaleX = (m_GeometryModel.EdgeX == null || m_GeometryModel.EdgeX.Direction == EMathDirection.Up) ? 1 : -1;
+            var scaleY = (m_GeometryModel.EdgeY == null || m_GeometryModel.EdgeY.Direction == EMathDirection.Positive) ? 1 : -1;
+            var scaleX = (m_GeometryModel.EdgeX == null || m_GeometryModel.EdgeX.Direction == EMathDirection.Positive) ? 1 : -1;
 
             var matrix = new Matrix(scaleY, 0, 0, scaleX, 0, 0);
 

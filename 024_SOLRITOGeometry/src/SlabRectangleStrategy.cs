@@ -32,10 +32,10 @@ namespace SOLRITO.Geometry
 
             // A side uses the edge distance r only when the single edge on that axis points its
             // way; every other side falls back to m_dm_x_6.
-            this.edgeDistanceLeft = m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Left ? m_GeometryModel.EdgeY.r : m_dm_x_6;
-            this.edgeDistanceRight = m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Right ? m_GeometryModel.EdgeY.r : m_dm_x_6;
-            this.edgeDistanceTop = m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Top ? m_GeometryModel.EdgeX.r : m_dm_x_6;
-            this.edgeDistanceBottom = m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Bottom ? m_GeometryModel.EdgeX.r : m_dm_x_6;
+            this.edgeDistanceLeft = m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Negative ? m_GeometryModel.EdgeY.r : m_dm_x_6;
+            this.edgeDistanceRight = m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Positive ? m_GeometryModel.EdgeY.r : m_dm_x_6;
+            this.edgeDistanceTop = m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Positive ? m_GeometryModel.EdgeX.r : m_dm_x_6;
+            this.edgeDistanceBottom = m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Negative ? m_GeometryModel.EdgeX.r : m_dm_x_6;
 
             var contour = new Polygon();
             // Order is bottom, right, top, left, giving one counter-clockwise loop. Each side list
@@ -58,7 +58,7 @@ namespace SOLRITO.Geometry
         {
             var ycoord = -this.edgeDistanceBottom - m_GeometryModel.ColumnBounds.Height / 2f;
             // A free bottom edge is a straight line between the two bottom corners.
-            if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Bottom)
+            if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Negative)
             {
                 //xmin
                 var xmin = -this.edgeDistanceLeft - (m_GeometryModel.ColumnBounds.Width) / 2f;
@@ -122,7 +122,7 @@ namespace SOLRITO.Geometry
         /// </summary>
         protected List<Vector2D> getEdgePointsRight()
         {
-            if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Right)
+            if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Positive)
                 return new List<Vector2D>();
             else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.Pad)
             {
@@ -162,7 +162,7 @@ namespace SOLRITO.Geometry
         protected List<Vector2D> getEdgePointsTop()
         {
             var ycoord = this.edgeDistanceTop + (m_GeometryModel.ColumnBounds.Height) / 2f;
-            if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Top)
+            if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Positive)
             {
                 //xmax
                 var xmax = this.edgeDistanceRight + (m_GeometryModel.ColumnBounds.Width) / 2f;
@@ -216,7 +216,7 @@ namespace SOLRITO.Geometry
         /// </summary>
         protected List<Vector2D> getEdgePointsLeft()
         {
-            if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Left)
+            if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Negative)
                 return new List<Vector2D>();
             else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.Pad)
             {

@@ -37,16 +37,16 @@ namespace SOLRITO.Geometry
             // EdgeY only ever sets left or right and EdgeX only top or bottom, so at most one
             // distance per axis comes from an edge.
             edgeDistanceLeft = m_GeometryModel.EdgeY != null && 
-                m_GeometryModel.EdgeY.Direction == EMathDirection.Left_90
+                m_GeometryModel.EdgeY.Direction == EMathDirection.Negative
                 ? m_GeometryModel.EdgeY.r : m_dm_x_6;
             edgeDistanceRight = m_GeometryModel.EdgeY != null && 
-                m_GeometryModel.EdgeY.Direction == EMathDirection.Right_270
+                m_GeometryModel.EdgeY.Direction == EMathDirection.Positive
                 ? m_GeometryModel.EdgeY.r : m_dm_x_6;
             edgeDistanceTop = m_GeometryModel.EdgeX != null &&
-                m_GeometryModel.EdgeX.Direction == EMathDirection.Top_0
+                m_GeometryModel.EdgeX.Direction == EMathDirection.Positive
                 ? m_GeometryModel.EdgeX.r : m_dm_x_6;
             edgeDistanceBottom = m_GeometryModel.EdgeX != null &&
-                m_GeometryModel.EdgeX.Direction == EMathDirection.Bottom_180
+                m_GeometryModel.EdgeX.Direction == EMathDirection.Negative
                 ? m_GeometryModel.EdgeX.r : m_dm_x_6;
             
             // The corners must be set before the side builders run, because every side reads
@@ -70,7 +70,7 @@ namespace SOLRITO.Geometry
         {
             double y0 = edgePoint[3].Y;
             if (m_GeometryModel.EdgeX != null && 
-                m_GeometryModel.EdgeX.Direction == EMathDirection.Bottom_180)
+                m_GeometryModel.EdgeX.Direction == EMathDirection.Negative)
             {
                 // A slab edge along the bottom is a real edge, so it stays a straight line between
                 // the two corners.
@@ -126,7 +126,7 @@ namespace SOLRITO.Geometry
         protected List<Vector2D> getEdgePointsRight()
         {
             if(m_GeometryModel.EdgeY != null && 
-                m_GeometryModel.EdgeY.Direction == EMathDirection.Right_270)
+                m_GeometryModel.EdgeY.Direction == EMathDirection.Positive)
             {
                 // An empty list lets the bottom side's corner 2 join the top side's corner 1
                 // straight, which forms the slab edge.
@@ -167,7 +167,7 @@ namespace SOLRITO.Geometry
         {
             double y0 = edgePoint[0].Y;
             if (m_GeometryModel.EdgeX != null &&
-                m_GeometryModel.EdgeX.Direction == EMathDirection.Top_0)
+                m_GeometryModel.EdgeX.Direction == EMathDirection.Positive)
             {
                 return new List<Vector2D>
                 {
@@ -211,7 +211,7 @@ namespace SOLRITO.Geometry
         protected List<Vector2D> getEdgePointsLeft()
         {
             if (m_GeometryModel.EdgeY != null &&
-                m_GeometryModel.EdgeY.Direction == EMathDirection.Left_90)
+                m_GeometryModel.EdgeY.Direction == EMathDirection.Negative)
             {
                 return new List<Vector2D>();
             }
@@ -286,7 +286,7 @@ namespace SOLRITO.Geometry
         private void SetEdgePointsForEdgeColumn()
         {
             SetEdgePointsForInternalColumn();
-            if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Top_0)
+            if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Positive)
             {
                 // h is the rise over half the width, since the box is about centred. Example: X
                 // 1.0 and Angle 10° give h ≈ 0.176, so one corner drops and the other rises by
@@ -300,7 +300,7 @@ namespace SOLRITO.Geometry
                 edgePoint[2].Y = Math.Min(Math.Min(edgePoint[0].Y, edgePoint[1].Y) - 2 * _slicesLength, edgePoint[2].Y);
                 edgePoint[3].Y = Math.Min(Math.Min(edgePoint[0].Y, edgePoint[1].Y) - 2 * _slicesLength, edgePoint[3].Y);
             }
-            else if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Bottom_180)
+            else if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Negative)
             {
                 double h = edgePoint[2].X * Math.Tan(m_GeometryModel.EdgeX.Angle *
                     Math.PI / 180);
@@ -309,7 +309,7 @@ namespace SOLRITO.Geometry
                 edgePoint[0].Y = Math.Max(Math.Max(edgePoint[2].Y, edgePoint[3].Y) + 2 * _slicesLength, edgePoint[0].Y);
                 edgePoint[1].Y = Math.Max(Math.Max(edgePoint[2].Y, edgePoint[3].Y) + 2 * _slicesLength, edgePoint[1].Y);
             }
-            else if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Left_90)
+            else if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Negative)
             {
                 // A side edge is tilted using the corner's Y as the lever arm, so a corner above
                 // the origin moves in minus X.
@@ -320,7 +320,7 @@ namespace SOLRITO.Geometry
                 edgePoint[1].X = Math.Max(Math.Max(edgePoint[0].X, edgePoint[3].X) + 2 * _slicesLength, edgePoint[1].X);
                 edgePoint[2].X = Math.Max(Math.Max(edgePoint[0].X, edgePoint[3].X) + 2 * _slicesLength, edgePoint[2].X);
             }
-            else if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Right_270)
+            else if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Positive)
             {
                 double h = edgePoint[1].Y * Math.Tan(m_GeometryModel.EdgeY.Angle *
                     Math.PI / 180);
@@ -338,8 +338,8 @@ namespace SOLRITO.Geometry
         private void SetEdgePointsForCornerColumn()
         {
             SetEdgePointsForInternalColumn();
-            if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Top_0 &&
-                m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Left_90)
+            if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Positive &&
+                m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Negative)
             {
                 //Rotation
                 var p1 = new Vector2D[] { new Vector2D(edgePoint[0]), new Vector2D(edgePoint[1]) };
@@ -378,8 +378,8 @@ namespace SOLRITO.Geometry
                     edgePoint[1] = p;
                 }
             }
-            else if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Top_0 &&
-               m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Right_270)
+            else if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Positive &&
+               m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Positive)
             {
                 //Rotation
                 var p1 = new Vector2D[] { new Vector2D(edgePoint[0]), new Vector2D(edgePoint[1]) };
@@ -411,8 +411,8 @@ namespace SOLRITO.Geometry
                     edgePoint[0] = p;
                 }
             }
-            else if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Bottom_180 &&
-               m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Left_90)
+            else if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Negative &&
+               m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Negative)
             {
                 //Rotation
                 var p1 = new Vector2D[] { new Vector2D(edgePoint[3]), new Vector2D(edgePoint[2]) };
@@ -444,8 +444,8 @@ namespace SOLRITO.Geometry
                     edgePoint[2] = p;
                 }
             }
-            else if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Bottom_180 &&
-               m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Right_270)
+            else if (m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Negative &&
+               m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Positive)
             {
                 //Rotation
                 var p1 = new Vector2D[] { new Vector2D(edgePoint[3]), new Vector2D(edgePoint[2]) };

@@ -23,10 +23,10 @@ namespace SOLRITO.Geometry
         {
             var geometry = new SlabPlanGeometry();
 
-            this.edgeDistanceLeft = m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Left ? m_GeometryModel.EdgeY.r : m_dm_x_6;
-            this.edgeDistanceRight = m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Right ? m_GeometryModel.EdgeY.r : m_dm_x_6;
-            this.edgeDistanceTop = m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Top ? m_GeometryModel.EdgeX.r : m_dm_x_6;
-            this.edgeDistanceBottom = m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Bottom ? m_GeometryModel.EdgeX.r : m_dm_x_6;
+            this.edgeDistanceLeft = m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Negative ? m_GeometryModel.EdgeY.r : m_dm_x_6;
+            this.edgeDistanceRight = m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Positive ? m_GeometryModel.EdgeY.r : m_dm_x_6;
+            this.edgeDistanceTop = m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Positive ? m_GeometryModel.EdgeX.r : m_dm_x_6;
+            this.edgeDistanceBottom = m_GeometryModel.EdgeX != null && m_GeometryModel.EdgeX.Direction == EMathDirection.Negative ? m_GeometryModel.EdgeX.r : m_dm_x_6;
 
             var contour = new Polygon();
             var points = getEdgePointsBottom()

@@ -61,6 +61,20 @@ Public MustInherit Class MeasurementBase(Of T As {MeasurementBase(Of T, U), New}
         Return Value(unit).ToString(format) & " " & unit.Symbol
     End Function
 
+    ''' <summary>The difference of two quantities of the same kind.</summary>
+    Public Shared Operator -(left As MeasurementBase(Of T, U), right As MeasurementBase(Of T, U)) As T
+        Dim result As New T
+        result.m_Value = left.m_Value - right.m_Value
+        Return result
+    End Operator
+
+    ''' <summary>The quantity divided by a number, e.g. a width halved.</summary>
+    Public Shared Operator /(quantity As MeasurementBase(Of T, U), divisor As Double) As T
+        Dim result As New T
+        result.m_Value = quantity.m_Value / divisor
+        Return result
+    End Operator
+
     Public Function Clone() As T
         Return DirectCast(MemberwiseClone(), T)
     End Function
