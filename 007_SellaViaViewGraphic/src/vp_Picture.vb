@@ -50,6 +50,12 @@ Public Class vp_PartPicture
         End Get
     End Property
 
+    Public ReadOnly Property Collection() As List(Of vp_ViewBase)
+        Get
+            Return m_ObjList
+        End Get
+    End Property
+
     Public Sub New()
         m_ObjList = New List(Of vp_ViewBase)
         m_ObjList.Clear()

@@ -12,6 +12,9 @@ Public Interface IBasePosition
 
     ReadOnly Property GeometryS As HDBS.IGeometry
 
+    ''' <summary>The anchors of an HDB-S position.</summary>
+    ReadOnly Property AnchorConfigS As HDBS.IAnchorConfig
+
     ReadOnly Property Common As IBaseCommon
 
     ReadOnly Property RailList As IRailList

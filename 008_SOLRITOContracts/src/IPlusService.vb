@@ -14,6 +14,11 @@ Public Interface IPlusService
 
     ReadOnly Property IsUnlock As Boolean
 
+    ''' <summary>
+    ''' PLUS is in use: unlocked and Enabled. A change of Enabled is announced under this name.
+    ''' </summary>
+    ReadOnly Property IsActive As Boolean
+
     Function WillUnlock(passwort As String) As Boolean
 
     Function CheckPasswort(passwort As String) As Boolean

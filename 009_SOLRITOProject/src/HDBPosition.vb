@@ -9,14 +9,22 @@ Imports SellaVia.Data
 ''' options. Changes of its parts are raised by the position under their dotted names
 ''' ("Common.DesignCode", "Column.a", "Slab.dm", ...); a new design code or geometry case
 ''' refills the parts' lists first. Two positions are equal when they write the same XML.
+''' The same position holds the parts of an HDB-S slab on a wall (GeometryS, LoadsS, MaterialS,
+''' AnchorConfigS); IsHDBS tells which family is in use and follows the unit case 101.
 ''' </summary>
 <Serializable>
 Public Class HDBPosition
     Inherits StructurePosition
-    Implements IModel, Contracts.IPosition
+    Implements IModel, Contracts.IPosition, Contracts.HDBS.IPositionHDBS
+
+    Private m_isHDBS As Boolean
+    Private ReadOnly m_geometryS As New HDBS.Geometry
+    Private ReadOnly m_loadsS As New HDBS.Loads
+    Private ReadOnly m_materialS As New HDBS.Material
+    Private ReadOnly m_anchorConfigS As New HDBS.AnchorConfig
 
     Public Sub New()
-        Dim parts As INotifyPropertyChanged() = {Common, Geometry, Loads, Arrangement, CAD, StealShearHead, LatticeBeam, Pririra}
+        Dim parts As INotifyPropertyChanged() = {Common, Geometry, Loads, Arrangement, CAD, StealShearHead, LatticeBeam, Pririra, m_geometryS, m_loadsS, m_materialS, m_anchorConfigS}
         For Each part In parts
             AddHandler part.PropertyChanged, AddressOf OnPartChanged
         Next
@@ -45,16 +53,43 @@ Public Class HDBPosition
     ''' <summary>The results of the last calculation; Nothing when it is not calculated.</summary>
     Public Property Results As Object
 
-    ''' <summary>A stud rail position; HDB-S positions are not held by this class.</summary>
-    Public ReadOnly Property IsHDBS As Boolean Implements Contracts.IBasePosition.IsHDBS
+    ''' <summary>
+    ''' An HDB-S position (slab on a wall support) instead of a stud rail position; set with the
+    ''' unit case (101 is HDB-S) and raised as "IsHDBS".
+    ''' </summary>
+    Public Property IsHDBS As Boolean Implements Contracts.IBasePosition.IsHDBS
         Get
-            Return False
+            Return m_isHDBS
+        End Get
+        Set(value As Boolean)
+            If m_isHDBS = value Then Return
+            m_isHDBS = value
+            OnPropertyChanged("IsHDBS")
+        End Set
+    End Property
+
+    Public ReadOnly Property GeometryS As Contracts.HDBS.IGeometry Implements Contracts.IBasePosition.GeometryS, Contracts.HDBS.IPositionHDBS.Geometry
+        Get
+            Return m_geometryS
         End Get
     End Property
 
-    Public ReadOnly Property GeometryS As Contracts.HDBS.IGeometry Implements Contracts.IBasePosition.GeometryS
+    ''' <summary>The loads on the left and the right side of the HDB-S support.</summary>
+    Public ReadOnly Property LoadsS As Contracts.HDBS.ILoads Implements Contracts.HDBS.IPositionHDBS.Loads
         Get
-            Return Nothing
+            Return m_loadsS
+        End Get
+    End Property
+
+    Public ReadOnly Property MaterialS As Contracts.HDBS.IMaterial Implements Contracts.HDBS.IPositionHDBS.Material
+        Get
+            Return m_materialS
+        End Get
+    End Property
+
+    Public ReadOnly Property AnchorConfigS As Contracts.HDBS.IAnchorConfig Implements Contracts.IBasePosition.AnchorConfigS, Contracts.HDBS.IPositionHDBS.AnchorConfig
+        Get
+            Return m_anchorConfigS
         End Get
     End Property
 
@@ -87,6 +122,11 @@ Public Class HDBPosition
         sb.Append("<SteelShearHead>").Append(StealShearHead.GetXMLValues()).Append("</SteelShearHead>")
         sb.Append("<BondProof>").Append(LatticeBeam.GetXMLValues()).Append("</BondProof>")
         sb.Append("<Pririra>").Append(Pririra.GetXMLValues()).Append("</Pririra>")
+        sb.Append(SellaVia.XML.ValueString("IsHDBS", m_isHDBS.ToString()))
+        sb.Append("<GeometryS>").Append(m_geometryS.GetXMLValues()).Append("</GeometryS>")
+        sb.Append("<LoadsS>").Append(m_loadsS.GetXMLValues()).Append("</LoadsS>")
+        sb.Append("<MaterialS>").Append(m_materialS.GetXMLValues()).Append("</MaterialS>")
+        sb.Append("<AnchorConfigS>").Append(m_anchorConfigS.GetXMLValues()).Append("</AnchorConfigS>")
         sb.Append(CAD.GetXMLValues())
         Return sb.ToString()
     End Function
@@ -101,11 +141,17 @@ Public Class HDBPosition
         StealShearHead.SetXMLValues(xmlNode.SelectSingleNode("SteelShearHead"))
         LatticeBeam.SetXMLValues(xmlNode.SelectSingleNode("BondProof"))
         Pririra.SetXMLValues(xmlNode.SelectSingleNode("Pririra"))
+        m_isHDBS = SellaVia.XML.GetAttributes(xmlNode.SelectSingleNode("IsHDBS"), "value", Common.UnitCase = Contracts.EUnitCase.VectorBased)
+        m_geometryS.SetXMLValues(xmlNode.SelectSingleNode("GeometryS"))
+        m_loadsS.SetXMLValues(xmlNode.SelectSingleNode("LoadsS"))
+        m_materialS.SetXMLValues(xmlNode.SelectSingleNode("MaterialS"))
+        m_anchorConfigS.SetXMLValues(xmlNode.SelectSingleNode("AnchorConfigS"))
         CAD.SetXMLValues(xmlNode)
     End Sub
 
     Private Sub OnPartChanged(sender As Object, e As PropertyChangedEventArgs)
         If e.PropertyName = "Common.DesignCode" OrElse e.PropertyName = "Common.UnitCase" Then FillComponentList()
+        If e.PropertyName = "Common.UnitCase" Then IsHDBS = (Common.UnitCase = Contracts.EUnitCase.VectorBased)
         OnPropertyChanged(e.PropertyName)
     End Sub
 
@@ -148,6 +194,12 @@ Public Class HDBPosition
     End Property
 
     Private ReadOnly Property IBaseCommon As Contracts.IBaseCommon Implements Contracts.IBasePosition.Common
+        Get
+            Return Common
+        End Get
+    End Property
+
+    Private ReadOnly Property ICommonS As Contracts.HDBS.ICommon Implements Contracts.HDBS.IPositionHDBS.Common
         Get
             Return Common
         End Get

@@ -2,8 +2,8 @@ Imports System.ComponentModel
 Imports SellaVia.Measurement
 
 ''' <summary>
-''' A measured value of a model; a change of more than 0.0001 in the unit given raises
-''' PropertyChanged with the property's name.
+''' A measured value of a model; a change of more than 0.0001 in the unit given, or to or from
+''' NaN (a value left to the calculation), raises PropertyChanged with the property's name.
 ''' </summary>
 <Serializable>
 Public Class MeasurementProperty(Of T As {MeasurementBase(Of T, MeasurementUnit(Of T)), New})
@@ -24,7 +24,7 @@ Public Class MeasurementProperty(Of T As {MeasurementBase(Of T, MeasurementUnit(
             Return m_value.Value(unit)
         End Get
         Set(value As Double)
-            If Math.Abs(m_value.Value(unit) - value) > 0.0001 Then
+            If Math.Abs(m_value.Value(unit) - value) > 0.0001 OrElse Double.IsNaN(m_value.Value(unit)) <> Double.IsNaN(value) Then
                 m_value.Value(unit) = value
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(m_name))
             End If

@@ -4,18 +4,21 @@ Imports SOLRITO.Contracts
 
 ''' <summary>
 ''' What applies to the whole position: design code, unit (geometry) case, product, number of
-''' equal columns and a comment. Changes are raised as "Common.Name".
+''' equal columns, a comment and,
+''' for HDB-S, the support type and the shear reinforcement input. Changes are raised as "Common.Name".
 ''' </summary>
 <Serializable>
 Public Class PositionCommon
     Inherits PositionPart
-    Implements ICommon
+    Implements ICommon, Contracts.HDBS.ICommon
 
     Private m_designCode As String = String.Empty
     Private m_unitCase As Integer = 1
     Private m_product As EProduct
     Private m_count As Integer = 1
     Private m_comment As String = String.Empty
+    Private m_supportType As Contracts.HDBS.ESupportType
+    Private m_shearReinforcementInputType As Contracts.HDBS.EShearReinforcementInputType
 
     Public Sub New()
         MyBase.New("Common")
@@ -73,6 +76,26 @@ Public Class PositionCommon
         End Set
     End Property
 
+    ''' <summary>HDB-S: end or intermediate support of the slab.</summary>
+    Public Property SupportType As Contracts.HDBS.ESupportType Implements Contracts.HDBS.ICommon.SupportType
+        Get
+            Return m_supportType
+        End Get
+        Set(value As Contracts.HDBS.ESupportType)
+            SetValue(m_supportType, value, "SupportType")
+        End Set
+    End Property
+
+    ''' <summary>HDB-S: whether the shear reinforcement follows from the loads or is entered.</summary>
+    Public Property ShearReinforcementInputType As Contracts.HDBS.EShearReinforcementInputType Implements Contracts.HDBS.ICommon.ShearReinforcementInputType
+        Get
+            Return m_shearReinforcementInputType
+        End Get
+        Set(value As Contracts.HDBS.EShearReinforcementInputType)
+            SetValue(m_shearReinforcementInputType, value, "ShearReinforcementInputType")
+        End Set
+    End Property
+
     Public Overloads Function Equals(common As ICommon) As Boolean Implements ICommon.Equals
         Return MyBase.Equals(TryCast(common, PositionPart))
     End Function
@@ -84,6 +107,8 @@ Public Class PositionCommon
         sb.Append(ValueString("Product", m_product))
         sb.Append(ValueString("Count", m_count))
         sb.Append(ValueString("Comment", m_comment))
+        sb.Append(ValueString("SupportType", m_supportType))
+        sb.Append(ValueString("ShearReinforcementInputType", m_shearReinforcementInputType))
         Return sb.ToString()
     End Function
 
@@ -94,6 +119,8 @@ Public Class PositionCommon
         m_product = ReadValue(xmlNode, "Product", m_product)
         m_count = ReadValue(xmlNode, "Count", m_count)
         m_comment = ReadValue(xmlNode, "Comment", m_comment)
+        m_supportType = ReadValue(xmlNode, "SupportType", m_supportType)
+        m_shearReinforcementInputType = ReadValue(xmlNode, "ShearReinforcementInputType", m_shearReinforcementInputType)
     End Sub
 
 End Class

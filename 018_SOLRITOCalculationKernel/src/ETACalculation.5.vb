@@ -549,7 +549,7 @@ Partial Public Class ETACalculation
     Protected Overrides Sub SetDistanceLimits()
         'Greifen, die folgenden Bedingungen?
         If (PlusService IsNot Nothing AndAlso Me.PlusService.Enabled AndAlso Me.PlusService.AnchordistanceForPrefabricatedSlabAccordingToApproval) _
-        And m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab And (m_BondProof IsNot Nothing AndAlso m_BondProof.BoundProofType <> Project.EBondProofTypes.none) _
+        And m_SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab And (m_BondProof IsNot Nothing AndAlso m_BondProof.BoundProofType <> Project.EBondProofTypes.LatticeGridersOnly) _
         And m_Fall <> 1 And m_Fall <> 5 And m_Fall <> 10 Then
 
 

@@ -34,7 +34,6 @@ Partial Public Class SIA2622013Calculation
     Private m_ax As Double
     Private m_Asres As Double
     Private m_A_sw_min As Double
-    Private m_Beta_dynRed As Double
     Private m_bs As Double
     Private m_bsx As Double
     Private m_bsy As Double
@@ -122,7 +121,6 @@ Partial Public Class SIA2622013Calculation
     Private m_VEd_Input As Double
     Private m_VRdc_AA As Double
     Private m_VRdc_Vd As Double
-    Private m_VRd_ct_a_Dyn As Double
     Private m_zcf As Double
     Private m_zdf As Double
     Private m_zdf_Limit As Double
@@ -229,7 +227,6 @@ Partial Public Class SIA2622013Calculation
     Private m_VRdc() As Double
     Private m_VRdc_x() As Double
     Private m_VRdc_y() As Double
-    Private m_Basis_dyn As SOLRITO.Contracts.EnumDictionary.QdynBasis
     Private m_SteelShearHead As ISSHProperties
     Private m_InnerPerimeterOptions As SIA2622013CalcOption.InnerPerimeterOptions
 

@@ -60,6 +60,12 @@ Public Class clsSOLRITO_Stütze
         End Set
     End Property
 
+    ''' <summary>
+    ''' Set by the ETA calculation when a blade column with a steel shear head shares its critical
+    ''' section with the neighbouring perimeter.
+    ''' </summary>
+    Public Property IsSharedCriticalSection As Boolean
+
 
     ''' <summary>
     ''' Keeps the previous case in OldCase. Neither the bounds nor c are recomputed here, so MinX to

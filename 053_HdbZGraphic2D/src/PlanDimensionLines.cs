@@ -276,8 +276,8 @@ namespace HdbZ.Graphic2D
 
                     // Left and right use the column dimension b, along Y, where top and bottom use
                     // a, along X.
-                    insertPoints.Add(new Vector2D(minMaxX.Min, -column.get_b(Linear.mm) / 2));
-                    insertPoints.Add(new Vector2D(minMaxX.Min, column.get_b(Linear.mm) / 2));
+                    insertPoints.Add(new Vector2D(minMaxX.Min, -column[Linear.mm] / 2));
+                    insertPoints.Add(new Vector2D(minMaxX.Min, column[Linear.mm] / 2));
                 }
 
                 if (ringCorridorTypes.OfType<ITranslateCorridor>().Where(n => n.StartVec.X.EqualsEx(minMaxX.Max, 0.0001) && n.EndVec.X.EqualsEx(minMaxX.Max, 0.0001)).Any())
@@ -302,8 +302,8 @@ namespace HdbZ.Graphic2D
                             .ToList());
                     }
 
-                    insertPoints.Add(new Vector2D(minMaxX.Max, -column.get_b(Linear.mm) / 2));
-                    insertPoints.Add(new Vector2D(minMaxX.Max, column.get_b(Linear.mm) / 2));
+                    insertPoints.Add(new Vector2D(minMaxX.Max, -column[Linear.mm] / 2));
+                    insertPoints.Add(new Vector2D(minMaxX.Max, column[Linear.mm] / 2));
                 }
 
                 // The order here does not decide the chains, because each side below filters and
@@ -315,7 +315,7 @@ namespace HdbZ.Graphic2D
 
                 //верхняя сторона блока
 
-                var yTop = column.get_b(Linear.mm) / 2;
+                var yTop = column[Linear.mm] / 2;
                 // Only points strictly beyond the column face b/2 belong to the top chain. They
                 // are copied into fresh Vector2D objects, so the snap on the next line changes
                 // only this side's list and leaves insertPoints untouched. A point beyond both the
@@ -346,7 +346,7 @@ namespace HdbZ.Graphic2D
 
 
                 //нижняя сторона блока
-                var yBottom = -column.get_b(Linear.mm) / 2;
+                var yBottom = -column[Linear.mm] / 2;
                 var lowerInsertPoints = insertPoints.Where(p => p.Y < yBottom).Select(p => new Vector2D(p.X, p.Y)).ToList();
                 // The bottom side snaps downward. Points already at or below minMaxY.Min stay as
                 // they are.

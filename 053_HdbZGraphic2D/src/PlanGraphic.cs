@@ -134,7 +134,7 @@ namespace HdbZ.Graphic2D
 
             // Drag registration is undone only in Clear; the click and mouse-over registrations
             // follow their flags.
-            Viewport.Add((IDragable)this);
+            ((IDragHandler)Viewport).Add(this);
         }
 
         #region ISelectableGraphic Members
@@ -267,7 +267,7 @@ namespace HdbZ.Graphic2D
 
         public bool MouseOver(MouseEventArgs e)
         {
-            var point = new PointD(Viewport.X_phys(e.X), Viewport.Y_phys(e.Y));
+            var point = new PointD(Viewport[e.X], Viewport.get_Y_phys(e.Y));
             // The cheap rectangle test runs first, so the polygon test only runs for points inside
             // the bounds.
             var flag = Bounds.Contains((float)point.X, (float)point.Y) &&
@@ -289,7 +289,7 @@ namespace HdbZ.Graphic2D
             double v2 = Position.InsertPoint.Y / 10d;
             double v3 = Position.Direction.Angle;
             Vector2D offsetVector = new Vector2D(m_offset.X, m_offset.Y);
-            Vector2D mousepoint = new Vector2D(Viewport.X_phys(e.X), Viewport.Y_phys(e.Y));
+            Vector2D mousepoint = new Vector2D(Viewport[e.X], Viewport.get_Y_phys(e.Y));
             // This is an exact match, so Ctrl combined with another modifier falls through to the
             // move branch.
             if (Control.ModifierKeys == Keys.Control)
@@ -373,7 +373,7 @@ namespace HdbZ.Graphic2D
         public override void Clear()
         {
             base.Clear();
-            Viewport.Remove((IDragable)this);
+            ((IDragHandler)Viewport).Remove(this);
         }
 
         public override void Move(double dx, double dy, double dz)

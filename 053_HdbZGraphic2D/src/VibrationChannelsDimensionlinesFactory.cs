@@ -2,7 +2,7 @@ using System;
 using System.Linq;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
-using SellaVia.CommonsDrawing;
+using SellaVia.Measurement;
 using SellaVia.ViewGraphic;
 
 namespace HdbZ.Graphic2D {
@@ -19,18 +19,18 @@ namespace HdbZ.Graphic2D {
         /// </summary>
         public static vp_PartPicture CreateDimensionlines( HDBPosition position , vp_Viewport viewport , Contracts.IHDBZArrangement arrangement , double offset ) {
 
-            switch ( position.Common.UnitCase ) {
-                case Unit.Case1:
+            switch ( (EUnitCase)position.Common.UnitCase ) {
+                case EUnitCase.Typ_1:
                     return CreateDimensionlines_Case1( position , viewport , arrangement , offset );
-                case Unit.Case2:
+                case EUnitCase.Typ_2:
                     return CreateDimensionlines_Case2( position , viewport , arrangement , offset );
-                case Unit.Case3:
+                case EUnitCase.Typ_3:
                     return CreateDimensionlines_Case3( position , viewport , arrangement , offset );
-                case Unit.Case5:
+                case EUnitCase.Typ_5:
                     return CreateDimensionlines_Case5( position , viewport , arrangement , offset );
-                case Unit.Case6:
+                case EUnitCase.Typ_6:
                     return CreateDimensionlines_Case6( position , viewport , arrangement , offset );
-                case Unit.Case10:
+                case EUnitCase.Typ_10:
                     return CreateDimensionlines_Case10( position , viewport , arrangement , offset );
 
             }
@@ -160,12 +160,12 @@ namespace HdbZ.Graphic2D {
                 // Shift that keeps the vertical line clear of the sloped column edge, already
                 // divided by 10 to match the scaled points. Example: angle 30 degrees, offset 50
                 // gives |tan 30° * 50| / 10 ≈ 2.887.
-                double offset_adjust = Math.Abs( Math.Tan( position.Geometry.Column.e_Angle.RAD ) * offset ) / 10;
+                double offset_adjust = Math.Abs( Math.Tan( position.Geometry.Column.get_e_Angle(Degree.RAD) ) * offset ) / 10;
 
                 // && binds tighter than ||, so this reads (angle >= 0 and edge up) or (angle <= 0
                 // and edge down). At exactly 0 degrees either edge takes the first branch. Then
                 // offset_adjust is 0, so only the side the line sits on changes.
-                if ( position.Geometry.Column.e_Angle.DEG >= 0 && position.Geometry.Column.IsEdgeUp || position.Geometry.Column.e_Angle.DEG <= 0 && position.Geometry.Column.IsEdgeDown ) {
+                if ( position.Geometry.Column.get_e_Angle(Degree.DEG) >= 0 && position.Geometry.Column.IsEdgeUp || position.Geometry.Column.get_e_Angle(Degree.DEG) <= 0 && position.Geometry.Column.IsEdgeDown ) {
                     // The vertical line sits on the right side. Its end at the column edge is
                     // pulled in by offset_adjust: raised at the bottom when the edge is down,
                     // lowered at the top when the edge is up.
@@ -230,12 +230,12 @@ namespace HdbZ.Graphic2D {
 
                 // Same slope compensation as in the e_Angle cases, but it uses c_Angle and shifts
                 // the horizontal line along X.
-                double offset_adjust = Math.Abs( Math.Tan( position.Geometry.Column.c_Angle.RAD ) * offset ) / 10;
+                double offset_adjust = Math.Abs( Math.Tan( position.Geometry.Column.get_c_Angle(Degree.RAD) ) * offset ) / 10;
 
                 // && binds tighter than ||. Right edge with a non-negative angle, or left edge
                 // with a non-positive angle, puts the horizontal line at the bottom. Otherwise it
                 // goes to the top and runs right to left.
-                if ( position.Geometry.Column.c_Angle.DEG >= 0 && position.Geometry.Column.IsEdgeRight || position.Geometry.Column.c_Angle.DEG <= 0 && position.Geometry.Column.IsEdgeLeft ) {
+                if ( position.Geometry.Column.get_c_Angle(Degree.DEG) >= 0 && position.Geometry.Column.IsEdgeRight || position.Geometry.Column.get_c_Angle(Degree.DEG) <= 0 && position.Geometry.Column.IsEdgeLeft ) {
                     dimensionline.SetValue( p1.X + ( position.Geometry.Column.IsEdgeLeft ? offset_adjust : 0 ) , p1.Y , p2.X + ( position.Geometry.Column.IsEdgeRight ? -offset_adjust : 0 ) , p1.Y , string.Empty );
                 }
                 else {
@@ -395,9 +395,9 @@ namespace HdbZ.Graphic2D {
                 dimensionline = new vp_Dimensional_Line( ref viewport );
                 dimensionlines.Add( dimensionline );
 
-                double offset_adjust = Math.Abs( Math.Tan( position.Geometry.Column.e_Angle.RAD ) * offset ) / 10;
+                double offset_adjust = Math.Abs( Math.Tan( position.Geometry.Column.get_e_Angle(Degree.RAD) ) * offset ) / 10;
 
-                if ( position.Geometry.Column.e_Angle.DEG >= 0 && position.Geometry.Column.IsEdgeUp || position.Geometry.Column.e_Angle.DEG <= 0 && position.Geometry.Column.IsEdgeDown ) {
+                if ( position.Geometry.Column.get_e_Angle(Degree.DEG) >= 0 && position.Geometry.Column.IsEdgeUp || position.Geometry.Column.get_e_Angle(Degree.DEG) <= 0 && position.Geometry.Column.IsEdgeDown ) {
                     dimensionline.SetValue( p2.X , p1.Y + ( position.Geometry.Column.IsEdgeDown ? offset_adjust : 0 ) , p2.X , p2.Y + ( position.Geometry.Column.IsEdgeUp ? -offset_adjust : 0 ) , string.Empty );
                 }
                 else {
@@ -464,7 +464,7 @@ namespace HdbZ.Graphic2D {
 
                         // The radius widens the box along X when a is larger than b, and along Y
                         // otherwise. When a equals b, Y is widened.
-                        if ( position.Geometry.Column.a.mm > position.Geometry.Column.b.mm ) {
+                        if ( position.Geometry.Column.get_a(Linear.mm) > position.Geometry.Column[Linear.mm] ) {
                             p1.X -= radius;
                             p2.X += radius;
                         }

@@ -29,13 +29,13 @@ namespace HdbZ.Graphic2D
         /// </summary>
         public static vp_PartPicture CreateVibrationChannels(HDBPosition position, vp_Viewport viewport, IHDBZArrangement arrangement, double offset)
         {
-            switch (position.Common.UnitCase)
+            switch ((EUnitCase)position.Common.UnitCase)
             {
-                case HdbCord.Contracts.HdbCordUnitCase.Case2:
+                case EUnitCase.Typ_2:
                     return CreateVibrationChannels_Case2_Case6(position, viewport, arrangement, offset);
-                case HdbCord.Contracts.HdbCordUnitCase.Case3:
+                case EUnitCase.Typ_3:
                     return CreateVibrationChannels_Case3(position, viewport, arrangement, offset);
-                case HdbCord.Contracts.HdbCordUnitCase.Case6:
+                case EUnitCase.Typ_6:
                     return CreateVibrationChannels_Case2_Case6(position, viewport, arrangement, offset);
                 default:
                     return CreateVibrationChannels_Default(position, viewport, arrangement, offset);
@@ -278,7 +278,7 @@ namespace HdbZ.Graphic2D
             double columnDistanceValue = position.Geometry.Column.get_e(Linear.mm);
             // The column line sits half of b (Case2) or a (Case6) plus |e| from the origin along
             // Y, for example b=200 and e=-30 give 130.
-            double middleValue = (position.Common.UnitCase == HdbCord.Contracts.HdbCordUnitCase.Case2 ? position.Geometry.Column.get_b(Linear.mm) : position.Geometry.Column.get_a(Linear.mm)) / 2.0 + Math.Abs(columnDistanceValue);
+            double middleValue = (position.Common.UnitCase == (int)EUnitCase.Typ_2 ? position.Geometry.Column[Linear.mm] : position.Geometry.Column.get_a(Linear.mm)) / 2.0 + Math.Abs(columnDistanceValue);
             if (position.Geometry.Column.IsEdgeDown)
             {
                 middleValue *= -1.0;

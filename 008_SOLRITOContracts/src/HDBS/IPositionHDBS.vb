@@ -36,5 +36,21 @@ Public Interface IMaterial
     Property RhoL As Double
     Property CotTheta As Double
     Property CotThetaOption As EMaterialCotOption
+    ''' <summary>The concrete grade's name, e.g. "C30/37".</summary>
+    Property Concrete As String
+    ''' <summary>Angle of the anchors to the slab plane.</summary>
+    ReadOnly Property Alpha As IMeasurementProperty(Of Degree)
+    ''' <summary>Ratio of the acting to the resisting bending moment (SIA 262).</summary>
+    Property Md_MRd As Double
+    ''' <summary>Largest grain of the aggregate.</summary>
+    ReadOnly Property GrainSize As IMeasurementProperty(Of Linear)
+    Property TransversReinforcementOption As EMaterialTransversReinforcement
+    Property BendingReinforcementPlasticDeformation As Boolean
+    ''' <summary>The bending reinforcement is laid in tiers (ETA-A).</summary>
+    Property IsTieredReinforcement As Boolean
+    ''' <summary>Aggregate options of the Norwegian annex (ETANOR).</summary>
+    Property IsMaximumAggregateSizeD_maxLittle16mm As Boolean
+    Property IsCourseAggregateAmountLittle50Procent As Boolean
+    Property IsSoftRockAsCoarseAggregate As Boolean
 End Interface
 End Namespace
