@@ -156,7 +156,7 @@ Public Class CalculationStrategyProvider
     End If
   End Sub
 
-  Public Sub Clear()
+  Public Sub Clear() Implements SOLRITO.Contracts.ICalculationStrategyProvider.Clear
     If Not _DesignCodeCalculation Is Nothing Then
       _InputAssignment.Assignment()
       _DesignCodeCalculation.IsDataWritingBack = ViewController.IsDataWritingBack
@@ -164,7 +164,7 @@ Public Class CalculationStrategyProvider
     End If
   End Sub
 
-  Public Sub StartCalculation()
+  Public Sub StartCalculation() Implements SOLRITO.Contracts.ICalculationStrategyProvider.StartCalculation
     If Not _DesignCodeCalculation Is Nothing Then
       Dim calculation As Kernel.IDesignCodeCalculation
       ' The strategy is read again on each pass, and the loop ends when that pass's strategy stops
@@ -337,7 +337,7 @@ Public Class CalculationStrategyProvider
 
   End Sub
 
-  Public Sub Attach()
+  Public Sub Attach() Implements SOLRITO.Contracts.ICalculationStrategyProvider.Attach
 
     If Not ViewController Is Nothing Then
 
@@ -354,7 +354,7 @@ Public Class CalculationStrategyProvider
   End Sub
 
 
-  Public Sub Detach()
+  Public Sub Detach() Implements SOLRITO.Contracts.ICalculationStrategyProvider.Detach
 
     If Not ViewController Is Nothing Then
       RemoveHandler m_notifyPropertyChangedController.PropertyChanged, AddressOf Me.ModelPropertyChanged

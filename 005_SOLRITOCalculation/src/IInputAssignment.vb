@@ -17,4 +17,10 @@ Friend Interface IInputAssignment
   Sub Assignment()
 
 #End Region ' Methods
+
+#Region "Properties"
+
+  Property DesignCodeCalculation As SOLRITO.Calculation.Kernel.IDesignCodeCalculation
+
+#End Region ' Properties
 End Interface

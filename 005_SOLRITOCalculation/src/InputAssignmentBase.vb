@@ -12,9 +12,9 @@ Public MustInherit Class InputAssignmentBase
 #Region "Fields"
 
   'References to HDB.Calculation.Kernel
-  Private _ST As clsHDB_Stütze
-  Private _ST0 As clsHDB_St0
-  Private _PL As clsHDB_Platte
+  Private _ST As clsSOLRITO_Stütze
+  Private _ST0 As clsSOLRITO_St0
+  Private _PL As clsSOLRITO_Platte
   Private _AV As clsHDB_Availability = Nothing
   Private _LEF As clsHDB_LEF
   Private _Öffnungen As clsHDB_DATA_Öffnungen = Nothing
@@ -91,34 +91,34 @@ Public MustInherit Class InputAssignmentBase
   ''' <value>clsHDB_platte</value>
   ''' <returns>clsHDB_platte</returns>
   ''' <remarks></remarks>
-  Public ReadOnly Property Plate() As clsHDB_Platte
+  Public ReadOnly Property SlabParameters() As clsSOLRITO_Platte
     Get
       If _PL Is Nothing Then
-        _PL = CalculationKernelService.GetService(Of clsHDB_Platte)(GetType(clsHDB_Platte))
+        _PL = CalculationKernelService.GetService(Of clsSOLRITO_Platte)(GetType(clsSOLRITO_Platte))
       End If
       Return _PL
     End Get
   End Property
 
-  Protected ReadOnly Property Support As clsHDB_Stütze
+  Protected ReadOnly Property ColumnParameters As clsSOLRITO_Stütze
     Get
       If _ST Is Nothing Then
-        _ST = CalculationKernelService.GetService(Of clsHDB_Stütze)(GetType(clsHDB_Stütze))
+        _ST = CalculationKernelService.GetService(Of clsSOLRITO_Stütze)(GetType(clsSOLRITO_Stütze))
       End If
       Return _ST
     End Get
   End Property
 
-  Protected ReadOnly Property SupportVariant As clsHDB_St0
+  Protected ReadOnly Property SupportVariant As clsSOLRITO_St0
     Get
       If _ST0 Is Nothing Then
-        _ST0 = CalculationKernelService.GetService(Of clsHDB_St0)(GetType(clsHDB_St0))
+        _ST0 = CalculationKernelService.GetService(Of clsSOLRITO_St0)(GetType(clsSOLRITO_St0))
       End If
       Return _ST0
     End Get
   End Property
 
-  Public ReadOnly Property LoadEffectField() As clsHDB_LEF
+  Public ReadOnly Property LoadIncreaseFactors() As clsHDB_LEF
     Get
       If _LEF Is Nothing Then
         ' DirectCast throws if the kernel hands back an object of another type. Nothing passes
@@ -159,7 +159,7 @@ Public MustInherit Class InputAssignmentBase
   ''' <value>clsHDB_availability</value>
   ''' <returns>clsHDB_availability</returns>
   ''' <remarks></remarks>
-  Protected ReadOnly Property Availability() As clsHDB_Availability
+  Protected ReadOnly Property AnchorSettings() As clsHDB_Availability
     Get
       If _AV Is Nothing Then
         _AV = CalculationKernelService.GetService(Of clsHDB_Availability)(GetType(clsHDB_Availability))

@@ -48,7 +48,7 @@ Partial Public Class InputAssignment
     ''' taken, else Nothing. The variant is captured now, so a later change of SelectedVariant is
     ''' not seen until this property is set again.
     ''' </summary>
-    Public Property DesignCodeCalculation As IDesignCodeCalculation
+    Public Property DesignCodeCalculation As IDesignCodeCalculation Implements IInputAssignment.DesignCodeCalculation
         Get
             Return _DesignCodeCalculation
         End Get

@@ -128,6 +128,12 @@ Public Enum ESlabInputOption
     Blanket
 End Enum
 
+''' <summary>Grade of the reinforcing steel: fsd is 435 N/mm² for B500 and 609 N/mm² for B700.</summary>
+Public Enum ESteelGrad
+    B500
+    B700
+End Enum
+
 Public Enum EMaterialCotOption
     UseInput
     EditOption

@@ -27,6 +27,36 @@ Public Class CalcOptions
         Return OfType(Of T)().FirstOrDefault()
     End Function
 
+    ''' <summary>The load option class of a design code; Nothing when the code has none.</summary>
+    Public Shared Function GetOptionType(designCode As String) As Type
+        Select Case designCode
+            Case "EC2D", "EC2FRA", "EC2ITA", "EC2A", "ETA", "ETAD", "ETANOR", "ETAA", "ETASWE", "ETAFR", "ETAIT", "ETANL", "ETAPL", "ETAES"
+                Return GetType(EC2CalcOption)
+            Case "EC2SWE"
+                Return GetType(EC2SWECalcOption)
+            Case "HDB + DIN 1045-1", "PL", "HUN", "CZ", "ESP"
+                Return GetType(HDBDIN1045_1CalcOption)
+            Case "DIN 1045-1"
+                Return GetType(DIN1045_1CalcOption)
+            Case "SIA 262", "SIA 262 03"
+                Return GetType(SIA262CalcOption)
+            Case "SIA 262:2013", "SIA 262:2013 03"
+                Return GetType(SIA2622013CalcOption)
+        End Select
+        Return Nothing
+    End Function
+
+    ''' <summary>Keeps the options while they fit the design code, else holds the code's option anew.</summary>
+    Public Sub FillComponentList(designCode As String)
+        Dim optionType As Type = GetOptionType(designCode)
+        If Count = 1 AndAlso Me(0).GetType() Is optionType OrElse Count = 0 AndAlso optionType Is Nothing Then Return
+        For Each item As INotifyPropertyChanged In OfType(Of INotifyPropertyChanged)()
+            RemoveHandler item.PropertyChanged, AddressOf OnOptionChanged
+        Next
+        Clear()
+        If optionType IsNot Nothing Then Add(DirectCast(Activator.CreateInstance(optionType), ICalcOption))
+    End Sub
+
     Public Overloads Sub Add(calcOption As ICalcOption)
         MyBase.Add(calcOption)
         Dim notifying = TryCast(calcOption, INotifyPropertyChanged)
@@ -41,11 +71,14 @@ Public Class CalcOptions
         Return sb.Append("</CalcOptions>").ToString()
     End Function
 
-    ''' <summary>Reads the options from the CalcOptions child; an option of an unknown type is left out.</summary>
+    ''' <summary>
+    ''' Reads the options from the CalcOptions child; an option of an unknown type is left out.
+    ''' Without that child the options of the design code stay.
+    ''' </summary>
     Public Sub SetXMLValues(xmlNode As XmlNode)
-        Clear()
         Dim listNode As XmlNode = xmlNode?.SelectSingleNode("CalcOptions")
         If listNode Is Nothing Then Return
+        Clear()
         For Each node As XmlNode In listNode.SelectNodes("CalcOption")
             Dim optionType As Type = Type.GetType(If(node.Attributes("type")?.Value, String.Empty), False)
             If optionType Is Nothing OrElse Not GetType(ICalcOption).IsAssignableFrom(optionType) Then Continue For

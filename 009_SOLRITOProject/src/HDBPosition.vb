@@ -24,7 +24,7 @@ Public Class HDBPosition
     Private ReadOnly m_anchorConfigS As New HDBS.AnchorConfig
 
     Public Sub New()
-        Dim parts As INotifyPropertyChanged() = {Common, Geometry, Loads, Arrangement, CAD, StealShearHead, LatticeBeam, Pririra, m_geometryS, m_loadsS, m_materialS, m_anchorConfigS}
+        Dim parts As INotifyPropertyChanged() = {Common, Geometry, Loads, Arrangement, CAD, StealShearHead, LatticeBeam, Pririra, Options, m_geometryS, m_loadsS, m_materialS, m_anchorConfigS}
         For Each part In parts
             AddHandler part.PropertyChanged, AddressOf OnPartChanged
         Next
@@ -46,6 +46,9 @@ Public Class HDBPosition
     Public ReadOnly Property LatticeBeam As New BondProof
 
     Public ReadOnly Property Pririra As New PririraOptions
+
+    ''' <summary>The calculation options of the design code; they follow it.</summary>
+    Public ReadOnly Property Options As New PositionOptions
 
     ''' <summary>The rails the arrangement placed; Nothing until it ran.</summary>
     Public Property RailList As Contracts.IRailList Implements Contracts.IBasePosition.RailList
@@ -106,6 +109,8 @@ Public Class HDBPosition
     Public Sub FillComponentList()
         Geometry.FillComponentList(Common.DesignCode, Common.UnitCase)
         Arrangement.FillComponentList(Common.DesignCode, Common.UnitCase)
+        Options.FillComponentList(Common.DesignCode)
+        Loads.FillComponentList(Common.DesignCode)
     End Sub
 
     Public Overloads Function Equals(position As Contracts.IPosition) As Boolean Implements Contracts.IPosition.Equals
@@ -122,6 +127,7 @@ Public Class HDBPosition
         sb.Append("<SteelShearHead>").Append(StealShearHead.GetXMLValues()).Append("</SteelShearHead>")
         sb.Append("<BondProof>").Append(LatticeBeam.GetXMLValues()).Append("</BondProof>")
         sb.Append("<Pririra>").Append(Pririra.GetXMLValues()).Append("</Pririra>")
+        sb.Append("<Options>").Append(Options.GetXMLValues()).Append("</Options>")
         sb.Append(SellaVia.XML.ValueString("IsHDBS", m_isHDBS.ToString()))
         sb.Append("<GeometryS>").Append(m_geometryS.GetXMLValues()).Append("</GeometryS>")
         sb.Append("<LoadsS>").Append(m_loadsS.GetXMLValues()).Append("</LoadsS>")
@@ -141,6 +147,7 @@ Public Class HDBPosition
         StealShearHead.SetXMLValues(xmlNode.SelectSingleNode("SteelShearHead"))
         LatticeBeam.SetXMLValues(xmlNode.SelectSingleNode("BondProof"))
         Pririra.SetXMLValues(xmlNode.SelectSingleNode("Pririra"))
+        Options.SetXMLValues(xmlNode.SelectSingleNode("Options"))
         m_isHDBS = SellaVia.XML.GetAttributes(xmlNode.SelectSingleNode("IsHDBS"), "value", Common.UnitCase = Contracts.EUnitCase.VectorBased)
         m_geometryS.SetXMLValues(xmlNode.SelectSingleNode("GeometryS"))
         m_loadsS.SetXMLValues(xmlNode.SelectSingleNode("LoadsS"))

@@ -305,6 +305,7 @@ Namespace HDBS
         Private m_concrete As String = String.Empty
         Private m_md_MRd As Double = 1.0
         Private m_transversReinforcementOption As Contracts.HDBS.EMaterialTransversReinforcement
+        Private m_steel As ESteelGrad
         Private m_bendingReinforcementPlasticDeformation As Boolean
         Private m_isTieredReinforcement As Boolean
         Private m_isMaximumAggregateSizeD_maxLittle16mm As Boolean
@@ -376,6 +377,15 @@ Namespace HDBS
             End Set
         End Property
 
+        Public Property Steel As ESteelGrad Implements Contracts.HDBS.IMaterial.Steel
+            Get
+                Return m_steel
+            End Get
+            Set(value As ESteelGrad)
+                SetValue(m_steel, value, "Steel")
+            End Set
+        End Property
+
         Public Property BendingReinforcementPlasticDeformation As Boolean Implements Contracts.HDBS.IMaterial.BendingReinforcementPlasticDeformation
             Get
                 Return m_bendingReinforcementPlasticDeformation
@@ -431,6 +441,7 @@ Namespace HDBS
             sb.Append(ValueString("Md_MRd", m_md_MRd))
             sb.Append(ValueString("GrainSize", GrainSize(Linear.mm)))
             sb.Append(ValueString("TransversReinforcementOption", m_transversReinforcementOption))
+            sb.Append(ValueString("Steel", m_steel))
             sb.Append(ValueString("BendingReinforcementPlasticDeformation", m_bendingReinforcementPlasticDeformation))
             sb.Append(ValueString("IsTieredReinforcement", m_isTieredReinforcement))
             sb.Append(ValueString("IsMaximumAggregateSizeD_maxLittle16mm", m_isMaximumAggregateSizeD_maxLittle16mm))
@@ -449,6 +460,7 @@ Namespace HDBS
             m_md_MRd = ReadValue(xmlNode, "Md_MRd", m_md_MRd)
             GrainSize(Linear.mm) = ReadValue(xmlNode, "GrainSize", GrainSize(Linear.mm))
             m_transversReinforcementOption = ReadValue(xmlNode, "TransversReinforcementOption", m_transversReinforcementOption)
+            m_steel = ReadValue(xmlNode, "Steel", m_steel)
             m_bendingReinforcementPlasticDeformation = ReadValue(xmlNode, "BendingReinforcementPlasticDeformation", m_bendingReinforcementPlasticDeformation)
             m_isTieredReinforcement = ReadValue(xmlNode, "IsTieredReinforcement", m_isTieredReinforcement)
             m_isMaximumAggregateSizeD_maxLittle16mm = ReadValue(xmlNode, "IsMaximumAggregateSizeD_maxLittle16mm", m_isMaximumAggregateSizeD_maxLittle16mm)

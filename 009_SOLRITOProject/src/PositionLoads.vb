@@ -21,6 +21,12 @@ Public Class PositionLoads
 
     Public ReadOnly Property DynamicLoad As New DynamicLoad
 
+    ''' <summary>Gives both loads the calculation option of the design code.</summary>
+    Public Sub FillComponentList(designCode As String)
+        StaticLoad.CalcOptions.FillComponentList(designCode)
+        DynamicLoad.CalcOptions.FillComponentList(designCode)
+    End Sub
+
     Public Overloads Function Equals(loads As ILoads) As Boolean Implements ILoads.Equals
         Return MyBase.Equals(TryCast(loads, PositionPart))
     End Function

@@ -38,7 +38,7 @@ Public Class ProgramOptions
             ' A missing HEADER, Version element or HDB attribute, or an unparsable version, throws
             ' and ends in the catch.
             xmlNode = xmlDoc.DocumentElement.SelectSingleNode("HEADER")
-            Dim versionString As String = xmlNode.Item("Version").Attributes.Item("HDB").Value
+            Dim versionString As String = xmlNode.Item("Version").Attributes("HDB").Value
             Dim xmlVersion As Version = New Version(versionString)
             Dim versionLimit As Version = New Version("11.41.0.0")
             Dim versionLimit2 As Version = New Version("11.41.0.2")

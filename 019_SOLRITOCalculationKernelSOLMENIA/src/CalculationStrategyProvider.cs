@@ -35,7 +35,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 _InputAssignment = new InputAssignment.InputAssignment(serviceContainer, calculationKernelServices);
                 if (calculationKernelServices != null)
                 {
-                    var availability = calculationKernelServices.GetService<clsSOLRITO_Availability>();
+                    var availability = calculationKernelServices.GetService<clsHDB_Availability>();
                     // Availability requests go out through the same Requesting event as the
                     // calculation's requests.
                     if (availability != null) availability.Requesting += DesignCodeCalculation_Requesting;
@@ -130,7 +130,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             if (ViewController != null)
             {
                 // SetDesignCodeCalculation reads position.Common, so the model must be an
-                // IPositionSOLMENIA.
+                // IPositionHDBS.
                 position = ViewController.Model as IPositionHDBS;
                 SetDesignCodeCalculation();
                 ViewController.Attach(this);
@@ -232,21 +232,21 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 case "EC2ITA":
                 case "EC2D":
                 case "EC2A":
-                    designCodeCalculation = new SOLMENIACalculationEC2(serviceContainer, calculationKernelServices);
+                    designCodeCalculation = new HDBSCalculationEC2(serviceContainer, calculationKernelServices);
                     break;
 
                 case "ETA":
                 case "EC2SWE":
-                    designCodeCalculation = new SOLMENIACalculationETA(serviceContainer, calculationKernelServices);
+                    designCodeCalculation = new HDBSCalculationETA(serviceContainer, calculationKernelServices);
                     break;
                 case "ETANOR":
-                    designCodeCalculation = new SOLMENIACalculationETANOR(serviceContainer, calculationKernelServices);
+                    designCodeCalculation = new HDBSCalculationETANOR(serviceContainer, calculationKernelServices);
                     break;
                 case "ETAD":
-                    designCodeCalculation = new SOLMENIACalculationEC2(serviceContainer, calculationKernelServices);
+                    designCodeCalculation = new HDBSCalculationEC2(serviceContainer, calculationKernelServices);
                     break;
                 case "ETAA":
-                    designCodeCalculation = new SOLMENIACalculationETAA(serviceContainer, calculationKernelServices);
+                    designCodeCalculation = new HDBSCalculationETAA(serviceContainer, calculationKernelServices);
                     break;
                 case "ETASWE":
                 case "ETAFR":
@@ -254,7 +254,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 case "ETANL":
                 case "ETAPL":
                 case "ETAES":
-                    designCodeCalculation = new SOLMENIACalculationETA(serviceContainer, calculationKernelServices);
+                    designCodeCalculation = new HDBSCalculationETA(serviceContainer, calculationKernelServices);
                     break;
 
                 case "ÖNorm97":
@@ -264,7 +264,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                     designCodeCalculation = null;
                     break;
                 case "SIA 262:2013":
-                    designCodeCalculation = new SOLMENIACalculationSIA262_2013(serviceContainer, calculationKernelServices);
+                    designCodeCalculation = new HDBSCalculationSIA262_2013(serviceContainer, calculationKernelServices);
                     break;
                 case "SIA 262":
                     designCodeCalculation = new SOLMENIACalculationSIA262(serviceContainer, calculationKernelServices);

@@ -4,6 +4,7 @@ using System.ComponentModel;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.HDBS;
 using SOLRITO.Project;
+using DescriptionAttribute = System.ComponentModel.DescriptionAttribute;
 
 namespace SOLRITO.Calculation.Kernel.SOLMENIA
 {
@@ -78,7 +79,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             {
                 // The element type is the same fixed value for every variant, because the property
                 // is not virtual.
-                return EnumDictionary.eHDBArt.SideprofileSquatTclHead.ToString();
+                return "HDBS";
             }
         }
 

@@ -3,8 +3,9 @@ using System.ComponentModel;
 using System.Collections.Generic;
 using SellaVia.TestWriter.Contracts;
 using SOLRITO.Project;
+using DescriptionAttribute = System.ComponentModel.DescriptionAttribute;
 using SOLRITO.Contracts;
-using EnumDictionary;
+using static SOLRITO.Calculation.Kernel.EnumDictionary;
 using ASFrame.Extensions;
 using SOLRITO.Contracts.HDBS;
 using SellaVia.Common;
@@ -152,7 +153,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         [Description("Art der Elemente")]
         public string StudrailType
         {
-            get { return eHDBArt.HDBS.ToString(); }
+            get { return "HDBS"; }
         }
 
         eHDBArt m_HDBArt;
@@ -289,13 +290,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         /// </summary>
         public virtual void SetStudAvailable()
         {
-            m_select10 = AV.IsOk(10) && m_select10;
-            m_select12 = AV.IsOk(12) && m_select12;
-            m_select14 = AV.IsOk(14) && m_select14;
-            m_select16 = AV.IsOk(16) && m_select16;
-            m_select18 = AV.IsOk(18) && m_select18;
-            m_select20 = AV.IsOk(20) && m_select20;
-            m_select25 = AV.IsOk(25) && m_select25;            
+            m_select10 = AV[10] && m_select10;
+            m_select12 = AV[12] && m_select12;
+            m_select14 = AV[14] && m_select14;
+            m_select16 = AV[16] && m_select16;
+            m_select18 = AV[18] && m_select18;
+            m_select20 = AV[20] && m_select20;
+            m_select25 = AV[25] && m_select25;            
         }
 
         #endregion ICalculationResultsBewerten Members

@@ -63,7 +63,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         {
             get
             {
-                if (leftCalculation.SupportType == ESupportType.EB_EBK)
+                if (leftCalculation.SupportType == ESupportType.IntermediatesSupports)
                 {
                     if (rightCalculation.ErrorID > 0)
                     {
@@ -304,7 +304,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             // The left side is only calculated for EB_EBK supports and only if the right run did
             // not end as repeated. In every other case the left side is cleared so that stale
             // results are not reported.
-            if (this.leftCalculation.SupportType == ESupportType.EB_EBK && !rightCalculation.IsRepeated)
+            if (this.leftCalculation.SupportType == ESupportType.IntermediatesSupports && !rightCalculation.IsRepeated)
             {
                 this.leftCalculation.Start();
                 this.m_IsReinforcementNessessary = leftCalculation.IsReinforcementNessessary

@@ -5,7 +5,6 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
     using SOLRITO.Calculation.Kernel.SOLMENIA.Strategies;
     using SOLRITO.Contracts;
     using SOLRITO.Contracts.HDBS;
-    using HDB.StudrailPosition;
     using SellaVia.Math;
     using System;
     using System.ComponentModel;
@@ -514,7 +513,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
             // An input area per m² must survive Clear, because Input_Aswreq calls Input_Vd, which
             // clears.
-            if (m_shearReinforcementInputType != EShearReinforcementInputType.Input_SwReq)
+            if (m_shearReinforcementInputType != EShearReinforcementInputType.InputAswReq)
             {
                 m_req_As_sw = 0.0;
             }
@@ -538,7 +537,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         /// </summary>
         private bool PointLoadSlabWidthNotEqualBPlusDm()
         {
-            if (m_shearReinforcementInputType != EShearReinforcementInputType.Calc_SwReq)
+            if (m_shearReinforcementInputType != EShearReinforcementInputType.Calculation)
             {
                 return true;
             }
@@ -578,7 +577,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             string pattern = "C *(\\d{2}) *\\/ *(\\d{2})";
             Match match = Regex.Match(Concrete, pattern);
 
-            if (m_TransversReinforcementOption == EMaterialTransversReinforcement.Not20Percent && m_h <= 400)
+            if (m_TransversReinforcementOption == EMaterialTransversReinforcement.GreaterOrEqual50Percent && m_h <= 400)
             {
                 sb_max = 1.5 * m_h;//Maximaler Abstand der HDBs in Querrichtung => EC2 9.2.1.4 (4) also h * 1,5 
             }
@@ -710,7 +709,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
             // Anchors laid in rows need at least two rows across the width with a 20 mm margin on
             // each side, so sb cannot exceed half of beff minus 40.
-            if (m_alignment == EAnchorAlignment.InRows)
+            if (m_alignment == EAnchorAlignment.Parallel)
             {
                 sb_max = Math.Min((m_beff - 40) / 2, sb_max);
             }
@@ -849,12 +848,12 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                                 }
                                 // In rows with a minimum of two anchors per rail, the count across
                                 // the width is made even.
-                                if (m_alignment == EAnchorAlignment.InRows && this.m_min_nL == 2 && number % 2 == 1)
+                                if (m_alignment == EAnchorAlignment.Parallel && this.m_min_nL == 2 && number % 2 == 1)
                                 {
                                     number++;
                                 }
                                 // Rows must fit within beff less the 40 mm total side margin.
-                                if (m_alignment == EAnchorAlignment.InRows && number * d.sb > m_beff - 40.0)
+                                if (m_alignment == EAnchorAlignment.Parallel && number * d.sb > m_beff - 40.0)
                                 {
                                     d.sb = MathPlus.RoundDown((m_beff - 40) / number, -1);
                                 }
@@ -918,7 +917,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                             anchorCount = (m_beff / 1000.0) * req_anchor_count_per_qm / number;
 
 
-                            if (m_alignment == EAnchorAlignment.InRows && number * d.sb > m_beff - 40)
+                            if (m_alignment == EAnchorAlignment.Parallel && number * d.sb > m_beff - 40)
                             {
                                 // Drops one anchor only if that still leaves at least the
                                 // per-metre count (sem) and fits the margin; otherwise the given
@@ -956,7 +955,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                             // the edge distances and is then checked against the required anchors
                             // per metre of length.
                             d.ny = MathPlus.RoundDown<int>((m_beff - 2.0 * edgeDistance) / d.sb) + 1;
-                            if (m_alignment == EAnchorAlignment.InRows)
+                            if (m_alignment == EAnchorAlignment.Parallel)
                             {
                                 // In rows, one side keeps at least sa + 20 mm, or the edge
                                 // distance if that is larger.
@@ -1000,7 +999,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                                 number++;
                                 d.sb = MathPlus.RoundDown((m_beff - 2.0 * edgeDistance) / (number - 1), -1);
                             }
-                            if (m_alignment == EAnchorAlignment.InRows)
+                            if (m_alignment == EAnchorAlignment.Parallel)
                             {
                                 // In rows, sb also has to fit beff less 20 mm across all rows.
                                 d.sb = Math.Min(d.sb, MathPlus.RoundDown((m_beff - 20) / number, -1));
@@ -1163,7 +1162,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 // support it is placed at sa.
                 double L = m_t - (2.0 * this.m_t / 3.0) + this.m_sa;
 
-                if (m_SupportType == ESupportType.DesignOnEdge)//t is first
+                if (m_SupportType == ESupportType.IntermediatesSupports)//t is first
                 {
                     L = this.m_sa;
                 }
@@ -1179,7 +1178,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
                 // In rows, each rail runs across the width at spacing sb. The anchor count comes
                 // from the width, or from ny once ny has been computed.
-                if (m_alignment == EAnchorAlignment.InRows)
+                if (m_alignment == EAnchorAlignment.Parallel)
                 {
                     xStart = m_sb;
                     rows = MathPlus.RoundDown<int>(beff / xStart);
@@ -1236,7 +1235,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                     int nx;
                     switch (m_alignment)
                     {
-                        case EAnchorAlignment.InBlocks:
+                        case EAnchorAlignment.Plumb:
                             nx = Math.Max(1, MathPlus.Round<int>(m_beff / m_sb));
                             if (m_SlabWidthOption != ESlabWidthOption.Exactly)
                             {
@@ -1255,7 +1254,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                             }
                             break;
 
-                        case EAnchorAlignment.InRows:
+                        case EAnchorAlignment.Parallel:
                             if (!m_isLeftSlab)
                             {
                                 StudrailPositionService.Create(m_alignment, L, m_sa, m_sb, xEnd, beff, anchorCount, anchorCount);
@@ -1306,13 +1305,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             // A diameter stays selectable only if it is listed as available, the user selected it
             // and dm reaches the minimum depth for that diameter. The .99 values let exact depths
             // such as 140 mm pass despite rounding.
-            m_select10 = AV.get_IsOk((byte)10) && m_select10 && m_dm > 139.99;
-            m_select12 = AV.get_IsOk((byte)12) && m_select12 && m_dm > 139.99;
-            m_select14 = AV.get_IsOk((byte)14) && m_select14 && m_dm > 139.99;
-            m_select16 = AV.get_IsOk((byte)16) && m_select16 && m_dm > 139.99;
-            m_select18 = AV.get_IsOk((byte)18) && m_select18 && m_dm > 154.99;
-            m_select20 = AV.get_IsOk((byte)20) && m_select20 && m_dm > 204.99;
-            m_select25 = AV.get_IsOk((byte)25) && m_select25 && m_dm > 339.99;
+            m_select10 = AV[(byte)10] && m_select10 && m_dm > 139.99;
+            m_select12 = AV[(byte)12] && m_select12 && m_dm > 139.99;
+            m_select14 = AV[(byte)14] && m_select14 && m_dm > 139.99;
+            m_select16 = AV[(byte)16] && m_select16 && m_dm > 139.99;
+            m_select18 = AV[(byte)18] && m_select18 && m_dm > 154.99;
+            m_select20 = AV[(byte)20] && m_select20 && m_dm > 204.99;
+            m_select25 = AV[(byte)25] && m_select25 && m_dm > 339.99;
         }
 
         /// <summary>
@@ -1340,13 +1339,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
             switch (m_shearReinforcementInputType)
             {
-                case EShearReinforcementInputType.Calc_SwReq:
+                case EShearReinforcementInputType.Calculation:
                     Calculation_Aswreq();
                     break;
-                case EShearReinforcementInputType.Input_SwReq:
+                case EShearReinforcementInputType.InputAswReq:
                     Input_Aswreq();
                     break;
-                case EShearReinforcementInputType.Input_Vd:
+                case EShearReinforcementInputType.InputVd:
                     Input_Vd(true);
                     break;
             }
@@ -1365,10 +1364,10 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             double anchorTiefe = m_t / 3.0;
             switch (m_SupportType)
             {
-                case ESupportType.Free:
+                case ESupportType.EndSupport:
                     anchorTiefe = m_t / 3.0;
                     break;
-                case ESupportType.DesignOnEdge:
+                case ESupportType.IntermediatesSupports:
                     anchorTiefe = m_t / 2.0;
                     break;
             }
@@ -1719,10 +1718,10 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
             switch (m_SupportType)
             {
-                case ESupportType.Free:
+                case ESupportType.EndSupport:
                     anchorTiefe = m_t / 3.0;
                     break;
-                case ESupportType.DesignOnEdge:
+                case ESupportType.IntermediatesSupports:
                     anchorTiefe = m_t / 2.0;
                     break;
             }

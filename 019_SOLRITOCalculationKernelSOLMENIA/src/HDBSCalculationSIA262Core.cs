@@ -544,7 +544,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             m_kc = 0.6;
 
             // A user-entered required area is kept in Input_Aswrequired mode.
-            if (m_shearReinforcementInputType != EShearReinforcementInputType.Input_Aswrequired)
+            if (m_shearReinforcementInputType != EShearReinforcementInputType.InputAswReq)
                 m_req_As_sw = 0;
             m_req_dA = 0;
             m_dA = 0;
@@ -568,13 +568,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         {
             // The user is asked only when a calculated point load is given and beff differs from B
             // + dm by more than 0.001 mm.
-            if (m_shearReinforcementInputType == EShearReinforcementInputType.Calculate_Aswrequired &&
+            if (m_shearReinforcementInputType == EShearReinforcementInputType.Calculation &&
                 m_LoadOption == ELoadOption.PointLoad &&
                 System.Math.Abs(m_PointGdQd) >= 0.001 &&
                 !m_isDataWritingBack &&
                 System.Math.Abs(m_beff - (m_PointB + m_dm)) > 0.001)
             {
-                var req = new ParameterRequest<YesNoRequest>(nameof(PointLoadSlabWidthNotEqualBPlusDm), YesNoRequest.None);
+                var req = new ParameterRequest<YesNoRequest>(nameof(PointLoadSlabWidthNotEqualBPlusDm), YesNoRequest.Unknown);
                 req.Params.Add("beff", m_beff);
                 req.Params.Add("beff+dm", m_PointB + m_dm);
                 OnRequesting(req);
@@ -582,7 +582,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 {
                     // No answer: m_isRepeated is set so the calculation can be asked again, and
                     // false makes Calculation stop.
-                    case YesNoRequest.None:
+                    case YesNoRequest.Unknown:
                         m_isRepeated = true;
                         return false;
                     case YesNoRequest.No:
@@ -622,7 +622,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 return false;
             }
 
-            if (m_alignment == EAnchorAlignment.Alignment_2)
+            if (m_alignment == EAnchorAlignment.Parallel)
             {
                 // With Alignment_2, each rail may use at most half of beff less 2 x 20 mm.
                 max_sb = System.Math.Min((m_beff - 40) / 2, max_sb);
@@ -746,11 +746,11 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                                 distance.sb = ((m_beff - 2 * edge) / (n - 1)).RoundDown(-1); // -20
                             }
                             // With Alignment_2 and at least two rails, n is made even.
-                            if (m_alignment == EAnchorAlignment.Alignment_2 && m_min_nL == 2)
+                            if (m_alignment == EAnchorAlignment.Parallel && m_min_nL == 2)
                                 if (n % 2 == 1)
                                     n += 1;
                             // With Alignment_2, the n rails must fit within beff less 2 x 20 mm.
-                            if (m_alignment == EAnchorAlignment.Alignment_2 && n * distance.sb > m_beff - 40)//  [SIA 262, 4.4.4.2 Allgemein]
+                            if (m_alignment == EAnchorAlignment.Parallel && n * distance.sb > m_beff - 40)//  [SIA 262, 4.4.4.2 Allgemein]
                                 distance.sb = ((m_beff - 40) / n).RoundDown(-1);
 
                             // Anchors per metre on each rail: the total across beff divided by the
@@ -781,13 +781,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                             a_sb = (m_beff / 1000) * AnkerAsMin / distance.ny;
 
                             //1. und 2. Ankerreihe (gerade n)
-                            if (m_alignment == EAnchorAlignment.Alignment_2 && m_min_nL == 2)
+                            if (m_alignment == EAnchorAlignment.Parallel && m_min_nL == 2)
                                 if (distance.ny % 2 == 1)
                                     distance.ny += 1;
 
                             // #7598  20126-12-03 (korrigiert auf bestehendes)
                             // #6249: Anker dürfen bei "Anordnung 2" horizontal nicht weiter als 20mm vom Rand weg sein
-                            if (m_alignment == EAnchorAlignment.Alignment_2 && distance.ny * distance.sb > m_beff - 40)  // 2x20 
+                            if (m_alignment == EAnchorAlignment.Parallel && distance.ny * distance.sb > m_beff - 40)  // 2x20 
                             {
                                 // #8194 // letzte gerade ny-Reihe, die an die 20mm-Bedingung passt
                                 if (distance.ny - 1 >= anzW && (distance.ny - 1) * distance.sb <= m_beff - 40 && !(m_min_nL == 2 && distance.ny % 2 == 0))
@@ -816,7 +816,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                             distance.ny = (MathPlus.RoundDown<int>((m_beff - 2 * edge) / distance.sb) + 1);
                             // With Alignment_2, the reserved width is at least sa + 20 mm instead
                             // of the two edge distances.
-                            if (m_alignment == EAnchorAlignment.Alignment_2)
+                            if (m_alignment == EAnchorAlignment.Parallel)
                                 distance.ny = (MathPlus.RoundDown<int>((m_beff - System.Math.Max(2 * edge, m_sa + 20)) / distance.sb) + 1);
 
                             anzW2 = distance.ny;
@@ -856,7 +856,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                                 distance.sb = ((m_beff - 2.0 * edge) / (n - 1.0)).RoundDown(-1);
                             }
 
-                            if (m_alignment == EAnchorAlignment.Alignment_2)
+                            if (m_alignment == EAnchorAlignment.Parallel)
                                 distance.sb = System.Math.Min(distance.sb, ((m_beff - 2 * 10) / n).RoundDown(-1));
 
                             distance.ny = n;
@@ -990,7 +990,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 int n = MathPlus.RoundUp<int>((m_lA / a_sa) + 0.5);
                 // With Alignment_2, the rails run across the width, so sb becomes the step and the
                 // anchor count comes from beff.
-                if (m_alignment == EAnchorAlignment.Alignment_2)
+                if (m_alignment == EAnchorAlignment.Parallel)
                 {
                     a_sa = m_sb;
                     n = MathPlus.RoundDown<int>((beff / a_sa));
@@ -1035,7 +1035,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 int n_ny;
                 switch (m_alignment)
                 {
-                    case EAnchorAlignment.Alignment_1:
+                    case EAnchorAlignment.Plumb:
                         n_ny = System.Math.Max(1, MathPlus.Round<int>(m_beff / m_sb));
                         if (m_SlabWidthOption != ESlabWidthOption.None)
                         {
@@ -1048,7 +1048,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                         else
                             StudrailPositionService.Add(m_alignment, m_t, m_sa, m_sb, m_lA, m_beff, counter, n_ny);
                         break;
-                    case EAnchorAlignment.Alignment_2:
+                    case EAnchorAlignment.Parallel:
                         if (!m_isLeftSlab)
                             StudrailPositionService.Create(m_alignment, m_t, m_sa, m_sb, m_lA, m_beff, counter, counter);
                         else
@@ -1088,13 +1088,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             // Each diameter stays enabled only if AV accepts it, it was selected before, and dm
             // exceeds the listed minimum less 10 mm. Once disabled, a diameter remains off until
             // something else sets it again.
-            m_select10 = (AV.get_IsOk(10) && m_select10 && m_dm > 170 - 10);
-            m_select12 = (AV.get_IsOk(12) && m_select12 && m_dm > 170 - 10);
-            m_select14 = (AV.get_IsOk(14) && m_select14 && m_dm > 170 - 10);
-            m_select16 = (AV.get_IsOk(16) && m_select16 && m_dm > 190 - 10);
-            m_select18 = (AV.get_IsOk(18) && m_select18 && m_dm > 230 - 10);
-            m_select20 = (AV.get_IsOk(20) && m_select20 && m_dm > 270 - 10);
-            m_select25 = (AV.get_IsOk(25) && m_select25 && m_dm > 350 - 10);
+            m_select10 = (AV[10] && m_select10 && m_dm > 170 - 10);
+            m_select12 = (AV[12] && m_select12 && m_dm > 170 - 10);
+            m_select14 = (AV[14] && m_select14 && m_dm > 170 - 10);
+            m_select16 = (AV[16] && m_select16 && m_dm > 190 - 10);
+            m_select18 = (AV[18] && m_select18 && m_dm > 230 - 10);
+            m_select20 = (AV[20] && m_select20 && m_dm > 270 - 10);
+            m_select25 = (AV[25] && m_select25 && m_dm > 350 - 10);
         }
 
 
@@ -1122,13 +1122,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
             switch (m_shearReinforcementInputType)
             {
-                case EShearReinforcementInputType.Calculate_Aswrequired:
+                case EShearReinforcementInputType.Calculation:
                     Calculation_Aswreq();
                     break;
-                case EShearReinforcementInputType.Input_Aswrequired:
+                case EShearReinforcementInputType.InputAswReq:
                     Input_Aswreq();
                     break;
-                case EShearReinforcementInputType.Input_Vd:
+                case EShearReinforcementInputType.InputVd:
                     Input_Vd();
                     break;
             }
@@ -1145,10 +1145,10 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             double Lambda = m_t / 3;
             switch (m_SupportType)
             {
-                case ESupportType.Auflager_starr:
+                case ESupportType.EndSupport:
                     Lambda = m_t / 3;
                     break;
-                case ESupportType.Auflager_elastisch_gelagert:
+                case ESupportType.IntermediatesSupports:
                     Lambda = m_t / 2;
                     break;
             }

@@ -19,9 +19,9 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA {
     /// </summary>
     class HDBSCalculationSIA262_2013 : HDBSCalculationBase, ISIA262_2013ResultHDBS {
 
-        HDBSCalculationSIA262_2013Core leftCalculation;
+        SOLMENIACalculationSIA262_2013Core leftCalculation;
 
-        HDBSCalculationSIA262_2013Core rightCalculation;
+        SOLMENIACalculationSIA262_2013Core rightCalculation;
 
         IResultHDBSValues IResultHDBS.Left => leftCalculation;
 
@@ -38,7 +38,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA {
                 // Only a semi-continuous support evaluates both sides. A right-side error wins
                 // over a left-side error, so only one code is reported even when both sides fail.
                 // Any other support type reports only the right side, and 0 means no error.
-                if (leftCalculation.SupportType == ESupportType.半连续1) {
+                if (leftCalculation.SupportType == ESupportType.IntermediatesSupports) {
                     if (rightCalculation.ErrorID > 0) {
                         return rightCalculation.ErrorID;
                     }
@@ -58,8 +58,8 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA {
 
         public HDBSCalculationSIA262_2013(IApplicationService serviceContainer, IServiceProvider serviceProvider) : base(serviceContainer, serviceProvider) {
             // The boolean marks the left side (true) versus the right side (false).
-            leftCalculation = new HDBSCalculationSIA262_2013Core(serviceContainer, serviceProvider, true);
-            rightCalculation = new HDBSCalculationSIA262_2013Core(serviceContainer, serviceProvider, false);
+            leftCalculation = new SOLMENIACalculationSIA262_2013Core(serviceContainer, serviceProvider, true);
+            rightCalculation = new SOLMENIACalculationSIA262_2013Core(serviceContainer, serviceProvider, false);
 
             // Requests from either side are forwarded through this object's own Requesting event,
             // with the core as sender.
@@ -102,13 +102,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA {
         /// linke Plattenseite
         /// </summary>
         [Description("linke Plattenseite")]
-        public HDBSCalculationSIA262_2013Core Left => leftCalculation;
+        public SOLMENIACalculationSIA262_2013Core Left => leftCalculation;
 
         /// <summary>
         /// rechte Plattenseite
         /// </summary>
         [Description("rechte Plattenseite")]
-        public HDBSCalculationSIA262_2013Core Right => rightCalculation;
+        public SOLMENIACalculationSIA262_2013Core Right => rightCalculation;
 
         public override ICalculationResultsHDBSValues LeftResults => leftCalculation;
 
@@ -249,7 +249,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA {
         /// </summary>
         protected override void Calculation() {
             rightCalculation.Start();
-            if (leftCalculation.SupportType == ESupportType.半连续1 && !rightCalculation.IsRepeated) {
+            if (leftCalculation.SupportType == ESupportType.IntermediatesSupports && !rightCalculation.IsRepeated) {
                 leftCalculation.Start();
 
                 // Reinforcement is needed when either side needs it.

@@ -3,8 +3,12 @@ using SOLRITO.Contracts.HDBS;
 using System.ComponentModel;
 namespace SOLRITO.Calculation.Kernel.SOLMENIA
 {
-    public interface IDesignCodeCalculation : ICalculationStrategy, ICalculationResultsHDBS, ISetStudAvailable, IRefresh, INotifyPropertyChanged
+    public interface IDesignCodeCalculation : ICalculationStrategy, ICalculationResultsHDBS, ISetStudAvailable, IRefresh, IRequesting, INotifyPropertyChanged
     {
+        /// <summary>
+        /// One Refresh for ICalculationStrategy and IRefresh.
+        /// </summary>
+        new void Refresh();
         /// <summary>
         /// Runs the calculation; Status reports its outcome afterwards.
         /// </summary>

@@ -5,18 +5,18 @@ using System.ComponentModel;
 
 namespace SOLRITO.Calculation.Kernel.SOLMENIA
 {
-    internal class SOLMENIACalculationSIA262 : SOLMENIACalculationBase, ISIA262ResultHDBS, ICalculationResult, ICalculationErrorResult, IResultHDBS
+    internal class SOLMENIACalculationSIA262 : HDBSCalculationBase, ISIA262ResultHDBS, ICalculationResult, ICalculationErrorResult, IResultHDBS
     {
-        private SOLMENIACalculationSIA262Core leftCalculation;
-        private SOLMENIACalculationSIA262Core rightCalculation;
+        private HDBSCalculationSIA262Core leftCalculation;
+        private HDBSCalculationSIA262Core rightCalculation;
 
         public SOLMENIACalculationSIA262(IApplicationService serviceContainer,
             IServiceProvider serviceProvider)
             : base(serviceContainer, serviceProvider)
         {
             // The boolean marks the left side. Both sides share the same services.
-            leftCalculation = new SOLMENIACalculationSIA262Core(serviceContainer, serviceProvider, true);
-            rightCalculation = new SOLMENIACalculationSIA262Core(serviceContainer, serviceProvider, false);
+            leftCalculation = new HDBSCalculationSIA262Core(serviceContainer, serviceProvider, true);
+            rightCalculation = new HDBSCalculationSIA262Core(serviceContainer, serviceProvider, false);
             // Both sides forward requests through this object, so listeners subscribe once and can
             // tell the side from the sender.
             leftCalculation.Requesting += Calculation_Requesting;
@@ -55,10 +55,10 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         }
 
         [Description("linke Plattenseite")]
-        public SOLMENIACalculationSIA262Core Left => leftCalculation;
+        public HDBSCalculationSIA262Core Left => leftCalculation;
 
         [Description("rechte Plattenseite")]
-        public SOLMENIACalculationSIA262Core Right => rightCalculation;
+        public HDBSCalculationSIA262Core Right => rightCalculation;
 
         public override ICalculationResultsHDBSValues LeftResults => leftCalculation;
         public override ICalculationResultsHDBSValues RightResults => rightCalculation;
@@ -117,7 +117,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             rightCalculation.Start();
             // The support type is read from the left instance. The setter keeps both sides equal,
             // so either side would serve here.
-            if (leftCalculation.SupportType == ESupportType.Fixed && !rightCalculation.IsRepeated)
+            if (leftCalculation.SupportType == ESupportType.IntermediatesSupports && !rightCalculation.IsRepeated)
             {
                 leftCalculation.Start();
                 m_IsReinforcementNessessary = leftCalculation.IsReinforcementNessessary || rightCalculation.IsReinforcementNessessary;
@@ -162,7 +162,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         {
             get
             {
-                if (leftCalculation.SupportType == ESupportType.Fixed)
+                if (leftCalculation.SupportType == ESupportType.IntermediatesSupports)
                 {
                     if (rightCalculation.ErrorID > 0)
                         return rightCalculation.ErrorID;

@@ -13,7 +13,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 {
     #region Rechenkern SIA262_2013
 
-    internal class SOLMENIACalculationSIA262_2013Core : SOLMENIACalculationCoreBase
+    internal class SOLMENIACalculationSIA262_2013Core : HDBSCalculationCoreBase
         , ISIA262_2013ResultHDBSValues, ICalculationResult, ICalculationErrorResult, IResultHDBSValues
     {
         /// <summary>
@@ -433,7 +433,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             this.m_kc = .55;
             // With user-entered reinforcement, req_As_sw is input, not a result, so it survives
             // Clear.
-            if (m_shearReinforcementInputType != EShearReinforcementInputType.Input)
+            if (m_shearReinforcementInputType != EShearReinforcementInputType.InputAswReq)
                 this.m_req_As_sw = 0;
             this.m_req_dA = 0;
             this.m_dA = 0;
@@ -451,7 +451,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         {
             // The prompt applies only to a computed design with a nonzero point load, and not
             // while writing data back. In all other cases the calculation continues.
-            if (m_shearReinforcementInputType != EShearReinforcementInputType.Calculated
+            if (m_shearReinforcementInputType != EShearReinforcementInputType.Calculation
                 || m_LoadOption != SOLRITO.Contracts.ELoadOption.PointLoad || Math.Abs(m_PointGdQd) < 0.001 || m_isDataWritingBack)
                 return true;
 
@@ -890,7 +890,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 //Stablage erstellen
                 if (StudrailPositionService != null)
                 {
-                    if (m_alignment == EAnchorAlignment.Orthogonal)
+                    if (m_alignment == EAnchorAlignment.Plumb)
                     {
                         int nz = Math.Max(1,MathPlus.Round<int>(m_beff / m_sb));
                         if(m_SlabWidthOption != ESlabWidthOption.KommaFestlegen)
@@ -944,13 +944,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         {
             // A diameter stays selectable only if AV offers it, the user enabled it and dm reaches
             // its minimum. These thresholds match the dA-max ladder.
-            m_select10 = AV.get_IsOk((byte)10) && m_select10 && m_dm > 159.99;
-            m_select12 = AV.get_IsOk((byte)12) && m_select12 && m_dm > 159.99;
-            m_select14 = AV.get_IsOk((byte)14) && m_select14 && m_dm > 159.99;
-            m_select16 = AV.get_IsOk((byte)16) && m_select16 && m_dm > 179.99;
-            m_select18 = AV.get_IsOk((byte)18) && m_select18 && m_dm > 219.99;
-            m_select20 = AV.get_IsOk((byte)20) && m_select20 && m_dm > 259.99;
-            m_select25 = AV.get_IsOk((byte)25) && m_select25 && m_dm > 339.99;
+            m_select10 = AV[(byte)10] && m_select10 && m_dm > 159.99;
+            m_select12 = AV[(byte)12] && m_select12 && m_dm > 159.99;
+            m_select14 = AV[(byte)14] && m_select14 && m_dm > 159.99;
+            m_select16 = AV[(byte)16] && m_select16 && m_dm > 179.99;
+            m_select18 = AV[(byte)18] && m_select18 && m_dm > 219.99;
+            m_select20 = AV[(byte)20] && m_select20 && m_dm > 259.99;
+            m_select25 = AV[(byte)25] && m_select25 && m_dm > 339.99;
         }
 
         /// <summary>
@@ -979,9 +979,9 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
             switch(m_shearReinforcementInputType)
             {
-                case EShearReinforcementInputType.Calculated: Calculation_Aswreq(); break;
-                case EShearReinforcementInputType.Input: Input_Aswreq(); break;
-                case EShearReinforcementInputType.ShearForce: Input_Vd(); break;
+                case EShearReinforcementInputType.Calculation: Calculation_Aswreq(); break;
+                case EShearReinforcementInputType.InputAswReq: Input_Aswreq(); break;
+                case EShearReinforcementInputType.InputVd: Input_Vd(); break;
             }
             Reporting.WriteLine();
         }
@@ -996,9 +996,9 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             double t3 = m_t / 3;
             switch (m_SupportType)
             {
-                case ESupportType.Reaction:
+                case ESupportType.EndSupport:
                     break;
-                case ESupportType.Independence:
+                case ESupportType.IntermediatesSupports:
                     t3 = m_t / 2;
                     break;
             }

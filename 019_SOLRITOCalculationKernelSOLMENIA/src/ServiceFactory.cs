@@ -1,7 +1,6 @@
 using ASFrame;
 using SOLRITO;
 using SOLRITO.Calculation.Kernel;
-using SOLRITO.Calculation.Kernel.InformationBinders;
 using System;
 using System.ComponentModel.Design;
 
@@ -21,7 +20,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
             // With promote true, the service is added to the container that the parent returns for
             // IServiceContainer, so CalculationKernelServices can resolve it.
-            _ServiceContainer.AddService(typeof(clsSOLRITO_Availability), new clsSOLRITO_Availability(serviceContainer, (SOLRITO.Calculation.Kernel.CalculationKernelServices)null), true);
+            _ServiceContainer.AddService(typeof(clsHDB_Availability), new clsHDB_Availability(serviceContainer, (SOLRITO.Calculation.Kernel.CalculationKernelServices)null), true);
 
         }
     }

@@ -138,6 +138,9 @@ namespace SOLRITO.Excel
             try
             {
                 var position = new HDBPosition();
+                // The load's perimeter option below follows the design code, so the sheet's code
+                // (cell D3) is given first; LoadTable sets it again with the other settings.
+                position.Common.DesignCode = row.Table.Rows[2][3].ToString();
                 position.Text = row[upTo].ToString();
                 position.Common.Count = row[++upTo].ToInt();
                 position.Common.UnitCase = row[++upTo].ToInt();

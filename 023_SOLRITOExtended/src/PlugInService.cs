@@ -27,15 +27,25 @@ namespace SOLRITO.Extended
             string commonName = typeof(IPlugIn).Assembly.GetName().Name;
             var assemblies = AppDomain.CurrentDomain.GetAssemblies().Where(a => a.GetName().Name == commonName || a.GetReferencedAssemblies().Any(r => r.Name == commonName));
             foreach (var type in assemblies.SelectMany(LoadableTypes).OrderBy(t => t.FullName)) {
-                if (type.IsClass && !type.IsAbstract && typeof(IPlugIn).IsAssignableFrom(type) && type.GetConstructor(Type.EmptyTypes) != null) {
-                    m_list.Add(new PlugInProxy((IPlugIn)Activator.CreateInstance(type)));
-                }
+                if (IsPlugIn(type)) m_list.Add(new PlugInProxy((IPlugIn)Activator.CreateInstance(type)));
             }
         }
 
         public void Dispose()
         {
             m_list.Clear();
+        }
+
+        /// <summary>
+        /// A type that cannot be loaded here (a WPF type under a runtime without WPF) is no plug-in.
+        /// </summary>
+        private static bool IsPlugIn(Type type)
+        {
+            try {
+                return type.IsClass && !type.IsAbstract && typeof(IPlugIn).IsAssignableFrom(type) && type.GetConstructor(Type.EmptyTypes) != null;
+            } catch (TypeLoadException) {
+                return false;
+            }
         }
 
         private static IEnumerable<Type> LoadableTypes(Assembly assembly)

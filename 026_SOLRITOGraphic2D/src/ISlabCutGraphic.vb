@@ -17,7 +17,7 @@ Public Interface ISlabCutGraphic
     ReadOnly Property LegendInsertPoint As vp_Point
     Sub MoveBar(ByRef bar As BarCutCollection)
     Sub SetLatticeGirderDimLines(ByRef latticeGirder As Pririra.Graphic2D.LatticeGirderCut, status As Boolean)
-    Sub SetSolritoZDimesnionLines(ByRef hdbz As HDBZCutCollection)
+    Sub SetHdbZDimesnionLines(ByRef hdbz As HDBZCutCollection)
 End Interface
 
 ''' <summary>

@@ -184,7 +184,7 @@ Public Class OpeningGraphic
         RaiseEvent Dragged(Me)
         Viewport.Refresh()
     End Sub
-    Public Sub release()
+    Public Sub release() Implements IDragable.release
         SetBounds()
         ' Snaps the bounds centre to the 10 cm grid, then takes away the grab offset from
         ' IsMouseOver. Calling this without a previous hit leaves midPoint at whatever it held

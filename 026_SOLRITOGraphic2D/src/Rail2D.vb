@@ -216,7 +216,7 @@ Public Class StudRailPlan
     ''' Keeps _instertPoint in step with every translation so that later rotations turn about the
     ''' rail's current insert point.
     ''' </summary>
-    Public Overrides Sub Move(ByVal dx As Double, ByVal dy As Double, Optional ByVal dz As Double = 0)
+    Public Overrides Sub Move(ByVal dx As Double, ByVal dy As Double, ByVal dz As Double)
         MyBase.Move(dx, dy, dz)
         _instertPoint.X += dx
         _instertPoint.Y += dy
@@ -231,7 +231,7 @@ Public Class StudRailPlan
         SellaVia.ViewGraphic.Geo.DrivePoint_DEG(DrivePoint, _instertPoint, Angle)
     End Sub
 
-    Public Overrides Property allowMouseClick As Boolean Implements SellaVia.ViewGraphic.IMouseClick.allowMouseClick
+    Public Property allowMouseClick As Boolean Implements SellaVia.ViewGraphic.IMouseClick.allowMouseClick
         Get
             Return _allowMouseClick
         End Get
@@ -252,7 +252,7 @@ Public Class StudRailPlan
     End Property
 
     Private _allowHightlighting As Boolean
-    Public Overrides Property allowHightlighting As Boolean
+    Public Property allowHightlighting As Boolean Implements SellaVia.ViewGraphic.IMouseClick.allowHightlighting
         Get
             Return _allowHightlighting
         End Get
@@ -262,7 +262,7 @@ Public Class StudRailPlan
     End Property
 
     Private _allowMouseOver As Boolean
-    Public Overrides Property allowMouseOver As Boolean
+    Public Property allowMouseOver As Boolean Implements SellaVia.ViewGraphic.IMouseClick.allowMouseOver
         Get
             Return _allowMouseOver
         End Get
@@ -284,7 +284,7 @@ Public Class StudRailPlan
     Private _allowMouseClick As Boolean
 
     Private _ID As String
-    Public Overrides Property ID As String
+    Public Property ID As String Implements SellaVia.ViewGraphic.IMouseClick.ID
         Get
             Return _ID
         End Get
@@ -296,7 +296,7 @@ Public Class StudRailPlan
     ''' <summary>
     ''' True if any child reports a hit; an empty rail never does.
     ''' </summary>
-    Public Function MouseOver(ByVal e As System.Windows.Forms.MouseEventArgs) As Boolean
+    Public Function MouseOver(ByVal e As System.Windows.Forms.MouseEventArgs) As Boolean Implements SellaVia.ViewGraphic.IMouseClick.MouseOver
         For index As Integer = 0 To Collection.Count - 1
             If Collection(index).IsMouseOver(e) = True Then Return True
         Next index
@@ -306,7 +306,7 @@ Public Class StudRailPlan
     ''' <summary>
     ''' Every child is cast to StudRailElementPlan; the constructor adds only those.
     ''' </summary>
-    Public Sub SetHightLighting(ByVal g As System.Drawing.Graphics, ByVal hightLighting As Boolean)
+    Public Sub SetHightLighting(ByVal g As System.Drawing.Graphics, ByVal hightLighting As Boolean) Implements SellaVia.ViewGraphic.IMouseClick.SetHightLighting
         Dim color As System.Drawing.Color
 
         ' Children are painted red only for this Draw call and reset afterwards, so the highlight
@@ -328,7 +328,7 @@ Public Class StudRailPlan
         End If
     End Sub
 
-    Public Shadows Property Tag As Object
+    Public Shadows Property Tag As Object Implements SellaVia.ViewGraphic.IMouseClick.Tag
         Get
             Return MyBase.Tag
         End Get

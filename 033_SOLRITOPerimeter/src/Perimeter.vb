@@ -12,7 +12,7 @@ Public Class Perimeter
     ''' Net can be replaced through its setter, so clearing it also clears whatever object was
     ''' assigned there.
     ''' </summary>
-    Public Sub Clear()
+    Public Sub Clear() Implements IPerimeter.Clear
         _Gross.Clear()
         _Net.Clear()
     End Sub
@@ -21,7 +21,7 @@ Public Class Perimeter
     ''' Gross minus net length, or -1 when either length is negative. Example: gross 1200 mm and net
     ''' 1000 mm give 200 mm.
     ''' </summary>
-    Public ReadOnly Property deltaU(unit As MeasurementUnit(Of Linear)) As Double
+    Public ReadOnly Property deltaU(unit As MeasurementUnit(Of Linear)) As Double Implements IPerimeter.deltaU
         Get
             If _Net.length(Linear.mm) >= 0& And _Gross.length(Linear.mm) >= 0& Then
                 Return _Gross.length(unit) - _Net.length(unit)
@@ -84,7 +84,7 @@ Public Class Perimeter
     ''' Both collections must implement IRefresh, including any Net set from outside, or the cast
     ''' throws InvalidCastException.
     ''' </summary>
-    Public Sub Refresh()
+    Public Sub Refresh() Implements IRefresh.Refresh
         CType(_Gross, IRefresh).Refresh()
         CType(_Net, IRefresh).Refresh()
     End Sub

@@ -28,7 +28,7 @@ Public Class PerimeterArc
     ''' An end angle below the start angle means the arc passes 0°, so one turn is added. Example: r
     ''' = 100 mm, 350° to 10° gives 20° and 2π·100·20/360 ≈ 34.9 mm.
     ''' </summary>
-    Public ReadOnly Property length(unit As MeasurementUnit(Of Linear)) As Double Implements IPerimeterLine.Length
+    Public ReadOnly Property length(unit As MeasurementUnit(Of Linear)) As Double Implements IPerimeterArc.Length
         Get
             Dim deg2 As Double = _EndAngle.Value(Degree.DEG)
             Dim deg1 As Double = _StartAngle.Value(Degree.DEG)
@@ -67,13 +67,13 @@ Public Class PerimeterArc
         End Set
     End Property
 
-    Public ReadOnly Property StartPoint As PointD Implements IPerimeterLine.StartPoint
+    Public ReadOnly Property StartPoint As PointD Implements IPerimeterArc.StartPoint
         Get
             Return _StartPoint
         End Get
     End Property
 
-    Public ReadOnly Property EndPoint As PointD Implements IPerimeterLine.EndPoint
+    Public ReadOnly Property EndPoint As PointD Implements IPerimeterArc.EndPoint
         Get
             Return _EndPoint
         End Get

@@ -751,15 +751,15 @@ Public Class PerimeterCalculation
         End If
     End Sub
 
-    Public Sub SetUiPerimeter(ByVal id As String, ByVal ls As Double)
+    Public Sub SetUiPerimeter(ByVal id As String, ByVal ls As Double) Implements IPerimeterCalculation.SetUiPerimeter
         SetUiPerimeter(id, ls, True)
     End Sub
 
-    Public Overridable Sub SetUcritPerimeter(ByVal ls As Double)
+    Public Overridable Sub SetUcritPerimeter(ByVal ls As Double) Implements IPerimeterCalculation.SetUcritPerimeter
         SetUiPerimeter("ucrit", ls)
     End Sub
 
-    Public Overridable Sub SetUiPerimeter(ByVal id As String, ByVal ls As Double, ByVal affin As Boolean)
+    Public Overridable Sub SetUiPerimeter(ByVal id As String, ByVal ls As Double, ByVal affin As Boolean) Implements IPerimeterCalculation.SetUiPerimeter
         m_IsBladeColumn = m_designCodeCalculation.IsBladeColumn
 
 
@@ -775,7 +775,7 @@ Public Class PerimeterCalculation
         m_e = m_designCodeCalculation.e
         m_aIsBladeColumn = m_designCodeCalculation.aIsBladeColumn
         m_bIsBladeColumn = m_designCodeCalculation.bIsBladeColumn
-        m_Fall = m_designCodeCalculation.Fall
+        m_Fall = m_designCodeCalculation.UnitCase
         m_a1 = m_designCodeCalculation.a1
         m_b1 = m_designCodeCalculation.b1
 
@@ -1111,7 +1111,7 @@ Public Class PerimeterCalculation
         m_e = m_designCodeCalculation.e
         m_aIsBladeColumn = m_designCodeCalculation.aIsBladeColumn
         m_bIsBladeColumn = m_designCodeCalculation.bIsBladeColumn
-        m_Fall = m_designCodeCalculation.Fall
+        m_Fall = m_designCodeCalculation.UnitCase
         m_a1 = m_designCodeCalculation.a1
         m_b1 = m_designCodeCalculation.b1
 

@@ -80,7 +80,7 @@ Public Class PerimeterCalculationSIA262
         m_e = m_designCodeCalculation.e
         m_aIsBladeColumn = m_designCodeCalculation.aIsBladeColumn
         m_bIsBladeColumn = m_designCodeCalculation.bIsBladeColumn
-        m_Fall = m_designCodeCalculation.Fall
+        m_Fall = m_designCodeCalculation.UnitCase
         m_a1 = m_designCodeCalculation.a1
         m_b1 = m_designCodeCalculation.b1
         If m_SIA262 IsNot Nothing Then

@@ -22,6 +22,13 @@ namespace SellaVia.Math
 
         public static PointD MidPoint(PointD a, PointD b) => new PointD((a.X + b.X) / 2, (a.Y + b.Y) / 2);
 
+        /// <summary>Shifts p in place by dx, dy.</summary>
+        public static void Move(PointD p, double dx, double dy)
+        {
+            p.X += dx;
+            p.Y += dy;
+        }
+
         public static void DrivePoint_DEG(PointD p, PointD center, double angle) => DrivePoint_RAD(p, center, angle * System.Math.PI / 180.0);
 
         /// <summary>Turns p about center by angle (radians), counter-clockwise when positive.</summary>

@@ -12,11 +12,11 @@ namespace SellaVia.Math
         /// <summary>Rounds to the nearest step, halves away from zero.</summary>
         public static T Round<T>(double value, int digits = 0) => To<T>(Step(value, digits, v => System.Math.Round(v, MidpointRounding.AwayFromZero)));
 
-        public static double RoundUp(double value, int digits = 0) => Step(value, digits, System.Math.Ceiling);
+        public static double RoundUp(this double value, int digits = 0) => Step(value, digits, System.Math.Ceiling);
 
         public static T RoundUp<T>(double value, int digits = 0) => To<T>(RoundUp(value, digits));
 
-        public static double RoundDown(double value, int digits = 0) => Step(value, digits, System.Math.Floor);
+        public static double RoundDown(this double value, int digits = 0) => Step(value, digits, System.Math.Floor);
 
         public static T RoundDown<T>(double value, int digits = 0) => To<T>(RoundDown(value, digits));
 

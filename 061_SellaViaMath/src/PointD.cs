@@ -1,6 +1,7 @@
 namespace SellaVia.Math
 {
     /// <summary>Mutable point (X, Y, and a Z the plane functions ignore); the Geo functions move it in place.</summary>
+    [System.Serializable]
     public class PointD
     {
         public PointD() { }

@@ -7,6 +7,7 @@ namespace SellaVia.Math
     /// Mutable 2D vector (also used as a point). Angles are in degrees, counter-clockwise from +X;
     /// Rotate, RotateAt, Negate, Normalize, ScaleTransform and Translate change the vector in place.
     /// </summary>
+    [System.Serializable]
     public class Vector2D
     {
         public Vector2D() { }

@@ -163,6 +163,9 @@ namespace SellaVia.Math
             return le.SolutionStatus == EquationSolver2D.Status.OneSolution && le.X >= -Eps && le.Y >= -Eps;
         }
 
+        public static bool PointOnPlane2D(PointD p, PointD s, PointD p1E, PointD p2E) =>
+            PointOnPlane2D(new Vector2D(p), new Vector2D(s), new Vector2D(p1E), new Vector2D(p2E));
+
         /// <summary>Points where the tangents from p touch the circle; null when p is not outside it.</summary>
         public static void TangentToCircle(Vector2D p, Vector2D center, double radius, out Vector2D p1, out Vector2D p2)
         {

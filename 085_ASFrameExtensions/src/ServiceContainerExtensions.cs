@@ -37,5 +37,13 @@ namespace ASFrame.Extensions
         {
             container.ThrowIfNull("container").AddService(typeof(T), service);
         }
+
+        /// <summary>
+        /// Registers under T a callback that makes the service on its first lookup.
+        /// </summary>
+        public static void AddService<T>(this IServiceContainer container, ServiceCreatorCallback callback)
+        {
+            container.ThrowIfNull("container").AddService(typeof(T), callback);
+        }
     }
 }

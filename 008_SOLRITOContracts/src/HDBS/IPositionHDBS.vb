@@ -45,6 +45,8 @@ Public Interface IMaterial
     ''' <summary>Largest grain of the aggregate.</summary>
     ReadOnly Property GrainSize As IMeasurementProperty(Of Linear)
     Property TransversReinforcementOption As EMaterialTransversReinforcement
+    ''' <summary>Grade of the reinforcing steel (SIA 262:2013).</summary>
+    Property Steel As ESteelGrad
     Property BendingReinforcementPlasticDeformation As Boolean
     ''' <summary>The bending reinforcement is laid in tiers (ETA-A).</summary>
     Property IsTieredReinforcement As Boolean

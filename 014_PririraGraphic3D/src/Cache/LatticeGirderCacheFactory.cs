@@ -1,5 +1,6 @@
 using ASFrame.Extensions;
 using SOLRITO.Contracts;
+using SellaVia.Measurement;
 using Petzold.Media3D;
 using System;
 using System.ComponentModel.Design;

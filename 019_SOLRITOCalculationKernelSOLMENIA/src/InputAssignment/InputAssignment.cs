@@ -19,7 +19,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
         private IPositionHDBS position;
         private IViewController viewController;
         private IDesignCodeCalculation designCodeCalculation;
-        protected clsSOLRITO_Availability av;
+        protected clsHDB_Availability av;
         protected IServiceProvider serviceProvider;
         /// <summary>
         /// The view controller is read once here. Without a service container it stays null.
@@ -39,13 +39,13 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
         /// Resolved lazily from the calculation kernel provider on first use and cached after that.
         /// The provider must not be null when an assignment calls AV.
         /// </summary>
-        protected clsSOLRITO_Availability AV
+        protected clsHDB_Availability AV
         {
             get
             {
                 if (av == null)
                 {
-                    av = serviceProvider.GetService<clsSOLRITO_Availability>();
+                    av = serviceProvider.GetService<clsHDB_Availability>();
                 }
                 return av;
             }
@@ -69,19 +69,19 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                 return;
             }
             // SIA 262 2013
-            if (designCodeCalculation is SOLMENIACalculationSIA262_2013)
+            if (designCodeCalculation is HDBSCalculationSIA262_2013)
             {
                 SIA262_2013_Assignment();
                 return;
             }
 
             // ETANOR
-            if (designCodeCalculation is SOLMENIACalculationETANOR)
+            if (designCodeCalculation is HDBSCalculationETANOR)
             {
                 ETANOR_Assigment();
                 return;
             }
-            if(designCodeCalculation is SOLMENIACalculationEC2)
+            if(designCodeCalculation is HDBSCalculationEC2)
             {
                 EC2_Assignment();
                 return;
@@ -107,7 +107,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
             calc.Right.max_nL = position.AnchorConfig.MaxAnchorCount;
             calc.Left.Alignment = position.AnchorConfig.Alignment;
             calc.Right.Alignment = position.AnchorConfig.Alignment;
-            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.Sa) == EAnchorInputOption.Sa)
+            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.InputA) == EAnchorInputOption.InputA)
             {
                 calc.Left.sa = position.AnchorConfig.Sa.Value(Linear.mm);
                 calc.Right.sa = position.AnchorConfig.Sa.Value(Linear.mm);
@@ -119,7 +119,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                 calc.Left.sa = -1;
                 calc.Right.sa = -1;
             }
-            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.Sb) == EAnchorInputOption.Sb)
+            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.InputB) == EAnchorInputOption.InputB)
             {
                 calc.Left.sb = position.AnchorConfig.Sb.Value(Linear.mm);
                 calc.Right.sb = position.AnchorConfig.Sb.Value(Linear.mm);
@@ -130,7 +130,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                 calc.Right.sb = -1;
             }
             // True only when the sb_loc flag is set in InputOptions.
-            calc.SbLikeSa = (position.AnchorConfig.InputOptions & EAnchorInputOption.sb_loc) == EAnchorInputOption.sb_loc;
+            calc.SbLikeSa = (position.AnchorConfig.InputOptions & EAnchorInputOption.BLikeA) == EAnchorInputOption.BLikeA;
             // Plattendicke
             double beff = position.Geometry.Slab.Beff.Value(Linear.mm);
             calc.SlabWidthOption = position.Geometry.Slab.SlabWidthOption;
@@ -235,9 +235,9 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
             calc.ShearReinforcementInputType = position.Common.ShearReinforcementInputType;
             // Only the FromApplication input type passes the required reinforcement; any other
             // type sends 0.
-            calc.Left.req_As_sw_m2 = position.Common.ShearReinforcementInputType == EShearReinforcementInputType.FromApplication
+            calc.Left.req_As_sw_m2 = position.Common.ShearReinforcementInputType == EShearReinforcementInputType.InputAswReq
                 ? position.Loads.Left.RequiredShearReinforcement.Value(Surface.mm2) : 0;
-            calc.Right.req_As_sw_m2 = position.Common.ShearReinforcementInputType == EShearReinforcementInputType.FromApplication
+            calc.Right.req_As_sw_m2 = position.Common.ShearReinforcementInputType == EShearReinforcementInputType.InputAswReq
                 ? position.Loads.Right.RequiredShearReinforcement.Value(Surface.mm2) : 0;
             calc.Left.lA = position.Loads.Left.AreaLength.Value(Linear.mm);
             calc.Right.lA = position.Loads.Right.AreaLength.Value(Linear.mm);
@@ -305,12 +305,12 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
         /// </summary>
         private void SIA262_2013_Assignment()
         {
-            SOLMENIACalculationSIA262_2013 calc = designCodeCalculation as SOLMENIACalculationSIA262_2013;
+            HDBSCalculationSIA262_2013 calc = designCodeCalculation as HDBSCalculationSIA262_2013;
             calc.Left.max_nL = position.AnchorConfig.MaxAnchorCount;
             calc.Right.max_nL = position.AnchorConfig.MaxAnchorCount;
             calc.Left.Alignment = position.AnchorConfig.Alignment;
             calc.Right.Alignment = position.AnchorConfig.Alignment;
-            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.Sa) == EAnchorInputOption.Sa)
+            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.InputA) == EAnchorInputOption.InputA)
             {
                 calc.Left.sa = position.AnchorConfig.Sa.Value(Linear.mm);
                 calc.Right.sa = position.AnchorConfig.Sa.Value(Linear.mm);
@@ -320,7 +320,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                 calc.Left.sa = -1;
                 calc.Right.sa = -1;
             }
-            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.Sb) == EAnchorInputOption.Sb)
+            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.InputB) == EAnchorInputOption.InputB)
             {
                 calc.Left.sb = position.AnchorConfig.Sb.Value(Linear.mm);
                 calc.Right.sb = position.AnchorConfig.Sb.Value(Linear.mm);
@@ -330,7 +330,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                 calc.Left.sb = -1;
                 calc.Right.sb = -1;
             }
-            calc.SbLikeSa = (position.AnchorConfig.InputOptions & EAnchorInputOption.sb_loc) == EAnchorInputOption.sb_loc;
+            calc.SbLikeSa = (position.AnchorConfig.InputOptions & EAnchorInputOption.BLikeA) == EAnchorInputOption.BLikeA;
             // Plattendicke
             double beff = position.Geometry.Slab.Beff.Value(Linear.mm);
             calc.SlabWidthOption = position.Geometry.Slab.SlabWidthOption;
@@ -435,9 +435,9 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
 
 
             calc.ShearReinforcementInputType = position.Common.ShearReinforcementInputType;
-            calc.Left.req_As_sw_m2 = position.Common.ShearReinforcementInputType == EShearReinforcementInputType.FromApplication
+            calc.Left.req_As_sw_m2 = position.Common.ShearReinforcementInputType == EShearReinforcementInputType.InputAswReq
                 ? position.Loads.Left.RequiredShearReinforcement.Value(Surface.mm2) : 0;
-            calc.Right.req_As_sw_m2 = position.Common.ShearReinforcementInputType == EShearReinforcementInputType.FromApplication
+            calc.Right.req_As_sw_m2 = position.Common.ShearReinforcementInputType == EShearReinforcementInputType.InputAswReq
                 ? position.Loads.Right.RequiredShearReinforcement.Value(Surface.mm2) : 0;
             calc.Left.lA = position.Loads.Left.AreaLength.Value(Linear.mm);
             calc.Right.lA = position.Loads.Right.AreaLength.Value(Linear.mm);
@@ -498,12 +498,12 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
         /// </summary>
         private void EC2_Assignment()
         {
-            SOLMENIACalculationEC2 calc = (designCodeCalculation as SOLMENIACalculationEC2);
+            HDBSCalculationEC2 calc = (designCodeCalculation as HDBSCalculationEC2);
             calc.Left.max_nL = position.AnchorConfig.MaxAnchorCount;
             calc.Right.max_nL = position.AnchorConfig.MaxAnchorCount;
             calc.Left.Alignment = position.AnchorConfig.Alignment;
             calc.Right.Alignment = position.AnchorConfig.Alignment;
-            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.Sa) == EAnchorInputOption.Sa)
+            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.InputA) == EAnchorInputOption.InputA)
             {
                 calc.Left.sa = position.AnchorConfig.Sa.Value(Linear.mm);
                 calc.Right.sa = position.AnchorConfig.Sa.Value(Linear.mm);
@@ -513,7 +513,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                 calc.Left.sa = -1;
                 calc.Right.sa = -1;
             }
-            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.Sb) == EAnchorInputOption.Sb)
+            if ((position.AnchorConfig.InputOptions & EAnchorInputOption.InputB) == EAnchorInputOption.InputB)
             {
                 calc.Left.sb = position.AnchorConfig.Sb.Value(Linear.mm);
                 calc.Right.sb = position.AnchorConfig.Sb.Value(Linear.mm);
@@ -523,7 +523,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                 calc.Left.sb = -1;
                 calc.Right.sb = -1;
             }
-            calc.SbLikeSa = (position.AnchorConfig.InputOptions & EAnchorInputOption.sb_loc) == EAnchorInputOption.sb_loc;
+            calc.SbLikeSa = (position.AnchorConfig.InputOptions & EAnchorInputOption.BLikeA) == EAnchorInputOption.BLikeA;
             // Plattendicke
             double beff = position.Geometry.Slab.Beff.Value(Linear.mm);
             calc.SlabWidthOption = position.Geometry.Slab.SlabWidthOption;
@@ -552,7 +552,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                             : position.Geometry.Slab.Cu.Value(Linear.mm);
 
                         // Baugrund unten
-                        if (position.Common.SupportType == ESupportType.Continous)
+                        if (position.Common.SupportType == ESupportType.IntermediatesSupports)
                         {
                             phi_sl = position.Geometry.Slab.SlabType == SlabTyp.SlabBeforeLoft ||
                                position.Geometry.Slab.SlabType == SlabTyp.SlabInLoft
@@ -733,20 +733,20 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
         /// </summary>
         private void ETANOR_Assigment()
         {
-            SOLMENIACalculationETANOR calc = (designCodeCalculation as SOLMENIACalculationETANOR);
+            HDBSCalculationETANOR calc = (designCodeCalculation as HDBSCalculationETANOR);
 
             // Fills every shared EC2 field first. The EC2 path casts designCodeCalculation to
-            // SOLMENIACalculationEC2 with "as", so it only works if SOLMENIACalculationETANOR
+            // HDBSCalculationEC2 with "as", so it only works if HDBSCalculationETANOR
             // derives from it; otherwise calc is null there and the first member access throws.
             // The aggregate flags below are set afterwards, on top of the EC2 values.
             EC2_Assignment();
 
-            (calc.Left as SOLMENIACalculationETANORCore).IsMaximumAggregateSizeD_maxLittle16mm = position.Material.IsMaximumAggregateSizeD_maxLittle16mm;
-            (calc.Left as SOLMENIACalculationETANORCore).IsCourseAggregateAmountLittle50Procent = position.Material.IsCourseAggregateAmountLittle50Procent;
-            (calc.Left as SOLMENIACalculationETANORCore).IsSoftRockAsCoarseAggregate = position.Material.IsSoftRockAsCoarseAggregate;
-            (calc.Right as SOLMENIACalculationETANORCore).IsMaximumAggregateSizeD_maxLittle16mm = position.Material.IsMaximumAggregateSizeD_maxLittle16mm;
-            (calc.Right as SOLMENIACalculationETANORCore).IsCourseAggregateAmountLittle50Procent = position.Material.IsCourseAggregateAmountLittle50Procent;
-            (calc.Right as SOLMENIACalculationETANORCore).IsSoftRockAsCoarseAggregate = position.Material.IsSoftRockAsCoarseAggregate;
+            (calc.Left as HDBSCalculationETANORCore).IsMaximumAggregateSizeD_maxLittle16mm = position.Material.IsMaximumAggregateSizeD_maxLittle16mm;
+            (calc.Left as HDBSCalculationETANORCore).IsCourseAggregateAmountLittle50Procent = position.Material.IsCourseAggregateAmountLittle50Procent;
+            (calc.Left as HDBSCalculationETANORCore).IsSoftRockAsCoarseAggregate = position.Material.IsSoftRockAsCoarseAggregate;
+            (calc.Right as HDBSCalculationETANORCore).IsMaximumAggregateSizeD_maxLittle16mm = position.Material.IsMaximumAggregateSizeD_maxLittle16mm;
+            (calc.Right as HDBSCalculationETANORCore).IsCourseAggregateAmountLittle50Procent = position.Material.IsCourseAggregateAmountLittle50Procent;
+            (calc.Right as HDBSCalculationETANORCore).IsSoftRockAsCoarseAggregate = position.Material.IsSoftRockAsCoarseAggregate;
         }
     }
 }

@@ -521,7 +521,7 @@ Namespace HDBS
 			End Set
 		End Property
 
-		Public Property ID As String Implements IMouseOver.ID, IMouseClick.ID
+		Public Property ID As String Implements IMouseOver.ID
 			Get
 				Return _ID
 			End Get
@@ -563,7 +563,7 @@ Namespace HDBS
 
 #End Region
 
-		Overloads Property Tag As Object
+		Overloads Property Tag As Object Implements IMouseOver.Tag
 			Get
 				Return MyBase.Tag
 			End Get

@@ -30,8 +30,8 @@ Public Class LoadsCut
 
 #End Region
 
-    Protected ReadOnly _distributedLoadUnit As MeasurementUnit(Of Distributedload) = Distributedload.kN_m2
-    Protected ReadOnly _lineLoadUnit As MeasurementUnit(Of Lineload) = Lineload.kN_m
+    Protected ReadOnly _distributedLoadUnit As MeasurementUnit(Of SellaVia.Measurement.Distributedload) = SellaVia.Measurement.Distributedload.kN_m2
+    Protected ReadOnly _lineLoadUnit As MeasurementUnit(Of SellaVia.Measurement.Lineload) = SellaVia.Measurement.Lineload.kN_m
     Protected ReadOnly _pointLoadUnit As MeasurementUnit(Of Pointload) = Pointload.kN
     Protected ReadOnly _linearUnit As MeasurementUnit(Of Linear) = Linear.cm
 

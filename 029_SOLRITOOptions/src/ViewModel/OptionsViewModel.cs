@@ -2,6 +2,7 @@ using ASFrame.Extensions;
 using ASFrame.WPF.Controls;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.EnumDictionary;
+using SOLRITO.Extended;
 using SOLRITO.Options.Properties;
 using SOLRITO.Options.Services;
 using SOLRITO.Project;
@@ -255,7 +256,7 @@ namespace SOLRITO.Options.ViewModel
 
         public string Calculation_Header => Resources.Calculation;
 
-        public string IsRegionCLimited1_0d_Description => "ETA:   " + Resources.RegionCLimitedTo10dForHDBCompleteElements;
+        public string IsRegionCLimited1_0d_Description => "ETA:   " + Resources.RegionCLimitedTo10dForSOLRITOCompleteElements;
 
         public bool IsRegionCLimited1_0d
         {
@@ -285,7 +286,7 @@ namespace SOLRITO.Options.ViewModel
                 }
             }
         }
-        public string IfPrefabricatedSlabIsToSelectHDBAllowed_Description => Resources.AllowHDBChoicesForPrefabricatedSlabs;
+        public string IfPrefabricatedSlabIsToSelectHDBAllowed_Description => Resources.AllowSOLRITOChoicesForPrefabricatedSlabs;
 
         /// <summary>
         /// This option is always collapsed, so its checkbox is never shown, although its value is

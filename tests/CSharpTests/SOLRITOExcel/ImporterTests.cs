@@ -17,7 +17,7 @@ namespace SOLRITO.Excel.Tests
     {
         private static HdbData Root => (HdbData)ApplicationServices.getSingletonService<IDataElementService>().Root;
 
-        [Fact(Skip = "Waits for the design codes' perimeter calc options (IPerimeterOption), which no class of 009 provides yet: the importer sets InnerOptions on the load's option.")]
+        [Fact]
         public void LoadReadsEachVisibleSheetIntoAComponentOfPositions()
         {
             var sheet = Settings();
