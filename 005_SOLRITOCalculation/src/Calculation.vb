@@ -33,7 +33,7 @@ Imports SellaVia.Measurement
 
 Public Class Calculation
 
-    Implements SOLRITO.Contracts.ICalculationService, SellaVia.Common.IView, SellaVia.Services.ICalculationService, INotifyPropertyChanged
+    Implements SOLRITO.Contracts.ICalculationService, SellaVia.Common.IView, SellaVia.Services.ICalculationService, INotifyPropertyChanged, ICalculationServiceExtension
 
 #Region "IView implementation"
 
@@ -274,8 +274,8 @@ Public Class Calculation
                 hDBPosition.RailList.Clear()
             End If
 
-            If hDBPosition?.HdbZPositions IsNot Nothing Then
-                hDBPosition.HdbZPositions.Clear()
+            If hDBPosition?.CAD.HdbZPositions IsNot Nothing Then
+                hDBPosition.CAD.HdbZPositions.Clear()
             End If
 
         End If
@@ -322,8 +322,8 @@ Public Class Calculation
             ' Calculated is raised.
             If Me.validationService.Enabled = True And Me.validationService.IsSuccess = False Then
                 hDBPosition.Results = Nothing
-                hDBPosition.LatticeGirderList = Nothing
-                hDBPosition.HdbZPositions = Nothing
+                hDBPosition.CAD.LatticeGirderList = Nothing
+                hDBPosition.CAD.HdbZPositions = Nothing
                 Exit Sub
             End If
 
@@ -373,7 +373,7 @@ Public Class Calculation
             Me.OnCalculated()
 
         Catch e As Exception
-            LogWriter.Write(ELogType.Error, e, Me.ServiceContainer.GetService(Of IDataElementService)().Root.GetDataXML(CType(Me.ViewController.Model, HDBPosition)))
+            LogWriter.Write(ELogType.Error, e, Me.ServiceContainer.GetService(Of SOLRITO.Contracts.IDataElementService)().Root.GetDataXML(CType(Me.ViewController.Model, HDBPosition)))
         End Try
     End Sub
 
@@ -430,7 +430,7 @@ Public Class Calculation
     End Property
 
     Public ReadOnly Property PririraCalculationStrategy As ICalculationStrategy _
-        Implements Pririra.Contracts.IPririraStrategyAccessor.PririraCalculationStrategy
+        Implements SOLRITO.Contracts.ICalculationService.PririraCalculationStrategy
         Get
             If Me.PririraCalculationStrategyProvider IsNot Nothing Then
                 Return Me.PririraCalculationStrategyProvider.CalculationStrategy

@@ -18,6 +18,10 @@ Public NotInheritable Class Geo
         Return System.Math.Sqrt((p2.X - p1.X) ^ 2 + (p2.Y - p1.Y) ^ 2 + (p2.Z - p1.Z) ^ 2)
     End Function
 
+    Public Shared Sub Move(p As vp_Point, dx As Double, dy As Double)
+        Move(p, dx, dy, 0)
+    End Sub
+
     Public Shared Sub Move(p As vp_Point, dx As Double, dy As Double, dz As Double)
         p.X += dx
         p.Y += dy

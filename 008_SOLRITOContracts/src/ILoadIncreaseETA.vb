@@ -16,3 +16,8 @@ End Interface
 Public Interface ILoadIncreaseBook525
     Inherits ILoadIncreaseProvider
 End Interface
+
+''' <summary>Marks the load increase provider of the Austrian code (span ratios and column sides).</summary>
+Public Interface ILoadIncreaseONorm
+    Inherits ILoadIncreaseProvider
+End Interface

@@ -11,7 +11,7 @@ Imports SellaVia.TestWriter.Contracts
 ''' <summary>
 ''' The load increase factor according to EC2
 ''' </summary>
-<LoadIncreaseProvider("ALL", "EC2D, EC2FRA, EC2ITA, EC2A, EC2SWE", "PlasticLoadIncrease")>
+<LoadIncreaseProvider("ALL", "EC2D, EC2FRA, EC2ITA, EC2A, EC2SWE", "Default, EC2")>
 Public Class LoadIncreaseEC2
     Inherits LoadIncreaseBase
     Implements ILoadIncreaseEC2
@@ -76,7 +76,7 @@ Public Class LoadIncreaseEC2
     ''' <summary>
     ''' The excentrity around the x-axis
     ''' </summary>
-    Public ReadOnly Property xs(unit As MeasurementUnit(Of Linear)) As Double Implements ILoadIncreaseEC2.xs
+    Public ReadOnly Property xs(unit As MeasurementUnit(Of Linear)) As Double
         Get
             Return Linear.Convert(_xs, Linear.mm, unit)
         End Get
@@ -85,7 +85,7 @@ Public Class LoadIncreaseEC2
     ''' <summary>
     ''' The excentrity around the y-axis
     ''' </summary>
-    Public ReadOnly Property ys(unit As MeasurementUnit(Of Linear)) As Double Implements ILoadIncreaseEC2.ys
+    Public ReadOnly Property ys(unit As MeasurementUnit(Of Linear)) As Double
         Get
             Return Linear.Convert(_ys, Linear.mm, unit)
         End Get

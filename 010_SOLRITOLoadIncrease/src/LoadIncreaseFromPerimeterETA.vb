@@ -10,7 +10,7 @@ Imports SOLRITO.Project
 ''' Computes the load increase factor Beta from the perimeter length u1, the moduli W1x and W1y, the
 ''' centroid offsets xs and ys and the factors kx and ky. Lengths are held in mm and areas in mm².
 ''' </summary>
-<LoadIncreaseProvider("ALL", "ETA, ETAD, ETANOR, ETAA, ETASWE, ETAFR, ETAIT, ETANL, ETAPL, ETAES", "PlasticLoadIncrease")> _
+<LoadIncreaseProvider("ALL", "ETA, ETAD, ETANOR, ETAA, ETASWE, ETAFR, ETAIT, ETANL, ETAPL, ETAES", "Default, EC2")> _
     Public Class LoadIncreaseFromPerimeterETA
         Inherits LoadIncreaseBase
         Implements ILoadIncreaseETA
@@ -207,16 +207,16 @@ Imports SOLRITO.Project
                     ' kNm divided by kN gives metres, matching Linear.m: MEdx = 50 and VEd = 500
                     ' give 0.1 m.
                     position.Loads.StaticLoad.eOutOfCenter(Linear.m) = _MEdx / _VEd
-                    position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.m) = _MEdy / _VEd
+                    position.Loads.StaticLoad.eOutOfCenterY(Linear.m) = _MEdy / _VEd
                 Else
                     position.Loads.StaticLoad.eOutOfCenter(Linear.m) = 0
-                    position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.m) = 0
+                    position.Loads.StaticLoad.eOutOfCenterY(Linear.m) = 0
                 End If
             Else
                 ' Here the eccentricity drives the moment: 0.1 m at 500 kN gives 50 kNm, which is
                 ' then stored on the load.
                 _MEdx = _VEd * position.Loads.StaticLoad.eOutOfCenter(Linear.m)
-                _MEdy = _VEd * position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.m)
+                _MEdy = _VEd * position.Loads.StaticLoad.eOutOfCenterY(Linear.m)
                 position.Loads.StaticLoad.Mx(PointMoment.kNm) = _MEdx
                 position.Loads.StaticLoad.M_Y(PointMoment.kNm) = _MEdy
             End If
@@ -363,14 +363,14 @@ Imports SOLRITO.Project
                 _MEdy = position.Loads.StaticLoad.M_Y(PointMoment.kNm)
                 If _VEd <> 0 Then
                     position.Loads.StaticLoad.eOutOfCenter(Linear.m) = _MEdx / _VEd
-                    position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.m) = _MEdy / _VEd
+                    position.Loads.StaticLoad.eOutOfCenterY(Linear.m) = _MEdy / _VEd
                 Else
                     position.Loads.StaticLoad.eOutOfCenter(Linear.m) = 0
-                    position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.m) = 0
+                    position.Loads.StaticLoad.eOutOfCenterY(Linear.m) = 0
                 End If
             Else
                 _MEdx = _VEd * position.Loads.StaticLoad.eOutOfCenter(Linear.m)
-                _MEdy = _VEd * position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.m)
+                _MEdy = _VEd * position.Loads.StaticLoad.eOutOfCenterY(Linear.m)
                 position.Loads.StaticLoad.Mx(PointMoment.kNm) = _MEdx
                 position.Loads.StaticLoad.M_Y(PointMoment.kNm) = _MEdy
             End If

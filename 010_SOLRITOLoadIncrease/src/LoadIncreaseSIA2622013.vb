@@ -9,7 +9,7 @@ Imports SellaVia.TestWriter.Contracts
 ''' Factor = 1 / (1 + e_u / b), capped at 0.9. e_u is the load eccentricity measured from the
 ''' centroid of the critical perimeter. b is the diameter of a circle with the critical area.
 ''' </summary>
-<LoadIncreaseProvider("ALL", "SIA 262:2013, SIA 262:2013 03", "LoadIncreaseKeCalculation")>
+<LoadIncreaseProvider("ALL", "SIA 262:2013, SIA 262:2013 03", "Shearheads, achsoffernerControl")>
 Public Class LoadIncreaseSIA2622013
     Inherits LoadIncreaseBase
     Implements ILoadIncreaseSIA2622013
@@ -46,17 +46,17 @@ Public Class LoadIncreaseSIA2622013
     ''' Results are stored in metres, and these getters convert them to the unit the caller asks
     ''' for.
     ''' </summary>
-    Public ReadOnly Property ResultantEccentricity(ByVal unit As MeasurementUnit(Of Linear)) As Double
+    Public ReadOnly Property ResultantEccentricity(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements ILoadIncreaseSIA2622013.e_u
         Get
             Return MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(_e_u, Linear.m, unit)
         End Get
     End Property
-    Public ReadOnly Property RelativeEccentricityX(ByVal unit As MeasurementUnit(Of Linear)) As Double
+    Public ReadOnly Property RelativeEccentricityX(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements ILoadIncreaseSIA2622013.e_ux
         Get
             Return MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(_e_ux, Linear.m, unit)
         End Get
     End Property
-    Public ReadOnly Property RelativeEccentricityY(ByVal unit As MeasurementUnit(Of Linear)) As Double
+    Public ReadOnly Property RelativeEccentricityY(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements ILoadIncreaseSIA2622013.e_uy
         Get
             Return MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(_e_uy, Linear.m, unit)
         End Get
@@ -66,22 +66,22 @@ Public Class LoadIncreaseSIA2622013
             Return MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(_eu, Linear.m, unit)
         End Get
     End Property
-    Public ReadOnly Property EccentricityX(ByVal unit As MeasurementUnit(Of Linear)) As Double
+    Public ReadOnly Property EccentricityX(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements ILoadIncreaseSIA2622013.eux
         Get
             Return MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(_eux, Linear.m, unit)
         End Get
     End Property
-    Public ReadOnly Property EccentricityY(ByVal unit As MeasurementUnit(Of Linear)) As Double
+    Public ReadOnly Property EccentricityY(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements ILoadIncreaseSIA2622013.euy
         Get
             Return MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(_euy, Linear.m, unit)
         End Get
     End Property
-    Public ReadOnly Property x0(ByVal unit As MeasurementUnit(Of Linear)) As Double
+    Public ReadOnly Property x0(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements ILoadIncreaseSIA2622013.x0
         Get
             Return MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(_xs, Linear.m, unit)
         End Get
     End Property
-    Public ReadOnly Property y0(ByVal unit As MeasurementUnit(Of Linear)) As Double
+    Public ReadOnly Property y0(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements ILoadIncreaseSIA2622013.y0
         Get
             Return MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(_ys, Linear.m, unit)
         End Get
@@ -144,7 +144,7 @@ Public Class LoadIncreaseSIA2622013
                 Me._euy = value
                 Dim lock As Boolean = viewController.Enabled
                 viewController.Enabled = False
-                Me.position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.m) = value
+                Me.position.Loads.StaticLoad.eOutOfCenterY(Linear.m) = value
                 viewController.Enabled = lock
                 Me.OnPropertyChanged("euy")
             End If
@@ -303,11 +303,11 @@ Public Class LoadIncreaseSIA2622013
                     Me.CalculationFollowingPlasticShearStressDistribution()
             End Select
             Me.RelativeEccentricityX = position.Loads.StaticLoad.eOutOfCenter(Linear.m) - _xs
-            Me.RelativeEccentricityY = position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.m) - _ys
+            Me.RelativeEccentricityY = position.Loads.StaticLoad.eOutOfCenterY(Linear.m) - _ys
             Me.ResultantEccentricity = Math.Sqrt(Math.Pow(_e_ux, 2) + Math.Pow(_e_uy, 2))
             ' The moments are rebuilt as VEd times the eccentricity, with the same axis swap as
             ' the moment branch.
-            position.Loads.StaticLoad.Mx(PointMoment.kNm) = _VEd * position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.m)
+            position.Loads.StaticLoad.Mx(PointMoment.kNm) = _VEd * position.Loads.StaticLoad.eOutOfCenterY(Linear.m)
             position.Loads.StaticLoad.M_Y(PointMoment.kNm) = _VEd * position.Loads.StaticLoad.eOutOfCenter(Linear.m)
         End If
         ' For e_u = 0.1 and b = 0.8 the factor is 0.889. With e_u = 0 it is 1, which the cap

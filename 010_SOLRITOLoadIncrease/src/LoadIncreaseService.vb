@@ -18,7 +18,7 @@ Public Class LoadIncreaseService
 
 
 #Region "Properties"
-    Public ReadOnly Property Name As String Implements ILoadIncreaseService.Name
+    Public ReadOnly Property Name As String
         Get
             Return Me.GetType().Name
         End Get

@@ -114,7 +114,7 @@ Public MustInherit Class LoadIncreaseVockeBook525Base
         Set(ByVal value As Double)
             If Math.Abs(_bucklingLengthY - value) > eps Then
                 _bucklingLengthY = value
-                OnPropertyChanged("lc")
+                OnPropertyChanged("lcy")
             End If
         End Set
     End Property
@@ -235,7 +235,7 @@ Public MustInherit Class LoadIncreaseVockeBook525Base
 #End Region
 
 End Class
-<LoadIncreaseProvider("2, 3, 4, 6, 7, 8, 9", "HDB + DIN 1045-1, PL, HUN, CZ, ESP", "HDBApproval")>
+<LoadIncreaseProvider("2, 3, 4, 6, 7, 8, 9", "HDB + DIN 1045-1, PL, HUN, CZ, ESP", "HDB_Zulassung")>
 Public Class LoadIncreaseVocke
     Inherits LoadIncreaseVockeBook525Base
     Public Sub New(ByVal applicationService As IApplicationService)

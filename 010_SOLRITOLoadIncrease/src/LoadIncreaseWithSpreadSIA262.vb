@@ -5,7 +5,7 @@ Imports SellaVia.Measurement
 
 
 
-<LoadIncreaseProvider("ALL", "SIA 262, SIA 262 03, SIA 262:2013, SIA 262:2013 03", "LoadIncreaseWithSpread")>
+<LoadIncreaseProvider("ALL", "SIA 262, SIA 262 03, SIA 262:2013, SIA 262:2013 03", "LoadIncreaseWithSpread, Rows")>
 Public Class LoadIncreaseWithSpreadSIA262
 
 

@@ -554,25 +554,18 @@ Partial Public Class ETACalculation
 
         Select Case m_Fall
             Case 1
-                m_a1 = m_A / 2
-                m_b1 = m_B / 2
                 Get_du0_holes()
-                ' Example: A = 400 and B = 300 give 2·(200 + 150) = 700 before opening losses.
+                ' u0 runs along the sides a1 and b1 that IsBladeColumn limits. Example: A = 400 and
+                ' B = 300 give 2·(400 + 300) = 1400 before opening losses.
                 m_u0 = 2 * (m_a1 + m_b1) - m_du0
             Case 2
-                m_a1 = m_A / 2
-                m_b1 = m_B / 2
                 Get_du0_holes()
                 m_u0 = 2 * (m_a1 + m_b1) - m_du0
             Case 3
-                m_a1 = m_A / 2
-                m_b1 = m_B / 2
                 Get_du0_holes()
                 m_u0 = 2 * (m_a1 + m_b1) - m_du0
             Case 4
                 Get_du0_holes()
-                m_a1 = m_A / 2
-                m_b1 = m_B / 2
                 m_u0 = 2 * (m_a1 + m_b1) - m_du0
             Case 5
                 Get_du0_holes()

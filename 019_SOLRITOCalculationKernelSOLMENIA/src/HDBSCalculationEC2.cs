@@ -55,7 +55,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
         #endregion
         /// <summary>
-        /// The right side's error takes priority. The left side is only consulted for EB_EBK
+        /// The right side's error takes priority. The left side is only consulted for intermediate
         /// supports, because for any other support type the left side is cleared and never
         /// calculated.
         /// </summary>
@@ -301,7 +301,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
         protected override void Calculation()
         {
             rightCalculation.Start();
-            // The left side is only calculated for EB_EBK supports and only if the right run did
+            // The left side is only calculated for intermediate supports and only if the right run did
             // not end as repeated. In every other case the left side is cleared so that stale
             // results are not reported.
             if (this.leftCalculation.SupportType == ESupportType.IntermediatesSupports && !rightCalculation.IsRepeated)

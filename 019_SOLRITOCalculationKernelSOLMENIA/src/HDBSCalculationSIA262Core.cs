@@ -624,7 +624,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
             if (m_alignment == EAnchorAlignment.Parallel)
             {
-                // With Alignment_2, each rail may use at most half of beff less 2 x 20 mm.
+                // With parallel alignment, each rail may use at most half of beff less 2 x 20 mm.
                 max_sb = System.Math.Min((m_beff - 40) / 2, max_sb);
             }
 
@@ -745,11 +745,11 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                                 n += 1;
                                 distance.sb = ((m_beff - 2 * edge) / (n - 1)).RoundDown(-1); // -20
                             }
-                            // With Alignment_2 and at least two rails, n is made even.
+                            // With parallel alignment and at least two rails, n is made even.
                             if (m_alignment == EAnchorAlignment.Parallel && m_min_nL == 2)
                                 if (n % 2 == 1)
                                     n += 1;
-                            // With Alignment_2, the n rails must fit within beff less 2 x 20 mm.
+                            // With parallel alignment, the n rails must fit within beff less 2 x 20 mm.
                             if (m_alignment == EAnchorAlignment.Parallel && n * distance.sb > m_beff - 40)//  [SIA 262, 4.4.4.2 Allgemein]
                                 distance.sb = ((m_beff - 40) / n).RoundDown(-1);
 
@@ -814,7 +814,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                         {
                             double edge = GetEdgeDistance(dA);
                             distance.ny = (MathPlus.RoundDown<int>((m_beff - 2 * edge) / distance.sb) + 1);
-                            // With Alignment_2, the reserved width is at least sa + 20 mm instead
+                            // With parallel alignment, the reserved width is at least sa + 20 mm instead
                             // of the two edge distances.
                             if (m_alignment == EAnchorAlignment.Parallel)
                                 distance.ny = (MathPlus.RoundDown<int>((m_beff - System.Math.Max(2 * edge, m_sa + 20)) / distance.sb) + 1);
@@ -988,7 +988,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 double a_sa = m_sa;
                 // For example, lA = 2000 and sa = 300 give RoundUp(7.17) = 8 anchors per rail.
                 int n = MathPlus.RoundUp<int>((m_lA / a_sa) + 0.5);
-                // With Alignment_2, the rails run across the width, so sb becomes the step and the
+                // With parallel alignment, the rails run across the width, so sb becomes the step and the
                 // anchor count comes from beff.
                 if (m_alignment == EAnchorAlignment.Parallel)
                 {

@@ -29,11 +29,11 @@ Public Class SteelShearHeadHEBPolygonCut
         Dim H As Double = profile.H.Value(m_measurementUnit)
         Dim B As Double = profile.B.Value(m_measurementUnit)
         Dim TG As Double = profile.TG.Value(m_measurementUnit)
-        Dim TS1 As Double = profile.TS1.Value(m_measurementUnit)
-        Dim TS2 As Double = profile.TS2.Value(m_measurementUnit)
+        Dim TS1 As Double = profile.TS.Value(m_measurementUnit)
+        Dim TS2 As Double = profile.TS.Value(m_measurementUnit)
         Dim R As Double = profile.R.Value(m_measurementUnit)
-        Dim R1 As Double = profile.R1.Value(m_measurementUnit)
-        Dim R2 As Double = profile.R2.Value(m_measurementUnit)
+        Dim R1 As Double = profile.R.Value(m_measurementUnit)
+        Dim R2 As Double = profile.R.Value(m_measurementUnit)
         Dim alfa As Double = profile.Alfa
         Dim alfaRad As Double = profile.Alfa * Math.PI / 180
 

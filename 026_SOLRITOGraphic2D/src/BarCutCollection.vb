@@ -83,7 +83,7 @@ Public Class BarCutCollection : Inherits vp_PartPicture
     Private m_leftRailsMargin As Double
     Private m_serviceContainer As IApplicationService
     Private m_withEventHandling As Boolean
-    Default Public ReadOnly Property Bar(index As Integer) As BarCut
+    Default Public ReadOnly Property Item(index As Integer) As BarCut
         Get
             Return m_barList(index)
         End Get

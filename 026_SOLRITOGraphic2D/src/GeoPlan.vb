@@ -280,7 +280,7 @@ Public Class GeoPlan
         m_reinforcementGrid.Modify(changedProperty)
         ' With "follow" placing the grid is drawn behind the arrangement, otherwise in front of
         ' it.
-        If position.Arrangement.Combinations.Site.Equals(EElementPlacing.follow) Then
+        If position.Arrangement.Combinations.Site.Equals(EElementPlacing.UP) Then
             MyBase.BringToBack(m_reinforcementGrid, arrangement)
         Else
             MyBase.BringToFront(m_reinforcementGrid, arrangement)

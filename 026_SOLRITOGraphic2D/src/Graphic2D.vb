@@ -114,10 +114,10 @@ Public Class Graphic2D
 			' The picture stays hidden until an "IModel" change arrives.
 			_Picture.Visible = False
 
-			_Picture.Viewport.PrinterMeasure = vp_Viewport.eLongMeasure.dxfMillimeter
-			_Picture.Viewport.SecondaryLMeasure = vp_Viewport.eLongMeasure.dxfMillimeter
+			_Picture.Viewport.PrinterMeasure = vp_Viewport.eLongMeasure.e_MM
+			_Picture.Viewport.SecondaryLMeasure = vp_Viewport.eLongMeasure.e_MM
 
-			_Vp2D.TextPortrayal = vp_Viewport.eTextPortrayal.Rotated
+			_Vp2D.TextPortrayal = vp_Viewport.eTextPortrayal.TextAndNumber
 
 
 

@@ -144,7 +144,7 @@ Public Class HDB2DEditController : Implements SellaVia.ViewGraphic.IEditControll
                 _Caption = "b ="
                 _CurrentUnitObject = _locPosition.Geometry.Column
                 ' On Plate positions the "b" label edits property a, and "a" edits property b.
-                If _locPosition.Common.UnitCase = HDBEnums.Unit_Case.Plate Then
+                If _locPosition.Common.UnitCase = EUnitCase.CRF4 Then
                     _CurrentMeasurementUnitPropertyInfo = _CurrentUnitObject.GetType().GetProperty("a")
                 Else
                     _CurrentMeasurementUnitPropertyInfo = _CurrentUnitObject.GetType().GetProperty("b")
@@ -152,7 +152,7 @@ Public Class HDB2DEditController : Implements SellaVia.ViewGraphic.IEditControll
             Case "a"
                 _Caption = "a ="
                 _CurrentUnitObject = _locPosition.Geometry.Column
-                If _locPosition.Common.UnitCase = HDBEnums.Unit_Case.Plate Then
+                If _locPosition.Common.UnitCase = EUnitCase.CRF4 Then
                     _CurrentMeasurementUnitPropertyInfo = _CurrentUnitObject.GetType().GetProperty("b")
                 Else
                     _CurrentMeasurementUnitPropertyInfo = _CurrentUnitObject.GetType().GetProperty("a")
@@ -193,7 +193,7 @@ Public Class HDB2DEditController : Implements SellaVia.ViewGraphic.IEditControll
                 ' no property selected.
                 If GetType(ISlab).IsAssignableFrom(_CurrentUnitObject.GetType) Then
                     _CurrentMeasurementUnitPropertyInfo = _CurrentUnitObject.GetType().GetProperty("h")
-                ElseIf GetType(HDBS.ISlab).IsAssignableFrom(_CurrentUnitObject.GetType) Then
+                ElseIf GetType(Contracts.HDBS.ISlab).IsAssignableFrom(_CurrentUnitObject.GetType) Then
                     _CurrentMeasurementUnitPropertyInfo = _CurrentUnitObject.GetType().GetProperty("H")
                 End If
             Case "co"

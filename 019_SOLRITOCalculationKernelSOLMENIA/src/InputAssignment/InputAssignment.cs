@@ -129,7 +129,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                 calc.Left.sb = -1;
                 calc.Right.sb = -1;
             }
-            // True only when the sb_loc flag is set in InputOptions.
+            // True only when the BLikeA flag is set in InputOptions.
             calc.SbLikeSa = (position.AnchorConfig.InputOptions & EAnchorInputOption.BLikeA) == EAnchorInputOption.BLikeA;
             // Plattendicke
             double beff = position.Geometry.Slab.Beff.Value(Linear.mm);

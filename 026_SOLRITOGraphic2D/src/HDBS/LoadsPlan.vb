@@ -45,7 +45,7 @@ Namespace HDBS
 
         Private Sub AddLoad(ByVal loads As ILoadValues, ByVal side As Integer)
             Dim face As Double = _pos.Geometry.Support.T.Value(_linearUnit) / 2
-            If loads.LoadOption.Equals(ELoadOption.LineLoad) AndAlso loads.LineGdQd.Value(Lineload.kN_m) <> 0 Then
+            If loads.LoadOption.Equals(ELoadOption.LineLoad) AndAlso loads.LineGdQd.Value(SellaVia.Measurement.Lineload.kN_m) <> 0 Then
                 Dim halfWidth As Double = SlabHelper.GetSlabWidth(ServiceContainer, _pos) / 2
                 Dim x As Double = side * (face + loads.LineA.Value(_linearUnit))
                 Dim line As New vp_Line(Viewport)

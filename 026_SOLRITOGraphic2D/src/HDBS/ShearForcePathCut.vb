@@ -4,6 +4,8 @@ Imports SOLRITO.Contracts.HDBS
 Imports SellaVia.Data
 Imports SellaVia.Math
 Imports SellaVia.Measurement
+Imports Lineload = SellaVia.Measurement.Lineload
+Imports Distributedload = SellaVia.Measurement.Distributedload
 Imports SellaVia.ViewGraphic
 Imports System.Drawing
 Imports System.Windows.Forms

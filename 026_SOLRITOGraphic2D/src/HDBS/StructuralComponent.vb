@@ -1,3 +1,4 @@
+Imports ASFrame.Extensions
 Imports SOLRITO.Contracts
 Imports SOLRITO.Contracts.HDBS
 Imports SellaVia.Measurement

@@ -1,0 +1,95 @@
+Imports SellaVia.Measurement
+Imports SOLRITO.Calculation.Kernel
+Imports SOLRITO.Contracts
+Imports SOLRITO.LoadIncrease
+Imports SOLRITO.Project
+Imports Xunit
+
+Namespace SOLRITOLoadIncreaseTests
+
+    ''' <summary>
+    ''' The load increase service as the program loads it: the position is the view controller's
+    ''' model, the column sizes come from the kernel calculation that the calculation service holds;
+    ''' a change of the design code makes the service pick its provider. Loads in kN and kNm.
+    ''' </summary>
+    Public Class LoadIncreaseTests
+
+        Private Shared Function Position(app As ApplicationServices) As HDBPosition
+            Return DirectCast(DirectCast(app.GetService(GetType(IViewController)), IViewController).Model, HDBPosition)
+        End Function
+
+        Private Shared Function Provider(app As ApplicationServices) As ILoadIncreaseProvider
+            Return DirectCast(app.GetService(GetType(ILoadIncreaseService)), ILoadIncreaseService).LoadIncreaseProvider
+        End Function
+
+        ''' <summary>Square column of side a mm, dm in mm, load 400 kN with the moments Mx, My.</summary>
+        Private Shared Function Services(designCode As String, calcOption As ICalcOption, unitCase As Integer, a As Double, dm As Double, mx As Double, my As Double) As ApplicationServices
+            Dim app As New ApplicationServices(ApplicationRuntime.Production)
+            app.LoadServices({GetType(ApplicationServices).Assembly, GetType(LoadIncreaseService).Assembly})
+            Dim calculation As New Ec2FraCalculation(app, New CalculationKernelServices(app))
+            calculation.UnitCase = unitCase : calculation.dm = dm : calculation.a = a : calculation.b = a
+            app.AddService(SOLRITOResultsTests.KernelResult.Create(Of ICalculationService)(New Dictionary(Of String, Object) From {{"CalculationStrategy", calculation}}))
+
+            Dim p = Position(app)
+            p.Loads.StaticLoad.CalcOptions.Add(calcOption)
+            p.Common.UnitCase = unitCase
+            p.Geometry.Column.a(Linear.mm) = a : p.Geometry.Column.b(Linear.mm) = a
+            p.Geometry.Slab.dm(Linear.mm) = dm
+            p.Loads.StaticLoad.VEd(Pointload.kN) = 400
+            p.Loads.StaticLoad.IsMoment = True
+            p.Loads.StaticLoad.Mx(PointMoment.kNm) = mx
+            p.Loads.StaticLoad.M_Y(PointMoment.kNm) = my
+            p.Common.DesignCode = designCode
+            Return app
+        End Function
+
+        <Fact>
+        Public Sub Ec2InnerColumn()
+            ' Centric load: beta = 1 is raised to the minimum 1.1.
+            Dim app = Services("EC2FRA", New EC2CalcOption, 1, 400, 210, 0, 0)
+            Assert.IsType(Of LoadIncreaseEC2)(Provider(app))
+            Assert.Equal(1.1, Provider(app).LoadIncrease, 9)
+
+            ' Mx = 60 kNm: h = 2 dm = 420, u1 = 2 (a1 + b1) + 2 pi h, W1 = a1 (a - a1/2) + 2 b1 h + a b1 + pi h a + 4 h^2,
+            ' k = 0.6: beta = 1 + u1 k Mx / VEd / W1.
+            Position(app).Loads.StaticLoad.Mx(PointMoment.kNm) = 60
+            Dim u1 = 1600 + 2 * Math.PI * 420
+            Dim w1 = 400 * 200 + 2 * 400 * 420 + 400 * 400 + Math.PI * 420 * 400 + 4 * 420 ^ 2
+            Dim beta = 1 + u1 * 0.6 * 60000 / 400 / w1
+            Assert.Equal(beta, Provider(app).LoadIncrease, 9)
+            Assert.Equal((beta - 1) * 100, Position(app).Loads.StaticLoad.LoadIncreasePercent, 9)
+        End Sub
+
+        <Fact>
+        Public Sub Ec2EdgeAndCornerColumn()
+            ' Edge (case 9), a = b = 1000, h = 300, centric load: the perimeter centroid lies ys from
+            ' the column axis, so VEd acts with MEdx = -VEd ys; W1x = 2 (b/2 + ys)^2.
+            Dim u1 = 3000 + Math.PI * 300
+            Dim ys = (1000 ^ 2 + 1000 * 1300 + Math.PI * 300 * (1000 + 600 / Math.PI)) / u1 - 500
+            Dim beta = 1 + u1 * 0.6 * ys / (2 * (500 + ys) ^ 2)
+            Assert.Equal(beta, Provider(Services("EC2FRA", New EC2CalcOption, 9, 1000, 150, 0, 0)).LoadIncrease, 9)
+
+            ' Corner (case 4): u1 = a + b + pi/2 h, xs = ys, W1 = (b/2 + ys)^2 in both directions.
+            u1 = 2000 + Math.PI / 2 * 300
+            ys = (1000 ^ 2 / 2 + 1000 * 1300 + Math.PI / 2 * 300 * (1000 + 600 / Math.PI)) / u1 - 500
+            beta = 1 + u1 * Math.Sqrt(2) * 0.6 * ys / (500 + ys) ^ 2
+            Assert.Equal(beta, Provider(Services("EC2FRA", New EC2CalcOption, 4, 1000, 150, 0, 0)).LoadIncrease, 9)
+        End Sub
+
+        <Fact>
+        Public Sub Sia262FixedEndMomentsAndNoProvider()
+            ' Edge column 400 x 400, case 2: lc = sqrt((a^2 + b^2) / 2) = 0.4 m, e = sqrt(Mx^2 + My^2) / VEd
+            ' = 50 / 400 m; the factor 1 / (1 + e / lc) is kept at most 0.9 and written as it is.
+            Dim app = Services("SIA 262", New SIA262CalcOption, 2, 400, 210, 40, 30)
+            Assert.IsType(Of LoadIncreaseWithFixEndMomentsSIA262)(Provider(app))
+            Dim factor = 1 / (1 + 0.125 / 0.4)
+            Assert.Equal(factor, Provider(app).LoadIncrease, 9)
+            Assert.Equal(factor, Position(app).Loads.StaticLoad.LoadIncreasePercent, 9)
+
+            ' HDB + DIN 1045-1 has no provider for an inner column.
+            Assert.Null(Provider(Services("HDB + DIN 1045-1", New HDBDIN1045_1CalcOption, 1, 400, 210, 40, 30)))
+        End Sub
+
+    End Class
+
+End Namespace
