@@ -15,12 +15,12 @@ Public Class CalculationResultFactory
             Case "ETAD"
                 Dim hdbzResult = New HdbZ.Results.ETADResults(serviceContainer, kernel)
 
-                If hdbzResult?.Results?.Arrangement Is Nothing Then
+                If hdbzResult?.StaticResults?.Arrangement Is Nothing Then
                     'Do nothing
                 Else
                     ' The drawing model gets its own list holding the elements, not the result's
                     ' collection itself.
-                    list = New List(Of HdbZ.Contracts.ISimpleHDBZPosition)(hdbzResult?.Results?.Arrangement?.Elements)
+                    list = New List(Of HdbZ.Contracts.ISimpleHDBZPosition)(hdbzResult?.StaticResults?.Arrangement?.Elements)
                 End If
 
                 result = hdbzResult

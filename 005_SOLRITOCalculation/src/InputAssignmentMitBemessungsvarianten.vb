@@ -136,28 +136,28 @@ Partial Public Class InputAssignment
     ''' </summary>
     Private Sub SetDesignCode()
         ' The text must match the design code string exactly. An unknown code leaves norm at its
-        ' previous value. All ETA national variants share eNorm.ETAD, and ETAD_Assignment tells
+        ' previous value. All ETA national variants share eNorm.ETA, and ETAD_Assignment tells
         ' them apart by the DesignCode string.
         Select Case m_Position.Common.DesignCode
-            Case "PL" : SlabParameters.norm = eNorm.PL
-            Case "HDB + DIN 1045-1" : SlabParameters.norm = eNorm.DinHDB
-            Case "DIN 1045-1" : SlabParameters.norm = eNorm.Din
-            Case "EC2FRA" : SlabParameters.norm = eNorm.EC2FRA
-            Case "EC2D" : SlabParameters.norm = eNorm.EC2D
-            Case "ETA", "ETAD", "ETANOR", "ETAA", "ETASWE", "ETAFR", "ETAIT", "ETANL", "ETAPL", "ETAES" : SlabParameters.norm = eNorm.ETAD
-            Case "EC2ITA" : SlabParameters.norm = eNorm.EC2ITA
-            Case "EC2A" : SlabParameters.norm = eNorm.EC2A
-            Case "EC2SWE" : SlabParameters.norm = eNorm.EC2SWE
-            Case "HUN" : SlabParameters.norm = eNorm.Hun
-            Case "CZ" : SlabParameters.norm = eNorm.CZ
-            Case "ESP" : SlabParameters.norm = eNorm.ESP
-            Case "BS" : SlabParameters.norm = eNorm.BS
-            Case "ÖNorm97" : SlabParameters.norm = eNorm.ÖN97
-            Case "SIA 262 03" : SlabParameters.norm = eNorm.SIA262_03
-            Case "SIA 262" : SlabParameters.norm = eNorm.SIA262
-            Case "SWE" : SlabParameters.norm = eNorm.SWE
-            Case "SIA 262:2013 03" : SlabParameters.norm = eNorm.SIA262_2013_03
-            Case "SIA 262:2013" : SlabParameters.norm = eNorm.SIA262_2013
+            Case "PL" : SlabParameters.norm = eNorm.PL_2005
+            Case "HDB + DIN 1045-1" : SlabParameters.norm = eNorm.ZUL_DIN1045_1
+            Case "DIN 1045-1" : SlabParameters.norm = eNorm.DIN_1045_1
+            Case "EC2FRA" : SlabParameters.norm = eNorm.EC2_FRA
+            Case "EC2D" : SlabParameters.norm = eNorm.EC2_GER
+            Case "ETA", "ETAD", "ETANOR", "ETAA", "ETASWE", "ETAFR", "ETAIT", "ETANL", "ETAPL", "ETAES" : SlabParameters.norm = eNorm.ETA
+            Case "EC2ITA" : SlabParameters.norm = eNorm.EC2_ITA
+            Case "EC2A" : SlabParameters.norm = eNorm.EC2_A
+            Case "EC2SWE" : SlabParameters.norm = eNorm.EC2_SWE
+            Case "HUN" : SlabParameters.norm = eNorm.ZUL_HUNG2006
+            Case "CZ" : SlabParameters.norm = eNorm.CZ_ZUL
+            Case "ESP" : SlabParameters.norm = eNorm.DAU_ZUL
+            Case "BS" : SlabParameters.norm = eNorm.BS_ZUL
+            Case "ÖNorm97" : SlabParameters.norm = eNorm.ÖNORM_ZUL
+            Case "SIA 262 03" : SlabParameters.norm = eNorm.SIA_262_ZUL
+            Case "SIA 262" : SlabParameters.norm = eNorm.SIA_262
+            Case "SWE" : SlabParameters.norm = eNorm.SWE_ZUL
+            Case "SIA 262:2013 03" : SlabParameters.norm = eNorm.SIA_262_2013_03
+            Case "SIA 262:2013" : SlabParameters.norm = eNorm.SIA_262_2013
         End Select
     End Sub
 
@@ -169,7 +169,7 @@ Partial Public Class InputAssignment
         Öffnungen.Clear()
         For i As Integer = 0 To m_Position.Geometry.OpeningsList.Count - 1
             Dim m_Öffnung As Opening = m_Position.Geometry.OpeningsList(i)
-            Dim als_Öffnung As clsHDB_Öffnung = Öffnungen.add(i.ToString)
+            Dim als_Öffnung As clsSOLRITO_Öffnung = Öffnungen.add(i.ToString)
             als_Öffnung.dx = m_Öffnung.dx(Linear.cm)
             als_Öffnung.dy = m_Öffnung.dy(Linear.cm)
             als_Öffnung.xM = m_Öffnung.xs(Linear.cm)
@@ -339,13 +339,13 @@ Partial Public Class InputAssignment
                     Dim dCmeth As DesignCodeMethodBase = GetDesignCodeMethodBase()
                     Select Case (m_Position.Geometry.Slab.SlabType)
                         Case Contracts.EnumDictionary.SlabTyp.BottomPlate
-                            dCmeth.SlabTyp = eSlabTyp.Bodenplatte
+                            dCmeth.SlabTyp = eSlabTyp.BottomPlate
                         Case Contracts.EnumDictionary.SlabTyp.Hochbau
-                            dCmeth.SlabTyp = eSlabTyp.Hochbau
+                            dCmeth.SlabTyp = eSlabTyp.CastInSituSlab
                         Case Contracts.EnumDictionary.SlabTyp.Fundamentplatte
-                            dCmeth.SlabTyp = eSlabTyp.Fundamentplatte
+                            dCmeth.SlabTyp = eSlabTyp.BottomPlate
                         Case Contracts.EnumDictionary.SlabTyp.SingleFoundation
-                            dCmeth.SlabTyp = eSlabTyp.Einzelfundament
+                            dCmeth.SlabTyp = eSlabTyp.SingleFoundation
                     End Select
             End Select
         End If
@@ -382,11 +382,11 @@ Partial Public Class InputAssignment
             ' Fall holds "fall" plus the unit case, so Mid from position 5 (1-based) skips the
             ' four letters: "fall3" gives 3 and "fall10" gives 10. CByte throws above 255 or on a
             ' non-numeric rest, so Fall must keep this prefix and format.
-            .Fall = CInt(CByte(Mid(ColumnParameters.Fall, 5)))
+            .UnitCase = CInt(CByte(Mid(ColumnParameters.Fall, 5)))
             ' The parameters are held in cm and kN. Multiplying by 10 and by 1000 gives mm and N,
             ' e.g. d0 = 25 cm gives h = 250 mm.
             .h = SlabParameters.d0 * 10
-            .d = SlabParameters.hm * 10
+            .dm = SlabParameters.hm * 10
             .a = ColumnParameters.d * 10
             .b = ColumnParameters.b * 10
             .c = ColumnParameters.rx * 10
@@ -410,7 +410,7 @@ Partial Public Class InputAssignment
             .cu = SlabParameters.cu * 10
             .Beton = SlabParameters.beton
             .SIGMA_0 = SlabParameters.bodenpressung
-            .HDBArt = m_Position.Arrangement.Art
+            .HDBArt = CType(m_Position.Arrangement.Art, eHDBArt)
             .Combination = m_Position.Arrangement.Combinations.ElementsArrangement
             .IsSpecialArrangement = m_Position.Arrangement.Combinations.IsSpecialArrangement
             .IsSafeArrangement = m_Position.Arrangement.IsSafeArrangement
@@ -422,13 +422,13 @@ Partial Public Class InputAssignment
 
             Select Case m_Position.Geometry.Slab.SlabType
                 Case Contracts.EnumDictionary.SlabTyp.BottomPlate
-                    .SlabTyp = eSlabTyp.Bodenplatte
+                    .SlabTyp = eSlabTyp.BottomPlate
                 Case Contracts.EnumDictionary.SlabTyp.Hochbau
-                    .SlabTyp = eSlabTyp.Hochbau
+                    .SlabTyp = eSlabTyp.CastInSituSlab
                 Case Contracts.EnumDictionary.SlabTyp.Fundamentplatte
-                    .SlabTyp = eSlabTyp.Fundamentplatte
+                    .SlabTyp = eSlabTyp.BottomPlate
                 Case Contracts.EnumDictionary.SlabTyp.SingleFoundation
-                    .SlabTyp = eSlabTyp.Einzelfundament
+                    .SlabTyp = eSlabTyp.SingleFoundation
             End Select
 
             ' Bar diameters are only known for providers based on bar count or bar distance. -1
@@ -448,7 +448,7 @@ Partial Public Class InputAssignment
 
             ' Fall9Twisted is only true for unit case 9 with a left or right edge. Edges up or
             ' down do not count.
-            If (.Fall = 9 And (SlabParameters.Rand_Links Or SlabParameters.Rand_Rechts)) Then
+            If (.UnitCase = 9 And (SlabParameters.Rand_Links Or SlabParameters.Rand_Rechts)) Then
                 .Fall9Twisted = True
             Else
                 .Fall9Twisted = False
@@ -522,7 +522,7 @@ Partial Public Class InputAssignment
     Private Sub DIN1045_1Assignment()
 
         With DirectCast(_DesignCodeCalculation, DIN1045_1Calculation)
-            If SlabParameters.norm = eNorm.DinHDB Then
+            If SlabParameters.norm = eNorm.ZUL_DIN1045_1 Then
                 .WithHDB = True
             Else
                 .WithHDB = False
@@ -545,7 +545,7 @@ Partial Public Class InputAssignment
 
             ' The DIN 4149 load flag only applies to "HDB + DIN 1045-1". It is always cleared for
             ' plain DIN 1045-1.
-            If SlabParameters.norm = eNorm.DinHDB Then
+            If SlabParameters.norm = eNorm.ZUL_DIN1045_1 Then
                 .DIN4149 = m_Position.Loads.StaticLoad.IsLoadDin4149
             Else
                 .DIN4149 = False
@@ -619,7 +619,7 @@ Partial Public Class InputAssignment
         With SIA262Base
 
             ' HDB elements are only enabled for the "SIA 262 03" code.
-            If SlabParameters.norm = eNorm.SIA262_03 Then
+            If SlabParameters.norm = eNorm.SIA_262_ZUL Then
                 .WithHDB = True
             Else
                 .WithHDB = False
@@ -644,7 +644,7 @@ Partial Public Class InputAssignment
             .ke = m_Position.Loads.StaticLoad.LoadIncreasePercent
             ' Only unit cases 1, 5 and 10 use the GI input mode for ke. All other unit cases set
             ' it to Undefined.
-            Select Case .Fall
+            Select Case .UnitCase
                 Case 1, 5, 10
                     LoadIncreaseFactors.InputCalculation = eLEF_InputCalculation.GI
                 Case Else
@@ -683,7 +683,7 @@ Partial Public Class InputAssignment
 
         With SIA262Base
 
-            If SlabParameters.norm = eNorm.SIA262_03 Then
+            If SlabParameters.norm = eNorm.SIA_262_ZUL Then
                 .WithHDB = True
             Else
                 .WithHDB = False
@@ -703,7 +703,7 @@ Partial Public Class InputAssignment
             .ly = m_Position.Geometry.Slab.LY(Linear.mm)
 
             .ke = m_Position.Loads.StaticLoad.LoadIncreasePercent
-            Select Case .Fall
+            Select Case .UnitCase
                 Case 1, 5, 10
                     LoadIncreaseFactors.InputCalculation = eLEF_InputCalculation.GI
                 Case Else
@@ -712,7 +712,7 @@ Partial Public Class InputAssignment
             .ke_From = LoadIncreaseFactors.InputCalculation
             .roh_x = SlabParameters.mue
             .roh_y = SlabParameters.mue_y
-            .SIGMA_0 = m_Position.Loads.StaticLoad.Sigma0(Distributedload.N_mm2)
+            DirectCast(SIA262Base, DesignCodeMethodBase).SIGMA_0 = m_Position.Loads.StaticLoad.Sigma0(Distributedload.N_mm2)
 
             If Not m_Position.Arrangement.IsSafeArrangement Then
                 .WithSteelShearHead = False
@@ -749,7 +749,7 @@ Partial Public Class InputAssignment
             End If
 
             .ke = m_Position.Loads.StaticLoad.LoadIncreasePercent
-            Select Case .Fall
+            Select Case .UnitCase
                 Case 1, 5, 10
                     LoadIncreaseFactors.InputCalculation = eLEF_InputCalculation.GI
                 Case Else
@@ -814,7 +814,7 @@ Partial Public Class InputAssignment
 
                 .InnerPerimeterOption_IsMoment = m_Position.Loads.StaticLoad.IsMoment
                 .InnerPerimeterOption_eOutOfCenterX = m_Position.Loads.StaticLoad.eOutOfCenter(Linear.mm)
-                .InnerPerimeterOption_eOutOfCenterY = m_Position.Loads.StaticLoad.eOutOfCenterY.Value(Linear.mm)
+                .InnerPerimeterOption_eOutOfCenterY = m_Position.Loads.StaticLoad.eOutOfCenterY(Linear.mm)
                 .InnerPerimeterOption_MEdx = m_Position.Loads.StaticLoad.Mx(PointMoment.kNm)
                 .InnerPerimeterOption_MEdy = m_Position.Loads.StaticLoad.M_Y(PointMoment.kNm)
 
@@ -943,8 +943,8 @@ Partial Public Class InputAssignment
 
         _calc.LimitZoneC1_0d = m_OptionsService.OptionsCalculation.LimitZoneC1_0d.Value
         _calc.CalculationMinimumBarlengthsAccordingBooklet600 = m_OptionsService.OptionsCalculation.CalculationMinimumBarlengthsAccordingBooklet600.Value
-        _calc.c_AngleDEG = m_Position.Geometry.Column.c_Angle(Degree.DEG)
-        _calc.e_AngleDEG = m_Position.Geometry.Column.e_Angle(Degree.DEG)
+        _calc.c_Angle = m_Position.Geometry.Column.c_Angle(Degree.DEG)
+        _calc.e_Angle = m_Position.Geometry.Column.e_Angle(Degree.DEG)
         If m_PlusVersion IsNot Nothing AndAlso m_PlusVersion.Enabled Then
             _calc.UseBottomPlateWithBETA_red = m_PlusVersion.UseBottomPlateWithBETA_red
         Else

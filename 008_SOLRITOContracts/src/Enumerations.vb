@@ -28,17 +28,54 @@ Public Enum EPrintSubject
     OrderList
 End Enum
 
-''' <summary>The load case that decides the shear reinforcement; Static unless another is set.</summary>
+''' <summary>
+''' The case that decides the shear reinforcement. The HDB-Z printout names Static,
+''' NonPredominantlyStatic (dynamic loads), Seismic and Minimum and prints nothing for the others:
+''' None (the HDB kernel's start value, no other case set), Reinforcement (the HDB-Z kernel's start
+''' value), AsC_for_Seismic_Design (the seismic steel replaces an area that no check asked for) and
+''' Original_Vrdct_not_relevant (the seismic steel exceeds the area of the checks).
+''' </summary>
 Public Enum EDecisiveCalculation
     [Static]
     NonPredominantlyStatic
     Seismic
     Minimum
+    None
+    Reinforcement
+    AsC_for_Seismic_Design
+    Original_Vrdct_not_relevant
 End Enum
 
 Public Enum EDirectionOfLoad
     DownwardLoad
     UpwardLoad
+End Enum
+
+''' <summary>
+''' The direction of the lattice girders (FDB) of a position: parallel or perpendicular to the
+''' edge of the slab; the ...ToEdgeOfSlab names are the same two values.
+''' </summary>
+Public Enum ELatticeGirderDirection
+    Parallel
+    Perpendicular
+    ParallelToEdgeOfSlab = Parallel
+    PerpendicularToEdgeOfSlab = Perpendicular
+End Enum
+
+''' <summary>Where a vertical joint of the precast slab lies beside the column: free, or fixed at a side.</summary>
+Public Enum EJointHorizontalAlignment
+    Free
+    Left
+    Center
+    Right
+End Enum
+
+''' <summary>Where a horizontal joint of the precast slab lies beside the column: free, or fixed at a side.</summary>
+Public Enum EJointVerticalAlignment
+    Free
+    Top
+    Center
+    Bottom
 End Enum
 
 Public Enum EInputInclinationDiagonalBar
@@ -90,7 +127,11 @@ Public Enum ElementPlacing
     Inside
 End Enum
 
-''' <summary>OK: positions are made with the apply button; NEW: with separate buttons.</summary>
+''' <summary>
+''' OK: positions are made with the apply button, which adds a position or replaces the one of the
+''' same number. NEW: with the separate new/copy position buttons; the model is always a position of
+''' the project and the apply button renames and replaces the selected one.
+''' </summary>
 Public Enum ECreatePositionsWith
     OK
     [NEW]

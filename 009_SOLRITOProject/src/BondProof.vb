@@ -12,6 +12,7 @@ Public Class BondProof
     Implements IBondProof
 
     Private m_boundProofType As EBondProofTypes
+    Private m_latticeGriderOrientation As EnumDictionary.LatticeGriderOrientation
     Private ReadOnly m_deductibleLoad As New Distributedload
     Private m_intermediaRailsAllow As Boolean = True
 
@@ -48,6 +49,16 @@ Public Class BondProof
         End Set
     End Property
 
+    ''' <summary>Whether the lattice girders run horizontally or vertically in the plan.</summary>
+    Public Property LatticeGriderOrientation As EnumDictionary.LatticeGriderOrientation
+        Get
+            Return m_latticeGriderOrientation
+        End Get
+        Set(value As EnumDictionary.LatticeGriderOrientation)
+            SetValue(m_latticeGriderOrientation, value, "LatticeGriderOrientation")
+        End Set
+    End Property
+
     ''' <summary>The lattice girder for the serviceability check of the joint.</summary>
     Public ReadOnly Property LatticeGriderServiceability As New LatticeGrider("LatticeGriderServiceability")
 
@@ -60,7 +71,7 @@ Public Class BondProof
 
     Public Overrides Function GetXMLValues() As String
         Return ValueString("BoundProofType", m_boundProofType) & ValueString("DeductibleLoad", m_deductibleLoad.Value(Distributedload.N_mm2)) &
-               ValueString("IntermediaRailsAllow", m_intermediaRailsAllow) &
+               ValueString("IntermediaRailsAllow", m_intermediaRailsAllow) & ValueString("LatticeGriderOrientation", m_latticeGriderOrientation) &
                "<LatticeGriderServiceability>" & LatticeGriderServiceability.GetXMLValues() & "</LatticeGriderServiceability>" &
                "<LatticeGriderAgainstShear>" & LatticeGriderAgainstShear.GetXMLValues() & "</LatticeGriderAgainstShear>"
     End Function
@@ -70,6 +81,7 @@ Public Class BondProof
         m_boundProofType = ReadValue(xmlNode, "BoundProofType", m_boundProofType)
         m_deductibleLoad.Value(Distributedload.N_mm2) = ReadValue(xmlNode, "DeductibleLoad", m_deductibleLoad.Value(Distributedload.N_mm2))
         m_intermediaRailsAllow = ReadValue(xmlNode, "IntermediaRailsAllow", m_intermediaRailsAllow)
+        m_latticeGriderOrientation = ReadValue(xmlNode, "LatticeGriderOrientation", m_latticeGriderOrientation)
         LatticeGriderServiceability.SetXMLValues(xmlNode.SelectSingleNode("LatticeGriderServiceability"))
         LatticeGriderAgainstShear.SetXMLValues(xmlNode.SelectSingleNode("LatticeGriderAgainstShear"))
     End Sub
@@ -85,10 +97,71 @@ Public Class PririraOptions
     Implements IPririra
 
     Private m_directionOfLoad As EDirectionOfLoad
+    Private m_directionOfFDB As ELatticeGirderDirection
+    Private m_jointParallelToFDB As Boolean
+    Private m_jointPerpendicularToFDB As Boolean
+    Private m_jointHorizontalAlignment As EJointHorizontalAlignment
+    Private m_jointVerticalAlignment As EJointVerticalAlignment
 
     Public Sub New()
         MyBase.New("Pririra")
+        UpperLoopOfDiagonals = NewMeasurement("UpperLoopOfDiagonals", 0, Linear.mm)
+        DistanceToFaceOfColumn = NewMeasurement("DistanceToFaceOfColumn", 0, Linear.mm)
     End Sub
+
+    ''' <summary>The direction of the lattice girders to the edge of the slab.</summary>
+    Public Property DirectionOfFDB As ELatticeGirderDirection
+        Get
+            Return m_directionOfFDB
+        End Get
+        Set(value As ELatticeGirderDirection)
+            SetValue(m_directionOfFDB, value, "DirectionOfFDB")
+        End Set
+    End Property
+
+    ''' <summary>Whether the slab has a joint parallel to the lattice girders.</summary>
+    Public Property JointParallelToFDB As Boolean
+        Get
+            Return m_jointParallelToFDB
+        End Get
+        Set(value As Boolean)
+            SetValue(m_jointParallelToFDB, value, "JointParallelToFDB")
+        End Set
+    End Property
+
+    ''' <summary>Whether the slab has a joint perpendicular to the lattice girders.</summary>
+    Public Property JointPerpendicularToFDB As Boolean
+        Get
+            Return m_jointPerpendicularToFDB
+        End Get
+        Set(value As Boolean)
+            SetValue(m_jointPerpendicularToFDB, value, "JointPerpendicularToFDB")
+        End Set
+    End Property
+
+    Public Property JointHorizontalAlignment As EJointHorizontalAlignment
+        Get
+            Return m_jointHorizontalAlignment
+        End Get
+        Set(value As EJointHorizontalAlignment)
+            SetValue(m_jointHorizontalAlignment, value, "JointHorizontalAlignment")
+        End Set
+    End Property
+
+    Public Property JointVerticalAlignment As EJointVerticalAlignment
+        Get
+            Return m_jointVerticalAlignment
+        End Get
+        Set(value As EJointVerticalAlignment)
+            SetValue(m_jointVerticalAlignment, value, "JointVerticalAlignment")
+        End Set
+    End Property
+
+    ''' <summary>How far the upper loops of the diagonals reach above the upper chord.</summary>
+    Public ReadOnly Property UpperLoopOfDiagonals As IMeasurementProperty(Of Linear)
+
+    ''' <summary>The distance of the first lattice girder from the face of the column.</summary>
+    Public ReadOnly Property DistanceToFaceOfColumn As IMeasurementProperty(Of Linear)
 
     Public Property DirectionOfLoad As EDirectionOfLoad Implements IPririra.DirectionOfLoad
         Get
@@ -104,12 +177,22 @@ Public Class PririraOptions
     End Function
 
     Public Overrides Function GetXMLValues() As String
-        Return ValueString("DirectionOfLoad", m_directionOfLoad)
+        Return ValueString("DirectionOfLoad", m_directionOfLoad) & ValueString("DirectionOfFDB", m_directionOfFDB) &
+               ValueString("JointParallelToFDB", m_jointParallelToFDB) & ValueString("JointPerpendicularToFDB", m_jointPerpendicularToFDB) &
+               ValueString("JointHorizontalAlignment", m_jointHorizontalAlignment) & ValueString("JointVerticalAlignment", m_jointVerticalAlignment) &
+               ValueString("UpperLoopOfDiagonals", UpperLoopOfDiagonals(Linear.mm)) & ValueString("DistanceToFaceOfColumn", DistanceToFaceOfColumn(Linear.mm))
     End Function
 
     Public Overrides Sub SetXMLValues(xmlNode As XmlNode)
         If xmlNode Is Nothing Then Return
         m_directionOfLoad = ReadValue(xmlNode, "DirectionOfLoad", m_directionOfLoad)
+        m_directionOfFDB = ReadValue(xmlNode, "DirectionOfFDB", m_directionOfFDB)
+        m_jointParallelToFDB = ReadValue(xmlNode, "JointParallelToFDB", m_jointParallelToFDB)
+        m_jointPerpendicularToFDB = ReadValue(xmlNode, "JointPerpendicularToFDB", m_jointPerpendicularToFDB)
+        m_jointHorizontalAlignment = ReadValue(xmlNode, "JointHorizontalAlignment", m_jointHorizontalAlignment)
+        m_jointVerticalAlignment = ReadValue(xmlNode, "JointVerticalAlignment", m_jointVerticalAlignment)
+        UpperLoopOfDiagonals(Linear.mm) = ReadValue(xmlNode, "UpperLoopOfDiagonals", UpperLoopOfDiagonals(Linear.mm))
+        DistanceToFaceOfColumn(Linear.mm) = ReadValue(xmlNode, "DistanceToFaceOfColumn", DistanceToFaceOfColumn(Linear.mm))
     End Sub
 
 End Class

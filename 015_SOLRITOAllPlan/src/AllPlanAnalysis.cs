@@ -288,8 +288,8 @@ namespace SOLRITO.AllPlan
                     
                     switch (this.decisiveColumn.Typ)
                     {
-                        case eTypColumn.rectangular:
-                        case eTypColumn.polygonal:
+                        case eTypColumn.Rectangle:
+                        case eTypColumn.Polygon:
                             PointD nBuff = new PointD();
 
                             foreach (PointD buffPoint in this.decisiveColumn.Points)
@@ -321,7 +321,7 @@ namespace SOLRITO.AllPlan
                             this.decisiveColumn.SetMarginRectangle(Output, nBuff, CenterOutput); // Achtung! Output = Punkt darauf nBuff = Einzelpunkt
                             break;
 
-                        case eTypColumn.circular:
+                        case eTypColumn.Circle:
                                 m = Geo.Get_MinL_PointLine(model.SlabPoints[j], InnenPunkt, this.decisiveColumn.Center, ref Output);
                                 this.decisiveColumn.SetMarginCircle(Output);
                             break;
@@ -331,8 +331,8 @@ namespace SOLRITO.AllPlan
 
                 switch (this.decisiveColumn.Typ)
                 {
-                    case eTypColumn.rectangular:
-                    case eTypColumn.polygonal:
+                    case eTypColumn.Rectangle:
+                    case eTypColumn.Polygon:
                         // Border is four characters in the order left, right, top (O), bottom (U),
                         // matching isEdL, isEdR, isEdO and isEdU below. An 'X' marks a slab edge
                         // on that side.
@@ -369,7 +369,7 @@ namespace SOLRITO.AllPlan
                         }
                         break;
 
-                    case eTypColumn.circular:
+                    case eTypColumn.Circle:
                         model.Border = this.decisiveColumn.Border;
 
                         switch (this.decisiveColumn.Position)
@@ -397,7 +397,7 @@ namespace SOLRITO.AllPlan
                         }
                         break;
 
-                    case eTypColumn.wall:
+                    case eTypColumn.Wall:
                         // A column of type wall is exported like a wall corner, with edges marked
                         // left and top.
                         model.Case = 8;
@@ -1155,7 +1155,7 @@ namespace SOLRITO.AllPlan
             // Es gibt eine angeklickte Stütze
             if (this.decisiveColumn != null)
             {
-                if (this.decisiveColumn.Typ == eTypColumn.circular)
+                if (this.decisiveColumn.Typ == eTypColumn.Circle)
                 {
                     outXml.Append(XML.ValueString("a", (this.decisiveColumn.Radius * 2).ToString()));
                     outXml.Append(XML.ValueString("b", (this.decisiveColumn.Radius * 2).ToString()));
@@ -1310,7 +1310,7 @@ namespace SOLRITO.AllPlan
                     {
                         // Offers the max, average and triangle totals to whoever handles
                         // Requesting. The chosen value comes back in "Result".
-                        ParameterRequest<OkCancelRequest> pamReQ = new ParameterRequest<OkCancelRequest>(eRequesting.whatDistributionLoad.ToString(), OkCancelRequest.ok,
+                        ParameterRequest<OkCancelRequest> pamReQ = new ParameterRequest<OkCancelRequest>(eRequesting.whatDistributionLoad.ToString(), OkCancelRequest.Ok,
                             new KeyValuePair<string, double>("UnitCase", this.analysisModel.Case),
                             new KeyValuePair<string, double>("MaximumValue", WallLoad_MAX),
                             new KeyValuePair<string, double>("Averange", WallLoad_Averange),
@@ -1323,7 +1323,7 @@ namespace SOLRITO.AllPlan
                         // Only an OK answer replaces the design load. With no handler attached the
                         // answer keeps its initial OK, so Load becomes the unchanged "Result" of 0
                         // and VEd is then left out.
-                        if (pamReQ.Answer == OkCancelRequest.ok)
+                        if (pamReQ.Answer == OkCancelRequest.Ok)
                         {
                             analysisModel.Load = pamReQ.Params["Result"];
                         }

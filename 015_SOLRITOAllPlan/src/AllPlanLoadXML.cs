@@ -1,5 +1,4 @@
 using SOLRITO.AllPlan.Contracts;
-using SOLRITO.AllPlan.Utility;
 using SellaVia.Math;
 using System;
 using System.Collections.Generic;
@@ -337,7 +336,7 @@ namespace SOLRITO.AllPlan
                                 switch (m_Node.ChildNodes[0].LocalName)
                                 {
                                     case "GEO_RECTANGLE2D":
-                                        opening.Typ = eTypColumn.eRect;
+                                        opening.Typ = eTypColumn.Rectangle;
                                         opening.Height = GetAttributeValue<double>(m_Node.ChildNodes[0], "height");
                                         opening.Width = GetAttributeValue<double>(m_Node.ChildNodes[0], "width");
                                         opening.RotationAngle = GetAttributeValue<double>(m_Node.ChildNodes[0], "rotationAngle");
@@ -349,7 +348,7 @@ namespace SOLRITO.AllPlan
                                             "y");
                                         break;
                                     case "GEO_CIRCLE2D":
-                                        opening.Typ = eTypColumn.eCircle;
+                                        opening.Typ = eTypColumn.Circle;
                                         opening.Radius = GetAttributeValue<double>(m_Node.ChildNodes[0], "radius");
                                         opening.Center.X = GetAttributeValue<double>(
                                             m_Node.ChildNodes[0].ChildNodes[0],
@@ -452,7 +451,7 @@ namespace SOLRITO.AllPlan
                         // Center.
                         if (GetChildNodes(m_Node, "GEO_RECTANGLE2D"))
                         {
-                            column.Typ = eTypColumn.eRect;
+                            column.Typ = eTypColumn.Rectangle;
                             column.Height = GetAttributeValue<double>(m_Node, "height");
                             column.Width = GetAttributeValue<double>(m_Node, "width");
                             column.RotationAngle = GetAttributeValue<double>(m_Node, "rotationAngle");
@@ -463,7 +462,7 @@ namespace SOLRITO.AllPlan
                         m_Node = m_NodeBuffer;
                         if (GetChildNodes(m_Node, "GEO_CIRCLE2D"))
                         {
-                            column.Typ = eTypColumn.eCircle;
+                            column.Typ = eTypColumn.Circle;
                             column.Radius = GetAttributeValue<double>(m_Node, "radius");
                             column.Center.X = GetAttributeValue<double>(m_Node.ChildNodes[0], "x");
                             column.Center.Y = GetAttributeValue<double>(m_Node.ChildNodes[0], "y");
@@ -476,7 +475,7 @@ namespace SOLRITO.AllPlan
                             // least 8 points. Height is the shorter of edges 3→4 and 6→7, width
                             // the shorter of edges 1→2 and 2→3, and the rotation is the direction
                             // of edge 1→2. The centre is the second child of the polygon node.
-                            column.Typ = eTypColumn.ePolygon;
+                            column.Typ = eTypColumn.Polygon;
                             column.Height = Math.Min(
                                 Math.Sqrt(Math.Pow((column.Points[4].X - column.Points[3].X), 2d) +
                                           Math.Pow((column.Points[4].Y - column.Points[3].Y), 2d)),
@@ -500,7 +499,7 @@ namespace SOLRITO.AllPlan
                         m_Node = m_NodeBuffer;
                         if (GetChildNodes(m_Node, "GEO_REGULAR_POLYGON_WITH_N_EDGES2D"))
                         {
-                            column.Typ = eTypColumn.eRegularPolygon;
+                            column.Typ = eTypColumn.RegularPolygon;
                             column.Radius = GetAttributeValue<double>(m_Node, "radius");
                             column.CountOfEdges = GetAttributeValue<int>(m_Node, "countOfEdges");
                             column.TangentEdges = GetAttributeValue<bool>(m_Node, "tangentEdges");

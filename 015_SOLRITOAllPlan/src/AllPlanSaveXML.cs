@@ -384,7 +384,7 @@ namespace SOLRITO.AllPlan
                         case (int)Appendix.ECalcCase.L_side_I_shape:
                         case (int)Appendix.ECalcCase.L_side_I_open:
                         case (int)Appendix.ECalcCase.L_side_not_KO:
-                            dmin = Math.Max(baseModel.Geometry.Column.get_a(Linear.mm), baseModel.Geometry.Column.get_b(Linear.mm)) / 2;
+                            dmin = Math.Max(baseModel.Geometry.Column.get_a(Linear.mm), baseModel.Geometry.Column[Linear.mm]) / 2;
                             break;
                         case (int)Appendix.ECalcCase.End_column:
                         case (int)Appendix.ECalcCase.End_column_I_shape:

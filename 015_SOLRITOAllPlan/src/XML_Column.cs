@@ -147,16 +147,16 @@ namespace SOLRITO.AllPlan
             {
                 if (_border == "----")
                 {
-                    return eColumnPosition.Intend;
+                    return eColumnPosition.inner;
                 }
                 else if (_border.Substring(0, 1) == "X" || _border.Substring(1, 1) == "X")
                 {
                     if (_border.Substring(2, 1) == "X" || _border.Substring(3, 1) == "X")
                     {
-                        return eColumnPosition.Corner;
+                        return eColumnPosition.edge;
                     }
                 }
-                return eColumnPosition.Edge;
+                return eColumnPosition.border;
             }
         }
 

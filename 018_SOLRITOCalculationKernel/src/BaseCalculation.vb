@@ -83,12 +83,12 @@ Partial Public Class ETACalculation
                 m_VEddynMax_Vrdct <= 0.0001 Then 'Flag Nachweis ohne Durchst zu führen
             m_AsC = Asw3
             m_ConstructiveDIN4149 = True
-            m_DecisiveReinforcement = EDecisiveCalculation.Minimum
+            m_DecisiveReinforcement = EDecisiveCalculation.AsC_for_Seismic_Design
         Else
             ' This must run before the Max below, because it compares against the value m_AsC
             ' had before the seismic minimum.
             If m_AsC < Asw3 Then
-                m_DecisiveReinforcement = EDecisiveCalculation.Seismic
+                m_DecisiveReinforcement = EDecisiveCalculation.Original_Vrdct_not_relevant
             End If
             m_AsC = Math.Max(m_AsC, Asw3)
         End If

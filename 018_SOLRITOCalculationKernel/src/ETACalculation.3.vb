@@ -325,7 +325,7 @@ Partial Public Class ETACalculation
 #Region "Main"
     Protected Sub CalculationMain()
         Dim IsTapered As Boolean = True
-        m_DecisiveReinforcement = SOLRITO.Contracts.EDecisiveCalculation.Static
+        m_DecisiveReinforcement = SOLRITO.Contracts.EDecisiveCalculation.None
         VARIABLE.D = m_A
         VARIABLE.B = m_B
         m_allowRefreshPerimeterUa = False

@@ -222,7 +222,7 @@ Public Class BarCut : Inherits AbstractBindingPartPicture
         End Get
     End Property
 
-    Default Public ReadOnly Property Anchor(ByVal index As Integer) As AnchorCut
+    Default Public ReadOnly Property Item(ByVal index As Integer) As AnchorCut
         Get
             Return m_anchorList(index)
         End Get

@@ -83,7 +83,7 @@ Friend Class ArcSection
     End Property
 
     Public Property Radius As Double Implements IArcSection.Radius
-    Public Property Rotation As EMathDirection
+    Public Property Rotation As EMathDirection Implements IArcSection.Rotation
 
     Public ReadOnly Property StartAngle() As Double Implements IArcSection.StartAngle
         Get

@@ -1,16 +1,17 @@
 Imports System.ComponentModel
 Imports ASFrame.Extensions
 Imports SOLRITO.Contracts
-Imports HdbZ.Graphic2D
 
 ''' <summary>
 ''' The colours of the 2D drawing, read from the 2D options of the options service in the given
 ''' container. A changed colour option is reported under the colour's name here (bindings follow
 ''' it) and redraws the viewport handed to the controller. HDB-Z rings alternate between the
 ''' stud rail bar colour (HdbZColor1) and the stud rail anchor colour (HdbZColor2).
+''' It serves the HDB-Z and the lattice girder graphics.
 ''' </summary>
 Public Class ColorProxyController
-    Implements IColorProxyController
+    Implements HdbZ.Graphic2D.IColorProxyController
+    Implements Pririra.Graphic2D.IColorProxyController
     Implements INotifyPropertyChanged
 
     Private ReadOnly m_options As IOptions2D
@@ -26,6 +27,7 @@ Public Class ColorProxyController
         Follow(m_options.SteelShearHeadColorOption, "SteelShearHeadColor")
         Follow(m_options.DimensionLineColorOption, "DimensionLineColor")
         Follow(m_options.BackgroundColorOption, "BackgroundColor")
+        Follow(m_options.LatticeGirdersFDBIIColorOption, "LatticeGirdersFDBIIColor")
     End Sub
 
     Public Property Viewport As vp_Viewport
@@ -60,7 +62,7 @@ Public Class ColorProxyController
         End Get
     End Property
 
-    Public ReadOnly Property DimensionLineColor As Color Implements IColorProxyController.DimensionLineColor
+    Public ReadOnly Property DimensionLineColor As Color Implements HdbZ.Graphic2D.IColorProxyController.DimensionLineColor
         Get
             Return m_options.DimensionLineColorOption.Value
         End Get
@@ -72,15 +74,21 @@ Public Class ColorProxyController
         End Get
     End Property
 
-    Public ReadOnly Property HdbZColor1 As Color Implements IColorProxyController.HdbZColor1
+    Public ReadOnly Property HdbZColor1 As Color Implements HdbZ.Graphic2D.IColorProxyController.HdbZColor1
         Get
             Return StudRailBarColor
         End Get
     End Property
 
-    Public ReadOnly Property HdbZColor2 As Color Implements IColorProxyController.HdbZColor2
+    Public ReadOnly Property HdbZColor2 As Color Implements HdbZ.Graphic2D.IColorProxyController.HdbZColor2
         Get
             Return StudRailAnchorColor
+        End Get
+    End Property
+
+    Public ReadOnly Property LatticeGirdersFDBIIColor As Color Implements Pririra.Graphic2D.IColorProxyController.LatticeGirdersFDBIIColor
+        Get
+            Return m_options.LatticeGirdersFDBIIColorOption.Value
         End Get
     End Property
 

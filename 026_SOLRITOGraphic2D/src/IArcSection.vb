@@ -9,6 +9,7 @@ Friend Interface IArcSection
 
     Property CenterVector As SellaVia.Math.Vector2D
     Property Radius As Double
+    Property Rotation As EMathDirection
 
     ReadOnly Property StartAngle As Double
     ReadOnly Property EndAngle As Double

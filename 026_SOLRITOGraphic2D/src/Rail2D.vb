@@ -342,7 +342,7 @@ Public Class StudRailPlan
     ''' </summary>
     Public Shadows Sub Refresh()
         ' Only strip rails are recoloured; other rail types keep their current fill.
-        If _studRail.RailType = SOLRITO.Contracts.StudRailType.Strip Then
+        If _studRail.RailType = SOLRITO.Contracts.StudRailType.DefaultRail Then
             For Each element As StudRailElementPlan In Collection
                 If _studRail.IsLoadBearing Then
                     element.FillColor = _colorController.StudRailBarColor

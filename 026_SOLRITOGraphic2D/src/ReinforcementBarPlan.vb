@@ -1,5 +1,6 @@
 Imports System.Drawing.Drawing2D
 Imports System.Windows.Media.Media3D
+Imports Vector3D = System.Windows.Media.Media3D.Vector3D
 Imports ASFrame.Extensions
 Imports SOLRITO.Contracts
 Imports SOLRITO.Project

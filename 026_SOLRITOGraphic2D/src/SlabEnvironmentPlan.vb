@@ -111,23 +111,23 @@ Public Class SlabEnvironmentPlan
                 rSt2 = quadraticScStDefinedSide / 2 + 20
                 rSt3 = rSt
                 rSt4 = quadraticScStDefinedSide
-                continuationLine(0).SetValue(x1:=0, y1:=rSt1, x2:=0, y2:=rSt2)
-                continuationLine(1).SetValue(x1:=rSt, y1:=rSt1, x2:=rSt, y2:=rSt1 + 20)
-                continuationLine(2).SetValue(x1:=-rSt4 + rSt3, y1:=-rSt1 + rSt3, x2:=-rSt4 + rSt3 - 20, y2:=-rSt1 + rSt3)
-                continuationLine(3).SetValue(x1:=-rSt4 + rSt3, y1:=-rSt1, x2:=-rSt4 + rSt3 - 20, y2:=-rSt1)
+                continuationLine(0).SetValue(AX:=0, AY:=rSt1, EX:=0, EY:=rSt2)
+                continuationLine(1).SetValue(AX:=rSt, AY:=rSt1, EX:=rSt, EY:=rSt1 + 20)
+                continuationLine(2).SetValue(AX:=-rSt4 + rSt3, AY:=-rSt1 + rSt3, EX:=-rSt4 + rSt3 - 20, EY:=-rSt1 + rSt3)
+                continuationLine(3).SetValue(AX:=-rSt4 + rSt3, AY:=-rSt1, EX:=-rSt4 + rSt3 - 20, EY:=-rSt1)
 
                 Move(dx:=rSt4 / 2 - rSt3, dy:=0)
 
                 ' Both mirrors can apply, giving the corner at the bottom right.
                 If column.IsEdgeRight Then
 
-                    Mirror(axisPoint:=New vp_Point, axisAngle:=90)
+                    Mirror(BasisPoint:=New vp_Point, Angle:=90)
 
                 End If
 
                 If column.IsEdgeDown Then
 
-                    Mirror(axisPoint:=New vp_Point, axisAngle:=0)
+                    Mirror(BasisPoint:=New vp_Point, Angle:=0)
 
                 End If
 
@@ -139,8 +139,8 @@ Public Class SlabEnvironmentPlan
                 rSt1 = column.a(measurementUnit)
                 rSt2 = column.b(measurementUnit)
 
-                continuationLine(0).SetValue(x1:=-rSt1 / 2, y1:=rSt2 / 2, x2:=-rSt1 / 2, y2:=rSt2 / 2 + 20)
-                continuationLine(1).SetValue(x1:=rSt1 / 2, y1:=rSt2 / 2, x2:=rSt1 / 2, y2:=rSt2 / 2 + 20)
+                continuationLine(0).SetValue(AX:=-rSt1 / 2, AY:=rSt2 / 2, EX:=-rSt1 / 2, EY:=rSt2 / 2 + 20)
+                continuationLine(1).SetValue(AX:=rSt1 / 2, AY:=rSt2 / 2, EX:=rSt1 / 2, EY:=rSt2 / 2 + 20)
 
                 ' Only one rotation is applied and IsEdgeDown wins. With none of these flags
                 ' set, the lines stay above the column: for a=30 and b=50 they run at x=±15

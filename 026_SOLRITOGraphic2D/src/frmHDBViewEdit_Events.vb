@@ -235,7 +235,7 @@ Partial Public Class frmHDBViewEdit
     End Sub
 
     Private Sub ToolStripStatusLabel1_MouseDown(sender As Object, e As MouseEventArgs)
-        If e.Button = Windows.Forms.MouseButtons.Right Then
+        If e.Button = System.Windows.Forms.MouseButtons.Right Then
             ' e.X and e.Y are relative to the label. The label's bounds are added to get a point
             ' in StatusStrip1. Example: label at X 300, click at 12 gives X 312.
             Me.MeasureContextMenuStrip.Show(Me.StatusStrip1, New Point(ToolStripStatusLabel1.Bounds.X + e.X, ToolStripStatusLabel1.Bounds.Y + e.Y))
@@ -324,7 +324,7 @@ Partial Public Class frmHDBViewEdit
     ''' tag clears both.
     ''' </summary>
     Public Sub MouseClick(sender As Object, e As SellaVia.ViewGraphic.MouseClickEventArgs) Implements IMouseClickObserver.MouseClick
-        If e.Button = Windows.Forms.MouseButtons.Right And e.MouseOverObject IsNot Nothing Then
+        If e.Button = System.Windows.Forms.MouseButtons.Right And e.MouseOverObject IsNot Nothing Then
             _OldContextMenu = ViewBox.ContextMenuStrip
             ViewBox.ContextMenuStrip = Nothing
             If TypeOf (e.MouseOverObject.Tag) Is IStudRail Then
@@ -368,7 +368,7 @@ Partial Public Class frmHDBViewEdit
     Private Sub RemoveStudRail()
         If Not _SelectedPictureElement Is Nothing Then
             ' Button2 (No) is the default, so pressing Enter does not delete.
-            If MessageBox.Show(My.Resources.WouldYouLikeToDeleteTheMarkedStudrail, My.Resources.Remove, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
+            If MessageBox.Show(My.Resources.WouldYouLikeToDeleteTheMarkedStudrail, My.Resources.Remove, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.Yes Then
                 Dim arrangementService As IArrangementService = DirectCast(ApplicationServices.GetInstance.GetService(GetType(IArrangementService)), IArrangementService)
                 If Not arrangementService Is Nothing Then arrangementService.RemoveElement(_SelectedPictureElement)
             End If
@@ -385,11 +385,11 @@ Partial Public Class frmHDBViewEdit
     ''' </summary>
     Private Sub RemoveHDBZElement()
         If Not _SelectedPictureElementHDBZ Is Nothing Then
-            If MessageBox.Show(My.Resources.WouldYouLikeToDeleteTheMarkedStudrail, My.Resources.Remove, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
+            If MessageBox.Show(My.Resources.WouldYouLikeToDeleteTheMarkedStudrail, My.Resources.Remove, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.Yes Then
                 Dim viewController As IViewController = CType(ApplicationServices.GetInstance.GetService(GetType(IViewController)), IViewController)
                 If Not IsNothing(viewController) Then
                     Dim currentPosition As HDBPosition = CType(viewController.Model, HDBPosition)
-                    currentPosition.HdbZPositions.Remove(Me._SelectedPictureElementHDBZ)
+                    currentPosition.CAD.HdbZPositions.Remove(Me._SelectedPictureElementHDBZ)
                     If TypeOf (currentPosition.Results) Is HdbZ.Results.ETADResults Then
                         Dim etad As HdbZ.Results.ETADResults = CType(currentPosition.Results, HdbZ.Results.ETADResults)
                         DirectCast(etad.StaticResults, HdbZ.Contracts.IResults).Arrangement.Elements.Remove(_SelectedPictureElementHDBZ)
@@ -435,7 +435,7 @@ Partial Public Class frmHDBViewEdit
                 Dim currentPosition As HDBPosition = CType(viewController.Model, HDBPosition)
                 ' Inserts before the last entry. Example: with 4 entries the copy goes to index 3.
                 ' The ETAD arrangement below gets the same placement.
-                currentPosition.HdbZPositions.Insert(currentPosition.HdbZPositions.Count - 1, Me._CopyElementHDBZ)
+                currentPosition.CAD.HdbZPositions.Insert(currentPosition.CAD.HdbZPositions.Count - 1, Me._CopyElementHDBZ)
 
 
                 If TypeOf (currentPosition.Results) Is HdbZ.Results.ETADResults Then

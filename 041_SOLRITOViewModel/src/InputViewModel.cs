@@ -65,7 +65,7 @@ namespace SOLRITO.ViewModel
 			CopyPositionCommand = new DelegateCommand(CopyPositionCommand_Execute);
 
 			if (optionsService != null &&
-				optionsService.CreatePositions.Value == ECreatePositionsWith.OK)
+				optionsService.CreatePositions.Value == ECreatePositionsWith.NEW)
 			{
 				ToolBarCommands.NewPosition = CopyPositionCommand;
 			}
@@ -237,7 +237,7 @@ namespace SOLRITO.ViewModel
 		{
 			if (e.PropertyName == "CreatePositions")
 			{
-				if (optionsService != null && optionsService.CreatePositions.Value == ECreatePositionsWith.OK)
+				if (optionsService != null && optionsService.CreatePositions.Value == ECreatePositionsWith.NEW)
 				{
 					ToolBarCommands.NewPosition = CopyPositionCommand;
 				}
@@ -251,7 +251,7 @@ namespace SOLRITO.ViewModel
 
 				// In copy mode an empty data tree gets the current model as its first element, so
 				// there is something to copy.
-				if (optionsService.CreatePositions.Value == ECreatePositionsWith.OK)
+				if (optionsService.CreatePositions.Value == ECreatePositionsWith.NEW)
 				{
 					IDataElementService dataElementService = ApplicationServices.GetInstance().GetService<IDataElementService>();
 					if (dataElementService.Root.RootComponent.List.Count == 0)
@@ -329,7 +329,7 @@ namespace SOLRITO.ViewModel
 			{
 				if (optionsService != null)
 				{
-					if (optionsService.CreatePositions.Value != ECreatePositionsWith.OK)
+					if (optionsService.CreatePositions.Value != ECreatePositionsWith.NEW)
 					{
 						return Visibility.Collapsed;
 					}
@@ -345,7 +345,7 @@ namespace SOLRITO.ViewModel
 			{
 				if (optionsService != null)
 				{
-					if (optionsService.CreatePositions.Value != ECreatePositionsWith.OK)
+					if (optionsService.CreatePositions.Value != ECreatePositionsWith.NEW)
 						return Visibility.Visible;
 					return Visibility.Collapsed;
 				}

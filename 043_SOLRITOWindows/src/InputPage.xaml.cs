@@ -60,7 +60,7 @@ namespace SOLRITO.Windows
 
             switch (createMode)
             {
-                // Any mode other than InformationName falls through to this branch.
+                // Any mode other than NEW falls through to this branch.
                 case ECreatePositionsWith.OK:
                 default:
                     {

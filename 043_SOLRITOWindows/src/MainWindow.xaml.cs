@@ -140,7 +140,7 @@ namespace SOLRITO.Windows
 
                 // Adds the controller's current model to the emptied data. A model that is not a
                 // StructureElement is passed as null.
-                if(ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value == ECreatePositionsWith.OK)
+                if(ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value == ECreatePositionsWith.NEW)
                     ApplicationServices.GetInstance().GetService<IDataElementService>().Add(cntrl.Model as SellaVia.Data.StructureElement);
             }
         }

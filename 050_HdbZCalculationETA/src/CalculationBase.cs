@@ -3002,7 +3002,7 @@ namespace HdbZ.Calculation.ETA
             m_allowable_dA.Clear();
             m_IsUaRequired = true;
             m_Is_As_necessary = true;
-            DecisiveReinforcement = EDecisiveCalculation.Static;
+            DecisiveReinforcement = EDecisiveCalculation.Reinforcement;
 
             n1 = 0;
             n2 = 0;

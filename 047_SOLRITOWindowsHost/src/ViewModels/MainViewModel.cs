@@ -232,7 +232,7 @@ namespace SOLRITO.Windows.Host.ViewModels
 
         #region run commands
         /// <summary>
-        /// The project is reset only when SecurityQuestion returns true. With OneNewPosition, the
+        /// The project is reset only when SecurityQuestion returns true. With NEW (separate buttons), the
         /// current model becomes the first position again.
         /// </summary>
         private void ApplicationCommandsNew_Executed(object sender, ExecutedRoutedEventArgs e)
@@ -242,7 +242,7 @@ namespace SOLRITO.Windows.Host.ViewModels
                 loadSaveService.FileName = string.Empty;
                 AppData.Clear();
                 viewController.Clear();
-                if (ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value == ECreatePositionsWith.OK)
+                if (ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value == ECreatePositionsWith.NEW)
                 {
                     var app = ApplicationServices.GetInstance().GetService<IDataElementService>();
                     app.Add(viewController.Model as StructureElement, true, false);
@@ -434,9 +434,9 @@ namespace SOLRITO.Windows.Host.ViewModels
 
             ViewController hdbcontroller = ApplicationServices.GetInstance().GetService<IViewController>() as ViewController;
             ECreatePositionsWith posOptions = ApplicationServices.GetInstance().GetService<IOptionsService>().CreatePositions.Value;
-            // With OneNewPosition, an already selected position is edited in place; otherwise the
+            // With NEW (separate buttons), an already selected position is edited in place; otherwise the
             // model is added as a new one.
-            if (posOptions == ECreatePositionsWith.OK)
+            if (posOptions == ECreatePositionsWith.NEW)
             {
                 if (AppData.SelectedElement is StructurePosition)//bearbeiten, wenn SelectedElement != null (Pos. wurde schon einmal hinzugefügt)
                 {
@@ -659,7 +659,7 @@ namespace SOLRITO.Windows.Host.ViewModels
                     }
                 }
 
-                if (optionsService.CreatePositions.Value == ECreatePositionsWith.OK)
+                if (optionsService.CreatePositions.Value == ECreatePositionsWith.NEW)
                 {
                     var app = ApplicationServices.GetInstance().GetService<IDataElementService>();
                     app.Add(view.Model as StructureElement, true,true);

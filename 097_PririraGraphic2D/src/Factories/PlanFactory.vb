@@ -1,5 +1,4 @@
 Imports ASFrame.Bindings.Storage
-Imports HdbZ.Graphic2D
 Imports Pririra.Contracts
 Imports SellaVia.ViewGraphic
 Imports SOLRITO.Project
@@ -9,7 +8,7 @@ Namespace Factories
     ''' <summary>
     ''' Draws the lattice girders of an arrangement into a plan, in viewport units (mm / 10): each
     ''' girder as the outline of its width between the bottom chords (2 x 30 mm) from its base
-    ''' point along its direction over its length, in the HDB-Z element colour, which the outline
+    ''' point along its direction over its length, in the lattice girder colour, which the outline
     ''' follows through the given bindings.
     ''' </summary>
     Public NotInheritable Class PlanFactory
@@ -36,7 +35,7 @@ Namespace Factories
                     outline.NewPoint(corner.X / 10, corner.Y / 10)
                 Next
                 If colorController IsNot Nothing Then
-                    bindings.AddOneWay(Function() colorController.HdbZColor1, Function() outline.LineColor).ForceTargetUpdate()
+                    bindings.AddOneWay(Function() colorController.LatticeGirdersFDBIIColor, Function() outline.LineColor).ForceTargetUpdate()
                 End If
             Next
         End Sub

@@ -1,0 +1,175 @@
+namespace SOLRITO.ViewModel
+{
+    using System;
+    using System.ComponentModel;
+    using System.Windows;
+    using ASFrame.Extensions;
+    using SOLRITO.Contracts;
+    using SOLRITO.Contracts.EnumDictionary;
+    using SOLRITO.Project;
+    using SellaVia.Common;
+
+    /// <summary>
+    /// Base of the view models of the input panels, the menu and the info area: they show and
+    /// change the position that the view controller holds. Attached to the view controller, a
+    /// view model hears the position's changes in ModelPropertyChanged; attached to the
+    /// measurement service, a new unit reaches OnMeasurementUnitChanged.
+    /// </summary>
+    public abstract class ViewModelBase : INotifyPropertyChanged, IView, IVarNameServiceListener
+    {
+        private bool m_isAttached;
+
+        protected ViewModelBase()
+            : this(true, true, true, true)
+        {
+        }
+
+        protected ViewModelBase(bool viewControllerAttache, bool varNameServiceAttache, bool validationServiceAttache, bool measurementServiceAttache)
+        {
+            IsViewControllerAttached = viewControllerAttache;
+            IsVarNameServiceAttached = varNameServiceAttache;
+            IsValidationServiceAttached = validationServiceAttache;
+            IsMeasurementServiceAttached = measurementServiceAttache;
+            ViewController = getService<IViewController>();
+            VarNameService = getService<IVarNameService>();
+            ValidationService = getService<IValidationService>();
+            MeasurementService = getService<IMeasurementService>();
+            DesignCodeService = getService<IDesignCodeService>();
+            attach();
+        }
+
+        public event PropertyChangedEventHandler PropertyChanged;
+
+        /// <summary>Raised by OnUpdate: the view shows every value anew.</summary>
+        public event EventHandler Update;
+
+        public IViewController ViewController { get; }
+
+        public IVarNameService VarNameService { get; }
+
+        public IValidationService ValidationService { get; }
+
+        public IMeasurementService MeasurementService { get; }
+
+        public IDesignCodeService DesignCodeService { get; }
+
+        /// <summary>The position the view controller holds.</summary>
+        public HDBPosition Position
+        {
+            get { return ViewController?.Model as HDBPosition; }
+        }
+
+        /// <summary>The design code that the design code service has set.</summary>
+        public DesignCode DesignCode
+        {
+            get { return DesignCodeService?.Code as DesignCode; }
+        }
+
+        public bool IsViewControllerAttached { get; set; }
+
+        public bool IsVarNameServiceAttached { get; set; }
+
+        public bool IsValidationServiceAttached { get; set; }
+
+        public bool IsMeasurementServiceAttached { get; set; }
+
+        /// <summary>The program runs for a structural-analysis program (MB) that sets the input.</summary>
+        public bool IsMBControled
+        {
+            get { return HdbData.StartProgramMode == ProgramMode.MB || HdbData.StartProgramMode == ProgramMode.MBenf; }
+        }
+
+        /// <summary>The position comes from Allplan and goes back there.</summary>
+        public bool IsAllPlanControled
+        {
+            get { return (getService<IDataElementService>()?.Root as HdbData)?.ProgramMode == ProgramMode.allplan; }
+        }
+
+        public bool IsDesignMode
+        {
+            get { return (bool)DependencyPropertyDescriptor.FromProperty(DesignerProperties.IsInDesignModeProperty, typeof(FrameworkElement)).Metadata.DefaultValue; }
+        }
+
+        /// <summary>Subscribes to the services that the flags name; a second call adds nothing.</summary>
+        public void attach()
+        {
+            if (m_isAttached)
+                return;
+            m_isAttached = true;
+            if (IsViewControllerAttached)
+                ViewController?.Attach(this);
+            if (IsVarNameServiceAttached)
+                VarNameService?.Attach(this);
+            if (IsValidationServiceAttached && this is IValidationServiceMessageListener listener)
+                ValidationService?.Attach(listener);
+            if (IsMeasurementServiceAttached && MeasurementService != null)
+                MeasurementService.PropertyChanged += OnMeasurementServicePropertyChanged;
+        }
+
+        /// <summary>Stops the subscriptions of attach.</summary>
+        public void detach()
+        {
+            if (!m_isAttached)
+                return;
+            m_isAttached = false;
+            ViewController?.Detach(this);
+            VarNameService?.Detach(this);
+            if (this is IValidationServiceMessageListener listener)
+                ValidationService?.Detach(listener);
+            if (MeasurementService != null)
+                MeasurementService.PropertyChanged -= OnMeasurementServicePropertyChanged;
+        }
+
+        /// <summary>A change of the position (its property path) or "IModel" for a new position.</summary>
+        public virtual void ModelPropertyChanged(object sender, PropertyChangedEventArgs e)
+        {
+        }
+
+        /// <summary>The texts follow a new UI language.</summary>
+        public virtual void RefreshLanguage()
+        {
+            OnPropertyChanged(string.Empty);
+        }
+
+        public virtual void OnVarNameChanged(ref object sender, string propertyName)
+        {
+            OnUpdate();
+        }
+
+        protected virtual void OnMeasurementUnitChanged(string propertyName)
+        {
+            OnPropertyChanged(string.Empty);
+        }
+
+        protected virtual void OnUpdate()
+        {
+            Update?.Invoke(this, EventArgs.Empty);
+        }
+
+        protected void OnPropertyChanged(string propertyName)
+        {
+            PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
+        }
+
+        protected T getService<T>()
+        {
+            return ApplicationServices.GetInstance().GetService<T>();
+        }
+
+        /// <summary>
+        /// The value rounded to decimalPlaces, without trailing zeros beyond minDecimalPlaces.
+        /// </summary>
+        protected string GiveRelevantDecimalPlaces(double value, int decimalPlaces = 2, int minDecimalPlaces = 0)
+        {
+            string format = "0";
+            if (decimalPlaces > 0)
+                format += "." + new string('0', minDecimalPlaces) + new string('#', Math.Max(0, decimalPlaces - minDecimalPlaces));
+            return value.ToString(format);
+        }
+
+        private void OnMeasurementServicePropertyChanged(object sender, PropertyChangedEventArgs e)
+        {
+            OnMeasurementUnitChanged(e.PropertyName);
+        }
+    }
+}

@@ -1,0 +1,116 @@
+Imports SellaVia.Measurement
+Imports SOLRITO.Arrangement
+Imports SOLRITO.Calculation.Kernel
+Imports SOLRITO.Contracts
+Imports SOLRITO.Perimeter
+Imports SOLRITO.Project
+Imports Xunit
+
+Namespace SOLRITOCalculationKernelTests
+
+    ''' <summary>
+    ''' ETA calculations on an inner square column 500 x 500 mm in a slab h = 250 mm, d = 210 mm,
+    ''' C30/37, rho = 1.0 %, load increase 10 %, driven as the calculation service drives the kernel:
+    ''' the program's perimeter and stud rail position services on the view controller's position,
+    ''' kernel services, the design code's calculation, the input, Refresh, Start.
+    ''' </summary>
+    Public Class ETACalculationTests
+
+        Private Shared Function Calculate(make As Func(Of ApplicationServices, CalculationKernelServices, ETACalculation), designCode As String, vEd As Double, Optional rho As Double = 1.0) As ETACalculation
+            Dim app As New ApplicationServices(ApplicationRuntime.Production)
+            app.LoadServices({GetType(ApplicationServices).Assembly, GetType(PerimeterService).Assembly, GetType(StudrailPositionService).Assembly})
+            Dim kernel As New CalculationKernelServices(app)
+            Dim calculation = make(app, kernel)
+            app.AddService(SOLRITOResultsTests.KernelResult.Create(Of ICalculationService)(New Dictionary(Of String, Object) From {{"CalculationStrategy", calculation}}))
+
+            Dim position = DirectCast(DirectCast(app.GetService(GetType(IViewController)), IViewController).Model, HDBPosition)
+            position.Common.DesignCode = designCode
+            position.Common.UnitCase = 1
+            position.Geometry.Column.a(Linear.mm) = 500 : position.Geometry.Column.b(Linear.mm) = 500
+
+            Dim column = kernel.GetService(Of clsSOLRITO_Stütze)(GetType(clsSOLRITO_Stütze))
+            column.Fall = "fall1" : column.d = 50 : column.b = 50
+            Dim slab = kernel.GetService(Of clsSOLRITO_Platte)(GetType(clsSOLRITO_Platte))
+            slab.d0 = 25 : slab.hm = 21 : slab.mue = rho : slab.beton = "C30/37"
+
+            With calculation
+                .Clear()
+                .UnitCase = 1 : .h = 250 : .dm = 210 : .a = 500 : .b = 500
+                .VEd = vEd : .beta = 10
+                .RhoProvider = New rhoSimple()
+                .roh = rho : .roh_crit = rho
+                .Beton = "C30/37"
+                .DesignCode = designCode
+                .hA_PenetrationDepth = 0
+                .WithHDB = True
+                .HDBArt = EnumDictionary.eHDBArt.HDB2er3er
+                .Set_select_ds(True, True, True, True, True, True, False, True)
+                DirectCast(calculation, IRefresh).Refresh()
+                .Start()
+            End With
+            Return calculation
+        End Function
+
+        Private Shared ReadOnly Eta As Func(Of ApplicationServices, CalculationKernelServices, ETACalculation) = Function(a, k) New ETACalculation(a, k)
+
+        <Fact>
+        Public Sub EtaResistanceWithoutShearReinforcement()
+            Dim c = Calculate(Eta, "ETA", 400000)
+
+            ' kappa = 1 + sqrt(200/d); CRd,c = 0.18/1.5 (u0 = 4 a = 2000 lies between 4 d and 12 d);
+            ' vRd,c = CRd,c kappa (rho fck)^(1/3) d; u1 at 2 d: 4 a + 2 pi 2 d.
+            Dim kappa = 1 + Math.Sqrt(200 / 210.0)
+            Dim vRdc = 0.12 * kappa * (1.0 * 30) ^ (1 / 3) * 210
+            Dim u1 = 4 * 500 + 2 * Math.PI * 2 * 210
+            Assert.True(c.IsOk)
+            Assert.Equal(2000, c.u0, 6)
+            Assert.Equal(vRdc, c.vRd_ct_m_crit, 6)
+            Assert.Equal(u1, c.ucrit, 6)
+            Assert.Equal(vRdc * u1, c.VRd_ct, 3)
+            ' 1.1 * 400 kN stays below VRd,c = 718 kN: no reinforcement, no elements.
+            Assert.False(c.Is_As_necessary)
+            Assert.Equal(0, c.Elementanzahl)
+        End Sub
+
+        <Fact>
+        Public Sub EtaLargerLoadNeedsTwelveStudRails()
+            Dim c = Calculate(Eta, "ETA", 900000)
+
+            ' As = 1.1 VEd nue / fyd with nue = 1 + 0.6 (d - 200) / 600 and fyd = 500 / 1.15.
+            Assert.True(c.IsOk)
+            Assert.Equal(1.1 * 900000 * 1.01 / (500 / 1.15), c.AsC, 6)
+            ' A8 leaves 403 mm between its rails at d from the column, more than 1.7 d = 357 mm; A12
+            ' passes, and 2299.8 mm2 / 12 = 191.6 mm2 fits two studs of 12 mm (226.2 mm2).
+            Assert.Equal(12, c.Elementanzahl)
+            Assert.Equal("A12", c.StudrailPositions.Name)
+            Assert.StartsWith("SOLRITO-12/", c.StudrailTypeInside)
+        End Sub
+
+        <Fact>
+        Public Sub EtaSpainRaisesTheLowerBoundOfBetaRed()
+            ' beta_red = max(beta / (1.2 + beta ls / (40 d)), lower bound): below 1 here, so the bound
+            ' decides, 1.1 in the ETA and 1.15 in its Spanish annex.
+            Dim europe = Calculate(Eta, "ETA", 900000)
+            Dim spain = Calculate(Function(a, k) New ETAESCalculation(a, k), "ETAES", 900000)
+
+            Assert.True(europe.IsOk And spain.IsOk)
+            Assert.Equal(1.1, europe.BetaRed, 9)
+            Assert.Equal(1.15, spain.BetaRed, 9)
+        End Sub
+
+        <Fact>
+        Public Sub EtaAustriaRefusesARatioAboveItsMaximum()
+            ' ETAA limits rho to 0.4 fcd / fyd = 0.4 * 20 / 434.8 = 1.84 %, the ETA to 2 %: 1.9 % ends in
+            ' error 1100, not in an exception.
+            Dim austria = Calculate(Function(a, k) New ETAACalculation(a, k), "ETAA", 900000, 1.9)
+            Dim europe = Calculate(Eta, "ETA", 900000, 1.9)
+
+            Assert.Equal(1.84, austria.max_roh, 9)
+            Assert.False(austria.IsOk)
+            Assert.Equal(1100, austria.ErrNr)
+            Assert.True(europe.IsOk)
+        End Sub
+
+    End Class
+
+End Namespace
