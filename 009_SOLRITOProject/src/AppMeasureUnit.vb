@@ -115,8 +115,17 @@ Public Class AppMeasureUnit
         End Set
     End Property
 
-    ''' <summary>The number format of a value in the unit: up to two decimals.</summary>
+    ''' <summary>
+    ''' The number format of a value in the unit, as the program writes it: lengths in mm without,
+    ''' in cm with one and in m with two decimals (the 2D view's own default), mm² without
+    ''' decimals, kN with one, kN/m and kN/m² with up to one and N/mm² with two decimals (the
+    ''' printouts); any other unit with up to two decimals.
+    ''' </summary>
     Public Function Format(unit As MeasurementUnit) As String Implements IMeasurementService.Format
+        If unit Is Linear.mm OrElse unit Is Surface.mm2 Then Return "0"
+        If unit Is Linear.cm OrElse unit Is Pointload.kN Then Return "0.0"
+        If unit Is Linear.m OrElse unit Is Distributedload.N_mm2 Then Return "0.00"
+        If unit Is Lineload.kN_m OrElse unit Is Distributedload.kN_m2 Then Return "0.#"
         Return "0.##"
     End Function
 

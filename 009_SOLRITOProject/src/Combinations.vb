@@ -64,11 +64,30 @@ Public Class Combinations
     End Property
 
     ''' <summary>
-    ''' Takes the arrangements of the design code and geometry case. Their catalogue is not in the
-    ''' repository, so none is offered yet.
+    ''' Takes the arrangements offered for the geometry case: the combinations of its arrangement
+    ''' group that the kernel knows (clsBemess.Bem_Anzahl_Elemente), named as the kernel reads them.
+    ''' The group follows the geometry case as the calculation input sets it: 1 A, 2, 3 and 9 D,
+    ''' 4 and 8 F, 5 C, 6 E, 7 G, 10 O. The kernel's catalogue is the same for every design code.
+    ''' Other cases offer none.
     ''' </summary>
     Public Sub FillComponentList(designCode As String, geometryCase As Integer)
         m_options.Clear()
+        Select Case geometryCase
+            Case 1
+                m_options.AddRange({"A 8", "A 12", "A 16", "A 20", "B 10", "B 12", "B 14", "B 16", "B 18", "B 20"})
+            Case 2, 3, 9
+                m_options.AddRange({"D 5", "D 6", "D 7", "D 8"})
+            Case 4, 8
+                m_options.AddRange({"F 3", "F 4", "F 5"})
+            Case 5
+                m_options.AddRange({"C 6", "C 8", "C 10", "C 12", "C 14", "C 16"})
+            Case 6
+                m_options.AddRange({"E 5", "E 6", "E 7", "E 8"})
+            Case 7
+                m_options.AddRange({"G 3", "G 4", "G 5"})
+            Case 10
+                m_options.AddRange({"O 8", "O 10", "O 12", "O 14", "O 16", "Q 10", "Q 12", "Q 14", "Q 16", "Q 18"})
+        End Select
     End Sub
 
     Public Overrides Function GetXMLValues() As String

@@ -71,12 +71,25 @@ Public MustInherit Class DesignCode
     Public ReadOnly Property ListOfAnchorDiameters As New List(Of Linear)
 
     ''' <summary>
-    ''' Takes the diameters of the element type and slab type; every one of the code's steel
-    ''' diameters serves them.
+    ''' Takes the anchor diameters the calculation can choose for the element type and slab type,
+    ''' smallest first, as the printouts list them. HDB-Z elements come in 10, 12, 14, 16, 20 and
+    ''' 25 mm (the HDB-Z calculation). Stud rails come in 10 to 20 and 25 mm; 10 and 18 mm only in
+    ''' the dBase3_HDB mode (the kernel's availability), and no 25 mm in a precast slab (the kernel
+    ''' turns it off there).
     ''' </summary>
     Public Sub GetListOfAnchorDiameters(art As HDBArt, slabType As SlabTyp)
         ListOfAnchorDiameters.Clear()
-        ListOfAnchorDiameters.AddRange(STeelDiameter)
+        If art = HDBArt.HDBZ Then
+            For Each dA In {10, 12, 14, 16, 20, 25}
+                ListOfAnchorDiameters.Add(Linear.Create(dA, Linear.mm))
+            Next
+            Return
+        End If
+        For Each dA In {10, 12, 14, 16, 18, 20, 25}
+            If (dA = 10 OrElse dA = 18) AndAlso HdbData.StartProgramMode <> ProgramMode.dBase3_HDB Then Continue For
+            If dA = 25 AndAlso slabType = SlabTyp.PrefabricatedSlab Then Continue For
+            ListOfAnchorDiameters.Add(Linear.Create(dA, Linear.mm))
+        Next
     End Sub
 
     ''' <summary>The load increase in percent for the geometry case.</summary>

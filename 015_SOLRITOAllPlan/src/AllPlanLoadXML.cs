@@ -843,11 +843,11 @@ namespace SOLRITO.AllPlan
                             break;
                         case "eNORM_AS_3600":
                         case "eNORM_DIN_1045_1":
-                            model.Norm = "SOLRITO + DIN 1045-1";
+                            model.Norm = "HDB + DIN 1045-1";
                             Load_OK[(int)eXML_LoadList.load_NORM] = true;
                             break;
                         default:
-                            model.Norm = "SOLRITO + DIN 1045-1";
+                            model.Norm = "HDB + DIN 1045-1";
                             break;
                     }
 

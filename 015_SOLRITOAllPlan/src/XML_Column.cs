@@ -243,7 +243,7 @@ namespace SOLRITO.AllPlan
             double alpha;
             if (Math.Atan2(PC.Y - this._center.Y, PC.X - this._center.X) >= 0)
             {
-                alpha = Math.Atan2(PC.Y - this._center.Y, PC.X - this._center.X - RotationAngle) * 180 / Math.PI;
+                alpha = (Math.Atan2(PC.Y - this._center.Y, PC.X - this._center.X) - RotationAngle) * 180 / Math.PI;
             }
             else
             {
@@ -378,7 +378,7 @@ namespace SOLRITO.AllPlan
             double alpha;
             if (Math.Atan2(P.Y - this._center.Y, P.X - this._center.X) >= 0)
             {
-                alpha = Math.Atan2(P.Y - this._center.Y, P.X - this._center.X - RotationAngle) * 180 / Math.PI;
+                alpha = (Math.Atan2(P.Y - this._center.Y, P.X - this._center.X) - RotationAngle) * 180 / Math.PI;
             }
             else
             {

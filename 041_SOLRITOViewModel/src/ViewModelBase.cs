@@ -8,14 +8,16 @@ namespace SOLRITO.ViewModel
     using SOLRITO.Contracts.EnumDictionary;
     using SOLRITO.Project;
     using SellaVia.Common;
+    using IDesignCodeService = SOLRITO.Contracts.IDesignCodeService;
 
     /// <summary>
     /// Base of the view models of the input panels, the menu and the info area: they show and
     /// change the position that the view controller holds. Attached to the view controller, a
     /// view model hears the position's changes in ModelPropertyChanged; attached to the
-    /// measurement service, a new unit reaches OnMeasurementUnitChanged.
+    /// measurement service, a new unit reaches OnMeasurementUnitChanged; attached to the validation
+    /// service, a focused input field reaches OnFocusChanged.
     /// </summary>
-    public abstract class ViewModelBase : INotifyPropertyChanged, IView, IVarNameServiceListener
+    public abstract class ViewModelBase : INotifyPropertyChanged, IView, IVarNameServiceListener, IValidationServiceFocusListener
     {
         private bool m_isAttached;
 
@@ -100,8 +102,8 @@ namespace SOLRITO.ViewModel
                 ViewController?.Attach(this);
             if (IsVarNameServiceAttached)
                 VarNameService?.Attach(this);
-            if (IsValidationServiceAttached && this is IValidationServiceMessageListener listener)
-                ValidationService?.Attach(listener);
+            if (IsValidationServiceAttached)
+                ValidationService?.Attach((IValidationServiceFocusListener)this);
             if (IsMeasurementServiceAttached && MeasurementService != null)
                 MeasurementService.PropertyChanged += OnMeasurementServicePropertyChanged;
         }
@@ -114,8 +116,7 @@ namespace SOLRITO.ViewModel
             m_isAttached = false;
             ViewController?.Detach(this);
             VarNameService?.Detach(this);
-            if (this is IValidationServiceMessageListener listener)
-                ValidationService?.Detach(listener);
+            ValidationService?.Detach((IValidationServiceFocusListener)this);
             if (MeasurementService != null)
                 MeasurementService.PropertyChanged -= OnMeasurementServicePropertyChanged;
         }
@@ -134,6 +135,11 @@ namespace SOLRITO.ViewModel
         public virtual void OnVarNameChanged(ref object sender, string propertyName)
         {
             OnUpdate();
+        }
+
+        /// <summary>An input field of the position (its property path) got the focus.</summary>
+        public virtual void OnFocusChanged(ref object sender, string propertyName)
+        {
         }
 
         protected virtual void OnMeasurementUnitChanged(string propertyName)

@@ -92,7 +92,7 @@ Namespace HDBS
 						studrailCut.Mirror(New vp_Point(studrail.InsertPoint.X / 10, 0.0), 90)
 					End If
 
-					If _position.AnchorConfig.Alignment.Equals(EAnchorAlignment.Inside) Then
+					If _position.AnchorConfig.Alignment.Equals(EAnchorAlignment.Parallel) Then
 
 						' Each rail is classified by the left edge of its drawn bounds, but the
 						' dimension point is placed at the horizontal centre of those bounds.
@@ -104,7 +104,7 @@ Namespace HDBS
 					End If
 				Next
 
-				If _position.AnchorConfig.Alignment.Equals(EAnchorAlignment.Inside) Then
+				If _position.AnchorConfig.Alignment.Equals(EAnchorAlignment.Parallel) Then
 					CreateDimensionLines(dimensionPointsRight, dimensionPointsLeft)
 				End If
 
@@ -175,7 +175,7 @@ Namespace HDBS
 				m_bindings.AddOneWay(Function() provider.DimensionLineColor, Function() dimensionLine.LineColor, Nothing)
 			End If
 
-			If _position.AnchorConfig.Alignment.Equals(EAnchorAlignment.Inside) Then
+			If _position.AnchorConfig.Alignment.Equals(EAnchorAlignment.Parallel) Then
 				Dim firstRightStudRail As IStudRail = GetOutmostStudRail()
 				Dim firstLeftStudRail As IStudRail = GetOutmostStudRail(True)
 
@@ -212,7 +212,7 @@ Namespace HDBS
 
 			Dim firstRightStudRail As IStudRail = Nothing
 			Dim firstLeftStudRail As IStudRail = Nothing
-			If _position.AnchorConfig.Alignment.Equals(EAnchorAlignment.Outside) Then
+			If _position.AnchorConfig.Alignment.Equals(EAnchorAlignment.Plumb) Then
 				' Outside alignment takes the first rail whose angle is exactly 0 or 180. Unlike
 				' the mirroring test, there is no tolerance here.
 				firstRightStudRail = _arragementService.StudRailList.Where(Function(d) d.Direction.Angle.Equals(0.0)).FirstOrDefault

@@ -139,7 +139,7 @@ Namespace HDBS
 		Private Sub AddShadowRails()
 
 			'Add ShadowRails only for Anchor on ALignment "Right"
-			If _position.AnchorConfigS.Alignment.Equals(EAnchorAlignment.aaRight) AndAlso arragementService.StudRailList.Count > 0 Then
+			If _position.AnchorConfigS.Alignment.Equals(EAnchorAlignment.Plumb) AndAlso arragementService.StudRailList.Count > 0 Then
 				Dim result = TryCast(_position.Results, IResultHDBS)
 				'get the distance to the slab end
 				Dim r As IStudrail = getBottomMostRail()
@@ -158,7 +158,7 @@ Namespace HDBS
                     MyBase.Add(New StudRailPlan(Me.Viewport, _position, t, _OffSet, m_serviceProvider, True))
                 End If
                 'get a rail in the lower row
-                If _position.Common.SupportType.Equals(ESupportType.ST_Empty) Then
+                If _position.Common.SupportType.Equals(ESupportType.IntermediatesSupports) Then
                     Dim rr As IStudrail = getBottomMostRail(False)
                     If Not rr Is Nothing Then
                         rr.InsertPoint.Y -= MeasurementConverter(result.Left.sb)
@@ -277,7 +277,7 @@ Namespace HDBS
             Else
                 _strip.FillColor = Color.LightGray
                 _strip.Transparent = 60
-                If position.AnchorConfigS.Alignment.Equals(EAnchorAlignment.aaRight) Then
+                If position.AnchorConfigS.Alignment.Equals(EAnchorAlignment.Plumb) Then
                     _strip.NewPoint(0, 0)
                     _strip.NewPointDelta((studRailElement.Length - 2) / 10, 0)
                     _strip.NewPointDelta(0, studRailElement.StripWidth / 10)
@@ -326,7 +326,7 @@ Namespace HDBS
                     posX = posX + studRailElement.Anchors.Item(iAnchor).Distance / 10
                     anchor.SetValue(posX, studRailElement.StripWidth / 20, studRailElement.Anchors.Item(iAnchor).dk / 20)
                 Next
-            ElseIf position.AnchorConfigS.Alignment.Equals(EAnchorAlignment.aaRight) Then
+            ElseIf position.AnchorConfigS.Alignment.Equals(EAnchorAlignment.Plumb) Then
                 Dim posX As Double = 0
                 For iAnchor As Integer = 0 To studRailElement.Anchors.Count - 1
                     Dim anchor As New vp_Circle
@@ -405,7 +405,7 @@ Namespace HDBS
 			Next
 			''''''''''''''''''''''''''''''''''''''''''''''''''
 			If position.GeometryS.Slab.SlabWidthOption.Equals(ESlabWidthOption.EstimatedByApplicationService) Then
-				If position.AnchorConfigS.Alignment.Equals(EAnchorAlignment.aaAbove) Then
+				If position.AnchorConfigS.Alignment.Equals(EAnchorAlignment.Parallel) Then
 					If studRail.Elements.Count > 0 Then
 						'left
 						Dim stripElement = studRail.Elements.Item(0)

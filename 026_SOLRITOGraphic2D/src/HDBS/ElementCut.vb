@@ -139,7 +139,7 @@ Public Class StudRailElementCut
       line.LineColor = colorProxy.DimensionLineColor
       m_bindings.AddOneWay(Function() colorProxy.DimensionLineColor, Function() line.LineColor)
       MyBase.Add(line)
-      line.TextPortrayal = SellaVia.ViewGraphic.vp_DimensionalObject.eTextPortrayal.BelowLineWithLead
+      line.TextPortrayal = SellaVia.ViewGraphic.vp_DimensionalObject.eTextPortrayal.Text
       ' With 4 anchors, Anchors(1).Distance = 100 mm and a cm secondary unit, the label is "3x10".
       line.SetValue(buff.X, buff.Y, buff.X + span, 0.0R, String.Format("{0}x{1}", _studRailElement.Anchors.Count - 1, MeasurementConverter(_studRailElement.Anchors(1).Distance)))
       buff.X += span

@@ -43,7 +43,7 @@ Public Class GeoCut
             AddHandler calculationService.Cleared, AddressOf calculationCleared
         End If
 
-        Dim controller As SOLRITO2DMeasurementController = SOLRITO2DMeasurementController.GetInstance()
+        Dim controller As HDB2DMeasurementController = HDB2DMeasurementController.GetInstance()
         ' The viewport's secondary measure text shows the symbol of the controller's linear unit.
         Me.Viewport.SecondaryLMeasure_Str = controller.LinearUnit.Symbol
         focusService = appServiceContainer.GetService(Of IFocusService)()

@@ -50,7 +50,7 @@ Namespace HDBS
             End If
 init:
             _coordinateSystem = New vp_CoordinateSystem(_Viewport)
-            Dim dataObj = SOLRITO2DMeasurementController.GetInstance()
+            Dim dataObj = HDB2DMeasurementController.GetInstance()
             _Viewport.SecondaryLMeasure_Str = dataObj.LinearUnit.Symbol
             focusService = serviceContainer.GetService(Of IFocusService)()
             ' Focus handlers are attached only with event handling, so a view built without it
@@ -315,7 +315,7 @@ init:
         ''' Without a Cover or an item, only the selection is cleared and nothing is redrawn.
         ''' </summary>
         Private Sub HighlightDimensionLine(ByVal highlight As Boolean, ByVal item As vp_Dimensional_Line, ByVal bringToFrontContainer As DimensionLines, ByVal propertyName As String)
-            If Viewport.Cover = Nothing Or item Is Nothing Then
+            If Viewport.Cover Is Nothing Or item Is Nothing Then
                 m_SelectedDimensionLine = String.Empty
                 Exit Sub
             End If

@@ -65,7 +65,7 @@ Public Class LoadsCut
 
         ' Area loads must be reset before line and point loads, because those read the area load's
         ' height to sit on top of it. For any other input type, nothing is drawn after Clear.
-        If _pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.INPUT_VQd Then
+        If _pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd Then
             ResetAreaLoad()
             ResetLineLoad()
             ResetPointLoad()
@@ -110,7 +110,7 @@ Public Class LoadsCut
         Dim wQl As Double = _pos.Loads.Left.DistributedGdQd.Value(_distributedLoadUnit)
         SetHeightFactor(wQl, wQr)
 
-        Dim continuousbeam As Boolean = _pos.Common.SupportType.Equals(ESupportType.CONTINUOUSBEAM)
+        Dim continuousbeam As Boolean = _pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports)
 
         ' Right
         Dim textRight As String
@@ -144,7 +144,7 @@ Public Class LoadsCut
         ' Left
         Dim textLeft As String
         ' The left side is drawn only for a continuous beam. A zero load removes its drawing.
-        If (wQl <> 0 And _pos.Common.SupportType.Equals(ESupportType.CONTINUOUSBEAM)) Then
+        If (wQl <> 0 And _pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports)) Then
             textLeft = $"{_varNameService.Items("HDBS.Loads.DistributedGd").Name}{_varNameService.Items("HDBS.Loads.DistributedGd").Index} + {_varNameService.Items("HDBS.Loads.DistributedQd").Name}{_varNameService.Items("HDBS.Loads.DistributedQd").Index} = {wQl} {_distributedLoadUnit.Symbol}"
 
             If (_areaLoadLeft Is Nothing) Then
@@ -218,7 +218,7 @@ Public Class LoadsCut
 
         ' Left
         Dim textLeft As String
-        If (qdl <> 0 And _pos.Loads.Left.LoadOption.Equals(ELoadOption.LineLoad) And _pos.Common.SupportType.Equals(ESupportType.CONTINUOUSBEAM)) Then
+        If (qdl <> 0 And _pos.Loads.Left.LoadOption.Equals(ELoadOption.LineLoad) And _pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports)) Then
             textLeft = $"{_varNameService.Items("HDBS.Loads.LineQd").Name}{_varNameService.Items("HDBS.Loads.LineQd").Index};{_varNameService.Items("HDBS.Loads.LineGd").Name}{_varNameService.Items("HDBS.Loads.LineGd").Index} = {qdl} {_lineLoadUnit.Symbol}"
 
             _lineLoadLeft = New vp_PointLoad(Me.Viewport)
@@ -279,7 +279,7 @@ Public Class LoadsCut
 
         ' Left
         Dim textLeft As String
-        If (qdl <> 0 And _pos.Loads.Left.LoadOption.Equals(ELoadOption.PointLoad) And _pos.Common.SupportType.Equals(ESupportType.CONTINUOUSBEAM)) Then
+        If (qdl <> 0 And _pos.Loads.Left.LoadOption.Equals(ELoadOption.PointLoad) And _pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports)) Then
             textLeft = $"({_varNameService.Items("HDBS.Loads.PointQd").Name}{_varNameService.Items("HDBS.Loads.PointQd").Index};{_varNameService.Items("HDBS.Loads.PointGd").Name}{_varNameService.Items("HDBS.Loads.PointGd").Index}) = {qdl} {_pointLoadUnit.Symbol}"
 
             _pointLoadLeft = New vp_PointLoad(Me.Viewport)
@@ -330,7 +330,7 @@ Public Class ShearForceDistributionCut
         _pos = position
         Clear()
 
-        Me.Visible = _pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.INPUT_VQd
+        Me.Visible = _pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd
 
         Me.Add(leftPath)
         leftPath.Init(position)
@@ -359,7 +359,7 @@ Public Class ShearForceDistributionCut
         ' four paths.
         Select Case changedProperty
             Case "Common.ShearReinforcementInputType"
-                Me.Visible = _pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.INPUT_VQd
+                Me.Visible = _pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd
         End Select
 
         leftPath.Modify(changedProperty)

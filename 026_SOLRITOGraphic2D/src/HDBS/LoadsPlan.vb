@@ -36,10 +36,10 @@ Namespace HDBS
 
         Private Sub InitLoads()
             Clear()
-            If _pos.Common.ShearReinforcementInputType <> EShearReinforcementInputType.INPUT_VQd Then Return
+            If _pos.Common.ShearReinforcementInputType <> EShearReinforcementInputType.InputVd Then Return
 
             AddLoad(_pos.Loads.Right, 1)
-            If _pos.Common.SupportType.Equals(ESupportType.CONTINUOUSBEAM) Then AddLoad(_pos.Loads.Left, -1)
+            If _pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports) Then AddLoad(_pos.Loads.Left, -1)
             SetBounds()
         End Sub
 

@@ -169,14 +169,14 @@ Namespace HDBS
             SlabHelper.GetSlabPartsLength(ServiceContainer, _pos, L, length, w)
             Dim loadLength As Double = length + _pos.Geometry.Support.T.Value(Linear.cm) / 2
 
-            If _pos.Common.SupportType = ESupportType.Beam Then
+            If _pos.Common.SupportType = ESupportType.EndSupport Then
                 loadLength = length + _pos.Geometry.Support.T.Value(Linear.cm) / 3
             End If
 
             Dim loads As ILoadValues = _pos.Loads.Right
             SetHeightFactor(loads, loadLength)
 
-            If _pos.Common.SupportType <> ESupportType.Beam Then
+            If _pos.Common.SupportType <> ESupportType.EndSupport Then
                 loadLength = L + _pos.Geometry.Support.T.Value(Linear.cm) / 2
                 loads = _pos.Loads.Left
                 Dim f1 As Double = m_HeightFactor
@@ -354,7 +354,7 @@ Namespace HDBS
         Protected Overrides Sub RefreshPath()
 
             ' Hidden unless the support is a column, but the path is still rebuilt.
-            Visible = _pos.Common.SupportType = ESupportType.Column
+            Visible = _pos.Common.SupportType = ESupportType.IntermediatesSupports
             MyBase.Clear()
 
             Dim L As Double
@@ -405,7 +405,7 @@ Namespace HDBS
             m_xBase = 0
             m_length = length + _pos.Geometry.Support.T.Value(Linear.cm) / 2
 
-            If _pos.Common.SupportType = ESupportType.Beam Then
+            If _pos.Common.SupportType = ESupportType.EndSupport Then
                 ' For a beam the path starts T/6 in and runs T/3 past length, so it still ends at
                 ' length + T/2. Example: T = 30 cm gives m_xBase = 5 and m_length = length + 10,
                 ' ending at length + 15.

@@ -54,16 +54,16 @@ Public Class SlabHelper
         ' When the rails do not pass the wall face, the default is 6 × H, e.g. H = 25 gives 150.
         lR = CDbl(IIf(addToRight > 0, addToRight + slab.H.Value(ml), 6 * slab.H.Value(ml)))
         ' lL stays 0 unless the support is SUSPENDED_1_SIDE.
-        lL = CDbl(IIf(pos.Common.SupportType.Equals(ESupportType.SUSPENDED_1_SIDE), CDbl(IIf(addToLeft > 0, addToLeft + slab.H.Value(ml), 6 * slab.H.Value(ml))), 0))
+        lL = CDbl(IIf(pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports), CDbl(IIf(addToLeft > 0, addToLeft + slab.H.Value(ml), 6 * slab.H.Value(ml))), 0))
 
         ' And evaluates every operand, so the load values are read even when the support type does
         ' not match.
-        If (pos.Common.SupportType.Equals(ESupportType.SUSPENDED_1_SIDE) And pos.Loads.Left.LoadOption.Equals(ELoadOption.LineLoad) And pos.Loads.Left.LineGdQd.Value(Lineload.kN_m) > 0) Then
+        If (pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports) And pos.Loads.Left.LoadOption.Equals(ELoadOption.LineLoad) And pos.Loads.Left.LineGdQd.Value(Lineload.kN_m) > 0) Then
             ' Extends the side to reach the load position plus one slab thickness.
             lL = Math.Max(lL, pos.Loads.Left.LineA.Value(ml) + slab.H.Value(ml))
         End If
 
-        If (pos.Common.SupportType.Equals(ESupportType.SUSPENDED_1_SIDE) And pos.Loads.Left.LoadOption.Equals(ELoadOption.PointLoad) And pos.Loads.Left.PointGdQd.Value(Pointload.kN) > 0) Then
+        If (pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports) And pos.Loads.Left.LoadOption.Equals(ELoadOption.PointLoad) And pos.Loads.Left.PointGdQd.Value(Pointload.kN) > 0) Then
             lL = Math.Max(lL, pos.Loads.Left.PointA.Value(ml) + slab.H.Value(ml))
         End If
 

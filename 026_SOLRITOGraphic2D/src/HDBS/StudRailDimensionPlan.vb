@@ -90,7 +90,7 @@ Namespace HDBS
                     Call SlabHelper.GetSlabPartsLength(ServiceContainer, _position, leftX, centerX, rightX)
                     Dim results = TryCast(TryCast(_position, Project.HDBPosition).Results, Contracts.IResultHDBS)
                     Select Case _position.AnchorConfig.Alignment
-                        Case Contracts.HDBS.EAnchorAlignment.GeometricCenter
+                        Case Contracts.HDBS.EAnchorAlignment.Plumb
                             For Each _studRail As Contracts.IStudRail In _arragementService.StudRailList
                                 ' Rails at X >= 0 feed leftPoints and rails at X < 0 feed
                                 ' rightPoints, so a rail at X = 0 counts with the non-negative
@@ -103,8 +103,8 @@ Namespace HDBS
                             Next
                             ' Both lists are sorted so that consecutive entries form one
                             ' continuous chain.
-                            rightPoints.Sort(New PointSorter(PointSorter.eDirection.topToBottom))
-                            leftPoints.Sort(New PointSorter(PointSorter.eDirection.bottomToTop))
+                            rightPoints.Sort(New Global.SOLRITO.Graphic2D.PointSorter(Global.SOLRITO.Graphic2D.PointSorter.eDirection.topToBottom))
+                            leftPoints.Sort(New Global.SOLRITO.Graphic2D.PointSorter(Global.SOLRITO.Graphic2D.PointSorter.eDirection.bottomToTop))
 
                         Case Else
                             ' Only the outermost rail on each side is dimensioned; a side with no
@@ -132,8 +132,8 @@ Namespace HDBS
                                     Next
                                 Next
                             End If
-                            rightPoints.Sort(New PointSorter(PointSorter.eDirection.topToBottom))
-                            leftPoints.Sort(New PointSorter(PointSorter.eDirection.bottomToTop))
+                            rightPoints.Sort(New Global.SOLRITO.Graphic2D.PointSorter(Global.SOLRITO.Graphic2D.PointSorter.eDirection.topToBottom))
+                            leftPoints.Sort(New Global.SOLRITO.Graphic2D.PointSorter(Global.SOLRITO.Graphic2D.PointSorter.eDirection.bottomToTop))
                     End Select
                     ' Trapezoidal slabs get an extra segment of length sb at each end of both
                     ' chains.
@@ -143,18 +143,18 @@ Namespace HDBS
                             leftPoints.Add(New SellaVia.Math.PointD(leftPoints(0).X, leftPoints(0).Y - MeasurementConverter(results.Right.sb)))
                             ' Re-sorting before the second Add keeps the new point in order, so
                             ' Count - 1 indexes the true last point.
-                            leftPoints.Sort(New PointSorter(PointSorter.eDirection.bottomToTop))
+                            leftPoints.Sort(New Global.SOLRITO.Graphic2D.PointSorter(Global.SOLRITO.Graphic2D.PointSorter.eDirection.bottomToTop))
                             leftPoints.Add(New SellaVia.Math.PointD(leftPoints(leftPoints.Count - 1).X, leftPoints(leftPoints.Count - 1).Y + MeasurementConverter(results.Right.sb)))
-                            leftPoints.Sort(New PointSorter(PointSorter.eDirection.bottomToTop))
+                            leftPoints.Sort(New Global.SOLRITO.Graphic2D.PointSorter(Global.SOLRITO.Graphic2D.PointSorter.eDirection.bottomToTop))
 
                         End If
                         If rightPoints.Count > 0 Then
                             ' Mirrors the left chain with opposite signs to suit the topToBottom
                             ' order.
                             rightPoints.Add(New SellaVia.Math.PointD(rightPoints(0).X, rightPoints(0).Y + MeasurementConverter(results.Left.sb)))
-                            rightPoints.Sort(New PointSorter(PointSorter.eDirection.topToBottom))
+                            rightPoints.Sort(New Global.SOLRITO.Graphic2D.PointSorter(Global.SOLRITO.Graphic2D.PointSorter.eDirection.topToBottom))
                             rightPoints.Add(New SellaVia.Math.PointD(rightPoints(rightPoints.Count - 1).X, rightPoints(rightPoints.Count - 1).Y - MeasurementConverter(results.Left.sb)))
-                            rightPoints.Sort(New PointSorter(PointSorter.eDirection.topToBottom))
+                            rightPoints.Sort(New Global.SOLRITO.Graphic2D.PointSorter(Global.SOLRITO.Graphic2D.PointSorter.eDirection.topToBottom))
 
                         End If
                     End If
@@ -198,7 +198,7 @@ Namespace HDBS
             MyBase.Add(_dimension)
             ' Point values are in tenths of drawing units. For example, sb values converted to mm
             ' become cm here.
-            _dimension.SetValue(pointA.X / 10, pointA.Y / 10, pointB.X / 10, pointB.Y / 10)
+            _dimension.SetValue(pointA.X / 10, pointA.Y / 10, pointB.X / 10, pointB.Y / 10, String.Empty)
             _dimLines.Add(_dimension)
         End Sub
         Private Function GetOutmostStudRail(Optional ByVal leftSide As Boolean = False) As Contracts.IStudRail
