@@ -66,7 +66,9 @@ Public Class CalculationStrategyProvider
 
   Public ReadOnly Property Status As SOLRITO.Contracts.IStatus Implements SOLRITO.Contracts.ICalculationStrategyProvider.Status
     Get
-      ' Assumes a strategy has been created.
+      ' Without a strategy (a design code not listed in SetDesignCodeCalculation) the status is
+      ' not OK.
+      If _DesignCodeCalculation Is Nothing Then Return New Status
       Return _DesignCodeCalculation.Status
     End Get
   End Property
@@ -225,7 +227,7 @@ Public Class CalculationStrategyProvider
     End If
     _DesignCodeCalculation = Nothing
 
-    ' A code not listed here leaves no strategy. Status and Attach then have nothing to
+    ' A code not listed here leaves no strategy. Status is then not OK and Attach has nothing to
     ' dereference, while IsDataWritingBack and StartCalculation simply do nothing.
     Select Case _Position.Common.DesignCode
       Case "HDB + DIN 1045-1", "DIN 1045-1"
@@ -251,12 +253,12 @@ Public Class CalculationStrategyProvider
       Case "ETAD"
         If _Position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.ETA Then
           ' The ETA arrangement wraps the kernel ETAD calculation in variants, while other
-          ' arrangements use the class from the ETA namespace.
+          ' arrangements use it directly.
           _DesignCodeCalculation = New Kernel.ETAVariantsCalculation(
           ServiceContainer,
           New Kernel.ETADCalculation(ServiceContainer, CalculationKernelService))
         Else
-          _DesignCodeCalculation = New Kernel.ETA.ETADCalculation(ServiceContainer, CalculationKernelService)
+          _DesignCodeCalculation = New Kernel.ETADCalculation(ServiceContainer, CalculationKernelService)
         End If
       Case "ETAA"
         _DesignCodeCalculation = New Kernel.ETAACalculation(ServiceContainer, CalculationKernelService)
@@ -284,7 +286,7 @@ Public Class CalculationStrategyProvider
         If Not Me.m_plusService Is Nothing AndAlso Me.m_plusService.Enabled AndAlso Me.m_plusService.SIA262Option.CalculationOnHDB974 Then
           _DesignCodeCalculation = New Kernel.HDB974.SIA262VariantsCalculation(ServiceContainer, CalculationKernelService)
         Else
-          _DesignCodeCalculation = New Kernel.SIA262VariantsCalculation(ServiceContainer, CalculationKernelService)
+          _DesignCodeCalculation = New Kernel.HDB974.SIA262VariantsCalculation(ServiceContainer, CalculationKernelService)
         End If
       Case "SIA 262:2013 03", "SIA 262:2013"
         _DesignCodeCalculation = New Kernel.SIA2622013VariantsCalculation(ServiceContainer, CalculationKernelService)

@@ -84,7 +84,7 @@ Partial Public Class InputAssignment
         ElseIf _DesignCodeCalculation.GetType Is GetType(Ec2SweCalculation) Then
             EC2SWE_Assignment()
         ElseIf _DesignCodeCalculation.GetType Is GetType(ETACalculation) OrElse
-           _DesignCodeCalculation.GetType Is GetType(ETA.ETADCalculation) OrElse
+           _DesignCodeCalculation.GetType Is GetType(ETADCalculation) OrElse
            _DesignCodeCalculation.GetType Is GetType(ETAACalculation) Then
             ETAD_Assignment()
         ElseIf _DesignCodeCalculation.GetType Is GetType(ETANORCalculation) Then
@@ -114,7 +114,7 @@ Partial Public Class InputAssignment
         ElseIf TypeOf _DesignCodeCalculation Is IDesignCodeVariantsCalculation Then
             ' A variant of any other type gets no code-specific step, but the diameter selection
             ' below still runs.
-            If TypeOf (DirectCast(_DesignCodeCalculation, IDesignCodeVariantsCalculation).SelectedVariant) Is SIA262Calculation Then
+            If TypeOf (DirectCast(_DesignCodeCalculation, IDesignCodeVariantsCalculation).SelectedVariant) Is HDB974.SIA262Calculation Then
                 SIA262_Assignment()
             ElseIf TypeOf (DirectCast(_DesignCodeCalculation, IDesignCodeVariantsCalculation).SelectedVariant) Is HDB974.SIA262Calculation Then
                 SIA262_HDB974_Assignment()
@@ -394,8 +394,8 @@ Partial Public Class InputAssignment
             .VEd = ColumnParameters.Vt * 1000
             .beta = ColumnParameters.LEF
             ' LoadIncreaseFactors.InputCalculation is read here, but the SIA assignments write it
-            ' afterwards. On SIA paths beta_From reflects the value left by the previous
-            ' Assignment run, while ke_From gets the current one.
+            ' afterwards. On SIA paths beta_From holds the value SetPerimeterOptions set, while
+            ' ke_From gets the SIA one.
             .beta_From = LoadIncreaseFactors.InputCalculation
             .Abmin_ua = LoadIncreaseFactors.Abmin_ua
             .roh_crit = SlabParameters.mue
@@ -410,7 +410,10 @@ Partial Public Class InputAssignment
             .cu = SlabParameters.cu * 10
             .Beton = SlabParameters.beton
             .SIGMA_0 = SlabParameters.bodenpressung
-            .HDBArt = CType(m_Position.Arrangement.Art, eHDBArt)
+            ' The kernel knows the element kinds under the same names; a kind it does not know
+            ' leaves its value as it is.
+            Dim art As eHDBArt
+            If [Enum].TryParse(m_Position.Arrangement.Art.ToString(), art) Then .HDBArt = art
             .Combination = m_Position.Arrangement.Combinations.ElementsArrangement
             .IsSpecialArrangement = m_Position.Arrangement.Combinations.IsSpecialArrangement
             .IsSafeArrangement = m_Position.Arrangement.IsSafeArrangement
@@ -462,7 +465,7 @@ Partial Public Class InputAssignment
         Dim _DCB As DesignCodeMethodBase = GetDesignCodeMethodBase()
         ' The diameter selection and element count only run for HDB calculations and the three SIA
         ' types.
-        Dim HDBandETA As Boolean = _DCB.WithHDB Or TypeOf _DCB Is SIA262Calculation Or TypeOf _DCB Is HDB974.SIA262Calculation Or TypeOf _DCB Is SIA2622013Calculation
+        Dim HDBandETA As Boolean = _DCB.WithHDB Or TypeOf _DCB Is HDB974.SIA262Calculation Or TypeOf _DCB Is HDB974.SIA262Calculation Or TypeOf _DCB Is SIA2622013Calculation
 
         With _DCB
 
@@ -614,7 +617,7 @@ Partial Public Class InputAssignment
 
     Private Sub SIA262_Assignment()
 
-        Dim SIA262Base As SIA262Calculation = DirectCast(GetDesignCodeMethodBase(), SIA262Calculation)
+        Dim SIA262Base As HDB974.SIA262Calculation = DirectCast(GetDesignCodeMethodBase(), HDB974.SIA262Calculation)
 
         With SIA262Base
 
@@ -653,7 +656,7 @@ Partial Public Class InputAssignment
             .ke_From = LoadIncreaseFactors.InputCalculation
             .roh_x = SlabParameters.mue
             .roh_y = SlabParameters.mue_y
-            .SIGMA_0 = m_Position.Loads.StaticLoad.Sigma0(Distributedload.N_mm2)
+            DirectCast(SIA262Base, DesignCodeMethodBase).SIGMA_0 = m_Position.Loads.StaticLoad.Sigma0(Distributedload.N_mm2)
 
             ' Without a safe arrangement the steel shear head is removed. With one, any existing
             ' head is kept.
@@ -1015,7 +1018,7 @@ Partial Public Class InputAssignment
             Case "Slab.h", "Slab.dm", "Slab.DmY", "Column.a", "Column.b", "Column.c", "Column.e", "Column.c_Angle", "Column.e_Angle",
                  "StaticLoad.VEd", "Column.IsEdgeLeft", "Column.IsEdgeRight", "Column.IsEdgeUp", "Column.IsEdgeDown", "Slab.SlabType",
                  "Column.PenetrationDepth", "Options.Current.ApproximationLevel", "Common.Product"
-                If TypeOf _DesignCodeValues Is SIA2622013Calculation OrElse TypeOf _DesignCodeValues Is SIA262Calculation Then
+                If TypeOf _DesignCodeValues Is SIA2622013Calculation OrElse TypeOf _DesignCodeValues Is HDB974.SIA262Calculation Then
                     Me.Assignment()
                 Else
                     Me.SetValue(e.PropertyName)

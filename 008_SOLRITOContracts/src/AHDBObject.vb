@@ -19,9 +19,38 @@ Public MustInherit Class AHDBObject
         Return CType(d.GetValue(dp), T)
     End Function
 
+    ''' <summary>
+    ''' Where the runtime only stores the value and tells no one of the change (WindowsBase of
+    ''' Mono), the change is passed to the owner's OnPropertyChanged here, as WPF does.
+    ''' </summary>
     Protected Shared Sub SetValue(d As DependencyObject, dp As DependencyProperty, value As Object)
+        Dim oldValue As Object = d.GetValue(dp)
         d.SetValue(dp, value)
+        If Not s_runtimeNotifies AndAlso TypeOf d Is AHDBObject AndAlso Not Object.Equals(oldValue, value) Then
+            DirectCast(d, AHDBObject).OnPropertyChanged(New DependencyPropertyChangedEventArgs(dp, oldValue, value))
+        End If
     End Sub
+
+    Private Shared ReadOnly s_runtimeNotifies As Boolean = RuntimeNotifies()
+
+    Private Shared Function RuntimeNotifies() As Boolean
+        Dim probe As New ChangeProbe()
+        probe.SetValue(ChangeProbe.ValueProperty, True)
+        Return probe.Notified
+    End Function
+
+    Private Class ChangeProbe
+        Inherits DependencyObject
+
+        Public Shared ReadOnly ValueProperty As DependencyProperty = DependencyProperty.Register("Value", GetType(Boolean), GetType(ChangeProbe), New PropertyMetadata(False))
+
+        Public Notified As Boolean
+
+        Protected Overrides Sub OnPropertyChanged(e As DependencyPropertyChangedEventArgs)
+            Notified = True
+            MyBase.OnPropertyChanged(e)
+        End Sub
+    End Class
 
     ''' <summary>
     ''' Change callback of the registered properties; the owner's OnPropertyChanged override

@@ -300,7 +300,9 @@ Namespace HDBS
         Implements Contracts.HDBS.IMaterial
 
         Private m_rhoL As Double
-        Private m_cotTheta As Double = 1.0
+        ' 1.2 is the lowest cot theta that every validation kernel allows (EC2 and ETA from 1.2,
+        ' ETAA up to 1.667); the validation checks it on every ETA position, also on those of HDB.
+        Private m_cotTheta As Double = 1.2
         Private m_cotThetaOption As EMaterialCotOption = EMaterialCotOption.EditOption
         Private m_concrete As String = String.Empty
         Private m_md_MRd As Double = 1.0

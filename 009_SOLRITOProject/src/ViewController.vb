@@ -186,20 +186,21 @@ Public Class ViewController : Implements Contracts.IViewController, Contracts.ID
 
     ''' <summary>
     ''' The view receives the controller's property changes until it is detached; a view attached
-    ''' twice is held once.
+    ''' twice is held once. Views are told apart by reference: a view that is a DependencyObject
+    ''' (the validation service) cannot be compared by Equals under Mono.
     ''' </summary>
     Public Sub Attach(ByVal view As Common.IView) Implements Common.IController.Attach
-        If m_AttachViews.Contains(view) Then Return
+        If m_AttachViews.Exists(Function(v) v Is view) Then Return
         AddHandler PropertyChanged, AddressOf view.ModelPropertyChanged
         m_AttachViews.Add(view)
     End Sub
 
     Public Sub Detach(ByVal view As Common.IView) Implements Common.IController.Detach
-        If m_AttachViews.Contains(view) Then
+        If m_AttachViews.Exists(Function(v) v Is view) Then
             ' RemoveHandler for a delegate that was never added does nothing, so unknown views
             ' pass through either branch without error.
             RemoveHandler PropertyChanged, AddressOf view.ModelPropertyChanged
-            m_AttachViews.Remove(view)
+            m_AttachViews.RemoveAll(Function(v) v Is view)
         Else
             RemoveHandler PropertyChanged, AddressOf view.ModelPropertyChanged
         End If

@@ -11,7 +11,7 @@ Imports SOLRITO.Project
 ''' </summary>
 <Serializable>
 Public MustInherit Class DesignCodeCalculationBase
-    Implements SOLRITO.Contracts.IDesignCodeValuesCalculation, IModelForCalculationOfPerimeter, IDesignCodeCalculation, SOLRITO.Contracts.IRefresh
+    Implements SOLRITO.Contracts.IDesignCodeValuesCalculation, IModelForCalculationOfPerimeter, IDesignCodeCalculation, SOLRITO.Contracts.IRefresh, IDesignCodeValues
 
     Public Event Requesting(ByVal sender As Object, ByVal e As SOLRITO.Contracts.RequestEventArgs) Implements SOLRITO.Contracts.IRequesting.Requesting
 
@@ -811,7 +811,7 @@ Public MustInherit Class DesignCodeCalculationBase
 
     End Property
 
-    Public Overridable Property VEd() As Double
+    Public Overridable Property VEd() As Double Implements IDesignCodeValues.VEd
         Get
             Return m_VEd
         End Get
@@ -830,7 +830,7 @@ Public MustInherit Class DesignCodeCalculationBase
         End Set
     End Property
 
-    Public Property UnitCase() As Integer
+    Public Property UnitCase() As Integer Implements IDesignCodeValues.UnitCase
         Get
             Return m_Fall
         End Get
@@ -839,7 +839,7 @@ Public MustInherit Class DesignCodeCalculationBase
         End Set
     End Property
 
-    Public Property h() As Double
+    Public Property h() As Double Implements IDesignCodeValues.h
         Get
             Return m_h
         End Get
@@ -848,7 +848,7 @@ Public MustInherit Class DesignCodeCalculationBase
         End Set
     End Property
 
-    Public Property dm() As Double
+    Public Property dm() As Double Implements IDesignCodeValues.dm
         Get
             Return m_d
         End Get
@@ -856,7 +856,7 @@ Public MustInherit Class DesignCodeCalculationBase
             m_d = Value
         End Set
     End Property
-    Public Property a() As Double
+    Public Property a() As Double Implements IDesignCodeValues.a
         Get
             Return m_A
         End Get
@@ -864,7 +864,7 @@ Public MustInherit Class DesignCodeCalculationBase
             m_A = Value
         End Set
     End Property
-    Public Property b() As Double
+    Public Property b() As Double Implements IDesignCodeValues.b
         Get
             Return m_B
         End Get
@@ -872,7 +872,7 @@ Public MustInherit Class DesignCodeCalculationBase
             m_B = Value
         End Set
     End Property
-    Public Property c() As Double
+    Public Property c() As Double Implements IDesignCodeValues.c
         Get
             Return m_c
         End Get
@@ -881,7 +881,7 @@ Public MustInherit Class DesignCodeCalculationBase
         End Set
     End Property
 
-    Public Property c_Angle() As Double
+    Public Property c_Angle() As Double Implements IDesignCodeValues.c_Angle
         Get
             Return m_c_AngleDEG
         End Get
@@ -890,7 +890,7 @@ Public MustInherit Class DesignCodeCalculationBase
         End Set
     End Property
 
-    Public Property e() As Double
+    Public Property e() As Double Implements IDesignCodeValues.e
         Get
             Return m_E
         End Get
@@ -899,7 +899,7 @@ Public MustInherit Class DesignCodeCalculationBase
         End Set
     End Property
 
-    Public Property e_Angle() As Double
+    Public Property e_Angle() As Double Implements IDesignCodeValues.e_Angle
         Get
             Return m_E_AngleDEG
         End Get

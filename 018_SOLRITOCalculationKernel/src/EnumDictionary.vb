@@ -77,6 +77,7 @@ Public Class EnumDictionary
     End Enum
 
     Public Enum eLEF_InputCalculation
+        Undefined = 0
         LEF_Input = 1
         LEF_Cal_H525
         LEF_Cal_ZUL
@@ -84,6 +85,7 @@ Public Class EnumDictionary
         LEF_SIA_ke
         LEF_SIA_43627
         LEF_EC2
+        GI
     End Enum
 
     Public Enum eLEF_Abmin_ua
@@ -125,6 +127,8 @@ Public Class EnumDictionary
         BA
         ESLD
         Zone_B
+        Art03_Big
+        Art03_Little
     End Enum
 #End Region
 End Class

@@ -8,5 +8,11 @@ Public Interface IDesignCodeValues
     Property c_Angle As Double
     Property dm As Double
     Property e_Angle As Double
+    Property h As Double
+    Property a As Double
+    Property b As Double
+    Property c As Double
+    Property e As Double
+    Property VEd As Double
 
 End Interface

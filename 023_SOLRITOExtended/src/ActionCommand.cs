@@ -8,7 +8,7 @@ namespace SOLRITO.Extended
     /// Represents a command that is based on a delegate function.
     /// </summary>
     /// <seealso cref="System.Windows.Input.ICommand" />
-    internal class ActionCommand : ICommand
+    public class ActionCommand : ICommand
     {
         /// <summary>
         /// Occurs when a property value changes.

@@ -96,10 +96,7 @@ namespace SOLRITO.Geometry
                         // reordered afterwards.
                         int anchorGeometryIndex = arrangement3DGeometry.AnchorGeometries.IndexOf(anchorGeometry);
 
-                        for (int i = 0; i < studRailElement3DGeometry.AnchorPositions.Count; i++)
-                        {
-                            studRailElement3DGeometry.AnchorGeometries.Add(anchorGeometryIndex);
-                        }
+                        studRailElement3DGeometry.AnchorGeometries.Add(anchorGeometryIndex);
                     }
 
                     // The strip thickness is stored first because the grout-pad height below

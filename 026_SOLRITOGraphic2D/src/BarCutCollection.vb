@@ -138,9 +138,9 @@ Public Class BarCutCollection : Inherits vp_PartPicture
     End Sub
 
     Private Sub InitGraphic(ByRef railList As IRailList)
-        ' Compared by name; an Upper site sets m_isDown, which selects bottom-up installation
-        ' text.
-        m_isDown = String.Equals(m_position.Arrangement.Combinations.Site.ToString(), EElementPlacing.UP.ToString())
+        ' Compared by name; a site with the rails below (DOWN, as for the anchors of AchorCut) sets
+        ' m_isDown, which puts the rails on the lower face and selects bottom-up installation text.
+        m_isDown = String.Equals(m_position.Arrangement.Combinations.Site.ToString(), EElementPlacing.DOWN.ToString())
         Legend = New List(Of String)
 
         Dim Markings As New Dictionary(Of String, Integer)

@@ -7,19 +7,30 @@ Imports SOLRITO.Contracts
 ''' container. A changed colour option is reported under the colour's name here (bindings follow
 ''' it) and redraws the viewport handed to the controller. HDB-Z rings alternate between the
 ''' stud rail bar colour (HdbZColor1) and the stud rail anchor colour (HdbZColor2).
-''' It serves the HDB-Z and the lattice girder graphics.
+''' It serves the HDB-Z and the lattice girder graphics. Each graphic provider holds its own
+''' controller; the application's container holds one too, for the pictures that look their
+''' colours up there.
 ''' </summary>
+<Service>
 Public Class ColorProxyController
     Implements HdbZ.Graphic2D.IColorProxyController
     Implements Pririra.Graphic2D.IColorProxyController
     Implements INotifyPropertyChanged
+    Implements IService
 
-    Private ReadOnly m_options As IOptions2D
+    Private m_options As IOptions2D
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
+    Public Sub New()
+    End Sub
+
     Public Sub New(ByVal serviceProvider As IServiceProvider)
-        m_options = serviceProvider.ThrowIfNull("serviceProvider").GetService(Of IOptionsService)().Options2D
+        FollowOptions(serviceProvider.ThrowIfNull("serviceProvider").GetService(Of IOptionsService)())
+    End Sub
+
+    Private Sub FollowOptions(ByVal optionsService As IOptionsService)
+        m_options = optionsService.Options2D
         Follow(m_options.SlabColorOption, "SlabColor")
         Follow(m_options.ColumnColorOption, "ColumnColor")
         Follow(m_options.StudRailBarColorOption, "StudRailBarColor", "HdbZColor1")
@@ -91,6 +102,15 @@ Public Class ColorProxyController
             Return m_options.LatticeGirdersFDBIIColorOption.Value
         End Get
     End Property
+
+    ''' <summary>The application's controller follows the options of the application's options service.</summary>
+    Private Sub OnApplicationServiceLoadFinished(ByVal sender As IApplicationService) Implements IService.OnApplicationServiceLoadFinished
+        Dim optionsService As IOptionsService = sender.GetService(Of IOptionsService)()
+        If optionsService IsNot Nothing Then FollowOptions(optionsService)
+    End Sub
+
+    Private Sub Dispose() Implements IDisposable.Dispose
+    End Sub
 
     Private Sub Follow(ByVal colorOption As IOption(Of Color), ByVal ParamArray names As String())
         AddHandler colorOption.PropertyChanged,

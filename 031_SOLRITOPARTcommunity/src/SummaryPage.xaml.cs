@@ -136,4 +136,19 @@ namespace SOLRITO.PARTcommunity
         
 
     }
+
+    /// <summary>
+    /// The wizard's second page: the parts list of the ticked positions, made each time the page
+    /// is shown.
+    /// </summary>
+    internal partial class SummaryPage : UserControl
+    {
+        public SummaryPage()
+        {
+            var vm = new SummaryPageViewModel();
+            DataContext = vm;
+            Loaded += vm.OnLoaded;
+            InitializeComponent();
+        }
+    }
 }

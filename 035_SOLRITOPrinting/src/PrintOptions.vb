@@ -45,7 +45,7 @@ Public Class PrintOptions : Implements IPrintOption
     ''' This copy is field by field; the clone gets its own side notation values instead of a shared
     ''' object.
     ''' </summary>
-    Public Function Clone() As Object
+    Public Function Clone() As Object Implements ICloneable.Clone
         Dim result = New PrintOptions With {
             .LongPrinting = Me.LongPrinting,
             .Input = Me.Input,
@@ -68,7 +68,7 @@ Public Class PrintOptions : Implements IPrintOption
     ''' This copies all values into this instance; only Address is also written back to the
     ''' settings.
     ''' </summary>
-    Public Sub AdjustValues(values As IPrintOption)
+    Public Sub AdjustValues(values As IPrintOption) Implements IPrintOption.AdjustValues
         With Me
             .LongPrinting = values.LongPrinting
             .Input = values.Input

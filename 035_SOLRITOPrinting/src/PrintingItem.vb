@@ -586,7 +586,7 @@ Public Class PrintingItem
     ''' one image per page in print order. The previous controller is put back afterwards so
     ''' later prints reach the printer again.
     ''' </summary>
-    Public Function GetPrintImages() As IList(Of Drawing.Image) Implements Contracts.IPrintingItem.GetPrintImages
+    Public Function GetPrintImages() As IList(Of Drawing.Image)
         Dim images As List(Of Drawing.Image) = New List(Of Drawing.Image)()
 
         ' save the current printcontroller

@@ -15,13 +15,13 @@ Imports SOLRITO.Printing.My.Resources
 ''' The empty body reuses all printing of the base class, and the attribute alone registers this
 ''' report.
 ''' </summary>
-<SolritoSpecificPrinting(0, "101", "SIA 262:2013, SIA 262:2013 03", False, EPrintingCategory.SOLRITO_S)>
+<HdbSpecificPrinting(0, "101", "SIA 262:2013, SIA 262:2013 03", False, EPrintingCategory.HDB_S)>
 Public Class SpecificShortPrintingSIA262_HDBS
 	Inherits SpecificPrintingSIA262_2013_HDBS
 
 End Class
 
-<SolritoSpecificPrinting(0, "All", "SWE", False, EPrintingCategory.SOLRITO)>
+<HdbSpecificPrinting(0, "All", "SWE", False, EPrintingCategory.HDB)>
 Public Class SpecificShortPrintingSWE
 	Inherits SOLRITO.Printing.SpecificShortPrintingDefault
 

@@ -38,7 +38,7 @@ Public Class SpecificPrintingEC2_HDBS
     Public Overrides Sub PrintHeader(g As Graphics, Page As Integer)
         _varNameService = Me.ServiceContainer.GetService(Of IVarNameService)
         ' Adjust Tab
-        _t2Support = (Pos.Common.SupportType = ESupportType.Was_2_Auflager)
+        _t2Support = (Pos.Common.SupportType = ESupportType.IntermediatesSupports)
         ' This shifts the value columns left on narrow pages, by at most 15. Example: width
         ' 150 gives tabMove 13, so tabVarName is 105 − 13 = 92 with two supports. Width 140 is
         ' capped at 15. A width above 163 makes tabMove negative and moves the columns right.
@@ -98,11 +98,11 @@ Public Class SpecificPrintingEC2_HDBS
                 End If
                 .OutTextRowf(g, B(InputRessource.InputValues))
                 Dim hdbsPosition As IPositionHDBS = Me.Pos
-                Dim isBottomLayer As Boolean = hdbsPosition.Common.ShearReinforcementInputType = EShearReinforcementInputType.Schubarmierungsfläche
-                Dim isTopLayer As Boolean = hdbsPosition.Common.ShearReinforcementInputType = EShearReinforcementInputType.QuerschnittBauraum
+                Dim isBottomLayer As Boolean = hdbsPosition.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq
+                Dim isTopLayer As Boolean = hdbsPosition.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd
                 ' auflager setzen
                 Select Case Pos.Common.SupportType
-                    Case ESupportType.Was_1_Auflager
+                    Case ESupportType.EndSupport
                         ' One support uses a computation depth of t/3. Two supports use t/2 on
                         ' each side.
                         .OutTextRowf(g, $"</TAB/{tabIndent}/>{InputRessource.ComputationSupportDepth}</TAB/{tabEquals + 4}/>{"t/3"}")
@@ -112,7 +112,7 @@ Public Class SpecificPrintingEC2_HDBS
                             PrintValueLine(g, InputRessource.ShearForce, _varNameService.Items("HDBS.Loads.VEd").Name, _varNameService.Items("HDBS.Loads.VEd").Index,
                         Pos.LoadsS.Right.VEd.Value(Lineload.kN_m), Pos.LoadsS.Left.VEd.Value(Lineload.kN_m), Lineload.kN_m.Symbol)
                         End If
-                    Case ESupportType.Was_2_Auflager
+                    Case ESupportType.IntermediatesSupports
                         .OutTextRowf(g, $"</TAB/{tabIndent}/>{InputRessource.ComputationSupportDepth}</TAB/{tabEquals + 4}/>{"t/2"}</TAB/{tabValue2}/>{"t/2"}")
                         If Not isBottomLayer Then
                             PrintValueLine(g, InputRessource.ShearForce, _varNameService.Items("HDBS.Loads.VEd").Name, _varNameService.Items("HDBS.Loads.VEd").Index,
@@ -123,8 +123,8 @@ Public Class SpecificPrintingEC2_HDBS
                 ' the same value fills both columns.
                 PrintValueLine(g, InputRessource.SupportingDepth, _varNameService.Items("HDBS.Support.T").Name, _varNameService.Items("HDBS.Support.T").Index,
                            Pos.GeometryS.Support.T.Value(locAppMeasureUnit.MainLinearUnit), Pos.GeometryS.Support.T.Value(locAppMeasureUnit.MainLinearUnit), locAppMeasureUnit.MainLinearUnit.Symbol)
-                ' With the Schubarmierungsfläche input type the required reinforcement and
-                ' area length replace VEd and the loads. QuerschnittBauraum shows only the
+                ' With the InputAswReq input type the required reinforcement and
+                ' area length replace VEd and the loads. InputVd shows only the
                 ' area length.
                 If isBottomLayer Then
                     PrintValueLine(g, InputRessource.RequiredShearReinforcement, _varNameService.Items("HDBS.Loads.RequiredShearReinforcement").Name, _varNameService.Items("HDBS.Loads.RequiredShearReinforcement").Index,
@@ -260,10 +260,10 @@ Public Class SpecificPrintingEC2_HDBS
                 Dim transReinf As Double
                 ' Any option other than B500B or B500C leaves transReinf at 0 and prints ">= 0
                 ' %".
-                If Pos.MaterialS.TransversReinforcementOption.Equals(EMaterialTransversReinforcement.B500B) Then
+                If Pos.MaterialS.TransversReinforcementOption.Equals(EMaterialTransversReinforcement.GreaterOrEqual20Percent) Then
                     transReinf = 20
                 End If
-                If Pos.MaterialS.TransversReinforcementOption.Equals(EMaterialTransversReinforcement.B500C) Then
+                If Pos.MaterialS.TransversReinforcementOption.Equals(EMaterialTransversReinforcement.GreaterOrEqual50Percent) Then
                     transReinf = 50
                 End If
                 .OutTextRowf(g, $"</TAB/{tabIndent}/>{InputRessource.TransverseReinforcement}</TAB/{tabEquals}/>>= {transReinf} {"%"}</TAB/{tabValue2}/>{IIf(_t2Support, transReinf, "")} {"%"}")
@@ -283,9 +283,9 @@ Public Class SpecificPrintingEC2_HDBS
                 ' There is no Try here. A result of another type throws out of
                 ' PrintCalculation.
                 Dim res As EC2CalculationResultHDBS = CType(Pos.Results, EC2CalculationResultHDBS)
-                ' These VEd rows are skipped for the Schubarmierungsfläche input type, just as
+                ' These VEd rows are skipped for the InputAswReq input type, just as
                 ' in PrintInput.
-                If Not hdbsPosition.Common.ShearReinforcementInputType = EShearReinforcementInputType.Schubarmierungsfläche Then
+                If Not hdbsPosition.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq Then
                     PrintValueLine(g, InputRessource.ShearForceDesignAtCutout, "V", "Ed,max", res.Right.VEdmax, res.Left.VEdmax, locAppMeasureUnit.PointloadUnit.Symbol, , , "0.0")
                     PrintValueLine(g, InputRessource.ShearForceDesignAtEffectiveHeight, "V", "Ed,c", res.Right.VEdc, res.Left.VEdc, locAppMeasureUnit.PointloadUnit.Symbol, , , "0.0")
                 End If
@@ -296,14 +296,14 @@ Public Class SpecificPrintingEC2_HDBS
                     Dim invLeverArm As String = String.Empty
                     '	min (0.9d; d–2 c_nom,*; d–c_nom,*–30 mm)			
                     Select Case hdbsPosition.Common.SupportType
-                        Case ESupportType.Was_1_Auflager
+                        Case ESupportType.EndSupport
                             Select Case hdbsPosition.Geometry.Slab.SlabType
                                 Case SlabTyp.Massivdecke, SlabTyp.LeichtbetonDeckeFertigteile
                                     invLeverArm += $"min ({0.9.ToString("0.0")}d; d–2 c_nom,o; d–c_nom,o–30 mm)"
                                 Case SlabTyp.Pririradecke, SlabTyp.Plattenbalken
                                     invLeverArm += $"min ({0.9.ToString("0.0")}d; d–2 c_nom,u; d–c_nom,u–30 mm)"
                             End Select
-                        Case ESupportType.Was_2_Auflager
+                        Case ESupportType.IntermediatesSupports
                             Select Case hdbsPosition.Geometry.Slab.SlabType
                                 Case SlabTyp.Massivdecke, SlabTyp.LeichtbetonDeckeFertigteile
                                     invLeverArm += $"min ({0.9.ToString("0.0")}d; d–2 c_nom,u; d–c_nom,u–30 mm)"
@@ -322,7 +322,7 @@ Public Class SpecificPrintingEC2_HDBS
                 PrintValueLineExt(g, InputRessource.maxShearResistanceReinforcement, "V", "Rd,max", res.Right.VRdc_max, res.Left.VRdc_max, locAppMeasureUnit.PointloadUnit.Symbol, , , "0.0")
                 ' The tension-flange area is only printed when it was computed from VEd, not
                 ' entered directly.
-                If Not hdbsPosition.Common.ShearReinforcementInputType = EShearReinforcementInputType.Schubarmierungsfläche Then
+                If Not hdbsPosition.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq Then
                     ' The unit suffix follows the slab width option, and values are rounded to
                     ' whole numbers.
                     PrintValueLine(g, InputRessource.TensionFlangeShearReinforcement, "A", "s,Vd", res.Right.AsVd, res.Left.AsVd, locAppMeasureUnit.AsSurfaceUnit.Symbol & GetSurfaceExtension(), , , "0")

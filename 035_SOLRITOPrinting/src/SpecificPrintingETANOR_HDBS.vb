@@ -26,7 +26,7 @@ Public Class SpecificPrintingETANOR_HDBS
 	''' </summary>
 	Public Overrides Sub PrintHeader(ByVal g As Graphics, ByVal Page As Int32)
 		_varNameService = ServiceContainer.GetService(Of IVarNameService)()
-		_t2Support = Pos.Common.SupportType() = HDBS.ESupportType.T2_Support
+		_t2Support = Pos.Common.SupportType() = HDBS.ESupportType.IntermediatesSupports
 		_perBeff = String.Format("/{0}", V(_varNameService.Items("HDBS.Slab.Beff").Name, _varNameService.Items("HDBS.Slab.Beff").Index))
 		' Tabs move left by however much the client width falls short of 163. For example, a
 		' width of 150 shifts every tab 13 left, so tabVarName is 117. Widths of 163 or more
@@ -70,8 +70,8 @@ Public Class SpecificPrintingETANOR_HDBS
 	End Sub
 
 	Public Overrides Sub PrintInput(ByVal g As Graphics, ByVal Page As Int32)
-		Dim IsDueToLoad As Boolean = Pos.Common.ShearReinforcementInputType() = HDBS.EShearReinforcementInputType.ShearReinforcementDueToLoad
-		Dim IsDueToForce As Boolean = Pos.Common.ShearReinforcementInputType() = HDBS.EShearReinforcementInputType.ShearReinforcementDueToForce
+		Dim IsDueToLoad As Boolean = Pos.Common.ShearReinforcementInputType() = HDBS.EShearReinforcementInputType.InputAswReq
+		Dim IsDueToForce As Boolean = Pos.Common.ShearReinforcementInputType() = HDBS.EShearReinforcementInputType.InputVd
 		' Any failure here, such as a missing variable key or a result of another type, ends
 		' the section with one blank row. Lines not yet printed are dropped without notice.
 		Try
@@ -170,7 +170,7 @@ Public Class SpecificPrintingETANOR_HDBS
 						End If
 						If (Pos.Results IsNot Nothing) Then
 							Dim Result As SOLRITO.Results.EC2CalculationResultHDBS = DirectCast(Pos.Results(), SOLRITO.Results.EC2CalculationResultHDBS)
-							If (Not Pos.Common.ShearReinforcementInputType() = HDBS.EShearReinforcementInputType.ShearReinforcementDueToLoad) Then
+							If (Not Pos.Common.ShearReinforcementInputType() = HDBS.EShearReinforcementInputType.InputAswReq) Then
 								' VEd,c is given per effective width, so its unit is the
 								' point-load symbol followed by "/" and the Beff variable.
 								PrintValueLine(g, My.Resources.InputRessource.ShearForceDesignAtEffectiveHeight, "V", "Ed,c", Result.Right.VEdc, Result.Left.VEdc, locAppMeasureUnit.PointloadUnit.Symbol & _perBeff, "", "", "0.#")

@@ -83,8 +83,8 @@ Public Class SpecificPrintingETA_EU_HDBS
 
     Public Overrides Sub PrintInput(g As Graphics, Page As Integer)
 
-        Dim bShearRequired As Boolean = Pos.Common.ShearReinforcementInputType = SOLRITO.Contracts.HDBS.EShearReinforcementInputType.a_sw_req
-        Dim _bShearForce As Boolean = (Pos.Common.ShearReinforcementInputType = SOLRITO.Contracts.HDBS.EShearReinforcementInputType.VEd)
+        Dim bShearRequired As Boolean = Pos.Common.ShearReinforcementInputType = SOLRITO.Contracts.HDBS.EShearReinforcementInputType.InputAswReq
+        Dim _bShearForce As Boolean = (Pos.Common.ShearReinforcementInputType = SOLRITO.Contracts.HDBS.EShearReinforcementInputType.InputVd)
 
         ' Any exception in the input section is swallowed and leaves only a blank row. The
         ' report then continues with the input section cut short.
@@ -206,7 +206,7 @@ Public Class SpecificPrintingETA_EU_HDBS
                         ' does not.
                         If Pos.Results IsNot Nothing Then
                             Dim Result = CType(Pos.Results, EC2CalculationResultHDBS)
-                            If (Pos.Common.ShearReinforcementInputType <> SOLRITO.Contracts.HDBS.EShearReinforcementInputType.a_sw_req) Then
+                            If (Pos.Common.ShearReinforcementInputType <> SOLRITO.Contracts.HDBS.EShearReinforcementInputType.InputAswReq) Then
                                 PrintValueLine(g, InputRessource.ShearForceDesignAtEffectiveHeight, "V", "Ed,c", Result.Right.VEdc, Result.Left.VEdc, locAppMeasureUnit.PointloadUnit.Symbol & _perBeff)
                                 PrintValueLine(g, InputRessource.ShearForceDesignAtCutout, "V", "Ed,max", Result.Right.VEdmax, Result.Left.VEdmax, locAppMeasureUnit.PointloadUnit.Symbol)
                             End If

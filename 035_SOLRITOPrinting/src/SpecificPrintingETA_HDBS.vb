@@ -35,7 +35,7 @@ Public Class SpecificPrintingETA_HDBS
         ' Every later layout decision reads this flag: the tab stops, whether the left column
         ' is printed, and which sides count in the reinforcement check. It is only refreshed
         ' here.
-        _t2Support = (Pos.Common.SupportType = ESupportType.Support_t2)
+        _t2Support = (Pos.Common.SupportType = ESupportType.IntermediatesSupports)
 
 
         _perBeff = String.Format("/{0}", _
@@ -110,8 +110,8 @@ Public Class SpecificPrintingETA_HDBS
     ''' than all input data from the position </remarks>
     Public Overrides Sub PrintInput(ByVal g As Drawing.Graphics, Page As Integer)
 
-        Dim isT1ShearForce As Boolean = (Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.ShearForce)
-        Dim isT2DistributedLoad As Boolean = (Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.SlabPressure)
+        Dim isT1ShearForce As Boolean = (Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq)
+        Dim isT2DistributedLoad As Boolean = (Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd)
 
 
         With _PageFrame
@@ -211,11 +211,11 @@ Public Class SpecificPrintingETA_HDBS
                 ' Only the Min_0_2 and Min_0_5 options map to 20 % and 50 %. Any other option
                 ' prints 0 %.
                 Dim percent_qws_rho_L As Double = 0
-                If Pos.MaterialS.TransversReinforcementOption = EMaterialTransversReinforcement.Min_0_2 Then
+                If Pos.MaterialS.TransversReinforcementOption = EMaterialTransversReinforcement.GreaterOrEqual20Percent Then
                     percent_qws_rho_L = 20
                 End If
 
-                If Pos.MaterialS.TransversReinforcementOption = EMaterialTransversReinforcement.Min_0_5 Then
+                If Pos.MaterialS.TransversReinforcementOption = EMaterialTransversReinforcement.GreaterOrEqual50Percent Then
                     percent_qws_rho_L = 50
                 End If
 
@@ -332,7 +332,7 @@ Public Class SpecificPrintingETA_HDBS
 
                             Dim tmp = CType(Pos.Results, EC2CalculationResultHDBS)
 
-                            If Not (Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.ShearForce) Then
+                            If Not (Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq) Then
 
                                 ' The shear force at the effective height is per effective
                                 ' width. The value at the cutout carries no width suffix.
@@ -704,7 +704,7 @@ Public Class SpecificPrintingETA_HDBS
             ' cover for two-sided support. Every other slab type takes the opposite cover.
             Dim [ctype] As String = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.OneWaySlab Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWaySlab, "HDBS.Slab.Co", "HDBS.Slab.Cu").ToString
 
-            If Pos.Common.SupportType = ESupportType.Support_t2 Then
+            If Pos.Common.SupportType = ESupportType.IntermediatesSupports Then
                 [ctype] = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.OneWaySlab Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWaySlab, "HDBS.Slab.Cu", "HDBS.Slab.Co").ToString()
             End If
 

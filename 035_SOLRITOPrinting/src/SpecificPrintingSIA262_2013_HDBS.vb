@@ -26,7 +26,7 @@ Public Class SpecificPrintingSIA262_2013_HDBS
 
         _varNameService = ServiceContainer.GetService(Of Contracts.IVarNameService)
 
-        Me._t2Support = Me.Pos.Common.SupportType.Equals(SOLRITO.Contracts.HDBS.ESupportType.Support_T_2)
+        Me._t2Support = Me.Pos.Common.SupportType.Equals(SOLRITO.Contracts.HDBS.ESupportType.IntermediatesSupports)
 
         ' A narrower client area moves the tab stops left, by at most 15. Width 150 gives Shift
         ' 13, so tabVarName is 115 for a single column. Width 140 gives Shift 15. Width 170 gives
@@ -95,21 +95,21 @@ Public Class SpecificPrintingSIA262_2013_HDBS
                 .OutTextRowf(g, B(InputRessource.InputValues))
 
                 With Me.Pos
-                    Dim InputShearReinforcement As Boolean = .Common.ShearReinforcementInputType = Contracts.HDBS.EShearReinforcementInputType.ShearReinforcement
-                    Dim DesignShearReinforcement As Boolean = .Common.ShearReinforcementInputType = Contracts.HDBS.EShearReinforcementInputType.AsProved
-                    ' The design shear force label is used when the input type is AsProved.
+                    Dim InputShearReinforcement As Boolean = .Common.ShearReinforcementInputType = Contracts.HDBS.EShearReinforcementInputType.InputAswReq
+                    Dim DesignShearReinforcement As Boolean = .Common.ShearReinforcementInputType = Contracts.HDBS.EShearReinforcementInputType.InputVd
+                    ' The design shear force label is used when the input type is InputVd.
                     Dim VEdName As String = IIf(DesignShearReinforcement, InputRessource.ShearForceDesign, InputRessource.ShearForce)
 
                     ' Only T/3 and T/2 supports print the support depth and VEd. Other support
                     ' types skip both.
                     Select Case Me.Pos.Common.SupportType
-                        Case ESupportType.Support_T_3
+                        Case ESupportType.EndSupport
                             PageFrame.OutTextRowf(g, $"</TAB/{tabIndent}/>{InputRessource.ComputationSupportDepth}</TAB/{tabEquals + 4}/>{"t/3"}")
                             ' When shear reinforcement is given directly, no shear force is shown.
                             If Not InputShearReinforcement Then
                                 PrintValueLine(g, VEdName, _varNameService.Items("HDBS.Loads.VEd").Name, _varNameService.Items("HDBS.Loads.VEd").Index, .LoadsS.Right.VEd.Value(Lineload.kN_m), .LoadsS.Left.VEd.Value(Lineload.kN_m), Lineload.kN_m.Symbol)
                             End If
-                        Case ESupportType.Support_T_2
+                        Case ESupportType.IntermediatesSupports
                             PageFrame.OutTextRowf(g, $"</TAB/{tabIndent}/>{InputRessource.ComputationSupportDepth}:</TAB/{tabEquals + 4}/>{"t/2"}</TAB/{tabValue2}/>{"t/2"}")
                             If Not InputShearReinforcement Then
                                 PrintValueLine(g, VEdName, _varNameService.Items("HDBS.Loads.VEd").Name, _varNameService.Items("HDBS.Loads.VEd").Index, .LoadsS.Right.VEd.Value(Lineload.kN_m), .LoadsS.Left.VEd.Value(Lineload.kN_m), Lineload.kN_m.Symbol)
@@ -119,8 +119,8 @@ Public Class SpecificPrintingSIA262_2013_HDBS
                     PrintValueLine(g, InputRessource.SupportingDepth, _varNameService.Items("HDBS.Support.T").Name, _varNameService.Items("HDBS.Support.T").Index, .GeometryS.Support.T.Value(Linear.mm), .GeometryS.Support.T.Value(Linear.mm), Linear.mm.Symbol)
 
 
-                    ' The input type decides which block prints. ShearReinforcement shows the
-                    ' given reinforcement and area length, AsProved shows only the area length,
+                    ' The input type decides which block prints. InputAswReq shows the
+                    ' given reinforcement and area length, InputVd shows only the area length,
                     ' and any other type shows the loads.
                     If InputShearReinforcement Then
                         PrintValueLine(g, InputRessource.RequiredShearReinforcement, _varNameService.Items("HDBS.Loads.RequiredShearReinforcement").Name, _varNameService.Items("HDBS.Loads.RequiredShearReinforcement").Index, .Loads.Right.RequiredShearReinforcement.Value(Surface.mm2), .Loads.Left.RequiredShearReinforcement.Value(Surface.mm2), $"{Surface.mm2.Symbol}/m²")
@@ -258,7 +258,7 @@ Public Class SpecificPrintingSIA262_2013_HDBS
                 Dim resultRebar As SIA262_2013CalculationResultHDBS = Pos.Results
                 ' Vd and the required reinforcement are omitted when the reinforcement is given as
                 ' input, since that input type shows no shear force.
-                If Not positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.ShearReinforcement Then
+                If Not positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq Then
                     PrintValueLine(g, InputRessource.ShearForceDesign, "V", "d", resultRebar.Right.Vd, resultRebar.Left.Vd,
                                    locAppMeasureUnit.PointloadUnit.Symbol, "", "", "0.0")
                 End If
@@ -268,7 +268,7 @@ Public Class SpecificPrintingSIA262_2013_HDBS
                 PrintValueLine(g, InputRessource.coefficient, S("e"), "v", resultRebar.Right.Epsilon_v, resultRebar.Left.Epsilon_v, "", "", "", "0.000")
                 PrintValueLine(g, InputRessource.InnerLeverArm, "z", "", resultRebar.Right.z, resultRebar.Left.z,
                                locAppMeasureUnit.MainLinearUnit.Symbol, "", "", "0.##")
-                If Not positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.ShearReinforcement Then
+                If Not positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq Then
                     PrintValueLine(g, InputRessource.RequiredShearReinforcement, "a", "sw,req", resultRebar.Right.req_As_sw_m2, resultRebar.Left.req_As_sw_m2,
                                $"{locAppMeasureUnit.AsSurfaceUnit.Symbol}/m²", "", "", "0")
                 End If
@@ -284,15 +284,15 @@ Public Class SpecificPrintingSIA262_2013_HDBS
                                 locAppMeasureUnit.PointloadUnit.Symbol, "", "", "0.0")
                 PrintValueLine(g, InputRessource.maxShearResistanceReinforcement, "V", "Rd,c,max", resultRebar.Right.VRdc_max,
                                 resultRebar.Left.VRdc_max, locAppMeasureUnit.PointloadUnit.Symbol, "", "", "0.0")
-                ' The last row depends on the input type. AsProved prints an anchorage note,
-                ' ShearReinforcement prints the provided reinforcement, and Normal prints the
+                ' The last row depends on the input type. InputVd prints an anchorage note,
+                ' InputAswReq prints the provided reinforcement, and Calculation prints the
                 ' tension flange reinforcement.
-                If positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.AsProved Then
+                If positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd Then
                     .OutTextRowf(g, $"</TAB/{tabIndent}/>{InputRessource.AnchorageOfMainReinforcementHasToBeProofedSeperately}")
-                ElseIf positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.ShearReinforcement Then
+                ElseIf positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq Then
                     PrintValueLine(g, InputRessource.AsWProvided, "a", "sw,prov", resultRebar.Right.a_sw_prov, resultRebar.Left.a_sw_prov,
                    $"{locAppMeasureUnit.AsSurfaceUnit.Symbol}/m²", "", "", "0")
-                ElseIf positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.Normal Then
+                ElseIf positionHdbs.Common.ShearReinforcementInputType = EShearReinforcementInputType.Calculation Then
                     PrintValueLine(g, InputRessource.TensionFlangeShearReinforcement, "A", "s,Vd", resultRebar.Right.AsVd, resultRebar.Left.AsVd,
                    Surface.mm2.Symbol, "", "", "0")
                 End If

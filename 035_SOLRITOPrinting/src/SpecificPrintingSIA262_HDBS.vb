@@ -23,7 +23,7 @@ Public Class SpecificPrintingSIA262_HDBS
         ' PrintInput, PrintCalculation and PrintValueLine read this flag and the tab stops, which
         ' are only set here, so the header must print before any other section. Only HalfTimber
         ' supports get the two-column left/right layout.
-        _t2Support = Pos.Common.SupportType.Equals(ESupportType.HalfTimber)
+        _t2Support = Pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports)
 
         ' The column shift is capped at 15 and shrinks as the page gets wider. For a width of 155
         ' it is min(15, 8) = 8, giving single-sided stops 120/130/157. For a width of 140 it is
@@ -88,14 +88,14 @@ Public Class SpecificPrintingSIA262_HDBS
                 Dim position = Me.Pos
                 ' If neither flag is set, the entered loads are printed instead of a reinforcement
                 ' input.
-                Dim calculateShearReinforcement As Boolean = position.Common.ShearReinforcementInputType = EShearReinforcementInputType.Calculation
-                Dim defineShearreinforcement As Boolean = position.Common.ShearReinforcementInputType = EShearReinforcementInputType.Definition
+                Dim calculateShearReinforcement As Boolean = position.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq
+                Dim defineShearreinforcement As Boolean = position.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd
 
-                ' In Definition mode the force is labelled as a design shear force.
+                ' In InputVd mode the force is labelled as a design shear force.
                 Dim sForceDescription = CStr(IIf(defineShearreinforcement, My.Resources.InputRessource.ShearForceDesign, My.Resources.InputRessource.ShearForce))
 
                 Select Case Pos.Common.SupportType
-                    Case ESupportType.Thirds
+                    Case ESupportType.EndSupport
                         ' The +4 puts text where values start after the "=  " that PrintValueLine
                         ' writes at tabEquals.
                         .OutTextRowf(g, String.Format("</TAB/{0}/>{1}:</TAB/{2}/>{3}", tabIndent, My.Resources.InputRessource.ComputationSupportDepth, tabEquals + 4, "t/3"))
@@ -105,7 +105,7 @@ Public Class SpecificPrintingSIA262_HDBS
                             ' in the other order swaps the printed columns.
                             PrintValueLine(g, sForceDescription, _varNameService("HDBS.Loads.VEd").Name, _varNameService("HDBS.Loads.VEd").Index, Pos.LoadsS.Right.VEd.Value(Lineload.kN_m), Pos.LoadsS.Left.VEd.Value(Lineload.kN_m), CType(Lineload.kN_m, MeasurementUnit).Symbol)
                         End If
-                    Case ESupportType.HalfTimber
+                    Case ESupportType.IntermediatesSupports
                         .OutTextRowf(g, String.Format("</TAB/{0}/>{1}:</TAB/{2}/>{3}</TAB/{4}/>{5}", tabIndent, My.Resources.InputRessource.ComputationSupportDepth, tabEquals + 4, "t/2", tabValue2, "t/2"))
                         If Not calculateShearReinforcement Then
                             PrintValueLine(g, sForceDescription, _varNameService("HDBS.Loads.VEd").Name, _varNameService("HDBS.Loads.VEd").Index, Pos.LoadsS.Right.VEd.Value(Lineload.kN_m), Pos.LoadsS.Left.VEd.Value(Lineload.kN_m), CType(Lineload.kN_m, MeasurementUnit).Symbol)
@@ -234,7 +234,7 @@ Public Class SpecificPrintingSIA262_HDBS
                 Dim result As SIA262CalculationResultHDBS = CType(Pos.Results, SIA262CalculationResultHDBS)
 
                 'Input
-                If position.Common.ShearReinforcementInputType <> EShearReinforcementInputType.Calculation Then
+                If position.Common.ShearReinforcementInputType <> EShearReinforcementInputType.InputAswReq Then
                     ' In Calculation mode no shear force is entered, so Vd is shown only for the
                     ' other modes.
                     PrintValueLine(g, My.Resources.InputRessource.ShearForceDesign, "V", "d", result.Right.Vd, result.Left.Vd, CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit).Symbol, "", "", "0.0")
@@ -255,14 +255,14 @@ Public Class SpecificPrintingSIA262_HDBS
                 PrintValueLine(g, My.Resources.InputRessource.maxShearResistanceWithReinforcement, "V", "Rd,s", result.Right.VRds, result.Left.VRds, CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit).Symbol, "", "", "0.0")
                 PrintValueLine(g, My.Resources.InputRessource.maxShearResistanceReinforcement, "V", "Rd,c,max", result.Right.VRdc_max, result.Left.VRdc_max, CType(locAppMeasureUnit.PointloadUnit, MeasurementUnit).Symbol, "", "", "0.0")
 
-                ' Each input mode closes the resistance block with a different line. Definition
-                ' prints a note, Calculation prints the provided reinforcement and Undefined
+                ' Each input mode closes the resistance block with a different line. InputVd
+                ' prints a note, InputAswReq prints the provided reinforcement and Calculation
                 ' prints the required tension-flange area.
-                If position.Common.ShearReinforcementInputType = EShearReinforcementInputType.Definition Then
+                If position.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd Then
                     .OutTextRowf(g, String.Format("</TAB/{0}/>{1}", tabIndent, My.Resources.InputRessource.AnchorageOfMainReinforcementHasToBeProofedSeperately))
-                ElseIf position.Common.ShearReinforcementInputType = EShearReinforcementInputType.Calculation Then
+                ElseIf position.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq Then
                     PrintValueLine(g, My.Resources.InputRessource.AsWProvided, "a", "sw,prov", result.Right.a_sw_prov, result.Left.a_sw_prov, String.Format("{0}/m²", CType(locAppMeasureUnit.AsSurfaceUnit, MeasurementUnit).Symbol), "", "", "0")
-                ElseIf position.Common.ShearReinforcementInputType = EShearReinforcementInputType.Undefined Then
+                ElseIf position.Common.ShearReinforcementInputType = EShearReinforcementInputType.Calculation Then
                     PrintValueLine(g, My.Resources.InputRessource.TensionFlangeShearReinforcement, "A", "s,Vd", result.Right.AsVd, result.Left.AsVd, CType(Surface.mm2, MeasurementUnit).Symbol, "", "", "0")
                 End If
 

@@ -58,7 +58,7 @@ Public Class SpecificShortPrintingDefault
 End Class
 
 
-<SolritoSpecificPrinting(0, "All", "DIN 1045-1", False, EPrintingCategory.SOLRITO)>
+<HdbSpecificPrinting(0, "All", "DIN 1045-1", False, EPrintingCategory.HDB)>
 Public Class SpecificShortPrintingDIN10451
 	Inherits SpecificShortPrintingDefault
 
@@ -296,7 +296,7 @@ Public Class SpecificShortPrintingDIN10451
 
 End Class
 
-<SolritoSpecificPrinting(0, "All", "ÖNorm97", False, EPrintingCategory.SOLRITO)>
+<HdbSpecificPrinting(0, "All", "ÖNorm97", False, EPrintingCategory.HDB)>
 Public Class SpecificShortPrintingOenorm97
 	Inherits SpecificShortPrintingDefault
 

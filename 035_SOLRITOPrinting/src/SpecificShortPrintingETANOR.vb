@@ -57,7 +57,7 @@ Public Class SpecificShortPrintingETANOR
 
 End Class
 
-<HDB.HdbSpecificPrinting(0, "101", "ETANOR", False, EPrintingCategory.HDB_S)>
+<HdbSpecificPrinting(0, "101", "ETANOR", False, EPrintingCategory.HDB_S)>
 Public Class SpecificShortPrintingETANOR_HDBS
     Inherits SpecificShortPrintingETA_HDBS
 
@@ -74,7 +74,7 @@ Public Class SpecificShortPrintingETANOR_HDBS
         _varNameService = Me.ServiceContainer.GetService(Of IVarNameService)()
         Dim t1, t2 As Single
         Dim t3 As Double
-        _t2Support = Me.Pos.Common.SupportType.Equals(SOLRITO.Contracts.HDBS.ESupportType._2Support)
+        _t2Support = Me.Pos.Common.SupportType.Equals(SOLRITO.Contracts.HDBS.ESupportType.IntermediatesSupports)
         _perBeff = $"/{V(_varNameService.Items("HDBS.Slab.Beff").Name, _varNameService.Items("HDBS.Slab.Beff").Index)}"
 
         t1 = 0
@@ -134,8 +134,8 @@ Public Class SpecificShortPrintingETANOR_HDBS
 
         ' When neither flag is set, the shear force is printed together with loads that depend on
         ' the slab type.
-        Dim isShear As Boolean = Me.Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.Shear
-        Dim isMoment As Boolean = Me.Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.Moment
+        Dim isShear As Boolean = Me.Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq
+        Dim isMoment As Boolean = Me.Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd
         ' Any exception stops the rest of the input block. Rows already written stay, and only one
         ' empty row follows.
         Try
@@ -221,7 +221,7 @@ Public Class SpecificShortPrintingETANOR_HDBS
                         End If
                         If Me.Pos.Results IsNot Nothing Then
                             Dim cr = DirectCast(Me.Pos.Results, SOLRITO.Results.EC2CalculationResultHDBS)
-                            If Me.Pos.Common.ShearReinforcementInputType <> SOLRITO.Contracts.HDBS.EShearReinforcementInputType.Shear Then
+                            If Me.Pos.Common.ShearReinforcementInputType <> SOLRITO.Contracts.HDBS.EShearReinforcementInputType.InputAswReq Then
                                 ' The unit reads as the point-load symbol followed by "/" and the
                                 ' Beff symbol, because VEd,c refers to the effective width.
                                 Me.PrintValueLine(g, InputRessource.ShearForceDesignAtEffectiveHeight, "V", "Ed,c", cr.Right.VEdc, cr.Left.VEdc, locAppMeasureUnit.PointloadUnit.Symbol & _perBeff, "", "", "0.#")

@@ -23,11 +23,11 @@ Public Class SpecificShortPrintingETA_HDBS
        ''' </summary>
        Public Overrides Sub PrintInput(g As Graphics, Page As Integer)
 
-           ' Shearforce input prints the required reinforcement and area length. AreaLoad input
+           ' InputAswReq input prints the required reinforcement and area length. InputVd input
            ' prints VEd and area length. Any other type prints VEd followed by slab-type-specific
            ' loads.
-           Dim ShearForce As Boolean = Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.Shearforce
-           Dim AreaLoad As Boolean = Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.AreaLoad
+           Dim ShearForce As Boolean = Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq
+           Dim AreaLoad As Boolean = Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd
 
            Try
                With _PageFrame
@@ -99,7 +99,7 @@ Public Class SpecificShortPrintingETA_HDBS
                            End If
                            If Pos.Results IsNot Nothing Then
                                Dim Result As EC2CalculationResultHDBS = CType(Pos.Results, EC2CalculationResultHDBS)
-                               If Not Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.Shearforce Then
+                               If Not Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq Then
                                    ' The unit is the point-load unit per effective width, for
                                    ' example kN/beff.
                                    PrintValueLine(g, InputRessource.ShearForceDesignAtEffectiveHeight, "V", "Ed,c", Result.Right.VEdc, Result.Left.VEdc, $"{locAppMeasureUnit.PointloadUnit.Symbol}/{V(_varNameService.Items("HDBS.Slab.Beff").Name, _varNameService.Items("HDBS.Slab.Beff").Index)}",,, "0.#")

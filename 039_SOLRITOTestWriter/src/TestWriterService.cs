@@ -5,7 +5,7 @@ using System;
 
 namespace SOLRITO.TestWriter
 {
-    public class TestWriterService : SellaVia.TestWriter.Contracts.ITestWriterService
+    public class TestWriterService : SellaVia.TestWriter.Contracts.ITestWriterService, SOLRITO.Contracts.IService
     {
         /// <summary>
         /// Raised once for each Calculated event of the current calculation service; listeners then

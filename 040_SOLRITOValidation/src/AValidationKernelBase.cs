@@ -52,12 +52,12 @@ namespace SOLRITO.Validation
             set
             {
                 if (m_position == value) return;
-                if (m_position != null) m_position.PropertyChanged -= OnPropertyChanged;
+                if (m_position != null) m_position.PropertyChanged -= positionPropertyChanged;
                 m_position = value;
                 Clear();
                 if (m_position != null)
                 {
-                    m_position.PropertyChanged += OnPropertyChanged;
+                    m_position.PropertyChanged += positionPropertyChanged;
                     setMessageValueRange();
                     invoke(getAllCheckings());
                 }
@@ -70,6 +70,16 @@ namespace SOLRITO.Validation
             if (Position == null) return;
             invoke(getAllCheckings());
             fireMessageListChanged();
+        }
+
+        /// <summary>
+        /// A change of the position can replace this kernel while the position is still telling it
+        /// to its listeners; a kernel that has no position any more then ignores it.
+        /// </summary>
+        private void positionPropertyChanged(object sender, PropertyChangedEventArgs args)
+        {
+            if (Position == null) return;
+            OnPropertyChanged(sender, args);
         }
 
         protected abstract void OnPropertyChanged(object sender, PropertyChangedEventArgs args);

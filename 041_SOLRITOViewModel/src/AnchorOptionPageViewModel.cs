@@ -47,7 +47,7 @@ namespace SOLRITO.ViewModel
         #region AnchorConfig_Header
 
         public string AnchorConfig_Header 
-        => SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.AnchorConfig;
+        => SOLRITO.ViewModel.Ressource.HDB_SRessource.AnchorConfig;
 
         #endregion
 
@@ -56,7 +56,7 @@ namespace SOLRITO.ViewModel
         public string DaLinearUnit_Value { [DebuggerStepThrough] get { return string.Format("[{0}]", Linear.mm.Symbol); } }
 
         public string Da_Description 
-        => SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.AnchorDiameter;
+        => SOLRITO.ViewModel.Ressource.HDB_SRessource.AnchorDiameter;
 
         public IVarNameWrapper Da { [DebuggerStepThrough] get { return VarNameService[HDBSVarName.Da]; } }
 
@@ -77,12 +77,12 @@ namespace SOLRITO.ViewModel
         public double Da_Value
         {
             [DebuggerStepThrough]
-            get { return Position.AnchorConfig.Da.Value[Linear.mm]; }
+            get { return Position.AnchorConfig.Da[Linear.mm]; }
             set
             {
                 if (value != Da_Value)
                 {
-                    Position.AnchorConfig.Da.Value[Linear.mm] = value;
+                    Position.AnchorConfig.Da[Linear.mm] = value;
                     firePropertyChanged("Da_Value");
                 }
             }
@@ -92,7 +92,7 @@ namespace SOLRITO.ViewModel
         #region MaxAnchorCount
 
         public string MaxAnchorCount_Description 
-        => SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.MaxAnchorPerElement;
+        => SOLRITO.ViewModel.Ressource.HDB_SRessource.MaxAnchorPerElement;
 
         public ObservableCollection<int> MaxAnchorCount_List
         {
@@ -127,7 +127,7 @@ namespace SOLRITO.ViewModel
         #region Alignement
 
         public string Alignment_Description 
-        => SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.AnchorAlignment;
+        => SOLRITO.ViewModel.Ressource.HDB_SRessource.AnchorAlignment;
 
         public ObservableCollection<ImageTextObjectProvider<EAnchorAlignment>> Alignment_List
         {
@@ -181,7 +181,7 @@ namespace SOLRITO.ViewModel
 
         public string Sa_Description
         {
-            get { return SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.AnchorDistanceX; }
+            get { return SOLRITO.ViewModel.Ressource.HDB_SRessource.AnchorDistanceX; }
         }
 
         public IVarNameWrapper Sa { [DebuggerStepThrough] get { return VarNameService[HDBSVarName.Sa]; } }
@@ -192,7 +192,7 @@ namespace SOLRITO.ViewModel
             get
             {
                 EAnchorInputOption knownInputOption = Position.AnchorConfig.InputOptions;
-                return ((EAnchorInputOption.OptionAutoSa == (knownInputOption & EAnchorInputOption.OptionAutoSa)));
+                return ((EAnchorInputOption.AutoA == (knownInputOption & EAnchorInputOption.AutoA)));
             }
             set
             {
@@ -201,14 +201,14 @@ namespace SOLRITO.ViewModel
                     var anchorInputOption = Position.AnchorConfig.InputOptions;
                     // Toggling auto also clears manual input, so auto and input for Sa are never
                     // both set. Turning auto off this way leaves neither flag set.
-                    Position.AnchorConfig.InputOptions = (anchorInputOption ^ EAnchorInputOption.OptionAutoSa) & ~EAnchorInputOption.OptionInputSa;
+                    Position.AnchorConfig.InputOptions = (anchorInputOption ^ EAnchorInputOption.AutoA) & ~EAnchorInputOption.InputA;
                     firePropertyChanged("IsOptionAutoSa_Value");
                 }
             }
         }
 
         public string IsOptionAutoSa_Description 
-        => SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.Auto;
+        => SOLRITO.ViewModel.Ressource.HDB_SRessource.Auto;
 
         public bool IsOptionInputSa_Value
         {
@@ -216,7 +216,7 @@ namespace SOLRITO.ViewModel
             get
             {
                 EAnchorInputOption knownInputOption = Position.AnchorConfig.InputOptions;
-                return ((EAnchorInputOption.OptionInputSa == (knownInputOption & EAnchorInputOption.OptionInputSa)));
+                return ((EAnchorInputOption.InputA == (knownInputOption & EAnchorInputOption.InputA)));
             }
             set
             {
@@ -225,7 +225,7 @@ namespace SOLRITO.ViewModel
                     var anchorInputOption = Position.AnchorConfig.InputOptions;
                     // Toggling manual input also clears auto, the mirror of the rule in
                     // IsOptionAutoSa_Value.
-                    Position.AnchorConfig.InputOptions = (anchorInputOption ^ EAnchorInputOption.OptionInputSa) & ~EAnchorInputOption.OptionAutoSa;
+                    Position.AnchorConfig.InputOptions = (anchorInputOption ^ EAnchorInputOption.InputA) & ~EAnchorInputOption.AutoA;
                     firePropertyChanged("IsOptionInputSa_Value");
                 }
             }
@@ -254,7 +254,7 @@ namespace SOLRITO.ViewModel
 
         public string Sb_Description
         {
-            get{return SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.AnchorDistanceY;}
+            get{return SOLRITO.ViewModel.Ressource.HDB_SRessource.AnchorDistanceY;}
         }
 
         public IVarNameWrapper Sb { [DebuggerStepThrough] get { return VarNameService[HDBSVarName.Sb]; } }
@@ -265,7 +265,7 @@ namespace SOLRITO.ViewModel
             get
             {
                 EAnchorInputOption knownInputOption = Position.AnchorConfig.InputOptions;
-                return ((EAnchorInputOption.OptionAutoSb == (knownInputOption & EAnchorInputOption.OptionAutoSb)));
+                return ((EAnchorInputOption.AutoB == (knownInputOption & EAnchorInputOption.AutoB)));
             }
             set
             {
@@ -274,9 +274,9 @@ namespace SOLRITO.ViewModel
                     var anchorInputOption = Position.AnchorConfig.InputOptions;
                     // Auto, like Sa, and manual input for Sb exclude each other, so turning one on
                     // clears the other two. Turning it off leaves none of the three set.
-                    Position.AnchorConfig.InputOptions = ((anchorInputOption ^ EAnchorInputOption.OptionAutoSb) 
-                                        & ~EAnchorInputOption.OptionInputSb) 
-                                        & ~EAnchorInputOption.OptionSbLikeSa;
+                    Position.AnchorConfig.InputOptions = ((anchorInputOption ^ EAnchorInputOption.AutoB) 
+                                        & ~EAnchorInputOption.InputB) 
+                                        & ~EAnchorInputOption.BLikeA;
                                                          
                     firePropertyChanged("IsOptionAutoSb_Value");
                 }
@@ -284,7 +284,7 @@ namespace SOLRITO.ViewModel
         }
 
         public string IsOptionAutoSb_Description 
-        => SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.Auto;
+        => SOLRITO.ViewModel.Ressource.HDB_SRessource.Auto;
 
         public bool IsOptionSbLikeSa_Value
         {
@@ -292,16 +292,16 @@ namespace SOLRITO.ViewModel
             get
             {
                 EAnchorInputOption knownInputOption = Position.AnchorConfig.InputOptions;
-                return ((EAnchorInputOption.OptionSbLikeSa == (knownInputOption & EAnchorInputOption.OptionSbLikeSa)));
+                return ((EAnchorInputOption.BLikeA == (knownInputOption & EAnchorInputOption.BLikeA)));
             }
             set
             {
                 if (value != IsOptionSbLikeSa_Value)
                 {
                     var anchorInputOption = Position.AnchorConfig.InputOptions;
-                    Position.AnchorConfig.InputOptions = ((anchorInputOption ^ EAnchorInputOption.OptionSbLikeSa) 
-                                          & ~EAnchorInputOption.OptionAutoSb) 
-                                          & ~EAnchorInputOption.OptionInputSb;
+                    Position.AnchorConfig.InputOptions = ((anchorInputOption ^ EAnchorInputOption.BLikeA) 
+                                          & ~EAnchorInputOption.AutoB) 
+                                          & ~EAnchorInputOption.InputB;
                     firePropertyChanged("IsOptionSbLikeSa_Value");
                 }
             }
@@ -315,7 +315,7 @@ namespace SOLRITO.ViewModel
                 var saVarName = VarNameService[HDBSVarName.Sa];
                 // The Sa symbol, name plus index, is put into the localized "like" text, so the
                 // label follows the variable naming in use.
-                return string.Format(SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.LikeSa, 
+                return string.Format(SOLRITO.ViewModel.Ressource.HDB_SRessource.LikeSa, 
                     saVarName.Name+saVarName.Index);
             }
         }
@@ -326,16 +326,16 @@ namespace SOLRITO.ViewModel
             get
             {
                 EAnchorInputOption knownInputOption = Position.AnchorConfig.InputOptions;
-                return ((EAnchorInputOption.OptionInputSb == (knownInputOption & EAnchorInputOption.OptionInputSb)));
+                return ((EAnchorInputOption.InputB == (knownInputOption & EAnchorInputOption.InputB)));
             }
             set
             {
                 if (value != IsOptionInputSb_Value)
                 {
                     var anchorInputOption = Position.AnchorConfig.InputOptions;
-                    Position.AnchorConfig.InputOptions = ((anchorInputOption ^ EAnchorInputOption.OptionInputSb) 
-                                         & ~EAnchorInputOption.OptionAutoSb) 
-                                         & ~EAnchorInputOption.OptionSbLikeSa;
+                    Position.AnchorConfig.InputOptions = ((anchorInputOption ^ EAnchorInputOption.InputB) 
+                                         & ~EAnchorInputOption.AutoB) 
+                                         & ~EAnchorInputOption.BLikeA;
                     firePropertyChanged("IsOptionInputSb_Value");
                 }
             }
@@ -528,7 +528,7 @@ namespace SOLRITO.ViewModel
             // The order of entries sets the index mapping that Alignment_Index relies on.
             var alignementList = new ObservableCollection<ImageTextObjectProvider<EAnchorAlignment>>();
 
-            alignementList.Add(ImageTextObjectProviderFactory.create(EAnchorAlignment.Transverse));
+            alignementList.Add(ImageTextObjectProviderFactory.create(EAnchorAlignment.Plumb));
             alignementList.Add(ImageTextObjectProviderFactory.create(EAnchorAlignment.Parallel));
 
             Alignment_List = alignementList;

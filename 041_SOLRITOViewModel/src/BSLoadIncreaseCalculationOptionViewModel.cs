@@ -189,7 +189,7 @@ namespace SOLRITO.ViewModel
         [DisplayRangeAttribute(-99999, 99999) ]
         public IVarNameWrapper e
         {
-            get { return VarNameService.Items["StaticLoad.eOutOfCenter"]; }
+            get { return VarNameService["StaticLoad.eOutOfCenter"]; }
         }
         public string M_Value
         {
@@ -212,7 +212,7 @@ namespace SOLRITO.ViewModel
         [DisplayRangeAttribute(-99999, 99999)]
         public IVarNameWrapper Mx
         {
-            get { return VarNameService.Items["StaticLoad.Mx"]; }
+            get { return VarNameService["StaticLoad.Mx"]; }
         }
         public string Mtx_Value
         {
@@ -237,7 +237,7 @@ namespace SOLRITO.ViewModel
         [DisplayRangeAttribute(-99999, 99999)]
         public IVarNameWrapper My
         {
-            get { return VarNameService.Items["StaticLoad.My"]; }
+            get { return VarNameService["StaticLoad.My"]; }
         }
         public string Mty_Value
         {

@@ -69,7 +69,7 @@ namespace SOLRITO.ViewModel
 
         public IVarNameWrapper VEff
         {
-            get { return VarNameService.Items["StaticLoad.VEff"]; }
+            get { return VarNameService["StaticLoad.VEff"]; }
         }
 
         public bool VEff_Value
@@ -99,7 +99,7 @@ namespace SOLRITO.ViewModel
 
         public IVarNameWrapper Vt
         {
-            get { return VarNameService.Items["StaticLoad.Vt"]; }
+            get { return VarNameService["StaticLoad.Vt"]; }
         }
 
         public bool Vt_Value

@@ -106,7 +106,7 @@ namespace SOLRITO.ViewModel
 
         public IVarNameWrapper GPercent
         {
-            get { return VarNameService.Items["load_g"]; }
+            get { return VarNameService["load_g"]; }
         }
         public string GPercent_Value
         {
@@ -126,7 +126,7 @@ namespace SOLRITO.ViewModel
 
         public IVarNameWrapper QPercent
         {
-            get { return VarNameService.Items["load_q"]; }
+            get { return VarNameService["load_q"]; }
         }
         public string QPercent_Value
         {
@@ -151,7 +151,7 @@ namespace SOLRITO.ViewModel
         }
         public IVarNameWrapper GValue
         {
-            get { return VarNameService.Items["load_gk"]; }
+            get { return VarNameService["load_gk"]; }
         }
         public string GValue_Value
         {
@@ -175,7 +175,7 @@ namespace SOLRITO.ViewModel
         }
         public IVarNameWrapper QValue
         {
-            get { return VarNameService.Items["load_qk"]; }
+            get { return VarNameService["load_qk"]; }
         }
         public string QValue_Value
         {

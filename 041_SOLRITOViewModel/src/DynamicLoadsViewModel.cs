@@ -158,7 +158,7 @@ namespace SOLRITO.ViewModel
         /// </summary>
         public IVarNameWrapper VEdMax
         {
-            get { return VarNameService.Items["DynamicLoads.VEdMax"]; }
+            get { return VarNameService["DynamicLoads.VEdMax"]; }
         }
 
         /// <summary>
@@ -202,7 +202,7 @@ namespace SOLRITO.ViewModel
         /// </summary>
         public IVarNameWrapper VEdMin
         {
-            get { return VarNameService.Items["DynamicLoads.VEdMin"]; }
+            get { return VarNameService["DynamicLoads.VEdMin"]; }
         }
 
         /// <summary>
@@ -240,7 +240,7 @@ namespace SOLRITO.ViewModel
         /// </summary>
         public IVarNameWrapper LoadIncreasePercent 
         {
-            get { return VarNameService.Items["DynamicLoads.dynLoadIncreasePercent"]; }
+            get { return VarNameService["DynamicLoads.dynLoadIncreasePercent"]; }
         }
 
         /// <summary>
@@ -288,7 +288,7 @@ namespace SOLRITO.ViewModel
         {
             // This points to the same model variable as LoadIncreasePercent; the two are told
             // apart only by their visibility, since exactly one is visible for any design code.
-            get { return VarNameService.Items["DynamicLoads.dynLoadIncreasePercent"]; }
+            get { return VarNameService["DynamicLoads.dynLoadIncreasePercent"]; }
         }
 
         /// <summary>

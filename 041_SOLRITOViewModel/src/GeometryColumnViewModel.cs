@@ -2,7 +2,6 @@ using SOLRITO.Contracts;
 using SOLRITO.Project;
 using SOLRITO.ViewModel.Ressource;
 using SellaVia.Measurement;
-using SellaVia.WPF.Controlls;
 using System;
 using System.Linq;
 using System.Windows;
@@ -16,7 +15,7 @@ namespace SOLRITO.ViewModel
     /// View model for the column geometry inputs. Binds a, b, c, e, their angles and the edge flags
     /// to Position.Geometry.Column. Fields are shown or hidden by UnitCase and design code.
     /// </summary>
-    public class GeometryColumnViewModel : SOLRITO.Contracts.ViewModelBase, IFocusableCommandProvider
+    public class GeometryColumnViewModel : ViewModelBase, IFocusableCommandProvider
     {
         #region privat enum
         /// <summary>
@@ -528,7 +527,7 @@ namespace SOLRITO.ViewModel
             }
         }
 
-        public string AutoB_Description { get => Ressource.SOLRITO_SRessource.Auto; }
+        public string AutoB_Description { get => Ressource.HDB_SRessource.Auto; }
         /// <summary>
         /// Shares IsAutoInfluence with IsAutoA_Value. Only one of the two checkboxes is visible, B
         /// in case 9 and A in case 8.
@@ -651,7 +650,7 @@ namespace SOLRITO.ViewModel
             }
         }
 
-        public string AutoA_Description { get => Ressource.SOLRITO_SRessource.Auto; }
+        public string AutoA_Description { get => Ressource.HDB_SRessource.Auto; }
         public bool IsAutoA_Value
         {
             get => Position.Geometry.Column.IsAutoInfluence;

@@ -176,19 +176,19 @@ namespace SOLRITO.ViewModel
         #region Support Header
         public string Support_Header
         {
-            get { return Ressource.SOLRITO_SRessource.Support; }
+            get { return Ressource.HDB_SRessource.Support; }
         }
         #endregion
         #region T
 
         public string T_Description
         {
-            get { return Ressource.SOLRITO_SRessource.PointOfSupport; }
+            get { return Ressource.HDB_SRessource.PointOfSupport; }
         }
 
         public IVarNameWrapper T
         {
-            get { return VarNameService.Items["HDBS.Support.T"]; }
+            get { return VarNameService["HDBS.Support.T"]; }
         }
         /// <summary>
         /// Shown in the main linear unit; text that does not parse as a double is dropped and the
@@ -236,26 +236,26 @@ namespace SOLRITO.ViewModel
         #region PanelStrip_Description
         public string PanelStrip_Description
         {
-            get { return Ressource.SOLRITO_SRessource.IsPanelStrip; }
+            get { return Ressource.HDB_SRessource.IsPanelStrip; }
         }
         #endregion
         #region EffectiveWidth_Description
         public string EffectiveWidth_Description
         {
-            get { return Ressource.SOLRITO_SRessource.IsEffectiveWidth; }
+            get { return Ressource.HDB_SRessource.IsEffectiveWidth; }
         }
         #endregion
         #region ActualWidth_Description
         public string ActualWidth_Description
         {
-            get { return Ressource.SOLRITO_SRessource.IsActualWidth; }
+            get { return Ressource.HDB_SRessource.IsActualWidth; }
         }
         #endregion
         #region Beff
 
         public string Beff_Description
         {
-            get { return Ressource.SOLRITO_SRessource.SlabWidth; }
+            get { return Ressource.HDB_SRessource.SlabWidth; }
         }
 
         /// <summary>
@@ -267,9 +267,9 @@ namespace SOLRITO.ViewModel
             get
             {
                 if (((IPositionHDBS)Position).Geometry.Slab.SlabWidthOption == ESlabWidthOption.ActualWidth)
-                    return VarNameService.Items["HDBS.Slab.B"];
+                    return VarNameService["HDBS.Slab.B"];
 
-                return VarNameService.Items["HDBS.Slab.Beff"];
+                return VarNameService["HDBS.Slab.Beff"];
             }
         }
         /// <summary>
@@ -305,7 +305,7 @@ namespace SOLRITO.ViewModel
 
         public IVarNameWrapper H
         {
-            get { return VarNameService.Items["HDBS.Slab.H"]; }
+            get { return VarNameService["HDBS.Slab.H"]; }
         }
         public string H_Value
         {
@@ -325,12 +325,12 @@ namespace SOLRITO.ViewModel
 
         public string D_Description
         {
-            get { return Ressource.SOLRITO_SRessource.EffectiveDepth; }
+            get { return Ressource.HDB_SRessource.EffectiveDepth; }
         }
 
         public IVarNameWrapper D
         {
-            get { return VarNameService.Items["HDBS.Slab.D"]; }
+            get { return VarNameService["HDBS.Slab.D"]; }
         }
         public string D_Value
         {
@@ -350,12 +350,12 @@ namespace SOLRITO.ViewModel
 
         public string Dy_Description
         {
-            get { return Ressource.SOLRITO_SRessource.EffectiveDepth; }
+            get { return Ressource.HDB_SRessource.EffectiveDepth; }
         }
 
         public IVarNameWrapper Dy
         {
-            get { return VarNameService.Items["HDBS.Slab.Dy"]; }
+            get { return VarNameService["HDBS.Slab.Dy"]; }
         }
         /// <summary>
         /// Always false, so the Dy field is never shown whatever the design code.
@@ -387,7 +387,7 @@ namespace SOLRITO.ViewModel
 
         public IVarNameWrapper Co
         {
-            get { return VarNameService.Items["HDBS.Slab.Co"]; }
+            get { return VarNameService["HDBS.Slab.Co"]; }
         }
         /// <summary>
         /// Cover values are reached through IBaseSlab, which is where Co and Cu are declared.
@@ -420,7 +420,7 @@ namespace SOLRITO.ViewModel
 
         public IVarNameWrapper Cu
         {
-            get { return VarNameService.Items["HDBS.Slab.Cu"]; }
+            get { return VarNameService["HDBS.Slab.Cu"]; }
         }
         public string Cu_Value
         {
@@ -445,12 +445,12 @@ namespace SOLRITO.ViewModel
 
         public string Z_Description
         {
-            get { return Ressource.SOLRITO_SRessource.InnerMomentArm; }
+            get { return Ressource.HDB_SRessource.InnerMomentArm; }
         }
 
         public IVarNameWrapper Z
         {
-            get { return VarNameService.Items["HDBS.Slab.Z"]; }
+            get { return VarNameService["HDBS.Slab.Z"]; }
         }
 
         /// <summary>
@@ -486,7 +486,7 @@ namespace SOLRITO.ViewModel
             {
                 if (Position.Common.DesignCode.Contains("EC2") ||
                     Position.Common.DesignCode.Contains("ETA"))
-                    return Ressource.SOLRITO_SRessource.Auto;
+                    return Ressource.HDB_SRessource.Auto;
                 else
                     return "0,9 x d";
             }

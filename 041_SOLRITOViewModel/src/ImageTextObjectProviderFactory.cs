@@ -248,9 +248,9 @@ namespace SOLRITO.ViewModel
             switch (proofType)
             {
                 case EBondProofTypes.HdbOptionalLatticeGriders:
-                    return LatticeBeamRessource.SolritoOptionalLatticeGriders;
+                    return LatticeBeamRessource.HdbOptionalLatticeGriders;
                 case EBondProofTypes.HdbWithoutLatticeGriders:
-                    return LatticeBeamRessource.SolritoWithoutLatticeGriders;
+                    return LatticeBeamRessource.HdbWithoutLatticeGriders;
                 case EBondProofTypes.LatticeGridersOnly:
                     return LatticeBeamRessource.LatticeGridersOnly;
                 default:
@@ -285,10 +285,10 @@ namespace SOLRITO.ViewModel
         {
             switch (alignment)
             {
-                case SOLRITO.Contracts.HDBS.EAnchorAlignment.Perpendicular:
-                    return SOLRITO_SRessource.Perpendicular;
+                case SOLRITO.Contracts.HDBS.EAnchorAlignment.Plumb:
+                    return HDB_SRessource.Perpendicular;
                 case SOLRITO.Contracts.HDBS.EAnchorAlignment.Parallel:
-                    return SOLRITO_SRessource.Parallel;
+                    return HDB_SRessource.Parallel;
                 default:
                     throw new ArgumentException(@"Ankerausrichtung nicht gefunden", "alignment");
             }
@@ -298,7 +298,7 @@ namespace SOLRITO.ViewModel
         {
             switch (alignment)
             {
-                case SOLRITO.Contracts.HDBS.EAnchorAlignment.Perpendicular:
+                case SOLRITO.Contracts.HDBS.EAnchorAlignment.Plumb:
                     return @"/SOLRITO.Windows;component/Images/HDBS/AnchorAlignment/plumb.png";
                 case SOLRITO.Contracts.HDBS.EAnchorAlignment.Parallel:
                     return @"/SOLRITO.Windows;component/Images/HDBS/AnchorAlignment/parallel.png";

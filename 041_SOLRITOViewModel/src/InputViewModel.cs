@@ -9,10 +9,9 @@ using ASFrame.Extensions;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.HDBS;
 using SellaVia.Data.WPF;
-using SellaVia.WPF.Controlls;
+using ASFrame.WPF.Controls;
 using SOLRITO.ViewModel.Ressource;
 using SOLRITO.Project;
-using SOLRITO.ViewModel.Obsolete;
 
 
 namespace SOLRITO.ViewModel
@@ -46,15 +45,15 @@ namespace SOLRITO.ViewModel
 			overviewInputViewModel = new OverviewInputViewModel();
 			tabInputViewModel.PropertyChanged += new System.ComponentModel.PropertyChangedEventHandler(tabInputViewModel_PropertyChanged);
 
-			NextCommand = new Obsolete.ActionCommand(NextCommand_Execute);
+			NextCommand = new Extended.ActionCommand(NextCommand_Execute);
 			NextCommand.DisplayText = "Next >";
 			NextCommand.Enabled = true;
 
-			BackCommand = new Obsolete.ActionCommand(BackCommand_Execute);
+			BackCommand = new Extended.ActionCommand(BackCommand_Execute);
 			BackCommand.DisplayText = "< Back";
 			BackCommand.Enabled = false;
 
-			SwitchInputAreaCommand = new Obsolete.ActionCommand(SwitchInputAreaCommand_Execute);
+			SwitchInputAreaCommand = new Extended.ActionCommand(SwitchInputAreaCommand_Execute);
 			SwitchInputAreaCommand.DisplayText = "Switch";
 
 			// The original NewPosition command is kept so it can be restored when copy mode is
@@ -154,9 +153,9 @@ namespace SOLRITO.ViewModel
 		#endregion
 
 		#region Commands
-		public Obsolete.ActionCommand NextCommand { get; set; }
-		public Obsolete.ActionCommand BackCommand { get; set; }
-		public Obsolete.ActionCommand SwitchInputAreaCommand { get; set; }
+		public Extended.ActionCommand NextCommand { get; set; }
+		public Extended.ActionCommand BackCommand { get; set; }
+		public Extended.ActionCommand SwitchInputAreaCommand { get; set; }
 		public DelegateCommand CopyPositionCommand { get; set; }
 
 		private void NextCommand_Execute(object parameter)

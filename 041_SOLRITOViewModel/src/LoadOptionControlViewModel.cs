@@ -33,7 +33,7 @@ namespace SOLRITO.ViewModel
 
         #region LoadOption_Header
         public string LoadOption_Header 
-        => SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.LoadOptions;
+        => SOLRITO.ViewModel.Ressource.HDB_SRessource.LoadOptions;
 
         #endregion
 
@@ -85,7 +85,7 @@ namespace SOLRITO.ViewModel
         {
             get 
             {
-                return SOLRITO.ViewModel.Ressource.SOLRITO_SRessource.ShearReinforcement;
+                return SOLRITO.ViewModel.Ressource.HDB_SRessource.ShearReinforcement;
             }
         }
         public ObservableCollection<EShearReinforcementInputType> ShearReinforcementInputType_List
@@ -152,10 +152,10 @@ namespace SOLRITO.ViewModel
         /// </summary>
         public EElementPlacing ElementPlacing_Selected
         {
-            get{  return Position.Arrangement.Combinations.Site;}
+            get{  return (Position as HDBPosition).Arrangement.Combinations.Site;}
             set 
             { 
-                Position.Arrangement.Combinations.Site = value;
+                (Position as HDBPosition).Arrangement.Combinations.Site = value;
             }
         }
         public bool ElementPlacing_Enabled 
@@ -176,7 +176,7 @@ namespace SOLRITO.ViewModel
         public Brush ElementPlacing_Background
         { 
             // The brush depends on the state of the "Site" property of Combinations.
-            get { return getBrush(Position.Arrangement.Combinations, "Site"); }
+            get { return getBrush((Position as HDBPosition).Arrangement.Combinations, "Site"); }
         }
         #endregion
         #region Model property changed

@@ -83,8 +83,8 @@ namespace SOLRITO.ViewModel
 
             m_DirectionOfLoadView.Source = new List<EDirectionOfLoad>
             {
-                EDirectionOfLoad.DownwardLoad,
-                EDirectionOfLoad.UpwardLoad
+                EDirectionOfLoad.UpwardLoad,
+                EDirectionOfLoad.DownwardLoad
             };
 
             // Upper loop sizes are in centimetres, matching the unit UpperLoop_Value reads and

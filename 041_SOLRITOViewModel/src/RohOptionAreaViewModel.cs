@@ -89,7 +89,7 @@ namespace SOLRITO.ViewModel
 
         public string a_Description => string.Empty;
 
-        public IVarNameWrapper ax => VarNameService.Items["reinfArea.asX"];
+        public IVarNameWrapper ax => VarNameService["reinfArea.asX"];
 
         public string ax_Value
         {
@@ -108,7 +108,7 @@ namespace SOLRITO.ViewModel
                 }
             }
         }
-        public IVarNameWrapper ay => VarNameService.Items["reinfArea.asY"];
+        public IVarNameWrapper ay => VarNameService["reinfArea.asY"];
 
         public string ay_Value
         {
@@ -126,16 +126,16 @@ namespace SOLRITO.ViewModel
             }
         }
         public string p_Description => Ressource.MaterialRessource.ReinforcementRatio;
-        public IVarNameWrapper Rho => VarNameService.Items["rhoSimple.Rho"];
+        public IVarNameWrapper Rho => VarNameService["rhoSimple.Rho"];
         public string p_Value => Position.Geometry.Slab.RhoProvider is IRho rho ? GiveRelevantDecimalPlaces(rho.GetRoh(), 3, 2) : "0";
 
         public string px_Value => Position.Geometry.Slab.RhoProvider is IRho rho ? GiveRelevantDecimalPlaces(rho.GetRohX(), 3, 2) : "0";
 
-        public IVarNameWrapper RhoX => VarNameService.Items["rhoSimple.RhoX"];
+        public IVarNameWrapper RhoX => VarNameService["rhoSimple.RhoX"];
 
         public string py_Value => Position.Geometry.Slab.RhoProvider is IRho rho ? GiveRelevantDecimalPlaces(rho.GetRohY(), 3, 2) : "0";
 
-        public IVarNameWrapper RhoY => VarNameService.Items["rhoSimple.RhoY"];
+        public IVarNameWrapper RhoY => VarNameService["rhoSimple.RhoY"];
 
         public ReinforcementProposalViewModel ReinforcementProposal { get; }
     }

@@ -124,7 +124,7 @@ namespace SOLRITO.ViewModel
         public ObservableCollection<ImageTextObjectProvider<Linear>> countDiameter_List => countDiameterList;
         public string count_Description => Ressource.MaterialRessource.Count;
 
-        public IVarNameWrapper BarCountX => VarNameService.Items["BarCountAndDiameter.BarCountX"];
+        public IVarNameWrapper BarCountX => VarNameService["BarCountAndDiameter.BarCountX"];
 
         public string countX_Value
         {
@@ -144,7 +144,7 @@ namespace SOLRITO.ViewModel
             }
         }
 
-        public IVarNameWrapper BarCountY => VarNameService.Items["BarCountAndDiameter.BarCountY"];
+        public IVarNameWrapper BarCountY => VarNameService["BarCountAndDiameter.BarCountY"];
 
         public string countY_Value
         {
@@ -210,7 +210,7 @@ namespace SOLRITO.ViewModel
         }
 
         public string p_Description => Ressource.MaterialRessource.ReinforcementRatio;
-        public IVarNameWrapper Rho => VarNameService.Items["rhoSimple.Rho"];
+        public IVarNameWrapper Rho => VarNameService["rhoSimple.Rho"];
         /// <summary>
         /// Ratios show three decimal places; "0" when the provider does not implement IRho.
         /// </summary>
@@ -218,11 +218,11 @@ namespace SOLRITO.ViewModel
 
         public string px_Value => Position.Geometry.Slab.RhoProvider is IRho rho ? GiveRelevantDecimalPlaces(rho.GetRohX(), 3, 2) : "0";
 
-        public IVarNameWrapper RhoX => VarNameService.Items["rhoSimple.RhoX"];
+        public IVarNameWrapper RhoX => VarNameService["rhoSimple.RhoX"];
 
         public string py_Value => Position.Geometry.Slab.RhoProvider is IRho rho ? GiveRelevantDecimalPlaces(rho.GetRohY(), 3, 2) : "0";
 
-        public IVarNameWrapper RhoY => VarNameService.Items["rhoSimple.RhoY"];
+        public IVarNameWrapper RhoY => VarNameService["rhoSimple.RhoY"];
 
         public ReinforcementProposalViewModel ReinforcementProposal { get; }
     }

@@ -137,7 +137,7 @@ namespace SOLRITO.ViewModel
         /// Named BarDistanceX but bound to the Y spacing variable name, mirroring the sx/sy swap in
         /// the proposal text.
         /// </summary>
-        public IVarNameWrapper BarDistanceX => VarNameService.Items["BarDistanceAndDiameter.BarDistanceY"];
+        public IVarNameWrapper BarDistanceX => VarNameService["BarDistanceAndDiameter.BarDistanceY"];
 
         /// <summary>
         /// Shown in the main length unit; "0" when the provider is another type.
@@ -163,7 +163,7 @@ namespace SOLRITO.ViewModel
         /// <summary>
         /// Named BarDistanceY but bound to the X spacing variable name.
         /// </summary>
-        public IVarNameWrapper BarDistanceY => VarNameService.Items["BarDistanceAndDiameter.BarDistanceX"];
+        public IVarNameWrapper BarDistanceY => VarNameService["BarDistanceAndDiameter.BarDistanceX"];
 
         public string distanceY_Value
         {
@@ -231,7 +231,7 @@ namespace SOLRITO.ViewModel
         }
 
         public string p_Description => Ressource.MaterialRessource.ReinforcementRatio;
-        public IVarNameWrapper Rho => VarNameService.Items["rhoSimple.Rho"];
+        public IVarNameWrapper Rho => VarNameService["rhoSimple.Rho"];
         /// <summary>
         /// Ratios show three decimal places; the 2 is passed on to GiveRelevantDecimalPlaces as
         /// well. "0" when the provider is not IRho.
@@ -240,11 +240,11 @@ namespace SOLRITO.ViewModel
 
         public string px_Value => Position.Geometry.Slab.RhoProvider is IRho rho ? GiveRelevantDecimalPlaces(rho.GetRohX(), 3, 2) : "0";
 
-        public IVarNameWrapper RhoX => VarNameService.Items["rhoSimple.RhoX"];
+        public IVarNameWrapper RhoX => VarNameService["rhoSimple.RhoX"];
 
         public string py_Value => Position.Geometry.Slab.RhoProvider is IRho rho ? GiveRelevantDecimalPlaces(rho.GetRohY(), 3, 2) : "0";
 
-        public IVarNameWrapper RhoY => VarNameService.Items["rhoSimple.RhoY"];
+        public IVarNameWrapper RhoY => VarNameService["rhoSimple.RhoY"];
 
         public ReinforcementProposalViewModel ReinforcementProposal { get; }
     }

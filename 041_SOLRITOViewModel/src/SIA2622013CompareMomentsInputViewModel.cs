@@ -14,7 +14,7 @@ using SOLRITO.Project;
 namespace SOLRITO.ViewModel
 {
   /// <summary>
-  /// Exposes the comparison-moment coefficients of a CompareMomentsSIA2622013 object to the view
+  /// Exposes the comparison-moment coefficients of a CompareMomentsOption object to the view
   /// and forwards changes in both directions.
   /// </summary>
   public class SIA2622013CompareMomentsInputViewModel : AbstractControlViewModel
@@ -22,7 +22,7 @@ namespace SOLRITO.ViewModel
     #region private fields
 
     private bool m_isVisible;
-    private CompareMomentsSIA2622013 m_data;
+    private CompareMomentsOption m_data;
 
     /// <summary>
     /// The event arguments are cached so that frequent change notifications do not allocate new
@@ -103,7 +103,7 @@ namespace SOLRITO.ViewModel
       }
     }
 
-    internal CompareMomentsSIA2622013 Data
+    internal CompareMomentsOption Data
     {
       get
       {
@@ -352,19 +352,19 @@ namespace SOLRITO.ViewModel
     {
       switch (e.PropertyName)
       {
-        case nameof(CompareMomentsSIA2622013.IsActive):
+        case "CompareMoments." + nameof(CompareMomentsOption.IsActive):
           firePropertyChangedEvent(m_isActiveArgs);
           break;
-        case nameof(CompareMomentsSIA2622013.a0dx):
+        case "CompareMoments." + nameof(CompareMomentsOption.a0dx):
           firePropertyChangedEvent(m_a0dxArgs);
           break;
-        case nameof(CompareMomentsSIA2622013.a0dy):
+        case "CompareMoments." + nameof(CompareMomentsOption.a0dy):
           firePropertyChangedEvent(m_a0dyArgs);
           break;
-        case nameof(CompareMomentsSIA2622013.a0dx_min):
+        case "CompareMoments." + nameof(CompareMomentsOption.a0dx_min):
           firePropertyChangedEvent(m_a0dxMinArgs);
           break;
-        case nameof(CompareMomentsSIA2622013.a0dy_min):
+        case "CompareMoments." + nameof(CompareMomentsOption.a0dy_min):
           firePropertyChangedEvent(m_a0dyMinArgs);
           break;
       }

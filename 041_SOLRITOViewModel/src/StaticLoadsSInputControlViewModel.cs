@@ -1,9 +1,6 @@
 using System.ComponentModel;
 using SOLRITO.ViewModel.Ressource;
 using SOLRITO.Contracts.HDBS;
-using SOLRITO.ViewModel.HdbS.Measurement;
-using SOLRITO.ViewModel.Measurement;
-using SOLRITO.ViewModel.HdbS.Measurement.ForcePair;
 using SOLRITO.Results;
 
 namespace SOLRITO.ViewModel
@@ -12,7 +9,7 @@ namespace SOLRITO.ViewModel
     /// Screen model pairing a left and right static-load panel; panels are replaced whenever the
     /// underlying model changes.
     /// </summary>
-    public class StaticLoadsSInputControlViewModel : ViewModelBaseHdbS
+    public class StaticLoadsSInputControlViewModel : ViewModelBaseSolritoS
     {
         public StaticLoadsSInputControlViewModel()
         {

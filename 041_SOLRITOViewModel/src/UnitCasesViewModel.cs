@@ -6,7 +6,6 @@ namespace SOLRITO.ViewModel
     using System.Threading;
     using System.Windows;
     using System.Windows.Input;
-    using HDB;
     using SOLRITO.Contracts;
     using SOLRITO.Project;
     using SellaVia;

@@ -17,9 +17,10 @@ namespace SOLRITO.ViewModel
     /// measurement service, a new unit reaches OnMeasurementUnitChanged; attached to the validation
     /// service, a focused input field reaches OnFocusChanged.
     /// </summary>
-    public abstract class ViewModelBase : INotifyPropertyChanged, IView, IVarNameServiceListener, IValidationServiceFocusListener
+    public abstract class ViewModelBase : INotifyPropertyChanged, IView, IVarNameServiceListener
     {
         private bool m_isAttached;
+        private readonly FocusListener m_focusListener;
 
         protected ViewModelBase()
             : this(true, true, true, true)
@@ -32,6 +33,7 @@ namespace SOLRITO.ViewModel
             IsVarNameServiceAttached = varNameServiceAttache;
             IsValidationServiceAttached = validationServiceAttache;
             IsMeasurementServiceAttached = measurementServiceAttache;
+            m_focusListener = new FocusListener(this);
             ViewController = getService<IViewController>();
             VarNameService = getService<IVarNameService>();
             ValidationService = getService<IValidationService>();
@@ -54,6 +56,9 @@ namespace SOLRITO.ViewModel
         public IMeasurementService MeasurementService { get; }
 
         public IDesignCodeService DesignCodeService { get; }
+
+        /// <summary>The focus commands of the panel's input fields.</summary>
+        public FocusProvider FocusProvider { get; protected set; }
 
         /// <summary>The position the view controller holds.</summary>
         public HDBPosition Position
@@ -103,7 +108,7 @@ namespace SOLRITO.ViewModel
             if (IsVarNameServiceAttached)
                 VarNameService?.Attach(this);
             if (IsValidationServiceAttached)
-                ValidationService?.Attach((IValidationServiceFocusListener)this);
+                ValidationService?.Attach(m_focusListener);
             if (IsMeasurementServiceAttached && MeasurementService != null)
                 MeasurementService.PropertyChanged += OnMeasurementServicePropertyChanged;
         }
@@ -116,7 +121,7 @@ namespace SOLRITO.ViewModel
             m_isAttached = false;
             ViewController?.Detach(this);
             VarNameService?.Detach(this);
-            ValidationService?.Detach((IValidationServiceFocusListener)this);
+            ValidationService?.Detach(m_focusListener);
             if (MeasurementService != null)
                 MeasurementService.PropertyChanged -= OnMeasurementServicePropertyChanged;
         }
@@ -173,9 +178,31 @@ namespace SOLRITO.ViewModel
             return value.ToString(format);
         }
 
+        /// <summary>Whether index points into a list of count entries (a combo box passes -1 while it rebuilds).</summary>
+        protected static bool isValidIndex(int index, int count)
+        {
+            return index >= 0 && index < count;
+        }
+
         private void OnMeasurementServicePropertyChanged(object sender, PropertyChangedEventArgs e)
         {
             OnMeasurementUnitChanged(e.PropertyName);
+        }
+
+        /// <summary>Passes the validation service's focus changes to OnFocusChanged.</summary>
+        private sealed class FocusListener : IValidationServiceFocusListener
+        {
+            private readonly ViewModelBase m_owner;
+
+            public FocusListener(ViewModelBase owner)
+            {
+                m_owner = owner;
+            }
+
+            public void OnFocusChanged(ref object sender, string propertyName)
+            {
+                m_owner.OnFocusChanged(ref sender, propertyName);
+            }
         }
     }
 }

@@ -15,10 +15,14 @@ Public Class ServiceRegistry
         End Get
     End Property
 
-    ''' <summary>Adding a service that is already held moves it to the end (it wins again).</summary>
+    ''' <summary>
+    ''' Adding a service that is already held moves it to the end (it wins again). Services are
+    ''' told apart by reference: a service that is a DependencyObject cannot be compared by Equals
+    ''' under Mono.
+    ''' </summary>
     Public Sub AddService(ByVal service As IService) Implements IApplicationServices.AddService
         If service Is Nothing Then Throw New ArgumentNullException(NameOf(service))
-        m_services.Remove(service)
+        m_services.RemoveAll(Function(s) s Is service)
         m_services.Add(service)
     End Sub
 

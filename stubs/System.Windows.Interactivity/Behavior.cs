@@ -1,19 +1,19 @@
-// Stand-in for System.Windows.Interactivity: Behavior<T>, the base of the behaviours in 043, 044 and 045.
+// Stand-in for System.Windows.Interactivity: Behavior and Behavior<T>, the base of the behaviours in 043, 044 and 045.
 using System;
 using System.Windows;
 using System.Windows.Media.Animation;
 
 namespace System.Windows.Interactivity
 {
-    public abstract class Behavior<T> : Animatable where T : DependencyObject
+    public abstract class Behavior : Animatable
     {
-        protected T AssociatedObject { get; private set; }
+        protected DependencyObject AssociatedObject { get; private set; }
 
         public void Attach(DependencyObject dependencyObject)
         {
             if (AssociatedObject != null)
                 throw new InvalidOperationException("The behavior is already attached.");
-            AssociatedObject = (T)dependencyObject;
+            AssociatedObject = dependencyObject;
             OnAttached();
         }
 
@@ -35,5 +35,10 @@ namespace System.Windows.Interactivity
         {
             return (Freezable)Activator.CreateInstance(GetType());
         }
+    }
+
+    public abstract class Behavior<T> : Behavior where T : DependencyObject
+    {
+        protected new T AssociatedObject => (T)base.AssociatedObject;
     }
 }

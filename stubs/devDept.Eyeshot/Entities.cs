@@ -151,10 +151,10 @@ namespace devDept.Eyeshot.Entities
 
     public class Solid : Entity
     {
-        /// <summary>The stand-in computes no boolean result and returns no solid.</summary>
+        /// <summary>The stand-in computes no boolean result: it returns null, as the library does when the operation fails.</summary>
         public static Solid[] Difference(Solid a, Solid b)
         {
-            return new Solid[0];
+            return null;
         }
 
         public Mesh ConvertToMesh(bool smooth)

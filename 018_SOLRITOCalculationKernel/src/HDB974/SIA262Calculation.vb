@@ -725,6 +725,13 @@ Namespace HDB974
             End Get
         End Property
 
+        ''' <summary>
+        ''' A manual factor nue (PLUS) that replaces the one from d, as in the SIA 262:2013 kernel.
+        ''' </summary>
+        Public Property IsScaleFactorManually As Boolean
+
+        Public Property ScaleFactorManually As Double = 1.0
+
         Public ReadOnly Property erf_ua As Double
             Get
                 Return m_ua
@@ -1331,6 +1338,9 @@ Namespace HDB974
                                     Else
                                         m_nue = 1.6
                                     End If
+                                End If
+                                If IsScaleFactorManually Then
+                                    m_nue = ScaleFactorManually
                                 End If
 
                                 If Not m_WithHDB Then

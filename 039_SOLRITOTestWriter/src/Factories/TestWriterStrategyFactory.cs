@@ -112,8 +112,8 @@ namespace SOLRITO.TestWriter.Factories
             {
                 // These cases must match the design code strings exactly, including case, spacing
                 // and umlauts.
-                case "SOLRITO + DIN 1045-1":
-                    CurrentStrategy = new TestWriterSOLRITO_DIN_1045_1Strategy(ServiceContainer);
+                case "HDB + DIN 1045-1":
+                    CurrentStrategy = new TestWriterHDB_DIN_1045_1Strategy(ServiceContainer);
 
                     break;
                 case "DIN 1045-1":

@@ -1,22 +1,16 @@
 using SOLRITO.Calculation.Kernel;
-using SOLRITO.Calculation.Kernel.ETA;
 using SOLRITO.Calculation.Kernel.SOLMENIA;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.HDBS;
 using SOLRITO.Project;
 using SOLRITO.Project.HDBS;
-using Pririra.Calculation.ETA;
-using Pririra.Calculation.Contracts;
+using HdbZ.Calculation.ETA;
 using Pririra.Contracts;
-using SOLRITO.Project.Loads;
-using SOLRITO.Project.Loads.Anchor;
-using SOLRITO.Project.Loads.EC2;
 using ASFrame.Extensions;
 using SellaVia.Measurement;
 using System;
 using System.Linq;
 using System.Text;
-using SOLRITO.Project.SteelShearHead;
 
 namespace SOLRITO.TestWriter.Strategies
 {
@@ -67,8 +61,8 @@ namespace SOLRITO.TestWriter.Strategies
             // Spans are written in cm, the same unit the generated setter names, so the value
             // round-trips without conversion.
             sb.AppendLine("'Stützweiten");
-            sb.AppendLine($"Pos.Geometry.Slab.lx(Linear.cm) = {position.Geometry.Slab.LX(Linear.cm).ToString(ci)}");
-            sb.AppendLine($"Pos.Geometry.Slab.ly(Linear.cm) = {position.Geometry.Slab.LY(Linear.cm).ToString(ci)}");
+            sb.AppendLine($"Pos.Geometry.Slab.lx(Linear.cm) = {position.Geometry.Slab.get_LX(Linear.cm).ToString(ci)}");
+            sb.AppendLine($"Pos.Geometry.Slab.ly(Linear.cm) = {position.Geometry.Slab.get_LY(Linear.cm).ToString(ci)}");
             sb.AppendLine();
 
             sb.Append(SlabType());
@@ -159,12 +153,12 @@ namespace SOLRITO.TestWriter.Strategies
                     // Refresh is emitted before the asserts so the generated test recomputes kx,
                     // ky and the section moduli instead of reading stale values.
                     sb.AppendLine("loadIncreaseCalcualtion.Refresh()");
-                    sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.Mx(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.Mx(PointMoment.kNm), 0.0001) '[kNm]");
-                    sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.M_Y(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.M_Y(PointMoment.kNm), 0.0001) '[kNm]");
+                    sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.get_Mx(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.Mx(PointMoment.kNm), 0.0001) '[kNm]");
+                    sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.get_M_Y(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.M_Y(PointMoment.kNm), 0.0001) '[kNm]");
                     sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.kx.ToString(ci)}, loadIncreaseCalcualtion.kx, 0.0001)");
                     sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.ky.ToString(ci)}, loadIncreaseCalcualtion.ky, 0.0001)");
-                    sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.W1x(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1x(Surface.cm2), 0.0001)");
-                    sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.W1y(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1y(Surface.cm2), 0.0001)");
+                    sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.get_W1x(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1x(Surface.cm2), 0.0001)");
+                    sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.get_W1y(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1y(Surface.cm2), 0.0001)");
                     sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.LoadIncrease.ToString(ci)}, loadIncreaseCalcualtion.LoadIncrease, 0.0001)");
                     sb.AppendLine("");
                 }
@@ -335,13 +329,13 @@ namespace SOLRITO.TestWriter.Strategies
         {
             StringBuilder sb = new StringBuilder();
             sb.AppendLine("'Belastung und Lasterhöhung");
-            sb.AppendLine($"Pos.Loads.StaticLoad.VEd(PointLoad.kN) = {position.Loads.StaticLoad.VEd(Pointload.kN).ToString(ci)}");
+            sb.AppendLine($"Pos.Loads.StaticLoad.VEd(PointLoad.kN) = {position.Loads.StaticLoad.get_VEd(Pointload.kN).ToString(ci)}");
             sb.AppendLine($"Pos.Loads.StaticLoad.LoadIncreasePercent = {position.Loads.StaticLoad.LoadIncreasePercent.ToString(ci)}");
             var loadIncreaseSerivce = ApplicationServices.GetInstance().GetService(typeof(ILoadIncreaseService)) as ILoadIncreaseService;
             if (loadIncreaseSerivce != null && loadIncreaseSerivce.LoadIncreaseProvider != null && loadIncreaseSerivce.LoadIncreaseProvider is ILoadIncreaseEC2)
             {
-                sb.AppendLine($"Pos.Loads.StaticLoad.Mx(PointMoment.kNm) = {position.Loads.StaticLoad.Mx(PointMoment.kNm).ToString(ci)}");
-                sb.AppendLine($"Pos.Loads.StaticLoad.M_Y(PointMoment.kNm) = {position.Loads.StaticLoad.M_Y(PointMoment.kNm).ToString(ci)}");
+                sb.AppendLine($"Pos.Loads.StaticLoad.Mx(PointMoment.kNm) = {position.Loads.StaticLoad.get_Mx(PointMoment.kNm).ToString(ci)}");
+                sb.AppendLine($"Pos.Loads.StaticLoad.M_Y(PointMoment.kNm) = {position.Loads.StaticLoad.get_M_Y(PointMoment.kNm).ToString(ci)}");
             }
             sb.AppendLine();
 
@@ -349,7 +343,7 @@ namespace SOLRITO.TestWriter.Strategies
             if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
             {
                 sb.AppendLine("'Bodenpressung");
-                sb.AppendLine($"Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = {position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2).ToString(ci)}");
+                sb.AppendLine($"Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = {position.Loads.StaticLoad.get_Sigma0(Distributedload.kN_m2).ToString(ci)}");
                 sb.AppendLine($"Pos.Loads.StaticLoad.IsLoadDin4149 = {position.Loads.StaticLoad.IsLoadDin4149.ToString()}");
                 // Earthquake load inputs are written only when the DIN 4149 load flag is set,
                 // since the generated test sets that flag just above.
@@ -359,7 +353,7 @@ namespace SOLRITO.TestWriter.Strategies
                     // Because && binds tighter than ||, a foundation always gets Sigma0Earthquake,
                     // while an insulation slab gets it only when IsSigma0Auto is set.
                     if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation && position.Loads.StaticLoad.IsSigma0Auto)
-                        sb.AppendLine($"Pos.Loads.StaticLoad.Sigma0Earthquake(Distributedload.kN_m2) = {position.Loads.StaticLoad.Sigma0Earthquake(Distributedload.kN_m2).ToString(ci)}");
+                        sb.AppendLine($"Pos.Loads.StaticLoad.Sigma0Earthquake(Distributedload.kN_m2) = {position.Loads.StaticLoad.get_Sigma0Earthquake(Distributedload.kN_m2).ToString(ci)}");
                 }
                 sb.AppendLine();
             }
@@ -376,9 +370,9 @@ namespace SOLRITO.TestWriter.Strategies
             StringBuilder sb = new StringBuilder(base.Column());
             sb.AppendLine("'Randneigung");
             if (position.Geometry.Column.IsEdgeLeft || position.Geometry.Column.IsEdgeRight)
-                sb.AppendLine($"Pos.Geometry.Column.c_Angle(Degree.DEG) = {position.Geometry.Column.c_Angle(SellaVia.Measurement.Degree.DEG).ToString(ci)}");
+                sb.AppendLine($"Pos.Geometry.Column.c_Angle(Degree.DEG) = {position.Geometry.Column.get_c_Angle(SellaVia.Measurement.Degree.DEG).ToString(ci)}");
             if (position.Geometry.Column.IsEdgeUp || position.Geometry.Column.IsEdgeDown)
-                sb.AppendLine($"Pos.Geometry.Column.e_Angle(Degree.DEG) = {position.Geometry.Column.e_Angle(SellaVia.Measurement.Degree.DEG).ToString(ci)}");
+                sb.AppendLine($"Pos.Geometry.Column.e_Angle(Degree.DEG) = {position.Geometry.Column.get_e_Angle(SellaVia.Measurement.Degree.DEG).ToString(ci)}");
             // A blank separator line is added only when at least one angle line was written.
             if (position.Geometry.Column.IsEdgeLeft || position.Geometry.Column.IsEdgeRight || position.Geometry.Column.IsEdgeUp || position.Geometry.Column.IsEdgeDown)
                 sb.AppendLine();
@@ -458,12 +452,12 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine("Dim LoadIncreaseService As ILoadIncreaseService = CType(ApplicationServices.GetInstance().GetService(GetType(ILoadIncreaseService)), ILoadIncreaseService)");
                 sb.AppendLine("Dim loadIncreaseCalcualtion As ILoadIncreaseETA = CType(LoadIncreaseService.LoadIncreaseProvider, ILoadIncreaseETA)");
                 sb.AppendLine("loadIncreaseCalcualtion.Refresh()");
-                sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.Mx(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.Mx(PointMoment.kNm), 0.0001) '[kNm]");
-                sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.M_Y(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.M_Y(PointMoment.kNm), 0.0001) '[kNm]");
+                sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.get_Mx(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.Mx(PointMoment.kNm), 0.0001) '[kNm]");
+                sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.get_M_Y(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.M_Y(PointMoment.kNm), 0.0001) '[kNm]");
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.kx.ToString(ci)}, loadIncreaseCalcualtion.kx, 0.0001)");
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.ky.ToString(ci)}, loadIncreaseCalcualtion.ky, 0.0001)");
-                sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.W1x(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1x(Surface.cm2), 0.0001)");
-                sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.W1y(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1y(Surface.cm2), 0.0001)");
+                sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.get_W1x(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1x(Surface.cm2), 0.0001)");
+                sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.get_W1y(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1y(Surface.cm2), 0.0001)");
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.LoadIncrease.ToString(ci)}, loadIncreaseCalcualtion.LoadIncrease, 0.0001)");
                 sb.AppendLine("");
             }
@@ -600,12 +594,12 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine("Dim LoadIncreaseService As ILoadIncreaseService = CType(ApplicationServices.GetInstance().GetService(GetType(ILoadIncreaseService)), ILoadIncreaseService)");
                 sb.AppendLine("Dim loadIncreaseCalcualtion As ILoadIncreaseETA = CType(LoadIncreaseService.LoadIncreaseProvider, ILoadIncreaseETA)");
                 sb.AppendLine("loadIncreaseCalcualtion.Refresh()");
-                sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.Mx(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.Mx(PointMoment.kNm), 0.0001) '[kNm]");
-                sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.M_Y(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.M_Y(PointMoment.kNm), 0.0001) '[kNm]");
+                sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.get_Mx(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.Mx(PointMoment.kNm), 0.0001) '[kNm]");
+                sb.AppendLine($"Assert.AreEqual({position.Loads.StaticLoad.get_M_Y(PointMoment.kNm).ToString(ci)}, Pos.Loads.StaticLoad.M_Y(PointMoment.kNm), 0.0001) '[kNm]");
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.kx.ToString(ci)}, loadIncreaseCalcualtion.kx, 0.0001)");
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.ky.ToString(ci)}, loadIncreaseCalcualtion.ky, 0.0001)");
-                sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.W1x(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1x(Surface.cm2), 0.0001)");
-                sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.W1y(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1y(Surface.cm2), 0.0001)");
+                sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.get_W1x(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1x(Surface.cm2), 0.0001)");
+                sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.get_W1y(Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1y(Surface.cm2), 0.0001)");
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseCalcualtion.LoadIncrease.ToString(ci)}, loadIncreaseCalcualtion.LoadIncrease, 0.0001)");
                 sb.AppendLine("");
             }

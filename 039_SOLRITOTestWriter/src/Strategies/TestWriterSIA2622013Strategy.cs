@@ -6,7 +6,7 @@ using SellaVia.Math;
 using SellaVia.Measurement;
 using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Results;
-using SOLRITO.Calculation.Kernel.EnumDictionary;
+using static SOLRITO.Calculation.Kernel.EnumDictionary;
 using System;
 using Pririra.Contracts;
 
@@ -293,7 +293,7 @@ namespace SOLRITO.TestWriter.Strategies
                     sb.AppendLine("Pos.Loads.StaticLoad.eOutOfCenter(Linear.mm) = " + position.Loads.StaticLoad.get_eOutOfCenter(Linear.mm).ToString(ci));
                     // eOutOfCenterY is read through its quantity value, while eOutOfCenter uses a
                     // getter. Both are written in mm.
-                    sb.AppendLine("Pos.Loads.StaticLoad.eOutOfCenterY(Linear.mm) = " + position.Loads.StaticLoad.eOutOfCenterY.get_Value(Linear.mm).ToString(ci));
+                    sb.AppendLine("Pos.Loads.StaticLoad.eOutOfCenterY(Linear.mm) = " + position.Loads.StaticLoad.get_eOutOfCenterY(Linear.mm).ToString(ci));
                     sb.AppendLine("Pos.Loads.StaticLoad.IsMoment = " + position.Loads.StaticLoad.IsMoment.ToString());
                     break;
 

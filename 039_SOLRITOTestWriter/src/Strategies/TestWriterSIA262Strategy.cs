@@ -1,5 +1,5 @@
 using SOLRITO.Calculation.Kernel;
-using SOLRITO.Calculation.Kernel.EnumDictionary;
+using static SOLRITO.Calculation.Kernel.EnumDictionary;
 using SOLRITO.Calculation.Kernel.SOLMENIA;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.EnumDictionary;

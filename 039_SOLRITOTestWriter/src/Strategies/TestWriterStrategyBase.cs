@@ -135,10 +135,10 @@ namespace SOLRITO.TestWriter.Strategies
             StringBuilder sb = new StringBuilder();
 
             sb.AppendLine("'Stützenabmessung");
-            sb.AppendLine("Pos.Geometry.Column.a(Linear.cm) = " + position.Geometry.Column.a.Value(Linear.cm).ToString(ci));
+            sb.AppendLine("Pos.Geometry.Column.a(Linear.cm) = " + position.Geometry.Column.get_a(Linear.cm).ToString(ci));
             sb.AppendLine("Pos.Geometry.Column.B(Linear.cm) = " + position.Geometry.Column.b.Value(Linear.cm).ToString(ci));
-            sb.AppendLine("Pos.Geometry.Column.c(Linear.cm) = " + position.Geometry.Column.c.Value(Linear.cm).ToString(ci));
-            sb.AppendLine("Pos.Geometry.Column.e(Linear.cm) = " + position.Geometry.Column.e.Value(Linear.cm).ToString(ci));
+            sb.AppendLine("Pos.Geometry.Column.c(Linear.cm) = " + position.Geometry.Column.get_c(Linear.cm).ToString(ci));
+            sb.AppendLine("Pos.Geometry.Column.e(Linear.cm) = " + position.Geometry.Column.get_e(Linear.cm).ToString(ci));
             sb.AppendLine();
 
             sb.AppendLine("'Rand");
@@ -191,11 +191,11 @@ namespace SOLRITO.TestWriter.Strategies
 
             sb.AppendLine("'Belastung und Lasterhöhung");
             sb.AppendLine("'-statisch");
-            sb.AppendLine("Pos.Loads.StaticLoad.VEd(PointLoad.kN) = " + position.Loads.StaticLoad.VEd.Value(Pointload.kN).ToString(ci));
+            sb.AppendLine("Pos.Loads.StaticLoad.VEd(PointLoad.kN) = " + position.Loads.StaticLoad.get_VEd(Pointload.kN).ToString(ci));
             sb.AppendLine("Pos.Loads.StaticLoad.LoadIncreasePercent = " + position.Loads.StaticLoad.LoadIncreasePercent.ToString(ci));
             sb.AppendLine("'-dynamisch");
-            sb.AppendLine("Pos.Loads.DynamicLoad.VEdMin(PointLoad.kN) = " + position.Loads.DynamicLoad.VEdMin.Value(Pointload.kN).ToString(ci));
-            sb.AppendLine("Pos.Loads.DynamicLoad.VEdMax(PointLoad.kN) = " + position.Loads.DynamicLoad.VEdMax.Value(Pointload.kN).ToString(ci));
+            sb.AppendLine("Pos.Loads.DynamicLoad.VEdMin(PointLoad.kN) = " + position.Loads.DynamicLoad.get_VEdMin(Pointload.kN).ToString(ci));
+            sb.AppendLine("Pos.Loads.DynamicLoad.VEdMax(PointLoad.kN) = " + position.Loads.DynamicLoad.get_VEdMax(Pointload.kN).ToString(ci));
             sb.AppendLine("Pos.Loads.DynamicLoad.dynLoadIncreasePercent = " + position.Loads.DynamicLoad.dynLoadIncreasePercent.ToString(ci));
             sb.AppendLine();
 
@@ -203,7 +203,7 @@ namespace SOLRITO.TestWriter.Strategies
                 position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
             {
                 sb.AppendLine("'Bodenpressung");
-                sb.AppendLine("Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = " + position.Loads.StaticLoad.Sigma0.Value(Distributedload.kN_m2).ToString(ci));
+                sb.AppendLine("Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = " + position.Loads.StaticLoad.get_Sigma0(Distributedload.kN_m2).ToString(ci));
                 sb.AppendLine();
             }
 
@@ -311,10 +311,10 @@ namespace SOLRITO.TestWriter.Strategies
                         sb.AppendLine("opening = New Opening");
                     }
                     
-                    sb.AppendLine("opening.xs(Linear.cm) = " + o.xs.Value(Linear.cm).ToString(ci));
-                    sb.AppendLine("opening.ys(Linear.cm) = " + o.ys.Value(Linear.cm).ToString(ci));
-                    sb.AppendLine("opening.dx(Linear.cm) = " + o.dx.Value(Linear.cm).ToString(ci));
-                    sb.AppendLine("opening.dy(Linear.cm) = " + o.dy.Value(Linear.cm).ToString(ci));
+                    sb.AppendLine("opening.xs(Linear.cm) = " + o.get_xs(Linear.cm).ToString(ci));
+                    sb.AppendLine("opening.ys(Linear.cm) = " + o.get_ys(Linear.cm).ToString(ci));
+                    sb.AppendLine("opening.dx(Linear.cm) = " + o.get_dx(Linear.cm).ToString(ci));
+                    sb.AppendLine("opening.dy(Linear.cm) = " + o.get_dy(Linear.cm).ToString(ci));
                     sb.AppendLine("pos.Geometry.OpeningsList.add (opening)");
                 }
 

@@ -1274,7 +1274,7 @@ namespace SOLRITO.Validation.Default
                 case 6: // edge support 2
                     result = position.Common.Product == EProduct.Slab &&
                              position.Pririra.JointPerpendicularToFDB &&
-                             position.Pririra.DirectionOfFDB == ELatticeGirderDirection.A &&
+                             position.Pririra.DirectionOfFDB == ELatticeGirderDirection.Parallel &&
                              position.Geometry.Column.get_e(Linear.mm) < 440;
                     edgeDistancePropertyname = "Column.e";
                     break;
@@ -1282,7 +1282,7 @@ namespace SOLRITO.Validation.Default
                 case 3: // 3 rectangular
                     result = position.Common.Product == EProduct.Slab &&
                              position.Pririra.JointPerpendicularToFDB &&
-                             position.Pririra.DirectionOfFDB == ELatticeGirderDirection.B &&
+                             position.Pririra.DirectionOfFDB == ELatticeGirderDirection.Perpendicular &&
                              position.Geometry.Column.get_c(Linear.mm) < 440;
                     edgeDistancePropertyname = "Column.c";
                     break;
@@ -1291,11 +1291,11 @@ namespace SOLRITO.Validation.Default
                 case 7: // corner support
                     result = position.Common.Product == EProduct.Slab &&
                              position.Pririra.JointPerpendicularToFDB &&
-                             ((position.Pririra.DirectionOfFDB == ELatticeGirderDirection.B && position.Geometry.Column.get_c(Linear.mm) < 440) ||
-                              (position.Pririra.DirectionOfFDB == ELatticeGirderDirection.A && position.Geometry.Column.get_e(Linear.mm) < 440));
+                             ((position.Pririra.DirectionOfFDB == ELatticeGirderDirection.Perpendicular && position.Geometry.Column.get_c(Linear.mm) < 440) ||
+                              (position.Pririra.DirectionOfFDB == ELatticeGirderDirection.Parallel && position.Geometry.Column.get_e(Linear.mm) < 440));
                     // The property name follows the direction even when the error came from the
                     // other distance, or when there is no error.
-                    edgeDistancePropertyname = (position.Pririra.DirectionOfFDB == ELatticeGirderDirection.B) ? "Column.c" : "Column.e";
+                    edgeDistancePropertyname = (position.Pririra.DirectionOfFDB == ELatticeGirderDirection.Perpendicular) ? "Column.c" : "Column.e";
                     break;
             }
 
@@ -1715,7 +1715,7 @@ namespace SOLRITO.Validation.Default
             {
                 // Compares against DesignCodeService.Code.ID, whereas the other checks in this
                 // class use Position.Common.DesignCode.
-                if (object.Equals(code, DesignCodeService.Code.ID))
+                if (object.Equals(code, ((DesignCode)DesignCodeService.Code).ID))
                     return true;
             }
 

@@ -95,9 +95,9 @@ namespace SOLRITO.Validation.ETA
 
 		protected override string getMaxDOnSpreadOfInfluenceText(HDBPosition position, Default.ValidationKernel.EResultSpreadOfInfluence result)
 		{
-			if (result == Default.ValidationKernel.EResultSpreadOfInfluence.Case1)
+			if (result == Default.ValidationKernel.EResultSpreadOfInfluence.NoError)
 			{
-				// Case1 has no limit to report, so the text is empty.
+				// No error has no limit to report, so the text is empty.
 				return string.Empty;
 			}
 			var text = getMaxDOnSpreadOfInfluence(position).ToString();

@@ -2,6 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 
+using ASFrame.Extensions;
+
 using SellaVia.Measurement;
 
 using SOLRITO.Contracts;
@@ -101,7 +103,7 @@ namespace SOLRITO.Validation.SIA262
                 if (1.5 * num - 2.0 * Column_a > -1E-05)
                     this.Remove(EValidationMessageID.ERR_BgreaterA);
                 this.Remove(EValidationMessageID.ERR_DgreaterSOI_A);
-                if (sioiComparisonResult == ValidationKernel.EResultSpreadOfInfluence.e_Equal)
+                if (sioiComparisonResult == ValidationKernel.EResultSpreadOfInfluence.NoError)
                 {
                     this.Remove(EValidationMessageID.ERR_DgreaterSOI_B);
                     return;
@@ -124,7 +126,7 @@ namespace SOLRITO.Validation.SIA262
             double num1 = Math.Max(this.Position.Geometry.Slab.dm.get_Value(Linear.mm), this.Position.Geometry.Slab.DmY.get_Value(Linear.mm));
             if (1.5 * num1 - 2.0 * Column_b1 > -1E-05)
                 this.Remove(EValidationMessageID.ERR_AgreaterB);
-            if (sioiComparisonResult == ValidationKernel.EResultSpreadOfInfluence.e_Equal)
+            if (sioiComparisonResult == ValidationKernel.EResultSpreadOfInfluence.NoError)
             {
                 this.Remove(EValidationMessageID.ERR_DgreaterSOI_A);
             }
@@ -462,6 +464,17 @@ namespace SOLRITO.Validation.SIA262
 
         public ValidationKernel(IApplicationService applicationService) : base(applicationService)
         {
+        }
+
+        /// <summary>
+        /// The PLUS version; while it is enabled, the steel shear head limits are only warned about.
+        /// </summary>
+        protected IPlusService PlusService { get; set; }
+
+        protected override void OnServiceContainerChanged(IApplicationService serviceContainer)
+        {
+            base.OnServiceContainerChanged(serviceContainer);
+            PlusService = serviceContainer?.GetService<IPlusService>();
         }
 
         private void setMessageSIA262ke()

@@ -42,7 +42,7 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Controller
             Slab3D = new Slab3D(m_geometryService.Geometry3D);
             Column3D = new Column3D(m_geometryService.Geometry3D, serviceProvider);
             Arrangement3D = new Arrangement3D(m_geometryService.Geometry3D);
-            SolritoZArrangement3D = new SolritoZArrangement3D(m_geometryService.Geometry3D);
+            SolritoZArrangement3D = new HdbZArrangement3D(m_geometryService.Geometry3D);
             ReinforcementGrid3D = new ReinforcementGrid3D(m_geometryService.Geometry3D);
 
             //그래픽적으로 담을 수 있는 View3D 에 담고 있다.
@@ -63,7 +63,7 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Controller
         public Column3D Column3D { get; protected set; }
         public Arrangement3D Arrangement3D { get; protected set; }
 
-        public SolritoZArrangement3D SolritoZArrangement3D { get; protected set; }
+        public HdbZArrangement3D SolritoZArrangement3D { get; protected set; }
 
         public ReinforcementGrid3D ReinforcementGrid3D { get; protected set; }
 

@@ -6,6 +6,7 @@ using SOLRITO.Project;
 using SOLRITO.Windows.Host.Commands;
 using SOLRITO.Windows.Host.Properties;
 using SOLRITO.Windows.Host.ViewModels;
+using SOLRITO.ViewModel;
 using SellaVia.Design.Images.Media;
 using SellaVia.SoftReg;
 using SellaVia.SoftReg.Auto;

@@ -641,10 +641,10 @@ namespace SOLRITO.Windows.Host.ViewModels
                 IOptionsService optionsService = ApplicationServices.GetInstance().GetService(typeof(IOptionsService)) as IOptionsService;
                 if (optionsService != null)
                 {
-                    // LastPosition is only written on close under the LastPosition start type, so
-                    // under Empty a value stored earlier is still applied here.
+                    // LastPosition is only written on close under the last-settings start type, so
+                    // under the user-defined start a value stored earlier is still applied here.
                     if (optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.LASTSETTINGS ||  //Last opened position
-                        optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.STANDARD)    //Empty position
+                        optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.USER_DEFINED)    //Empty position
                     {                        
                         string lastPosition = Setting.GetValue<string>("Options", "LastPosition", string.Empty);
                         

@@ -18,6 +18,7 @@ using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using HDB.Special;
 using SOLRITO.ViewModel;
+using ASFrame.WPF.Controls;
 using SOLRITO.ViewModel.Ressource;
 using SOLRITO.Windows.Host.Properties;
 using SellaVia.Common;

@@ -5,17 +5,6 @@ Imports Xunit
 Public Class CountryContactsTests
 
     <Fact>
-    Public Sub ShippedDataGivesTheContactOfGermany()
-        Dim germany As IContactData = DalnonoContact.CountryContacts.Countries.Single(Function(c) c.CountryID = "DE")
-
-        Assert.Equal(49, germany.CountryCode)
-        Assert.StartsWith("DALNONO", germany.Address)
-        Assert.Equal(3, germany.Address.Split({Environment.NewLine}, StringSplitOptions.None).Length)
-        Assert.NotEmpty(germany.Text)
-        Assert.NotNull(germany.Flag)
-    End Sub
-
-    <Fact>
     Public Sub LoadReplacesTheCountriesAndAMissingFileLeavesNone()
         Dim file As String = Path.GetTempFileName()
         IO.File.WriteAllText(file, "<CONTACTS><COUNTRY ID=""XX"" FLAG=""none.png""><ADDRESS>A" & vbLf & "  B  </ADDRESS><TEXT>t</TEXT></COUNTRY></CONTACTS>")

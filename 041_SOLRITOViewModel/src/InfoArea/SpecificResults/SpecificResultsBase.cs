@@ -6,13 +6,10 @@ using SOLRITO.Contracts.HDBS;
 using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using System.Text;
-using HDBAPI;
 using SOLRITO.Contracts;
 using SellaVia.Measurement;
 using SellaVia.Globalization;
-using SOLRITO.Project.Design;
 using System.Resources;
-using SOLRITO.Project.Literature;
 using ASFrame.Extensions;
 
 

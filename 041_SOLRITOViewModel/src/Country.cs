@@ -3,7 +3,7 @@ using System.Windows.Media;
 
 using System.Globalization;
 
-namespace SOLRITO.Windows.Host.ViewModels
+namespace SOLRITO.ViewModel
 {
     /// <summary>
     /// One language entry of the language menu: Text is the item header, ImageSource its icon and

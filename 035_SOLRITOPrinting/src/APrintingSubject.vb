@@ -1,0 +1,42 @@
+Imports SOLRITO.Contracts
+Imports SellaVia
+
+''' <summary>
+''' Base of the printed subjects (results, parts list, order list). A subject lays out all its
+''' rows from row 1 in every Draw; the page frame draws only the rows of the page being printed,
+''' and the page of the last row laid out is the subject's page count.
+''' </summary>
+Friend MustInherit Class APrintingSubject
+    Implements IPrintingSubject
+
+    Protected Sub New(printer As Print_PHYSICAL, pageFrame As PageFrame, serviceContainer As IApplicationService)
+        Me.Printer = printer
+        Me.PageFrame = pageFrame
+        Me.ServiceContainer = serviceContainer
+    End Sub
+
+    Protected ReadOnly Property Printer As Print_PHYSICAL
+
+    Protected ReadOnly Property PageFrame As PageFrame
+
+    Protected ReadOnly Property ServiceContainer As IApplicationService
+
+    Public Property ColorBlackWhite As Boolean Implements IPrintingSubject.ColorBlackWhite
+
+    Public Property OptimizedForFax As Boolean Implements IPrintingSubject.OptimizedForFax
+
+    ''' <summary>
+    ''' The page of the last row laid out by the last Draw: the current row when it holds text,
+    ''' else the row before it.
+    ''' </summary>
+    Public ReadOnly Property PageCount As Integer Implements IPrintingSubject.PageCount
+        Get
+            Dim lastRow As Single = PageFrame.Row
+            If PageFrame.Current.X <= PageFrame.ClientBound.Left Then lastRow -= 1
+            Return System.Math.Max(1, PageFrame.PageOfRow(System.Math.Max(1, lastRow)))
+        End Get
+    End Property
+
+    Friend MustOverride Sub Draw(g As Graphics, Page As Integer) Implements IPrintingSubject.Draw
+
+End Class

@@ -1,0 +1,4 @@
+Public Class SpecificShortPrintingEC2
+    Inherits SpecificShortPrintingDefault
+
+End Class

@@ -1,0 +1,4 @@
+Public Class SpecificShortPrintingETA_FDBII
+    Inherits SpecificShortPrintingETA
+
+End Class

@@ -1,0 +1,146 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Xml;
+using SellaVia.Measurement;
+using SOLRITO.Contracts;
+using SOLRITO.Project;
+using Xunit;
+
+namespace SOLRITO.AllPlan.Tests
+{
+    public class AllPlanServiceTests
+    {
+        private static IAllPlanService Service => (IAllPlanService)ApplicationServices.GetInstance().GetService(typeof(IAllPlanService));
+
+        private static string Rectangle(double x, double y, double a, double b) =>
+            "<noi:GEO_POINT_LIST_2D>" + string.Concat(new[] { (-1, -1), (1, -1), (1, 1), (-1, 1), (-1, -1) }
+                .Select(p => $"<noi:POINT x=\"{x + p.Item1 * a / 2}\" y=\"{y + p.Item2 * b / 2}\"/>")) + "</noi:GEO_POINT_LIST_2D>";
+
+        private static string Column(double x, double y, double a) =>
+            $"<noi:ARCH_COLUMN><noi:GEO_GROUNDPLAN>{Rectangle(x, y, a, a)}</noi:GEO_GROUNDPLAN><noi:GEOMETRY>"
+            + $"<noi:GEO_RECTANGLE2D width=\"{a}\" height=\"{a}\" rotationAngle=\"0\"><noi:POINT x=\"{x}\" y=\"{y}\"/></noi:GEO_RECTANGLE2D></noi:GEOMETRY></noi:ARCH_COLUMN>";
+
+        private static string Support(double x, double y, double max, double min) =>
+            $"<noi:FEM_POINT_SUPPORT><noi:INSERT_POINT x=\"{x}\" y=\"{y}\"/><noi:FEM_SPRING><noi:FEM_SPRING_STYLE springType=\"e_TRANSLATION_SPRING\">"
+            + $"<noi:FEM_REACTION value=\"{max}\"><noi:LOADCASE loadCaseNr=\"1\" type=\"e_MAXMAX\"/></noi:FEM_REACTION>"
+            + $"<noi:FEM_REACTION value=\"{min}\"><noi:LOADCASE loadCaseNr=\"2\" type=\"e_MINMIN\"/></noi:FEM_REACTION>"
+            + "</noi:FEM_SPRING_STYLE></noi:FEM_SPRING></noi:FEM_POINT_SUPPORT>";
+
+        /// <summary>
+        /// A slab of 6 x 4 m and 250 mm, a 400 mm column in the middle and a 300 mm column 350 mm
+        /// from the left edge, each on a point support; the agent point lies on the second column.
+        /// </summary>
+        private static string ModelFile(string storedAttributes = "")
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
+            File.WriteAllText(file, "<?xml version=\"1.0\" encoding=\"ISO-8859-1\"?>"
+                + "<noi:DOCUMENT xmlns:noi=\"NOISchema.xsd\" xmlns=\"NOISchema.xsd\" version=\"V17.1\"><noi:MODEL_SECTION>"
+                + "<noi:ENGINEER_DALNONO_AGENT_POINT>" + storedAttributes + "<noi:ENGINEER_DALNONO_AGENT_POINT_STYLE><noi:INSERT_POINT x=\"500\" y=\"2000\" z=\"3000\"/>"
+                + "</noi:ENGINEER_DALNONO_AGENT_POINT_STYLE></noi:ENGINEER_DALNONO_AGENT_POINT>"
+                + $"<noi:ARCH_SLAB><noi:GEO_GROUNDPLAN>{Rectangle(3000, 2000, 6000, 4000)}</noi:GEO_GROUNDPLAN><noi:HEIGHTDEFINITION_STYLE>"
+                + "<noi:HEIGHTDEFINITION_TOP_LEVEL><noi:RELATION_TO_PLANE offsetValue=\"250\"/></noi:HEIGHTDEFINITION_TOP_LEVEL>"
+                + "<noi:HEIGHTDEFINITION_BOTTOM_LEVEL><noi:RELATION_TO_PLANE offsetValue=\"0\"/></noi:HEIGHTDEFINITION_BOTTOM_LEVEL>"
+                + "</noi:HEIGHTDEFINITION_STYLE></noi:ARCH_SLAB>"
+                + Column(3000, 2000, 400) + Column(500, 2000, 300)
+                + "<noi:FEM_MESH><noi:FEM_MESH_STYLE norm=\"eNORM_DIN_1045_1\"><noi:FEM_MATERIAL_SETTINGS materialNr=\"1\" name=\"C30/37\"/></noi:FEM_MESH_STYLE>"
+                + "<noi:OWNED_FEM_SUPPORTS>" + Support(3000, 2000, 100, -900) + Support(500, 2000, 420, -380) + "</noi:OWNED_FEM_SUPPORTS></noi:FEM_MESH>"
+                + "</noi:MODEL_SECTION></noi:DOCUMENT>");
+            return file;
+        }
+
+        private static string Value(XmlNode node, string path) => node.SelectSingleNode(path + "/@value")?.Value;
+
+        [Fact]
+        public void TheClickedOfTwoColumnsBecomesThePositionOfTheProjectDocument()
+        {
+            var doc = new XmlDocument();
+            doc.LoadXml(Service.Load(ModelFile()));
+
+            var position = doc.SelectNodes("DOCUMENT/CALCULATION_LIST/SOLRITO_CALCULATION").Cast<XmlNode>().Single();
+            Assert.Equal("HDB + DIN 1045-1", Value(position, "Common/DesignCode"));
+            // At the left edge only: unit case 3, the edge 500 - 300 / 2 = 350 mm from the face.
+            Assert.Equal("3", Value(position, "Common/UnitCase"));
+            Assert.Equal(new[] { "300", "300", "350", "0", "True", "False", "False", "False" },
+                new[] { "a", "b", "c", "e", "isEdL", "isEdR", "isEdO", "isEdU" }.Select(n => Value(position, "Geometry/Column/" + n)));
+            // dm = h - max(cu + 15, 30) = 250 - 30; the concrete name gets a space after its letter.
+            Assert.Equal(new[] { "250", "220", "C 30/37" }, new[] { "h", "Dm", "Concrete" }.Select(n => Value(position, "Geometry/Slab/" + n)));
+            // Only the support inside the clicked column counts: max(|420|, |-380|).
+            Assert.Equal("420", Value(position, "Loads/Static/VEd"));
+        }
+
+        [Fact]
+        public void TheRailsOfThePositionAreWrittenBackAtTheClickedColumn()
+        {
+            string file = ModelFile();
+            Service.Load(file);
+            var position = (HDBPosition)((IViewController)ApplicationServices.GetInstance().GetService(typeof(IViewController))).Model;
+            position.Geometry.Slab.Co.set_Value(Linear.mm, 30);
+            var cad = new XmlDocument();
+            cad.LoadXml("<Position><CAD><StudRailList><StudRail><InsertPointX value=\"150\"/><InsertPointY value=\"0\"/><Angle value=\"0\"/>"
+                + "<Element><Marking value=\"HDB-10/125-2/230\"/><DistanceToInsertPoint value=\"0\"/><Length value=\"230\"/>"
+                + "<Anchor><Distance value=\"57.5\"/><Diameter value=\"10\"/><Height value=\"125\"/></Anchor>"
+                + "<Anchor><Distance value=\"115\"/><Diameter value=\"10\"/><Height value=\"125\"/></Anchor></Element></StudRail></StudRailList></CAD></Position>");
+            position.CAD.SetXMLValues(cad.DocumentElement);
+
+            Assert.True(Service.Save.CanExecute(null));
+            // The command's method also closes the WPF application in Allplan mode, which Mono
+            // cannot load: the writer it calls is driven with the service's analysed model.
+            const BindingFlags field = BindingFlags.NonPublic | BindingFlags.Instance;
+            object core = Service.GetType().GetField("allPlanCore", field).GetValue(Service);
+            Type writer = core.GetType().Assembly.GetType("SOLRITO.AllPlan.AllPlanSaveXML");
+            writer.GetMethod("Save").Invoke(Activator.CreateInstance(writer, ApplicationServices.GetInstance(), core.GetType().GetField("analysisModel", field).GetValue(core)), new object[] { file });
+
+            var doc = new XmlDocument();
+            doc.Load(file);
+            var ns = new XmlNamespaceManager(doc.NameTable);
+            ns.AddNamespace("noi", "NOISchema.xsd");
+            var rail = doc.SelectSingleNode("//noi:ENGINEER_DALNONO_AGENT_POINT/noi:OWNED_BI_ELEMENTS/noi:BIE_MACROCATALOGREFERENCE", ns);
+            Assert.Equal("auf Anfrage HDB - SK", rail.SelectSingleNode("noi:BIE_MACROCATALOGREFERENCE_STYLE/@articleCode", ns).Value);
+            // Column centre (500, 2000) plus the insert point (150, 0); placed up, so the rail hangs
+            // from z = 3000 - co 30 by its anchor height 125.
+            var matrix = rail.SelectSingleNode("noi:BIE_MACROCATALOGREFERENCE_STYLE/noi:GEO_MATRIX_4X4", ns);
+            Assert.Equal(new[] { "650", "2000", "2845" }, new[] { "m14", "m24", "m34" }.Select(n => matrix.Attributes[n].Value));
+            var parameters = rail.SelectNodes("noi:BIE_MACROCATALOGREFERENCE_STYLE/noi:PARAMETERS/noi:PARAMETER", ns).Cast<XmlNode>()
+                .ToDictionary(n => n.Attributes["name"].Value, n => n.Attributes["value"].Value);
+            Assert.Equal("2", parameters["Anker pro Element"]);
+            Assert.Equal("57.5", parameters["Überstand Anfang"]);
+            Assert.Equal("115", parameters["Ankerabstand 1 "]);
+            Assert.Equal("57.5", parameters["Überstand Ende"]);
+            // The design is kept beside the rails for the next start from Allplan.
+            Assert.Contains("HDB-10/125-2/230", doc.SelectSingleNode("//noi:FREEATTRIBUTES_SET/noi:ATTRIBUTE_STRING_TYPE[@nr='1039']/@value", ns).Value);
+        }
+
+        [Fact]
+        public void TheDesignStoredInTheFileIsTakenAgainUnlessTheUserDeclines()
+        {
+            // The design a save left in attributes 1039, 1041, ... with single quotes.
+            string file = ModelFile("<noi:FREEATTRIBUTES_STYLE><noi:FREEATTRIBUTES_SET>"
+                + "<noi:ATTRIBUTE_STRING_TYPE nr=\"1039\" value=\"&lt;DOCUMENT&gt;&lt;HEADER&gt;&lt;Version HDB='11.41.0.2'/&gt;&lt;/HEADER&gt;&lt;CALCULATION_LIST&gt;\"/>"
+                + "<noi:ATTRIBUTE_STRING_TYPE nr=\"1041\" value=\"&lt;HDBPosition Text='P7'/&gt;&lt;/CALCULATION_LIST&gt;&lt;/DOCUMENT&gt;\"/>"
+                + "</noi:FREEATTRIBUTES_SET></noi:FREEATTRIBUTES_STYLE>");
+
+            Assert.Equal("<DOCUMENT><HEADER><Version HDB=\"11.41.0.2\"/></HEADER><CALCULATION_LIST><HDBPosition Text=\"P7\"/></CALCULATION_LIST></DOCUMENT>", Service.Load(file));
+
+            IRequesting.RequestingEventHandler decline = (sender, e) =>
+            {
+                if (e.Request.ID == eRequesting.AskToUseLastData.ToString())
+                    ((IParameterRequest<YesNoRequest>)e.Request).Answer = YesNoRequest.No;
+            };
+            Service.Requesting += decline;
+            string analysed = Service.Load(file);
+            Service.Requesting -= decline;
+            Assert.Contains("<SOLRITO_CALCULATION>", analysed);
+        }
+
+        [Fact]
+        public void AFileWithoutModelSectionIsNotLoaded()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
+            File.WriteAllText(file, "<noi:DOCUMENT xmlns:noi=\"NOISchema.xsd\"><noi:VERSION info_1=\"2011\"/></noi:DOCUMENT>");
+
+            Assert.Equal(string.Empty, Service.Load(file));
+        }
+    }
+}

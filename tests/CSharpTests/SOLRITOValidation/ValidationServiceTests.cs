@@ -1,0 +1,86 @@
+using System;
+using System.Linq;
+using ASFrame.Extensions;
+using SellaVia.Common;
+using SellaVia.Measurement;
+using SOLRITO.Contracts;
+using SOLRITO.Project;
+using Xunit;
+
+namespace SOLRITO.Validation.Tests
+{
+    public class ValidationServiceTests : IDisposable
+    {
+        private readonly IValidationService service;
+        private readonly IViewController controller;
+        private readonly IModel original;
+        private readonly HDBPosition position = new HDBPosition();
+
+        // The validation service as the view models find it; the position the test makes becomes
+        // the view controller's model, and the program's own position returns afterwards.
+        public ValidationServiceTests()
+        {
+            service = ApplicationServices.GetInstance().GetService<IValidationService>();
+            controller = ApplicationServices.GetInstance().GetService<IViewController>();
+            original = controller.Model;
+            position.Common.DesignCode = "ETA";
+            position.Common.UnitCase = 1;
+            controller.Model = position;
+            Dump("ctor");
+        }
+
+        public void Dispose() { controller.Model = original; Dump("dispose"); }
+        private void Dump(string w) { var t = service.GetType(); var k = t.GetProperty("ActiveKernel").GetValue(service); Console.WriteLine(w + " pos=" + ((HDBPosition)t.GetProperty("Position").GetValue(service))?.Common.DesignCode + "/" + ReferenceEquals(original, t.GetProperty("Position").GetValue(service)) + " kernel=" + k + " kpos same orig " + (k == null ? "" : ReferenceEquals(original, k.GetType().GetProperty("Position").GetValue(k)).ToString()) + " orig " + ((HDBPosition)original).Common.DesignCode + " " + ((HDBPosition)original).IsHDBS); }
+
+        private string[] Texts(string propertyName) =>
+            service.Messages.Where(m => m.PropertyName == propertyName).Select(m => m.Text).ToArray();
+
+        [Fact]
+        public void AValueOutOfRangeGetsItsMessageAndMendingTheValueClearsIt()
+        {
+            Assert.True(service.IsSuccess);
+
+            position.Loads.StaticLoad.set_VEd(Pointload.kN, -10);
+            Assert.Equal(new[] { "VEd is lower than 0" }, Texts("StaticLoad.VEd"));
+            Assert.Equal(EValidationType.Error, service.Messages.Single(m => m.PropertyName == "StaticLoad.VEd").Type);
+            Assert.False(service.IsSuccess);
+
+            position.Loads.StaticLoad.set_VEd(Pointload.kN, 250);
+            Assert.Empty(service.Messages);
+            Assert.True(service.IsSuccess);
+        }
+
+        [Fact]
+        public void AnHdbSPositionIsCheckedByItsOwnKernel()
+        {
+            // cot theta = 1.1 is below the 1.2 of the kernel of an ETAA position ...
+            position.Common.DesignCode = "ETAA";
+            position.MaterialS.CotTheta = 1.1;
+            Assert.Equal(new[] { "is lower than 1.2 (39.8°)." }, Texts("HDBS.Material.CotTheta"));
+
+            // ... while the HDB-S kernel of ETAA allows 1.0 to 2.5, and 1.667 with tiered reinforcement.
+            position.Common.UnitCase = (int)EUnitCase.VectorBased;
+            Assert.Empty(service.Messages);
+            position.MaterialS.IsTieredReinforcement = true;
+            position.MaterialS.CotTheta = 2.0;
+            Assert.Equal(new[] { "is greater than 1.667 (31.0°)." }, Texts("HDBS.Material.CotTheta"));
+        }
+
+        [Fact]
+        public void AnEdgeColumnSideBeyondTheSpreadOfInfluenceIsReportedWithItsLimit()
+        {
+            // ETA, unit case 2, in cm: 6.0 * 20 - Min(30, 3.0 * 20) = 90 for Column.b.
+            position.Common.UnitCase = 2;
+            position.Geometry.Slab.dm[Linear.mm] = 200;
+            position.Geometry.Column.set_a(Linear.mm, 300);
+            position.Geometry.Column[Linear.mm] = 1000;
+            var t = service.GetType();
+            foreach (var n in new[]{"Position","ActiveKernel"}) Console.WriteLine(n + " = " + t.GetProperty(n).GetValue(service) + " same " + ReferenceEquals(position, t.GetProperty(n).GetValue(service)));
+            foreach (var m in service.Messages) Console.WriteLine($"{m.ID} {m.Type} {m.PropertyName} | {m.DepencyProperty} | {m.Text}");
+            Assert.Equal(new[] { "is greater than 90 ((6.0 * Slab.dm - [Min(Column.a, 3.0 * Slab.dm)]))" }, Texts("Column.b"));
+
+            position.Geometry.Column[Linear.mm] = 800;
+            Assert.Empty(service.Messages);
+        }
+    }
+}
