@@ -62,7 +62,9 @@ Public Class RequestManagerBase
                  "MaximumAllowableLocalConcretePressure", "OpeningAndSigma0", "BondProofLatticeGriderDistanceToSmall",
                  "BondProofLatticeGriderVEdGreaterVRdmax", "BondProofFailed", "LsAcritGreaterASingleFoundation",
                  "Sigma0LessThenVEd_Div_AFund", "Sigma0MoreThenVEd_Div_AFund140", "NotIsVEd_AA_OK", "DynamicStructuralReinforcement",
-                 "maxSlabHeightisExceeded", "CurrentPerimeterShapeDoesNotMatchCurrentGeocase", "HDBZUaHasCollisions", "HDBZDistanceTooLarge"
+                 "maxSlabHeightisExceeded", "CurrentPerimeterShapeDoesNotMatchCurrentGeocase", "HDBZUaHasCollisions", "HDBZDistanceTooLarge",
+                 "CalculationOptionsDIN1045_1", "MinimumThicknessDIN1045_1", "HeightOfCompressionArea", "RissShearRail", "SelectionOfAnEuropilzIsNotPossible",
+                 "VEdGreaterVRdmaxUseHDBShearrail", "SecuringAgainstTotalCollapse_VdresGreaterMaxVRdres", "SecuringAgainstTotalCollapse_kbetaIsNull"
             ' Any ID not listed above throws. Each new warning ID needs its own case, either
             ' with a handler or in the no-action list above.
             Case Else

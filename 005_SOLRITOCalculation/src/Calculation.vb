@@ -470,8 +470,13 @@ Public Class Calculation
 #End Region
 
 #Region "IRequesting implementation relays"
+    ''' <summary>
+    ''' The request goes to the listeners first (the dialog sets its answer), then the answer is
+    ''' applied to the position.
+    ''' </summary>
     Private Sub CalculationStrategyProvider_Requesting(sender As Object, e As RequestEventArgs)
         Me.OnRequesting(sender, e)
+        Call New SOLRITO.Request.RequestManagerBase(CType(Me.ViewController.Model, HDBPosition), Me.ServiceContainer).RequestHandling(e.Request)
     End Sub
 
     ''' <summary>

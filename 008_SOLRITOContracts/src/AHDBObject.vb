@@ -20,14 +20,20 @@ Public MustInherit Class AHDBObject
     End Function
 
     ''' <summary>
-    ''' Where the runtime only stores the value and tells no one of the change (WindowsBase of
-    ''' Mono), the change is passed to the owner's OnPropertyChanged here, as WPF does.
+    ''' Where the runtime only stores the value, takes no Nothing and tells no one of the change
+    ''' (WindowsBase of Mono), Nothing clears the value back to its default and the change is passed
+    ''' to the owner's OnPropertyChanged here, as WPF does.
     ''' </summary>
     Protected Shared Sub SetValue(d As DependencyObject, dp As DependencyProperty, value As Object)
+        If s_runtimeNotifies Then
+            d.SetValue(dp, value)
+            Return
+        End If
         Dim oldValue As Object = d.GetValue(dp)
-        d.SetValue(dp, value)
-        If Not s_runtimeNotifies AndAlso TypeOf d Is AHDBObject AndAlso Not Object.Equals(oldValue, value) Then
-            DirectCast(d, AHDBObject).OnPropertyChanged(New DependencyPropertyChangedEventArgs(dp, oldValue, value))
+        If value Is Nothing Then d.ClearValue(dp) Else d.SetValue(dp, value)
+        Dim newValue As Object = d.GetValue(dp)
+        If TypeOf d Is AHDBObject AndAlso Not Object.Equals(oldValue, newValue) Then
+            DirectCast(d, AHDBObject).OnPropertyChanged(New DependencyPropertyChangedEventArgs(dp, oldValue, newValue))
         End If
     End Sub
 

@@ -102,6 +102,7 @@ Public Class PririraOptions
     Private m_jointPerpendicularToFDB As Boolean
     Private m_jointHorizontalAlignment As EJointHorizontalAlignment
     Private m_jointVerticalAlignment As EJointVerticalAlignment
+    Private m_surfaceRoughness As Pririra.Contracts.ESurfaceRoughness
 
     Public Sub New()
         MyBase.New("Pririra")
@@ -157,6 +158,16 @@ Public Class PririraOptions
         End Set
     End Property
 
+    ''' <summary>The roughness of the joint between the precast slab and the in-situ concrete.</summary>
+    Public Property SurfaceRoughness As Pririra.Contracts.ESurfaceRoughness
+        Get
+            Return m_surfaceRoughness
+        End Get
+        Set(value As Pririra.Contracts.ESurfaceRoughness)
+            SetValue(m_surfaceRoughness, value, "SurfaceRoughness")
+        End Set
+    End Property
+
     ''' <summary>How far the upper loops of the diagonals reach above the upper chord.</summary>
     Public ReadOnly Property UpperLoopOfDiagonals As IMeasurementProperty(Of Linear)
 
@@ -180,7 +191,8 @@ Public Class PririraOptions
         Return ValueString("DirectionOfLoad", m_directionOfLoad) & ValueString("DirectionOfFDB", m_directionOfFDB) &
                ValueString("JointParallelToFDB", m_jointParallelToFDB) & ValueString("JointPerpendicularToFDB", m_jointPerpendicularToFDB) &
                ValueString("JointHorizontalAlignment", m_jointHorizontalAlignment) & ValueString("JointVerticalAlignment", m_jointVerticalAlignment) &
-               ValueString("UpperLoopOfDiagonals", UpperLoopOfDiagonals(Linear.mm)) & ValueString("DistanceToFaceOfColumn", DistanceToFaceOfColumn(Linear.mm))
+               ValueString("UpperLoopOfDiagonals", UpperLoopOfDiagonals(Linear.mm)) & ValueString("DistanceToFaceOfColumn", DistanceToFaceOfColumn(Linear.mm)) &
+               ValueString("SurfaceRoughness", m_surfaceRoughness)
     End Function
 
     Public Overrides Sub SetXMLValues(xmlNode As XmlNode)
@@ -191,6 +203,7 @@ Public Class PririraOptions
         m_jointPerpendicularToFDB = ReadValue(xmlNode, "JointPerpendicularToFDB", m_jointPerpendicularToFDB)
         m_jointHorizontalAlignment = ReadValue(xmlNode, "JointHorizontalAlignment", m_jointHorizontalAlignment)
         m_jointVerticalAlignment = ReadValue(xmlNode, "JointVerticalAlignment", m_jointVerticalAlignment)
+        m_surfaceRoughness = ReadValue(xmlNode, "SurfaceRoughness", m_surfaceRoughness)
         UpperLoopOfDiagonals(Linear.mm) = ReadValue(xmlNode, "UpperLoopOfDiagonals", UpperLoopOfDiagonals(Linear.mm))
         DistanceToFaceOfColumn(Linear.mm) = ReadValue(xmlNode, "DistanceToFaceOfColumn", DistanceToFaceOfColumn(Linear.mm))
     End Sub

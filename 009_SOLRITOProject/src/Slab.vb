@@ -16,6 +16,7 @@ Public Class Slab
 
     Private m_slabType As EnumDictionary.SlabTyp
     Private m_concrete As String = String.Empty
+    Private m_steel As ESteelGrad
     Private ReadOnly m_grainSize As Linear = Linear.Create(16, Linear.mm)
     Private ReadOnly m_lx As New Linear
     Private ReadOnly m_ly As New Linear
@@ -73,6 +74,16 @@ Public Class Slab
         End Get
         Set(value As String)
             SetValue(m_concrete, If(value, String.Empty), "Concrete")
+        End Set
+    End Property
+
+    ''' <summary>The grade of the slab's reinforcing steel.</summary>
+    Public Property Steel As ESteelGrad
+        Get
+            Return m_steel
+        End Get
+        Set(value As ESteelGrad)
+            SetValue(m_steel, value, "Steel")
         End Set
     End Property
 
@@ -181,6 +192,7 @@ Public Class Slab
             sb.Append(ValueString(pair.Key, pair.Value(Linear.mm)))
         Next
         sb.Append(ValueString("Concrete", m_concrete))
+        sb.Append(ValueString("Steel", m_steel))
         sb.Append(ValueString("GrainSize", m_grainSize.Value(Linear.mm)))
         sb.Append(ValueString("LX", m_lx.Value(Linear.mm)))
         sb.Append(ValueString("LY", m_ly.Value(Linear.mm)))
@@ -201,6 +213,7 @@ Public Class Slab
             pair.Value(Linear.mm) = ReadValue(xmlNode, pair.Key, pair.Value(Linear.mm))
         Next
         m_concrete = ReadValue(xmlNode, "Concrete", m_concrete)
+        m_steel = ReadValue(xmlNode, "Steel", m_steel)
         m_grainSize.Value(Linear.mm) = ReadValue(xmlNode, "GrainSize", m_grainSize.Value(Linear.mm))
         m_lx.Value(Linear.mm) = ReadValue(xmlNode, "LX", m_lx.Value(Linear.mm))
         m_ly.Value(Linear.mm) = ReadValue(xmlNode, "LY", m_ly.Value(Linear.mm))

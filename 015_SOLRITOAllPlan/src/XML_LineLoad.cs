@@ -27,8 +27,8 @@ namespace SOLRITO.AllPlan
         public double MinValue_Averange { get => _minValue_Averange; }
 
         public double AbsValue_Max => _absValue_Max;
-        public double AbsValue_Averange => _maxValue_Averange;
-        public double AbsValue_Triangle => _maxValue_Triangle;
+        public double AbsValue_Averange => _absValue_Averange;
+        public double AbsValue_Triangle => _absValue_Triangle;
 
         /// <summary>
         /// Effective line load at refPoint, which must equal StartPoint or EndPoint; any other

@@ -82,8 +82,9 @@ namespace SOLRITO.AllPlan
                 {
                     if (TangentEdges)
                     {
-                        // Tangent polygon case: scales Radius by sqrt(1 + tan²) of 180/EdgesCount.
-                        double radius = Radius * Math.Sqrt(1 + Math.Pow(Math.Tan(180 / EdgesCount), 2));
+                        // Tangent polygon case: the radius to the edges becomes the radius to the corners,
+                        // Radius * sqrt(1 + tan²(π / EdgesCount)).
+                        double radius = Radius * Math.Sqrt(1 + Math.Pow(Math.Tan(Math.PI / EdgesCount), 2));
                         Radius = radius;
                     }
                 }

@@ -675,7 +675,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Imp
                     m_ErrorCode = 1020
                     If m_HDBArt = eHDBArt.HDB2er3er And m_ls <= Maxls_n_x_dm * m_dv AndAlso m_ShowMessage And Not m_IsDataWritingBack Then 'show message for increasing Ra requirement
                         Dim pairs As KeyValuePair(Of String, Double)() = {New KeyValuePair(Of String, Double)("n_x_dm", Maxls_n_x_dm)}
-                        Dim request As New ParameterRequest(Of YesNoRequest)("LengthSOLRITO2er3erGreaterN_x_dm", YesNoRequest.No, pairs)
+                        Dim request As New ParameterRequest(Of YesNoRequest)("LengthHDB2er3erGreaterN_x_dm", YesNoRequest.No, pairs)
                         OnRequesting(request)
                         If request.Answer = YesNoRequest.No Then
                             m_ErrorCode = _ErrorCode

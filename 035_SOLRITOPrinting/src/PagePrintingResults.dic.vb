@@ -93,7 +93,7 @@ Partial Friend Class PagePrintingResults
     ''' Drawing values arrive in centimetres and are converted to the user's chosen linear unit.
     ''' </summary>
     Private Function MeasurementConverter(ByVal value As Double) As Double
-        Return MeasurementUnit(Of Linear).Convert(value, Linear.cm, _CurrentLinearUnit)
+        Return Linear.Convert(value, Linear.cm, _CurrentLinearUnit)
     End Function
     ''' <summary>
     ''' _slf is the number format for the current unit and is refreshed together with
@@ -162,9 +162,9 @@ Partial Friend Class PagePrintingResults
                 Dim widthGraphic As Single = heightGraphic
 
                 Dim convertOption As New ViewGraphic.vp_Viewport
-                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.BaseLineCaps
+                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.TextAndNumber
                 convertOption.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 convertOption.OptimizedForFax = _PrintOptions.OptimizedForFax
                 convertOption.MeasurementConverter = AddressOf MeasurementConverter
@@ -188,7 +188,7 @@ Partial Friend Class PagePrintingResults
                     ' free height. For bounds of 400 x 200 and a half width of 90, the height is
                     ' 45.
                     heightGraphic = System.Math.Min(widthPartGraphic / pGeoPlan.Bounds.Width * pGeoPlan.Bounds.Height, widthGraphic)
-                    pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthPartGraphic, heightGraphic)
+                    pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthPartGraphic, heightGraphic, False)
                     pGeoPlan.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                     pGeoPlan.Viewport.Reset()
                     pGeoPlan.Reset()
@@ -206,7 +206,7 @@ Partial Friend Class PagePrintingResults
 
                     pGeoPlan.Reset()
                     heightGraphic = System.Math.Min(widthPartGraphic / pGeoPlan.Bounds.Width * pGeoPlan.Bounds.Height, widthGraphic)
-                    pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthPartGraphic, heightGraphic)
+                    pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthPartGraphic, heightGraphic, False)
                     pGeoPlan.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                     pGeoPlan.Viewport.Reset()
                     pGeoPlan.Reset()
@@ -217,9 +217,9 @@ Partial Friend Class PagePrintingResults
 
                 ' The section gets its own viewport options and does not share the plan's object.
                 convertOption = New ViewGraphic.vp_Viewport
-                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.BaseLineCaps
+                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.TextAndNumber
                 convertOption.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 convertOption.OptimizedForFax = _PrintOptions.OptimizedForFax
                 convertOption.MeasurementConverter = AddressOf MeasurementConverter
@@ -237,7 +237,7 @@ Partial Friend Class PagePrintingResults
                     pGeoCut.Reset()
                     heightGraphic = System.Math.Min(widthPartGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height, widthGraphic)
                     ' Offset to the right half: one half width plus the BetweenDistY gap.
-                    pGeoCut.Viewport.Size(xGraphic + widthPartGraphic + BetweenDistY, yGraphic, widthPartGraphic, heightGraphic)
+                    pGeoCut.Viewport.Size(xGraphic + widthPartGraphic + BetweenDistY, yGraphic, widthPartGraphic, heightGraphic, False)
                     pGeoCut.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                     pGeoCut.Viewport.Reset()
                     pGeoCut.Reset()
@@ -254,7 +254,7 @@ Partial Friend Class PagePrintingResults
 
                     pGeoCut.Reset()
                     heightGraphic = System.Math.Min(widthPartGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height, widthGraphic)
-                    pGeoCut.Viewport.Size(xGraphic + widthPartGraphic + BetweenDistY, yGraphic, widthPartGraphic, heightGraphic)
+                    pGeoCut.Viewport.Size(xGraphic + widthPartGraphic + BetweenDistY, yGraphic, widthPartGraphic, heightGraphic, False)
                     pGeoCut.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                     pGeoCut.Viewport.Reset()
                     pGeoCut.Reset()
@@ -293,9 +293,9 @@ Partial Friend Class PagePrintingResults
                 Dim scaleGraphic As Double = 1
 
                 Dim convertOption As New ViewGraphic.vp_Viewport
-                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.BaseLineCaps
+                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.TextAndNumber
                 convertOption.Font = New Font("Arial", 7)
                 convertOption.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 convertOption.OptimizedForFax = _PrintOptions.OptimizedForFax()
@@ -314,7 +314,7 @@ Partial Friend Class PagePrintingResults
                 ' Section height follows the bounds' aspect ratio at full width and is not capped
                 ' by the free height.
                 heightGraphic = widthGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height
-                pGeoCut.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic)
+                pGeoCut.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic, False)
                 pGeoCut.Reset()
                 ' The scale is the larger of the height and width ratios, so the whole drawing
                 ' fits. For a bounds height of 300 and a printed height of 60, the scale is 50,
@@ -343,9 +343,9 @@ Partial Friend Class PagePrintingResults
                 .OutTextRowf(g, $"</UNL/{My.Resources.DrawingRessource.Plan}/>", False)
 
                 convertOption = New ViewGraphic.vp_Viewport
-                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.BaseLineCaps
+                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.TextAndNumber
                 convertOption.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 convertOption.OptimizedForFax = _PrintOptions.OptimizedForFax
                 convertOption.MeasurementConverter = AddressOf MeasurementConverter
@@ -370,7 +370,7 @@ Partial Friend Class PagePrintingResults
 
                 Call pGeoPlan.InitPrinting("")
 
-                pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic)
+                pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic, False)
                 pGeoPlan.Reset()
                 ' Height ratio is rounded to one decimal and width ratio to a whole number. The
                 ' larger one is printed.
@@ -436,9 +436,9 @@ Partial Friend Class PagePrintingResults
                 Dim scaleGraphic As Double = 1
 
                 Dim convertOption As New ViewGraphic.vp_Viewport
-                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.BaseLineCaps
+                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.TextAndNumber
                 convertOption.Font = New Font("Arial", 7)
                 convertOption.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 convertOption.OptimizedForFax = _PrintOptions.OptimizedForFax
@@ -460,9 +460,9 @@ Partial Friend Class PagePrintingResults
 
 
                 convertOption = New ViewGraphic.vp_Viewport
-                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.BaseLineCaps
+                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.TextAndNumber
                 convertOption.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 convertOption.OptimizedForFax = _PrintOptions.OptimizedForFax
                 convertOption.MeasurementConverter = AddressOf MeasurementConverter
@@ -490,7 +490,7 @@ Partial Friend Class PagePrintingResults
                 ' width.
                 heightGraphic = CSng(System.Math.Min(widthGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height, aviableHightPart1))
 
-                pGeoCut.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic)
+                pGeoCut.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic, False)
                 pGeoCut.Reset()
                 scaleGraphic = System.Math.Round(10 * pGeoCut.Bounds.Height / heightGraphic, 1)
                 scaleGraphic = System.Math.Max(scaleGraphic, System.Math.Round(10 * pGeoCut.Bounds.Width / widthGraphic))
@@ -519,7 +519,7 @@ Partial Friend Class PagePrintingResults
 
                 heightGraphic = CSng(System.Math.Min(widthGraphic / pGeoPlan.Bounds.Width * pGeoPlan.Bounds.Height, aviableHightPart2))
 
-                pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic)
+                pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic, False)
                 pGeoPlan.Reset()
                 ' This label shows scaleGraphic, which still holds the section's scale at this
                 ' point.
@@ -577,9 +577,9 @@ Partial Friend Class PagePrintingResults
                 Dim scaleGraphic As Double = 1
 
                 Dim convertOption As New ViewGraphic.vp_Viewport
-                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.BaseLineCaps
+                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.TextAndNumber
                 convertOption.Font = New Font("Arial", 7)
                 convertOption.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 convertOption.OptimizedForFax = _PrintOptions.OptimizedForFax
@@ -596,7 +596,7 @@ Partial Friend Class PagePrintingResults
                 pGeoCut.Viewport.SetMargin(1, 1)
                 pGeoCut.Viewport.Font = New Font("Arial", 7)
                 heightGraphic = widthGraphic / pGeoCut.Bounds.Width * pGeoCut.Bounds.Height
-                pGeoCut.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic)
+                pGeoCut.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic, False)
                 pGeoCut.Reset()
                 ' Same scale rule as the ordinary section: the larger of the height and width
                 ' ratios.
@@ -611,9 +611,9 @@ Partial Friend Class PagePrintingResults
                 pGeoCut = Nothing
 
                 convertOption = New ViewGraphic.vp_Viewport
-                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.BaseLineCaps
+                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.TextAndNumber
                 convertOption.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 convertOption.OptimizedForFax = _PrintOptions.OptimizedForFax
                 convertOption.MeasurementConverter = AddressOf MeasurementConverter
@@ -681,9 +681,9 @@ Partial Friend Class PagePrintingResults
                 .OutTextRowf(g, $"</UNL/{My.Resources.DrawingRessource.Plan}/>", False)
 
                 convertOption = New ViewGraphic.vp_Viewport
-                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.cm
-                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.BaseLineCaps
+                convertOption.PrinterMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.SecondaryLMeasure = ViewGraphic.vp_Viewport.eLongMeasure.e_CM
+                convertOption.TextPortrayal = ViewGraphic.vp_Viewport.eTextPortrayal.TextAndNumber
                 convertOption.ColorBlackWhite = _PrintOptions.ColorBlackWhite()
                 convertOption.OptimizedForFax = _PrintOptions.OptimizedForFax()
                 convertOption.MeasurementConverter = AddressOf MeasurementConverter
@@ -708,7 +708,7 @@ Partial Friend Class PagePrintingResults
 
                 Call pGeoPlanAll.InitPrinting("")
 
-                pGeoPlanAll.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic)
+                pGeoPlanAll.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic, False)
                 pGeoPlanAll.Reset()
                 scaleGraphic = System.Math.Round(10 * pGeoPlanAll.Bounds.Height / heightGraphic, 1)
                 scaleGraphic = System.Math.Max(scaleGraphic, System.Math.Round(10 * pGeoPlanAll.Bounds.Width / widthGraphic))

@@ -78,12 +78,12 @@ Public Class SpecificShortPrintingSWE
 				' There are three outcomes. "Not required" holds only when there is also no
 				' error. Failure covers VEd above the maximum or any error. Everything else
 				' goes on to the outer perimeter and the reinforcement.
-				If result.IsReinforcementRequired = False And result.ErrorID = eError.NoError Then
+				If result.IsReinforcementRequired = False And result.ErrorID = 0 Then
 					'Keine Durchsteckbewehrung erforderlich
 					.LineRow(g)
 					.OutTextRow(g, InputRessource.NoShearReinforcementRequired)
 					.LineRow(g)
-				ElseIf result.VEd > result.VRdMaxHDB Or result.ErrorID <> eError.NoError Then
+				ElseIf result.VEd > result.VRdMaxHDB Or result.ErrorID <> 0 Then
 					'Nachweis gescheitert
 					.OutTextRow(False)
 					' The format arguments fill the markup tags, so the template keeps only

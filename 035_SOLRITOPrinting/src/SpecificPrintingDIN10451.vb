@@ -64,7 +64,7 @@ Public Class SpecificPrintingDIN10451
         Dim calc As String = "c</bot/x/> = " & V(Results.LoadIncreaseResults.Cx, locAppMeasureUnit.MainLinearUnit) & "    c</bot/y/> = " & V(Results.LoadIncreaseResults.Cy, locAppMeasureUnit.MainLinearUnit) & "  "
 
         Select Case Me.Pos.Common.UnitCase
-          Case MeasurementPerimeterOption.unit_5, MeasurementPerimeterOption.unit_6, MeasurementPerimeterOption.unit_7
+          Case 5, 6, 7
             calc &= String.Format("c = " & V(Results.LoadIncreaseResults.Cx, locAppMeasureUnit.MainLinearUnit), V(Results.LoadIncreaseResults.C, locAppMeasureUnit.MainLinearUnit))
           Case Else
             calc &= String.Format("c = " & V(Results.LoadIncreaseResults.C, locAppMeasureUnit.MainLinearUnit))
@@ -209,8 +209,8 @@ Public Class SpecificPrintingDIN10451
       Dim OuterPerimeter As Boolean = (CType(Pos.Loads.StaticLoad.CalcOptions.GetCalcOption(Of DIN1045_1CalcOption), DIN1045_1CalcOption).OuterOptions <> 0)
       ' Unit cases 1 and 5 never show the reduced-beta column, whatever the outer-perimeter
       ' option says.
-      If Pos.Common.UnitCase = MeasurementPerimeterOption.unit_1 Or
-         Pos.Common.UnitCase = MeasurementPerimeterOption.unit_5 Then
+      If Pos.Common.UnitCase = 1 Or
+         Pos.Common.UnitCase = 5 Then
         OuterPerimeter = False
       End If
 

@@ -30,7 +30,7 @@ Public Class SpecificPrintingETAD
                                         ' The label shows the mean pressure VEd/(LX·LY), e.g. 500
                                         ' kN over 5 m × 4 m gives 25 kN/m².
                                         If Not Pos.Results Is Nothing AndAlso TypeOf Pos.Results Is ETADCalculationResult Then
-                                            Dim locSoilValue = GetStaticResults.VEd_DIV_AF.ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
+                                            Dim locSoilValue = GetStaticResults.VEdDivAF.ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
                                             Dim locSoilUnit = locAppMeasureUnit.DistributedloadUnit.Symbol
                                             Dim seminope = $"{My.Resources.InputRessource.SoilPressure} ({V(locVarNameService.Items("StaticLoad.VEd").Name, locVarNameService.Items("StaticLoad.VEd").Index)}/({V(locVarNameService.Items("Slab.LX").Name, locVarNameService.Items("Slab.LX").Index)}{Dot}{V(locVarNameService.Items("Slab.LY").Name, locVarNameService.Items("Slab.LY").Index)}))"
                                             PrintLine(graphic, seminope, locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index, locSoilValue, locSoilUnit)

@@ -207,10 +207,10 @@ Public Class SpecificPrintingETAD_FDBII
 
 				Dim s = "</sym/b/>"
 				' The "red" index is added to beta for every unit case except the four listed.
-				If Not Pos.Common.UnitCase = UnitCase.ug And
-					Not Pos.Common.UnitCase = UnitCase.kN And
-					Not Pos.Common.UnitCase = UnitCase.lb And
-					Not Pos.Common.UnitCase = UnitCase.ug_INCH Then
+				If Not Pos.Common.UnitCase = 1 And
+					Not Pos.Common.UnitCase = 5 And
+					Not Pos.Common.UnitCase = 8 And
+					Not Pos.Common.UnitCase = 9 Then
 					s &= "</bot/red/>"
 				End If
 

@@ -53,7 +53,7 @@ Public Class SpecificPrintingETA_EU_HDBS
             tabValue2 = 140 - addColSpace
         End If
 
-        DesignCode = _DesignCodeService.Code
+        DesignCode = DesignCodeService.Code
         ' Index (0) throws if the entry assembly has no AssemblyDescriptionAttribute.
         Dim Version As String = CType(Assembly.GetEntryAssembly.GetCustomAttributes(GetType(
                                     AssemblyDescriptionAttribute), False)(0), AssemblyDescriptionAttribute).Description

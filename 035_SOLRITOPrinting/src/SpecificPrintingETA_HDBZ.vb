@@ -75,7 +75,7 @@ Public Class SpecificPrintingETA_HDBZ
 
       ' Every design code printed by this class needs a case here. Any other code throws, and
       ' the report stops at the header.
-      Select Case Me.Position.Common.DesignCode
+      Select Case Me.Pos.Common.DesignCode
         Case "ETAD" : headerText11 += My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_D
         Case "ETAA" : headerText11 += My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_A
         Case "ETAPL" : headerText11 += My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_PL
@@ -83,7 +83,7 @@ Public Class SpecificPrintingETA_HDBZ
         Case "ETAIT" : headerText11 += "(Italy)"
         Case "ETANL" : headerText11 += "(NL)"
         Case "ETAES" : headerText11 += "(Spain)"
-        Case Else : Throw New NotImplementedException(String.Format("The DesignCode {0} is not supported.", Me.Position.Common.DesignCode))
+        Case Else : Throw New NotImplementedException(String.Format("The DesignCode {0} is not supported.", Me.Pos.Common.DesignCode))
       End Select
 
       .OutTextMultiRowf(g, headerText11)
@@ -229,7 +229,7 @@ Public Class SpecificPrintingETA_HDBZ
         If Not Pos.Loads.StaticLoad.IsMoment Then
           .OutTextRowf(g, String.Format("{0} = {1}" + Me.T("{2} = {3}", NTab),
                        V("StaticLoad.eOutOfCenter"), V("StaticLoad.Mx") + "/" + V("StaticLoad.VEd") + " = " + V(Pos.Loads.StaticLoad.eOutOfCenter(locAppMeasureUnit.MainLinearUnit), locAppMeasureUnit.MainLinearUnit, True),
-                       V("StaticLoad.eOutOfCenterY"), V("StaticLoad.My") + "/" + V("StaticLoad.VEd") + " = " + V(Pos.Loads.StaticLoad.eOutOfCenterY.Value(locAppMeasureUnit.MainLinearUnit), locAppMeasureUnit.MainLinearUnit, True)))
+                       V("StaticLoad.eOutOfCenterY"), V("StaticLoad.My") + "/" + V("StaticLoad.VEd") + " = " + V(Pos.Loads.StaticLoad.eOutOfCenterY(locAppMeasureUnit.MainLinearUnit), locAppMeasureUnit.MainLinearUnit, True)))
         End If
         .OutTextRowf(g, String.Format("{0} = {1}" + Me.T("{2} = {3}", NTab),
                      V("StaticLoad.Mx"), V(Pos.Loads.StaticLoad.Mx(locAppMeasureUnit.PointmomentUnit), locAppMeasureUnit.PointmomentUnit, True),

@@ -123,10 +123,10 @@ Public Class SpecificPrintingSIA262_2013_HDBS
                     ' given reinforcement and area length, InputVd shows only the area length,
                     ' and any other type shows the loads.
                     If InputShearReinforcement Then
-                        PrintValueLine(g, InputRessource.RequiredShearReinforcement, _varNameService.Items("HDBS.Loads.RequiredShearReinforcement").Name, _varNameService.Items("HDBS.Loads.RequiredShearReinforcement").Index, .Loads.Right.RequiredShearReinforcement.Value(Surface.mm2), .Loads.Left.RequiredShearReinforcement.Value(Surface.mm2), $"{Surface.mm2.Symbol}/m²")
-                        PrintValueLine(g, InputRessource.AreaLength, _varNameService.Items("HDBS.Loads.AreaLength").Name, _varNameService.Items("HDBS.Loads.AreaLength").Index, .Loads.Right.AreaLength.Value(Linear.mm), .Loads.Left.AreaLength.Value(Linear.mm), Linear.mm.Symbol)
+                        PrintValueLine(g, InputRessource.RequiredShearReinforcement, _varNameService.Items("HDBS.Loads.RequiredShearReinforcement").Name, _varNameService.Items("HDBS.Loads.RequiredShearReinforcement").Index, .LoadsS.Right.RequiredShearReinforcement.Value(Surface.mm2), .LoadsS.Left.RequiredShearReinforcement.Value(Surface.mm2), $"{Surface.mm2.Symbol}/m²")
+                        PrintValueLine(g, InputRessource.AreaLength, _varNameService.Items("HDBS.Loads.AreaLength").Name, _varNameService.Items("HDBS.Loads.AreaLength").Index, .LoadsS.Right.AreaLength.Value(Linear.mm), .LoadsS.Left.AreaLength.Value(Linear.mm), Linear.mm.Symbol)
                     ElseIf DesignShearReinforcement Then
-                        PrintValueLine(g, InputRessource.AreaLength, _varNameService.Items("HDBS.Loads.AreaLength").Name, _varNameService.Items("HDBS.Loads.AreaLength").Index, .Loads.Right.AreaLength.Value(Linear.mm), .Loads.Left.AreaLength.Value(Linear.mm), Linear.mm.Symbol)
+                        PrintValueLine(g, InputRessource.AreaLength, _varNameService.Items("HDBS.Loads.AreaLength").Name, _varNameService.Items("HDBS.Loads.AreaLength").Index, .LoadsS.Right.AreaLength.Value(Linear.mm), .LoadsS.Left.AreaLength.Value(Linear.mm), Linear.mm.Symbol)
                     Else
                         ' Slabs print area, line and point loads. Any other slab type prints only
                         ' the soil pressure.

@@ -119,10 +119,10 @@ Public Class SpecificPrintingSIA262_HDBS
                 If calculateShearReinforcement Then
                     ' The unit is shown as an area per square metre, the mm² symbol followed by
                     ' "/m²".
-                    PrintValueLine(g, My.Resources.InputRessource.RequiredShearReinforcement, _varNameService("HDBS.Loads.RequiredShearReinforcement").Name, _varNameService("HDBS.Loads.RequiredShearReinforcement").Index, position.Loads.Right.RequiredShearReinforcement.Value(Surface.mm2), position.Loads.Left.RequiredShearReinforcement.Value(Surface.mm2), CType(Surface.mm2, MeasurementUnit).Symbol & "/m²")
-                    PrintValueLine(g, My.Resources.InputRessource.AreaLength, _varNameService("HDBS.Loads.AreaLength").Name, _varNameService("HDBS.Loads.AreaLength").Index, position.Loads.Right.AreaLength.Value(Linear.mm), position.Loads.Left.AreaLength.Value(Linear.mm), CType(Linear.mm, MeasurementUnit).Symbol)
+                    PrintValueLine(g, My.Resources.InputRessource.RequiredShearReinforcement, _varNameService("HDBS.Loads.RequiredShearReinforcement").Name, _varNameService("HDBS.Loads.RequiredShearReinforcement").Index, position.LoadsS.Right.RequiredShearReinforcement.Value(Surface.mm2), position.LoadsS.Left.RequiredShearReinforcement.Value(Surface.mm2), CType(Surface.mm2, MeasurementUnit).Symbol & "/m²")
+                    PrintValueLine(g, My.Resources.InputRessource.AreaLength, _varNameService("HDBS.Loads.AreaLength").Name, _varNameService("HDBS.Loads.AreaLength").Index, position.LoadsS.Right.AreaLength.Value(Linear.mm), position.LoadsS.Left.AreaLength.Value(Linear.mm), CType(Linear.mm, MeasurementUnit).Symbol)
                 ElseIf defineShearreinforcement Then
-                    PrintValueLine(g, My.Resources.InputRessource.AreaLength, _varNameService("HDBS.Loads.AreaLength").Name, _varNameService("HDBS.Loads.AreaLength").Index, position.Loads.Right.AreaLength.Value(Linear.mm), position.Loads.Left.AreaLength.Value(Linear.mm), CType(Linear.mm, MeasurementUnit).Symbol)
+                    PrintValueLine(g, My.Resources.InputRessource.AreaLength, _varNameService("HDBS.Loads.AreaLength").Name, _varNameService("HDBS.Loads.AreaLength").Index, position.LoadsS.Right.AreaLength.Value(Linear.mm), position.LoadsS.Left.AreaLength.Value(Linear.mm), CType(Linear.mm, MeasurementUnit).Symbol)
                 ElseIf (DirectCast(Pos.GeometryS.Slab, IBaseSlab).SlabType = SlabTyp.Semi) Then
                     PrintValueLine(g, My.Resources.InputRessource.AreaLoad, _varNameService("HDBS.Loads.DistributedGd").Name, _varNameService("HDBS.Loads.DistributedGd").Index, Pos.LoadsS.Right.DistributedGdQd.Value(Distributedload.kN_m2), Pos.LoadsS.Left.DistributedGdQd.Value(Distributedload.kN_m2), CType(Distributedload.kN_m2, MeasurementUnit).Symbol, _varNameService("HDBS.Loads.DistributedQd").Name, _varNameService("HDBS.Loads.DistributedQd").Index, "0.##")
 
@@ -305,7 +305,7 @@ Public Class SpecificPrintingSIA262_HDBS
                     If _t2Support Then
 
                         Dim leftList = SplitDescription(g, leftDescription)
-                        For Each s In leftList
+                        For Each s As String In leftList
                             .OutTextRowf(g, B(s))
                         Next
 
@@ -313,7 +313,7 @@ Public Class SpecificPrintingSIA262_HDBS
                     End If
 
                     Dim rightList = SplitDescription(g, rightDescription)
-                    For Each s In rightList
+                    For Each s As String In rightList
                         .OutTextRowf(g, B(s))
                     Next
 
@@ -335,7 +335,7 @@ Public Class SpecificPrintingSIA262_HDBS
         Dim result = New List(Of String)()
         Dim line As String = ""
 
-        For Each Value In values
+        For Each Value As String In values
 
 
             ' Width is measured with the separator and the untrimmed piece, using the frame's font

@@ -219,7 +219,7 @@ Public Class SpecificShortPrintingDIN10451
 		' The ß column appears only when outer perimeter options are set, and never for the
 		' DesignLoad or Stability cases.
 		Dim hasOuterPerimeters As Boolean = CType(CalcOptionDin, InnerOuterPerimeterOptionsBase(Of DIN1045_1CalcOption.InnerPerimeterOptions, DIN1045_1CalcOption.OuterPerimeterOptions)).OuterOptions <> DIN1045_1CalcOption.OuterPerimeterOptions.None
-		If Pos.Common.UnitCase = EnumCase.DesignLoad Or Pos.Common.UnitCase = EnumCase.Stability Then
+		If Pos.Common.UnitCase = 1 Or Pos.Common.UnitCase = 5 Then
 			hasOuterPerimeters = False
 		End If
 		' Anzahl der Spalten anzeigen 

@@ -92,7 +92,7 @@ Public Class SpecificShortPrintingETA
             Dim firstLine As String = String.Format(My.Resources.HeaderRessource.DalnonoCalculationProgramHDBVersion0DesignBasesEUROCODE2AndTheSupplementaryRegulationsOfEOTATR060, ScrDescription) + " "
 
             ' Every design code must have a case here. Any other code makes header printing throw.
-            Select Case Position.Common.DesignCode
+            Select Case Pos.Common.DesignCode
                 Case "ETA"
                     firstLine = firstLine & My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_HDB_EU
 
@@ -124,7 +124,7 @@ Public Class SpecificShortPrintingETA
                     firstLine = firstLine & My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_HDB_D
 
                 Case Else
-                    Throw New NotImplementedException($"The DesignCode {Position.Common.DesignCode} is not supported.")
+                    Throw New NotImplementedException($"The DesignCode {Pos.Common.DesignCode} is not supported.")
 
             End Select
 
@@ -201,7 +201,7 @@ Public Class SpecificShortPrintingETA
                                        ' Without static results this prints nothing, so the soil
                                        ' pressure row is left out.
                                        If Pos.Results IsNot Nothing AndAlso TypeOf GetStaticResults() Is ETACalculationResult Then
-                                           Dim sValue As String = GetStaticResults.VEd_DIV_AF.
+                                           Dim sValue As String = GetStaticResults.VEdDivAF.
                                                ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
                                            Dim sUnit As String = locAppMeasureUnit.DistributedloadUnit.Symbol
                                            Dim legendText = $"{My.Resources.InputRessource.SoilPressure} ({V(locVarNameService.Items("StaticLoad.VEd").Name, locVarNameService.Items("StaticLoad.VEd").Index)}/({V(locVarNameService.Items("Slab.LX").Name, locVarNameService.Items("Slab.LX").Index)}{Dot}{V(locVarNameService.Items("Slab.LY").Name, locVarNameService.Items("Slab.LY").Index)}))"
@@ -273,7 +273,7 @@ Public Class SpecificShortPrintingETA
                 ' literal "|" in the text splits as well. Rho is in percent, so rho times dm in cm
                 ' gives cm²/m. Example: 0.5 × 20 cm = 10 cm²/m.
                 Dim legendText() = String.Format(My.Resources.InputRessource.ForCoveringMminimumReinforementNA9_3_1_1, ETAresults.MinRho_NA9_3_1_1, ETAresults.MinRho_NA9_3_1_1 * Pos.Geometry.Slab.dm.Value(Linear.cm), ETAresults.MinRho_NA9_3_1_1, ETAresults.MinRho_NA9_3_1_1 * Pos.Geometry.Slab.dm.Value(Linear.cm), "cm²/m").Replace("\n", "|").Split("|"c)
-                For i = 0 To legendText.Length - 1
+                For i As Integer = 0 To legendText.Length - 1
                     .OutTextRowf(g, legendText(i))
                 Next
                 .OutTextRow(False)
@@ -548,7 +548,7 @@ Public Class SpecificShortPrintingETA
             If results.Rho < results.MinRhoMoments Then
                 .OutTextRow(False)
                 Dim legendText() = String.Format(My.Resources.InputRessource.MinimumMomentsEC2, results.MinRhoMomentsX, results.MinRhoMomentsX * Pos.Geometry.Slab.dm.Value(Linear.cm), results.MinRhoMomentsY, results.MinRhoMomentsY * Pos.Geometry.Slab.dm.Value(Linear.cm), "cm²/m").Replace("\n", "|").Split("|"c)
-                For i = 0 To legendText.Length - 1
+                For i As Integer = 0 To legendText.Length - 1
                     .OutTextRowf(g, legendText(i))
                 Next
             End If
@@ -678,7 +678,7 @@ Public Class SpecificShortPrintingETA
                 ' Placeholders 0 to 2 are tab stops. The maximum comparison sits in brackets after
                 ' the symbol instead of after the unit.
                 _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</BOT/{5}/> ({8}{9} %)</TAB/{1}/>=</TAB/{2}/>{6} {7}",
-                                            tabDescription, tabVarname, tabValue, My.Resources.InputRessource.ReinforcementRatio,
+                                            tabDescription, tabVarname, ar, My.Resources.InputRessource.ReinforcementRatio,
                                             locVarNameService.Items("rhoSimple.Rho").Name, locVarNameService.Items("rhoSimple.Rho").Index,
                                             sWert, sName & " " & txt,
                                             symbolString(Pos.Geometry.Slab.RhoProvider.GetRoh(), staticRessults.MaxRho), staticRessults.MaxRho.ToString("0.0##")))

@@ -71,7 +71,7 @@ Public Class SpecificShortPrintingETA_HDBZ
 
 
             Dim strHeader As String = String.Format(My.Resources.HeaderRessource.DalnonoCalculationProgramHDBVersion0DesignBasesEurocode2AndTheSupplementaryRegulationsOfEOTATR079, strHDBversion) & " "
-            Select Case Position.Common.DesignCode
+            Select Case Pos.Common.DesignCode
                 Case "ETAD"
                     strHeader &= My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_D
                 Case "ETAA"
@@ -89,7 +89,7 @@ Public Class SpecificShortPrintingETA_HDBZ
                 ' Any design code without a case here stops header printing with an exception.
                 ' A new code therefore needs its own case.
                 Case Else
-                    Throw New NotImplementedException(String.Format("The DesignCode {0} is not supported.", Position.Common.DesignCode))
+                    Throw New NotImplementedException(String.Format("The DesignCode {0} is not supported.", Pos.Common.DesignCode))
             End Select
 
             .OutTextMultiRowf(g, strHeader)

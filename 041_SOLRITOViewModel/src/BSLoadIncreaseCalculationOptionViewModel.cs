@@ -216,7 +216,7 @@ namespace SOLRITO.ViewModel
         }
         public string Mtx_Value
         {
-            get { return this.GiveRelevantDecimalPlaces(this.Position.Loads.StaticLoad.Mx); }
+            get { return this.GiveRelevantDecimalPlaces(this.Position.Loads.StaticLoad.get_Mx(MeasurementService.PointmomentUnit)); }
             set
             {
                 double d;
@@ -224,7 +224,7 @@ namespace SOLRITO.ViewModel
                 // unchanged.
                 if (double.TryParse(value, out d))
                 {
-                    this.Position.Loads.StaticLoad.Mx = d;
+                    this.Position.Loads.StaticLoad.set_Mx(MeasurementService.PointmomentUnit, d);
                 }
             }
         }
@@ -241,13 +241,13 @@ namespace SOLRITO.ViewModel
         }
         public string Mty_Value
         {
-            get { return this.GiveRelevantDecimalPlaces(this.Position.Loads.StaticLoad.M_Y); }
+            get { return this.GiveRelevantDecimalPlaces(this.Position.Loads.StaticLoad.get_M_Y(MeasurementService.PointmomentUnit)); }
             set
             {
                 double d;
                 if (double.TryParse(value, out d))
                 {
-                    this.Position.Loads.StaticLoad.M_Y = d;
+                    this.Position.Loads.StaticLoad.set_M_Y(MeasurementService.PointmomentUnit, d);
                 }
             }
         }

@@ -150,7 +150,7 @@ namespace SOLRITO.ViewModel
                     break;
                 case "DIN 1045-1":
                     {
-                        this.bondProofOptionList.Add(ImageTextObjectProviderFactory.create(EBondProofTypes.HundredPercentOfTheLowerValue));
+                        this.bondProofOptionList.Add(ImageTextObjectProviderFactory.create(EBondProofTypes.LatticeGridersOnly));
                         this.bondProofOptionListIndex = 0;
                         return;
                     }
@@ -168,13 +168,13 @@ namespace SOLRITO.ViewModel
                 switch (i)
                 {
                     case 0:
-                        proofType = EBondProofTypes.HundredPercentOfTheLowerValue;
+                        proofType = EBondProofTypes.LatticeGridersOnly;
                         break;
                     case 1:
-                        proofType = EBondProofTypes.SeventyPercentOfTheLowerValue;
+                        proofType = EBondProofTypes.HdbOptionalLatticeGriders;
                         break;
                     case 2:
-                        proofType = EBondProofTypes.Variable;
+                        proofType = EBondProofTypes.HdbWithoutLatticeGriders;
                         break;
                     default: throw new System.ArgumentException("Verbundnachweisart nicht gefunden", "proofType");
                 }
@@ -214,7 +214,7 @@ namespace SOLRITO.ViewModel
 
         public string DeductibleLoad_Value
         {
-            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.DeductibleLoad[MeasurementService.DistributedloadUnit]); }
+            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.get_DeductibleLoad(MeasurementService.DistributedloadUnit)); }
             set
             {
                 double d;
@@ -222,7 +222,7 @@ namespace SOLRITO.ViewModel
                 {
                     // Written in the displayed unit, so the value the user types is taken in the
                     // unit shown beside the field.
-                    this.Position.LatticeBeam.DeductibleLoad[MeasurementService.DistributedloadUnit] = d;
+                    this.Position.LatticeBeam.set_DeductibleLoad(MeasurementService.DistributedloadUnit, d);
                 }
             }
         }
@@ -414,7 +414,7 @@ namespace SOLRITO.ViewModel
                     // Changing the slab height resets the deductible load to 33.75 kN/m² per metre
                     // of height, so a 0.20 m slab gives 6.75 kN/m² and any manual entry is
                     // overwritten.
-                    this.Position.LatticeBeam.DeductibleLoad[Distributedload.kN_m2] = 33.75 * this.Position.Geometry.Slab.h[Linear.m];
+                    this.Position.LatticeBeam.set_DeductibleLoad(Distributedload.kN_m2, 33.75 * this.Position.Geometry.Slab.h[Linear.m]);
                     this.OnPropertyChanged("DeductibleLoad_Value");
                     break;
                 case "Common.Product":

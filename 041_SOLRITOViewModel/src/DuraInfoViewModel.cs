@@ -90,7 +90,7 @@ namespace SOLRITO.ViewModel
         }
 
         private static readonly PropertyChangedEventArgs m_dialogResultsArgs =
-        EventExtensions.CreatePropertyChangedArgs<HdbZInfoViewModel>(o => o.DialogResults);
+        EventExtensions.CreatePropertyChangedArgs<DuraInfoViewModel>(o => o.DialogResults);
 
     }
 }

@@ -87,8 +87,8 @@ namespace SOLRITO.ViewModel
                     // Switching the unit case always discards both edge inclinations, even for ETA
                     // codes. An angle clamped for the old case could be outside the limits of the
                     // new one.
-                    Position.Geometry.Column.c_Angle[Degree.DEG] = 0;
-                    Position.Geometry.Column.e_Angle[Degree.DEG] = 0;
+                    Position.Geometry.Column.set_c_Angle(Degree.DEG, 0);
+                    Position.Geometry.Column.set_e_Angle(Degree.DEG, 0);
                     OnUpdate();
                     break;
                 case "Common.DesignCode":
@@ -357,8 +357,8 @@ namespace SOLRITO.ViewModel
             {
                 _visibleAngleEdgeLR = Visibility.Collapsed;
                 _visibleAngleEdgeUD = Visibility.Collapsed;
-                Position.Geometry.Column.c_Angle[Degree.DEG] = 0;
-                Position.Geometry.Column.e_Angle[Degree.DEG] = 0;
+                Position.Geometry.Column.set_c_Angle(Degree.DEG, 0);
+                Position.Geometry.Column.set_e_Angle(Degree.DEG, 0);
             }
 
         }
@@ -497,13 +497,13 @@ namespace SOLRITO.ViewModel
         /// </summary>
         public string b_Value
         {
-            get { return GiveRelevantDecimalPlaces(Position.Geometry.Column.b[MeasurementService.MainLinearUnit]); }
+            get { return GiveRelevantDecimalPlaces(Position.Geometry.Column[MeasurementService.MainLinearUnit]); }
             set
             {
                 double tmp;
                 if (double.TryParse(value, out tmp))
                 {
-                    Position.Geometry.Column.b[MeasurementService.MainLinearUnit] = tmp;
+                    Position.Geometry.Column[MeasurementService.MainLinearUnit] = tmp;
                 }
             }
         }
@@ -632,13 +632,13 @@ namespace SOLRITO.ViewModel
         public string a_Value
         {
             get 
-            { return GiveRelevantDecimalPlaces(Position.Geometry.Column.a[MeasurementService.MainLinearUnit]); }
+            { return GiveRelevantDecimalPlaces(Position.Geometry.Column.get_a(MeasurementService.MainLinearUnit)); }
             set
             {
                 double tmp;
                 if (double.TryParse(value, out tmp))
                 {
-                    Position.Geometry.Column.a[MeasurementService.MainLinearUnit] = tmp;
+                    Position.Geometry.Column.set_a(MeasurementService.MainLinearUnit, tmp);
                 }
             }
         }
@@ -732,14 +732,14 @@ namespace SOLRITO.ViewModel
         /// </summary>
         public string e_Value
         {
-            get { return GiveRelevantDecimalPlaces(Position.Geometry.Column.e[MeasurementService.MainLinearUnit]); }
+            get { return GiveRelevantDecimalPlaces(Position.Geometry.Column.get_e(MeasurementService.MainLinearUnit)); }
             set
             {
                 double tmp;
                 if (double.TryParse(value, out tmp)&&
-                    Position.Geometry.Column.e[MeasurementService.MainLinearUnit] != tmp)
+                    Position.Geometry.Column.get_e(MeasurementService.MainLinearUnit) != tmp)
                 {
-                    Position.Geometry.Column.e[MeasurementService.MainLinearUnit] = tmp;
+                    Position.Geometry.Column.set_e(MeasurementService.MainLinearUnit, tmp);
                 }
             }
         }
@@ -776,14 +776,14 @@ namespace SOLRITO.ViewModel
         /// </summary>
         public string c_Value
         {
-            get { return GiveRelevantDecimalPlaces(Position.Geometry.Column.c[MeasurementService.MainLinearUnit]); }
+            get { return GiveRelevantDecimalPlaces(Position.Geometry.Column.get_c(MeasurementService.MainLinearUnit)); }
             set
             {
                 double tmp;
                 if (double.TryParse(value, out tmp) &&
-                    Position.Geometry.Column.c[MeasurementService.MainLinearUnit] != tmp)
+                    Position.Geometry.Column.get_c(MeasurementService.MainLinearUnit) != tmp)
                 {
-                    Position.Geometry.Column.c[MeasurementService.MainLinearUnit] = tmp;
+                    Position.Geometry.Column.set_c(MeasurementService.MainLinearUnit, tmp);
                 }
             }
         }
@@ -796,7 +796,7 @@ namespace SOLRITO.ViewModel
         {
             get 
             {
-                return GiveRelevantDecimalPlaces(Position.Geometry.Column.c_Angle[Degree.DEG]);
+                return GiveRelevantDecimalPlaces(Position.Geometry.Column.get_c_Angle(Degree.DEG));
             }
             set
             {
@@ -804,9 +804,9 @@ namespace SOLRITO.ViewModel
                 if (double.TryParse(value, out tmp))
                 {
                     tmp = CheckLimits_c_Angle_Value(tmp);
-                    if (Position.Geometry.Column.c_Angle[Degree.DEG] != tmp)
+                    if (Position.Geometry.Column.get_c_Angle(Degree.DEG) != tmp)
                     {
-                        Position.Geometry.Column.c_Angle[Degree.DEG] = tmp;
+                        Position.Geometry.Column.set_c_Angle(Degree.DEG, tmp);
                         OnPropertyChanged(nameof(c_Angle_Value));
                     }
                 }
@@ -820,7 +820,7 @@ namespace SOLRITO.ViewModel
         {
             get
             {
-                return GiveRelevantDecimalPlaces(Position.Geometry.Column.e_Angle[Degree.DEG]);
+                return GiveRelevantDecimalPlaces(Position.Geometry.Column.get_e_Angle(Degree.DEG));
             }
             set
             {
@@ -828,9 +828,9 @@ namespace SOLRITO.ViewModel
                 if (double.TryParse(value, out tmp))
                 {
                     tmp = CheckLimits_e_Angle_Value(tmp);
-                    if (Position.Geometry.Column.e_Angle[Degree.DEG] != tmp)
+                    if (Position.Geometry.Column.get_e_Angle(Degree.DEG) != tmp)
                     {
-                        Position.Geometry.Column.e_Angle[Degree.DEG] = tmp;
+                        Position.Geometry.Column.set_e_Angle(Degree.DEG, tmp);
                         OnPropertyChanged(nameof(e_Angle_Value));
                     }
                 }
@@ -1106,14 +1106,14 @@ namespace SOLRITO.ViewModel
         {
             get
             {
-                return GiveRelevantDecimalPlaces(Position.Geometry.Column.PenetrationDepth[MeasurementService.MainLinearUnit]);
+                return GiveRelevantDecimalPlaces(Position.Geometry.Column.get_PenetrationDepth(MeasurementService.MainLinearUnit));
             }
             set
             {
                 double tmp;
                 if (double.TryParse(value, out tmp))
                 {
-                    Position.Geometry.Column.PenetrationDepth[MeasurementService.MainLinearUnit] = tmp;
+                    Position.Geometry.Column.set_PenetrationDepth(MeasurementService.MainLinearUnit, tmp);
                 }
             }
         }
@@ -1266,14 +1266,14 @@ namespace SOLRITO.ViewModel
                         // enclosed angle here than in the else branch. Example with e=0: c=60
                         // gives 90-60+0=30, which is below 45, so 90+0-45=45 is returned. c=-100
                         // gives 190, which is above 175, so 90+0-175=-85 is returned.
-                        var valueCalc = 90 - value + Position.Geometry.Column.e_Angle[Degree.DEG];
+                        var valueCalc = 90 - value + Position.Geometry.Column.get_e_Angle(Degree.DEG);
                         if (valueCalc < 45)
                         {
-                            return 90 + Position.Geometry.Column.e_Angle[Degree.DEG] - 45;
+                            return 90 + Position.Geometry.Column.get_e_Angle(Degree.DEG) - 45;
                         }
                         else if (valueCalc > 175)
                         {
-                            return 90 + Position.Geometry.Column.e_Angle[Degree.DEG] - 175;
+                            return 90 + Position.Geometry.Column.get_e_Angle(Degree.DEG) - 175;
                         }
                     }
                     else
@@ -1282,14 +1282,14 @@ namespace SOLRITO.ViewModel
                         // 45+0-90=-45 is returned. c=100 gives 190, which is above 175, so
                         // 175+0-90=85 is returned. Each return is the c that puts the enclosed
                         // angle exactly on the limit.
-                        var valueCalc = 90 + value - Position.Geometry.Column.e_Angle[Degree.DEG];
+                        var valueCalc = 90 + value - Position.Geometry.Column.get_e_Angle(Degree.DEG);
                         if (valueCalc < 45)
                         {
-                            return 45 + Position.Geometry.Column.e_Angle[Degree.DEG] - 90;
+                            return 45 + Position.Geometry.Column.get_e_Angle(Degree.DEG) - 90;
                         }
                         else if (valueCalc > 175)
                         {
-                            return 175 + Position.Geometry.Column.e_Angle[Degree.DEG] - 90;
+                            return 175 + Position.Geometry.Column.get_e_Angle(Degree.DEG) - 90;
                         }
                     }
                     // This is reached only when the enclosed angle is already inside 45..175. The
@@ -1346,28 +1346,28 @@ namespace SOLRITO.ViewModel
                     {
                         // Example with c=0 and up+left: e=-60 gives 90-60-0=30, which is below 45,
                         // so 45+0-90=-45 is returned. e=100 gives 190, so 175+0-90=85 is returned.
-                        var valueCalc = 90 + value - Position.Geometry.Column.c_Angle[Degree.DEG];
+                        var valueCalc = 90 + value - Position.Geometry.Column.get_c_Angle(Degree.DEG);
                         if (valueCalc < 45)
                         {
-                            return 45 + Position.Geometry.Column.c_Angle[Degree.DEG] - 90;
+                            return 45 + Position.Geometry.Column.get_c_Angle(Degree.DEG) - 90;
                         }
                         else if (valueCalc > 175)
                         {
-                            return 175 + Position.Geometry.Column.c_Angle[Degree.DEG] - 90;
+                            return 175 + Position.Geometry.Column.get_c_Angle(Degree.DEG) - 90;
                         }
                     }
                     else
                     {
                         // Example with c=0 and the other edge pair: e=60 gives 90-60+0=30, so
                         // 90+0-45=45 is returned. e=-100 gives 190, so 90+0-175=-85 is returned.
-                        var valueCalc = 90 - value + Position.Geometry.Column.c_Angle[Degree.DEG];
+                        var valueCalc = 90 - value + Position.Geometry.Column.get_c_Angle(Degree.DEG);
                         if (valueCalc < 45)
                         {
-                            return 90 + Position.Geometry.Column.c_Angle[Degree.DEG] - 45;
+                            return 90 + Position.Geometry.Column.get_c_Angle(Degree.DEG) - 45;
                         }
                         else if (valueCalc > 175)
                         {
-                            return 90 + Position.Geometry.Column.c_Angle[Degree.DEG] - 175;
+                            return 90 + Position.Geometry.Column.get_c_Angle(Degree.DEG) - 175;
                         }
 
                     }

@@ -32,7 +32,7 @@ namespace SOLRITO.ViewModel
         /// </summary>
         private static string getDesignCodeImageSource(IDesignCode code)
         {
-            switch (code.ContryCode)
+            switch ((EDesignCode)code.ContryCode)
             {
                 case EDesignCode.ECC:
                     return @"/SOLRITO.Windows;component/Images/Flags/EU.bmp";

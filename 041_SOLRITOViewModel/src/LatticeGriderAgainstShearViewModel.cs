@@ -268,14 +268,14 @@ namespace SOLRITO.ViewModel
 
         public string ds_Value
         {
-            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.ds[this.latticeGriderLinearUnit]); }
+            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.get_ds(this.latticeGriderLinearUnit)); }
             set
             {
                 double d;
                 if (double.TryParse(value, out d))
                 {
-                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.ds[this.latticeGriderLinearUnit] != d)
-                        this.Position.LatticeBeam.LatticeGriderAgainstShear.ds[this.latticeGriderLinearUnit] = d;
+                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.get_ds(this.latticeGriderLinearUnit) != d)
+                        this.Position.LatticeBeam.LatticeGriderAgainstShear.set_ds(this.latticeGriderLinearUnit, d);
                 }
             }
         }
@@ -328,8 +328,8 @@ namespace SOLRITO.ViewModel
         {
             // Rounded to whole millimetres so that it matches an entry in the height list; 119.6
             // mm selects 120.
-            get { return (int)Math.Round(this.Position.LatticeBeam.LatticeGriderAgainstShear.Height[this.latticeGriderLinearUnit]); }
-            set { this.Position.LatticeBeam.LatticeGriderAgainstShear.Height[latticeGriderLinearUnit] = value; }
+            get { return (int)Math.Round(this.Position.LatticeBeam.LatticeGriderAgainstShear.get_Height(this.latticeGriderLinearUnit)); }
+            set { this.Position.LatticeBeam.LatticeGriderAgainstShear.set_Height(latticeGriderLinearUnit, value); }
         }
 
         #endregion
@@ -346,14 +346,14 @@ namespace SOLRITO.ViewModel
         public string alpha_Value
         {
             // Always in degrees, with at most two decimals.
-            get { return this.Position.LatticeBeam.LatticeGriderAgainstShear.Alfa[Degree.DEG].ToString("0.##"); }
+            get { return this.Position.LatticeBeam.LatticeGriderAgainstShear[Degree.DEG].ToString("0.##"); }
             set
             {
                 double d;
                 if (double.TryParse(value, out d))
                 {
-                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.Alfa[Degree.DEG] != d)
-                        this.Position.LatticeBeam.LatticeGriderAgainstShear.Alfa[Degree.DEG] = d;
+                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear[Degree.DEG] != d)
+                        this.Position.LatticeBeam.LatticeGriderAgainstShear[Degree.DEG] = d;
                 }
             }
         }
@@ -373,14 +373,14 @@ namespace SOLRITO.ViewModel
 
         public string Height_Value
         {
-            get { return this.Position.LatticeBeam.LatticeGriderAgainstShear.Height[latticeGriderLinearUnit].ToString(); }
+            get { return this.Position.LatticeBeam.LatticeGriderAgainstShear.get_Height(latticeGriderLinearUnit).ToString(); }
             set
             {
                 double d;
                 if (double.TryParse(value, out d))
                 {
-                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.Height[latticeGriderLinearUnit] != d)
-                        this.Position.LatticeBeam.LatticeGriderAgainstShear.Height[latticeGriderLinearUnit] = d;
+                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.get_Height(latticeGriderLinearUnit) != d)
+                        this.Position.LatticeBeam.LatticeGriderAgainstShear.set_Height(latticeGriderLinearUnit, d);
                 }
             }
         }
@@ -398,14 +398,14 @@ namespace SOLRITO.ViewModel
 
         public string spancing_Value
         {
-            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.b[this.latticeGriderLinearUnit]); }
+            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.get_b(this.latticeGriderLinearUnit)); }
             set
             {
                 double d;
                 if (double.TryParse(value, out d))
                 {
-                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.b[this.latticeGriderLinearUnit] != d)
-                        this.Position.LatticeBeam.LatticeGriderAgainstShear.b[this.latticeGriderLinearUnit] = d;
+                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.get_b(this.latticeGriderLinearUnit) != d)
+                        this.Position.LatticeBeam.LatticeGriderAgainstShear.set_b(this.latticeGriderLinearUnit, d);
                 }
             }
         }
@@ -428,14 +428,14 @@ namespace SOLRITO.ViewModel
         {
             // Yield strength and vRdsy use the material stress unit from the measurement service,
             // unlike the lengths, which are fixed to mm.
-            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.fyk[this.MeasurementService.MaterialDistributedloadUnit]); }
+            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.get_fyk(this.MeasurementService.MaterialDistributedloadUnit)); }
             set
             {
                 double d;
                 if (double.TryParse(value, out d))
                 {
-                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.fyk[this.MeasurementService.MaterialDistributedloadUnit] != d)
-                        this.Position.LatticeBeam.LatticeGriderAgainstShear.fyk[this.MeasurementService.MaterialDistributedloadUnit] = d;
+                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.get_fyk(this.MeasurementService.MaterialDistributedloadUnit) != d)
+                        this.Position.LatticeBeam.LatticeGriderAgainstShear.set_fyk(this.MeasurementService.MaterialDistributedloadUnit, d);
                 }
             }
         }
@@ -456,14 +456,14 @@ namespace SOLRITO.ViewModel
 
         public string distance_Value
         {
-            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.r[this.latticeGriderLinearUnit]); }
+            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.get_r(this.latticeGriderLinearUnit)); }
             set
             {
                 double d;
                 if (double.TryParse(value, out d))
                 {
-                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.r[this.latticeGriderLinearUnit] != d)
-                        this.Position.LatticeBeam.LatticeGriderAgainstShear.r[this.latticeGriderLinearUnit] = d;
+                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.get_r(this.latticeGriderLinearUnit) != d)
+                        this.Position.LatticeBeam.LatticeGriderAgainstShear.set_r(this.latticeGriderLinearUnit, d);
                 }
             }
         }
@@ -489,14 +489,14 @@ namespace SOLRITO.ViewModel
 
         public string vrdsy_Value
         {
-            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.vRdsy[this.MeasurementService.MaterialDistributedloadUnit]); }
+            get { return GiveRelevantDecimalPlaces(this.Position.LatticeBeam.LatticeGriderAgainstShear.get_vRdsy(this.MeasurementService.MaterialDistributedloadUnit)); }
             set
             {
                 double d;
                 if (double.TryParse(value, out d))
                 {
-                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.vRdsy[this.MeasurementService.MaterialDistributedloadUnit] != d)
-                        this.Position.LatticeBeam.LatticeGriderAgainstShear.vRdsy[this.MeasurementService.MaterialDistributedloadUnit] = d;
+                    if (this.Position.LatticeBeam.LatticeGriderAgainstShear.get_vRdsy(this.MeasurementService.MaterialDistributedloadUnit) != d)
+                        this.Position.LatticeBeam.LatticeGriderAgainstShear.set_vRdsy(this.MeasurementService.MaterialDistributedloadUnit, d);
                 }
             }
         }

@@ -548,15 +548,15 @@ namespace SOLRITO.ViewModel
             {
                 // The angle is always shown in degrees with at most two decimals, for example
                 // 45.678 becomes "45.68".
-                return Position.LatticeBeam.LatticeGriderServiceability.get_Alfa(Degree.DEG).ToString("0.##");
+                return Position.LatticeBeam.LatticeGriderServiceability[Degree.DEG].ToString("0.##");
             }
             set
             {
                 double result = 0.0;
                 if (double.TryParse(value, out result))
                 {
-                    if (Position.LatticeBeam.LatticeGriderServiceability.get_Alfa(Degree.DEG) != result)
-                        Position.LatticeBeam.LatticeGriderServiceability.set_Alfa(Degree.DEG, result);
+                    if (Position.LatticeBeam.LatticeGriderServiceability[Degree.DEG] != result)
+                        Position.LatticeBeam.LatticeGriderServiceability[Degree.DEG] = result;
                 }
             }
         }

@@ -2,6 +2,7 @@ using ASFrame.Formula;
 using ASFrame.Windows.ViewModels;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
+using SellaVia.Common;
 using SellaVia.Measurement;
 using System;
 
@@ -55,7 +56,7 @@ namespace SOLRITO.ViewModel
         public IOperand EcolX => this.CreateVarName("StaticLoad.eOutOfCenter");
         public string EcolX_Value { get => GiveRelevantDecimalPlaces(Position.Loads.StaticLoad.get_eOutOfCenter(m_linearUnit)); set { if (double.TryParse(value, out double result)) Position.Loads.StaticLoad.set_eOutOfCenter(m_linearUnit, result); } }
         public IOperand EcolY => this.CreateVarName("StaticLoad.eOutOfCenterY");
-        public string EcolY_Value { get => GiveRelevantDecimalPlaces(Position.Loads.StaticLoad.eOutOfCenterY.get_Value(m_linearUnit)); set { if (double.TryParse(value, out double result)) Position.Loads.StaticLoad.eOutOfCenterY.set_Value(m_linearUnit, result); } }
+        public string EcolY_Value { get => GiveRelevantDecimalPlaces(Position.Loads.StaticLoad.get_eOutOfCenterY(m_linearUnit)); set { if (double.TryParse(value, out double result)) Position.Loads.StaticLoad.set_eOutOfCenterY(m_linearUnit, result); } }
         #endregion
         #region X0 / Y0
         public string X0Y0Header => Ressource.LoadRessource.PositionMedianOfPerimeter;

@@ -66,7 +66,7 @@ namespace SOLRITO.ViewModel
 
                 // The default shown while no model is loaded. The setter still expects Position to
                 // be set.
-                return ESupportType.InfluenceColumnSupport;
+                return ESupportType.EndSupport;
             }
             set
             {
@@ -213,8 +213,8 @@ namespace SOLRITO.ViewModel
         private void createSupportTypeList()
         {
             var supportTypeList = new ObservableCollection<ESupportType>();
-            supportTypeList.Add(ESupportType.InfluenceColumnSupport);
-            supportTypeList.Add(ESupportType.InfluenceMultiColumnSupport);
+            supportTypeList.Add(ESupportType.EndSupport);
+            supportTypeList.Add(ESupportType.IntermediatesSupports);
             SupportType_List = supportTypeList;
         }
 
@@ -222,8 +222,8 @@ namespace SOLRITO.ViewModel
         {
             var shearReinforcementInputTypeList = new ObservableCollection<EShearReinforcementInputType>();
             shearReinforcementInputTypeList.Add(EShearReinforcementInputType.Calculation);
-            shearReinforcementInputTypeList.Add(EShearReinforcementInputType.Required);
-            shearReinforcementInputTypeList.Add(EShearReinforcementInputType.Proposal);
+            shearReinforcementInputTypeList.Add(EShearReinforcementInputType.InputAswReq);
+            shearReinforcementInputTypeList.Add(EShearReinforcementInputType.InputVd);
             ShearReinforcementInputType_List = shearReinforcementInputTypeList;
         }
 

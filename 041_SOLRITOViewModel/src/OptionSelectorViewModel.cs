@@ -88,7 +88,7 @@ namespace SOLRITO.ViewModel
             {
                 // A whole new model, a design code change or a load case change can each require a
                 // different panel or different options.
-                case nameof(Position.IModel):
+                case "IModel":
                 case "Common.DesignCode":
                 case "Common.UnitCase":
                     selectActive();

@@ -403,7 +403,7 @@ namespace SOLRITO.ViewModel
         {
             switch ( e.PropertyName )
             {
-                case nameof(Position.IModel):
+                case "IModel":
                     // An empty property name tells bindings that every property changed, because
                     // the whole model was replaced.
                     OnPropertyChanged ( string.Empty );

@@ -29,8 +29,8 @@ namespace SOLRITO.ViewModel
             sb.AppendLine(Ressource.MaterialRessource.TwoLayerArrangement);
             // The X diameter is printed with sy and the Y diameter with sx, so each line pairs a
             // bar diameter with the spacing label of the other direction.
-            sb.AppendLine($"Ø{barDistance.DiameterX(Linear.mm)}  sy = {barDistance.BarDistanceX(Linear.mm)} {Linear.mm.Symbol}");
-            sb.AppendLine($"Ø{barDistance.DiameterY(Linear.mm)}  sx = {barDistance.BarDistanceY(Linear.mm)} {Linear.mm.Symbol}");
+            sb.AppendLine($"Ø{barDistance.get_DiameterX(Linear.mm)}  sy = {barDistance.get_BarDistanceX(Linear.mm)} {Linear.mm.Symbol}");
+            sb.AppendLine($"Ø{barDistance.get_DiameterY(Linear.mm)}  sx = {barDistance.get_BarDistanceY(Linear.mm)} {Linear.mm.Symbol}");
             return sb.ToString();
         }
 
@@ -40,7 +40,7 @@ namespace SOLRITO.ViewModel
 
             // Both spacings are read in mm; the tolerance below 120 lets a stored 119.9995 mm
             // count as 120 and raise no warning.
-            bool isBarDistanceTooSmall = Math.Min(barDistance.BarDistanceX(Linear.mm), barDistance.BarDistanceY(Linear.mm)) < 119.999;
+            bool isBarDistanceTooSmall = Math.Min(barDistance.get_BarDistanceX(Linear.mm), barDistance.get_BarDistanceY(Linear.mm)) < 119.999;
             // Warning applies only to slabs; for any other arrangement it is false even if the
             // base check or spacing would warn.
             return Position.Arrangement.Art == EnumDictionary.HDBArt.Slab && (base.IsWarningNecessary() || isBarDistanceTooSmall);

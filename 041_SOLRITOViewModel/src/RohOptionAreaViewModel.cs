@@ -94,7 +94,7 @@ namespace SOLRITO.ViewModel
         public string ax_Value
         {
             get => Position.Geometry.Slab.RhoProvider is reinfArea reinfA
-                    ? GiveRelevantDecimalPlaces(reinfA.asX(MeasurementService.AsSurfaceUnit))
+                    ? GiveRelevantDecimalPlaces(reinfA.get_asX(MeasurementService.AsSurfaceUnit))
                     : "0";
             set
             {
@@ -102,9 +102,9 @@ namespace SOLRITO.ViewModel
                 // surface unit.
                 if (Position.Geometry.Slab.RhoProvider is reinfArea reinfA &&
                     double.TryParse(value, out var _ax) &&
-                    reinfA.asX(MeasurementService.AsSurfaceUnit) != _ax)
+                    reinfA.get_asX(MeasurementService.AsSurfaceUnit) != _ax)
                 {
-                    reinfA.asX(MeasurementService.AsSurfaceUnit, _ax);
+                    reinfA.set_asX(MeasurementService.AsSurfaceUnit, _ax);
                 }
             }
         }
@@ -113,15 +113,15 @@ namespace SOLRITO.ViewModel
         public string ay_Value
         {
             get => Position.Geometry.Slab.RhoProvider is reinfArea reinfA
-                    ? GiveRelevantDecimalPlaces(reinfA.asY(MeasurementService.AsSurfaceUnit))
+                    ? GiveRelevantDecimalPlaces(reinfA.get_asY(MeasurementService.AsSurfaceUnit))
                     : "0";
             set
             {
                 if (Position.Geometry.Slab.RhoProvider is reinfArea reinfA &&
                     double.TryParse(value, out var _ay) &&
-                    reinfA.asY(MeasurementService.AsSurfaceUnit) != _ay)
+                    reinfA.get_asY(MeasurementService.AsSurfaceUnit) != _ay)
                 {
-                    reinfA.asY(MeasurementService.AsSurfaceUnit, _ay);
+                    reinfA.set_asY(MeasurementService.AsSurfaceUnit, _ay);
                 }
             }
         }

@@ -98,8 +98,8 @@ namespace SOLRITO.ViewModel
         {
             if (Position.Geometry.Slab.RhoProvider is BarCountAndDiameter barCount == false) { return; }
 
-            double diameterX = barCount.DiameterX(Linear.mm);
-            double diameterY = barCount.DiameterY(Linear.mm);
+            double diameterX = barCount.get_DiameterX(Linear.mm);
+            double diameterY = barCount.get_DiameterY(Linear.mm);
 
             countDiameterList.Clear();
             for (int i = 0; i < designCode.STeelDiameter.Count; i++)
@@ -169,7 +169,7 @@ namespace SOLRITO.ViewModel
 
                 // Re-read from the model on every get, replacing any unparsed text that was cached
                 // earlier.
-                _newBarDiameterX = barCount.DiameterX(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit));
+                _newBarDiameterX = barCount.get_DiameterX(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit));
 
                 return _newBarDiameterX ?? (_newBarDiameterX = "");
             }
@@ -181,7 +181,7 @@ namespace SOLRITO.ViewModel
                 _newBarDiameterX = value;
                 if (double.TryParse(_newBarDiameterX, out var dDiameter))
                 {
-                    (Position.Geometry.Slab.RhoProvider as BarCountAndDiameter).DiameterX(LinearSlabMeasureUnit, dDiameter);
+                    (Position.Geometry.Slab.RhoProvider as BarCountAndDiameter).set_DiameterX(LinearSlabMeasureUnit, dDiameter);
                     OnPropertyChanged("NewBarDiameterX");
                 }
             }
@@ -193,7 +193,7 @@ namespace SOLRITO.ViewModel
             {
                 if (Position.Geometry.Slab.RhoProvider is BarCountAndDiameter barCount == false) { return string.Empty; }
 
-                _newBarDiameterY = barCount.DiameterY(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit));
+                _newBarDiameterY = barCount.get_DiameterY(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit));
 
                 return _newBarDiameterY ?? (_newBarDiameterY = "");
             }
@@ -203,7 +203,7 @@ namespace SOLRITO.ViewModel
                 _newBarDiameterY = value;
                 if (double.TryParse(_newBarDiameterY, out var dDiameter))
                 {
-                    (Position.Geometry.Slab.RhoProvider as BarCountAndDiameter).DiameterY(LinearSlabMeasureUnit, dDiameter);
+                    (Position.Geometry.Slab.RhoProvider as BarCountAndDiameter).set_DiameterY(LinearSlabMeasureUnit, dDiameter);
                     OnPropertyChanged("NewBarDiameterY");
                 }
             }

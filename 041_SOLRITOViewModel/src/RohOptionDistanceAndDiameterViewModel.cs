@@ -108,8 +108,8 @@ namespace SOLRITO.ViewModel
         {
             if (Position.Geometry.Slab.RhoProvider is BarDistanceAndDiameter barDistance == false) { return; }
 
-            double diameterX = barDistance.DiameterX(Linear.mm);
-            double diameterY = barDistance.DiameterY(Linear.mm);
+            double diameterX = barDistance.get_DiameterX(Linear.mm);
+            double diameterY = barDistance.get_DiameterY(Linear.mm);
 
             distanceDiameterList.Clear();
             for(int i =0; i < designCode.STeelDiameter.Count; i++)
@@ -145,7 +145,7 @@ namespace SOLRITO.ViewModel
         public string distanceX_Value
         {
             get => Position.Geometry.Slab.RhoProvider is BarDistanceAndDiameter barDistance
-                    ? GiveRelevantDecimalPlaces(barDistance.BarDistanceX(MeasurementService.MainLinearUnit))
+                    ? GiveRelevantDecimalPlaces(barDistance.get_BarDistanceX(MeasurementService.MainLinearUnit))
                     : "0";
             set
             {
@@ -153,9 +153,9 @@ namespace SOLRITO.ViewModel
                 // shown value raises no model change.
                 if (Position.Geometry.Slab.RhoProvider is BarDistanceAndDiameter barDistance &&
                     double.TryParse(value, out var _distance) &&
-                    barDistance.BarDistanceX(MeasurementService.MainLinearUnit) != _distance)
+                    barDistance.get_BarDistanceX(MeasurementService.MainLinearUnit) != _distance)
                 {
-                    barDistance.BarDistanceX(MeasurementService.MainLinearUnit, _distance);
+                    barDistance.set_BarDistanceX(MeasurementService.MainLinearUnit, _distance);
                 }
             }
         }
@@ -168,14 +168,14 @@ namespace SOLRITO.ViewModel
         public string distanceY_Value
         {
             get => Position.Geometry.Slab.RhoProvider is BarDistanceAndDiameter barDistance 
-                ? GiveRelevantDecimalPlaces(barDistance.BarDistanceY(MeasurementService.MainLinearUnit)) : "0";
+                ? GiveRelevantDecimalPlaces(barDistance.get_BarDistanceY(MeasurementService.MainLinearUnit)) : "0";
             set
             {
                 if (Position.Geometry.Slab.RhoProvider is BarDistanceAndDiameter barDistance &&
                     double.TryParse(value, out var _distance) &&
-                    barDistance.BarDistanceY(MeasurementService.MainLinearUnit) != _distance)
+                    barDistance.get_BarDistanceY(MeasurementService.MainLinearUnit) != _distance)
                 {
-                    barDistance.BarDistanceY(MeasurementService.MainLinearUnit, _distance);
+                    barDistance.set_BarDistanceY(MeasurementService.MainLinearUnit, _distance);
                 }
             }
         }
@@ -188,7 +188,7 @@ namespace SOLRITO.ViewModel
 
                 // Rebuilt from the model on every read, so the cached field always holds the model
                 // value after a get.
-                _newBarDiameterX = barDistance.DiameterX(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit));
+                _newBarDiameterX = barDistance.get_DiameterX(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit));
 
                 return _newBarDiameterX ?? (_newBarDiameterX = "");
             }
@@ -202,7 +202,7 @@ namespace SOLRITO.ViewModel
                 // read replaces it.
                 if(double.TryParse(_newBarDiameterX, out var dDiameter))
                 {
-                    (Position.Geometry.Slab.RhoProvider as BarDistanceAndDiameter).DiameterX(LinearSlabMeasureUnit, dDiameter);
+                    (Position.Geometry.Slab.RhoProvider as BarDistanceAndDiameter).set_DiameterX(LinearSlabMeasureUnit, dDiameter);
                     OnPropertyChanged("NewBarDiameterX");
                 }
             }
@@ -214,7 +214,7 @@ namespace SOLRITO.ViewModel
             {
                 if (Position.Geometry.Slab.RhoProvider is BarDistanceAndDiameter barDistance == false) { return string.Empty; }
 
-                _newBarDiameterY = barDistance.DiameterY(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit));
+                _newBarDiameterY = barDistance.get_DiameterY(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit));
 
                 return _newBarDiameterY ?? (_newBarDiameterY = "");
             }
@@ -224,7 +224,7 @@ namespace SOLRITO.ViewModel
                 _newBarDiameterY = value;
                 if (double.TryParse(_newBarDiameterY, out var dDiameter))
                 {
-                    (Position.Geometry.Slab.RhoProvider as BarDistanceAndDiameter).DiameterY(LinearSlabMeasureUnit, dDiameter);
+                    (Position.Geometry.Slab.RhoProvider as BarDistanceAndDiameter).set_DiameterY(LinearSlabMeasureUnit, dDiameter);
                     OnPropertyChanged("NewBarDiameterY");
                 }
             }

@@ -429,7 +429,7 @@ namespace SOLRITO.ViewModel
         {
             switch (e.PropertyName)
             {
-                case nameof(Position.IModel):
+                case "IModel":
                 case "Options.Current":
                     {
                         // Both a model swap and a change of design code options re-read the

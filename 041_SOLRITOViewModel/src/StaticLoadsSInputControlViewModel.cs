@@ -26,7 +26,7 @@ namespace SOLRITO.ViewModel
         /// Loads count as split only for width supports; this reads Position with no null check, so
         /// it needs a position.
         /// </summary>
-        public bool IsSplittedLoads_Value => Position.Common.SupportType == ESupportType.Width;
+        public bool IsSplittedLoads_Value => Position.Common.SupportType == ESupportType.IntermediatesSupports;
 
         public string LeftSide_Header => HDB_SRessource.LoadOptionLeftSide;
         public string RightSide_Header => HDB_SRessource.LoadOptionRightSide;

@@ -4,6 +4,7 @@ namespace SOLRITO.ViewModel
     using System.ComponentModel;
     using System.Windows;
     using ASFrame.Extensions;
+    using ASFrame.Formula;
     using SOLRITO.Contracts;
     using SOLRITO.Contracts.EnumDictionary;
     using SOLRITO.Project;
@@ -19,6 +20,9 @@ namespace SOLRITO.ViewModel
     /// </summary>
     public abstract class ViewModelBase : INotifyPropertyChanged, IView, IVarNameServiceListener
     {
+        /// <summary>No page: a frame bound to it shows nothing.</summary>
+        public static readonly Uri EMPTY_PAGE = null;
+
         private bool m_isAttached;
         private readonly FocusListener m_focusListener;
 
@@ -165,6 +169,20 @@ namespace SOLRITO.ViewModel
         protected T getService<T>()
         {
             return ApplicationServices.GetInstance().GetService<T>();
+        }
+
+        /// <summary>
+        /// The variable name of a property path (e.g. "StaticLoad.Mx") as an operand of a formula;
+        /// an unknown path gives the path with the index "not found".
+        /// </summary>
+        protected IOperand CreateVarName(string propertyName)
+        {
+            if (VarNameService == null)
+                return new VarnameOperand { Name = "VarNameService", Index = "is null" };
+            IVarNameWrapper varName = VarNameService[propertyName];
+            if (varName == null)
+                return new VarnameOperand { Name = propertyName, Index = "not found" };
+            return new VarnameOperand { Name = varName.Name, Index = varName.Index };
         }
 
         /// <summary>

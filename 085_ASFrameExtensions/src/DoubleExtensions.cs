@@ -17,5 +17,13 @@ namespace ASFrame.Extensions
         {
             return min <= value && value <= max;
         }
+
+        /// <summary>
+        /// The value as shown in an input field: at most two decimals, without trailing zeros.
+        /// </summary>
+        public static string FormatString(this double value)
+        {
+            return value.ToString("0.##");
+        }
     }
 }

@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using SOLRITO.Contracts.Calculation.Perimeter;
 
 namespace Pririra.Contracts
 {
@@ -13,15 +14,26 @@ namespace Pririra.Contracts
     {
         IArrangement Arrangement { get; }
         int ErrorID { get; }
+        bool IsReinforcementRequired { get; }
     }
 
+    /// <summary>The result of a calculation with lattice girders to an ETA: perimeters (u, ua,req, d) and resistances.</summary>
     public interface IETAResults : IResults
     {
+        double ucrit { get; }
+        double ua_req { get; }
+        double d_crit { get; }
+        double VRdc { get; }
+        double VRdc_max { get; }
+        double VRdmax_u0 { get; }
+        double VEd_x_BetaFactor { get; }
+        IOuterPerimeterResultBase OuterPerimeter { get; }
     }
 
     /// <summary>The results of a calculation with static and seismic load cases.</summary>
     public interface IETADResults
     {
         IETAResults StaticResults { get; }
+        IETAResults SeismicResults { get; }
     }
 }

@@ -26,11 +26,9 @@ namespace SOLRITO.Validation.Tests
             position.Common.DesignCode = "ETA";
             position.Common.UnitCase = 1;
             controller.Model = position;
-            Dump("ctor");
         }
 
-        public void Dispose() { controller.Model = original; Dump("dispose"); }
-        private void Dump(string w) { var t = service.GetType(); var k = t.GetProperty("ActiveKernel").GetValue(service); Console.WriteLine(w + " pos=" + ((HDBPosition)t.GetProperty("Position").GetValue(service))?.Common.DesignCode + "/" + ReferenceEquals(original, t.GetProperty("Position").GetValue(service)) + " kernel=" + k + " kpos same orig " + (k == null ? "" : ReferenceEquals(original, k.GetType().GetProperty("Position").GetValue(k)).ToString()) + " orig " + ((HDBPosition)original).Common.DesignCode + " " + ((HDBPosition)original).IsHDBS); }
+        public void Dispose() => controller.Model = original;
 
         private string[] Texts(string propertyName) =>
             service.Messages.Where(m => m.PropertyName == propertyName).Select(m => m.Text).ToArray();
@@ -74,13 +72,20 @@ namespace SOLRITO.Validation.Tests
             position.Geometry.Slab.dm[Linear.mm] = 200;
             position.Geometry.Column.set_a(Linear.mm, 300);
             position.Geometry.Column[Linear.mm] = 1000;
-            var t = service.GetType();
-            foreach (var n in new[]{"Position","ActiveKernel"}) Console.WriteLine(n + " = " + t.GetProperty(n).GetValue(service) + " same " + ReferenceEquals(position, t.GetProperty(n).GetValue(service)));
-            foreach (var m in service.Messages) Console.WriteLine($"{m.ID} {m.Type} {m.PropertyName} | {m.DepencyProperty} | {m.Text}");
             Assert.Equal(new[] { "is greater than 90 ((6.0 * Slab.dm - [Min(Column.a, 3.0 * Slab.dm)]))" }, Texts("Column.b"));
 
             position.Geometry.Column[Linear.mm] = 800;
             Assert.Empty(service.Messages);
+        }
+
+        [Fact]
+        public void TheMessagesOfTheDependencyRulesJoinTheList()
+        {
+            position.Geometry.Slab.h[Linear.mm] = 320;
+            position.Geometry.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.Angled_Slab;
+            foreach (var m in service.Messages) Console.WriteLine($"{m.ID} {m.Type} {m.PropertyName} | {m.DepencyProperty} | {m.Text}");
+            Console.WriteLine(service.HasWarnings + " " + service.IsSuccess);
+            Assert.True(false);
         }
     }
 }

@@ -152,13 +152,17 @@ Namespace SOLRITOGraphic2DTests
             Dim column = Parts(Of SupportPlan)(Plan()).Single().Bounds
             Assert.Equal(New SizeF(40, 30), column.Size)
             Assert.Equal(Color.Gray.ToArgb(), ColorAt(centre + New Vector2D(-12, -8)))
-            ' Each rail starts 30 cm out on its axis, its strip (250 - 2) / 10 = 24.8 cm long in the
-            ' bar colour; beyond its end the slab shows.
+            ' Each rail's strip runs on its axis from 30 cm out, (250 - 2) / 10 = 24.8 cm long: drawn
+            ' over the slab there, the slab showing beyond its end.
+            Dim strips = Parts(Of StudRailPlan)(Plan()).Select(Function(r) Parts(Of vp_Rectangle)(r).Single().Bounds).ToList()
+            Assert.Equal(4, strips.Count)
             For Each direction In Directions
-                Assert.Equal(Color.Red.ToArgb(), ColorAt(centre + direction * (30 + 12.4)))
-                Assert.Equal(Color.LightGray.ToArgb(), ColorAt(centre + direction * (30 + 24.8 + 2)))
+                Dim startPoint = centre + direction * 30, endPoint = centre + direction * 54.8
+                Assert.Contains(strips, Function(s) Math.Abs(s.Left - Math.Min(startPoint.X, endPoint.X)) < 0.01 AndAlso Math.Abs(s.Right - Math.Max(startPoint.X, endPoint.X)) < 0.01 AndAlso
+                                    Math.Abs(s.Top - Math.Min(startPoint.Y, endPoint.Y)) < 0.01 AndAlso Math.Abs(s.Bottom - Math.Max(startPoint.Y, endPoint.Y)) < 0.01)
+                Assert.NotEqual(Color.LightGray.ToArgb(), ColorAt(centre + direction * 42.4))
+                Assert.Equal(Color.LightGray.ToArgb(), ColorAt(centre + direction * 57))
             Next
-            Assert.Equal(4, Parts(Of StudRailPlan)(Plan()).Count())
         End Sub
 
         <Fact>

@@ -87,9 +87,9 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 			StringBuilder sb = new StringBuilder();
 
 			// Edge supports depend only on the right side; corners on either side.
-			if ((common.SupportType == ESupportType.Edges && result.Right.IsReinforcementNessessary) || common.SupportType == ESupportType.Corner && (result.Left.IsReinforcementNessessary || result.Right.IsReinforcementNessessary))
+			if ((common.SupportType == ESupportType.EndSupport && result.Right.IsReinforcementNessessary) || common.SupportType == ESupportType.IntermediatesSupports && (result.Left.IsReinforcementNessessary || result.Right.IsReinforcementNessessary))
 			{
-				if (common.SupportType == ESupportType.Corner)
+				if (common.SupportType == ESupportType.IntermediatesSupports)
 				{
 					sb.AppendLine(string.Format("------------------ {0} ------------------", HDB_SRessource.LeftSide));
 
@@ -100,8 +100,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 
 						switch (common.ShearReinforcementInputType)
 						{
-							case EShearReinforcementInputType.Both:
-							case EShearReinforcementInputType.Vd:
+							case EShearReinforcementInputType.InputVd:
 								{
 									sb.Append(string.Format("VEd,c = {0:0.##} {1};   ", result.Left.VEdc, this.m_measurementService.PointloadUnit.Symbol));
 									sb.Append(string.Format("VEd,max = {0:0.##} {1};   ", result.Left.VEdmax, this.m_measurementService.PointloadUnit.Symbol));
@@ -114,7 +113,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 
 									break;
 								}
-							case EShearReinforcementInputType.VRds:
+							case EShearReinforcementInputType.InputAswReq:
 								{
 									sb.Append(string.Format("VRd,c = {0:0.##} {1};   ", result.Left.VRdc, this.m_measurementService.PointloadUnit.Symbol));
 									sb.Append(string.Format("VRd,s = {0:0.##} {1};   ", result.Left.VRds, this.m_measurementService.PointloadUnit.Symbol));
@@ -158,8 +157,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 
 					switch (common.ShearReinforcementInputType)
 					{
-						case EShearReinforcementInputType.Both:
-						case EShearReinforcementInputType.Vd:
+						case EShearReinforcementInputType.InputVd:
 							{
 								sb.Append(string.Format("VEd,c = {0:0.##} {1};   ", result.Right.VEdc, this.m_measurementService.PointloadUnit.Symbol));
 								sb.Append(string.Format("VEd,max = {0:0.##} {1};   ", result.Right.VEdmax, this.m_measurementService.PointloadUnit.Symbol));
@@ -169,7 +167,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 								sb.Append(string.Format("As,td = {0:0.#} {1}/beff", result.Right.AsVd, Surface.cm2.Symbol));
 								break;
 							}
-						case EShearReinforcementInputType.VRds:
+						case EShearReinforcementInputType.InputAswReq:
 							{
 								sb.Append(string.Format("VRd,c = {0:0.##} {1};   ", result.Right.VRdc, this.m_measurementService.PointloadUnit.Symbol));
 								sb.Append(string.Format("VRd,s = {0:0.##} {1};   ", result.Right.VRds, this.m_measurementService.PointloadUnit.Symbol));
@@ -201,7 +199,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 
 				// With no reinforcement anywhere, corners still list VRd,c for both sides; other
 				// support types show only the right value.
-				if (common.SupportType == ESupportType.Corner)
+				if (common.SupportType == ESupportType.IntermediatesSupports)
 				{
 					sb.AppendLine(string.Format("------------------ {0} ------------------", HDB_SRessource.LeftSide));
 					sb.AppendLine(string.Format("VRd,c = {0:0.##} {1}", result.Left.VRdc, this.m_measurementService.PointloadUnit.Symbol));

@@ -46,10 +46,10 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                     // cannot equal both AllOn and InputCountsAndLengthens, so one of the two
                     // inequalities is always true and the hint is written whenever this branch is
                     // reached.
-                    if (!double.IsNaN(pos.AnchorConfig.Da.Value(Linear.mm)) || pos.AnchorConfig.InputOptions != EAnchorInputOptions.AllOn
-                                                                            || pos.AnchorConfig.InputOptions != EAnchorInputOptions.InputCountsAndLengthens)
+                    if (!double.IsNaN(pos.AnchorConfig.Da.Value(Linear.mm)) || pos.AnchorConfig.InputOptions != (EAnchorInputOption.AutoA | EAnchorInputOption.AutoB)
+                                                                            || pos.AnchorConfig.InputOptions != (EAnchorInputOption.InputA | EAnchorInputOption.InputB))
                     {
-                        fd.WriteFLine(ResultRessource.WithAllTheAnchorOptionsToAutoCouldPossibly, "Blue");
+                        fd.WriteFLine(ResultRessource.WithAllTheAnchorOptionsToAutoCouldPossibly, "Blue", false);
                     }
                 }
                 else
@@ -71,7 +71,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                         // 0.012345 prints as 0.01235 and 0.008 prints as 0.0080.
                         stringbuilder.AppendLine($"{"ψ"},x = {result.Psi_x:0.0000#}; {"ψ"},y = {result.Psi_y:0.0000#}");
 
-						fd.WriteFLine(stringbuilder.ToString(), "Blue");
+						fd.WriteFLine(stringbuilder.ToString(), "Blue", false);
 						// Error codes are written after the resistance lines, so they appear below
 						// them in the failure notice.
 						RefreshErrorMessages(fd);
@@ -223,10 +223,10 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
             // The && binds tighter than ||, so this reads as (line support and Right needs
             // reinforcement) or (corner support and either side needs it). Other support types
             // always take the no-reinforcement branch.
-            if (position.Common.SupportType == ESupportType.LineSupport && result.Right.IsReinforcementNessessary ||
-                position.Common.SupportType == ESupportType.CornerSupport && (result.Left.IsReinforcementNessessary || result.Right.IsReinforcementNessessary))
+            if (position.Common.SupportType == ESupportType.EndSupport && result.Right.IsReinforcementNessessary ||
+                position.Common.SupportType == ESupportType.IntermediatesSupports && (result.Left.IsReinforcementNessessary || result.Right.IsReinforcementNessessary))
             {
-                if (position.Common.SupportType == ESupportType.CornerSupport)
+                if (position.Common.SupportType == ESupportType.IntermediatesSupports)
                 {
                     stringbuilder.AppendLine($"------------------ {HDB_SRessource.LeftSide} ------------------");
 
@@ -238,8 +238,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                         stringbuilder.AppendLine(string.Empty);
                         switch (position.Common.ShearReinforcementInputType)
                         {
-                            case EShearReinforcementInputType.VdAndVRdc:
-                            case EShearReinforcementInputType.VdAndVRdcAndVRds:
+                            case EShearReinforcementInputType.InputVd:
                                 stringbuilder.Append($"Vd = {result.Left.Vd:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
                                 stringbuilder.Append($"VRd,c = {result.Left.VRdc:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
                                 stringbuilder.Append($"VRd,s = {result.Left.VRds:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
@@ -247,7 +246,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                                 stringbuilder.Append($"A,s,Vd = {result.Left.AsVd:0} {Surface.mm2.Symbol}");
                                 break;
 
-                            case EShearReinforcementInputType.VRdc:
+                            case EShearReinforcementInputType.InputAswReq:
                                 stringbuilder.Append($"VRd,c = {result.Left.VRdc:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
                                 stringbuilder.Append($"VRd,s = {result.Left.VRds:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
                                 stringbuilder.Append($"VRd,c,max = {result.Left.VRdc_max:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
@@ -286,8 +285,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                     stringbuilder.AppendLine(string.Empty);
                     switch (position.Common.ShearReinforcementInputType)
                     {
-                        case EShearReinforcementInputType.VdAndVRdc:
-                        case EShearReinforcementInputType.VdAndVRdcAndVRds:
+                        case EShearReinforcementInputType.InputVd:
                             stringbuilder.Append($"Vd = {result.Right.Vd:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
                             stringbuilder.Append($"VRd,c = {result.Right.VRdc:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
                             stringbuilder.Append($"VRd,s = {result.Right.VRds:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
@@ -295,7 +293,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                             stringbuilder.Append($"A,s,Vd = {result.Right.AsVd:0} {Surface.mm2.Symbol}");
                             break;
 
-                        case EShearReinforcementInputType.VRdc:
+                        case EShearReinforcementInputType.InputAswReq:
                             stringbuilder.Append($"VRd,c = {result.Right.VRdc:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
                             stringbuilder.Append($"VRd,s = {result.Right.VRds:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
                             stringbuilder.Append($"VRd,c,max = {result.Right.VRdc_max:0.##} {m_measurementService.PointloadUnit.Symbol};   ");
@@ -326,7 +324,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                 stringbuilder.AppendLine(string.Empty);
 
                 // Both sides require no reinforcement here, so each side shows only VRd,c.
-                if (position.Common.SupportType == ESupportType.CornerSupport)
+                if (position.Common.SupportType == ESupportType.IntermediatesSupports)
                 {
                     stringbuilder.AppendLine($"------------------ {HDB_SRessource.LeftSide} ------------------");
                     stringbuilder.AppendLine($"VRd,c = {result.Left.VRdc:0.##} {m_measurementService.PointloadUnit.Symbol}");
@@ -364,19 +362,19 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
             switch (result.ErrorID)
             {
                 case (int)ErrorCodes.sintxaxy126:
-                    fd.WriteFLine($"s int,x > ax", "Red");
+                    fd.WriteFLine($"s int,x > ax", "Red", false);
                     break;
 
                 case (int)ErrorCodes.sintxay126:
-                    fd.WriteFLine($"s int,y > ay", "Red");
+                    fd.WriteFLine($"s int,y > ay", "Red", false);
                     break;
 
                 case (int)ErrorCodes.sintxyaxy126:
-                    fd.WriteFLine($"s int,x > ax; s int,y > ay", "Red");
+                    fd.WriteFLine($"s int,x > ax; s int,y > ay", "Red", false);
                     break;
 
                 case (int)ErrorCodes.Median:
-                    fd.WriteFLine(ResultRessource.TheCollapseReinforcementIsNotSpreadWideEnough, "Red");
+                    fd.WriteFLine(ResultRessource.TheCollapseReinforcementIsNotSpreadWideEnough, "Red", false);
                     break;
             }
         }

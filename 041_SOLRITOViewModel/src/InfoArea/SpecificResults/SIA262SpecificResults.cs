@@ -59,8 +59,8 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                     // automatic option is off, because optimisation only runs with all anchor
                     // fields on automatic.
                     if (double.IsNaN(pos.AnchorConfig.Da.Value(Linear.mm))
-                       || !pos.AnchorConfig.InputOptions.HasFlag(EAnchorOptions.Auto)
-                       || !pos.AnchorConfig.InputOptions.HasFlag(EAnchorOptions.ShearReinforcementOnPositionCheck))
+                       || !pos.AnchorConfig.InputOptions.HasFlag(EAnchorInputOption.AutoA)
+                       || !pos.AnchorConfig.InputOptions.HasFlag(EAnchorInputOption.AutoB))
                     {
                         txtCreator.WriteFLine(ResultRessource.WithAllTheAnchorOptionsToAutoCouldPossibly, "Blue", false); //Falls man die Anhängeschraube / Innenverstärkung optimieren möchte müssen alle Felder auf "Automatik" gesetzt werden.
                     }
@@ -194,9 +194,9 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 
             // Edge supports check only the right side; corners need either side to need
             // reinforcement. Other support types always get the "none required" text.
-            if ((position.Common.SupportType == ESupportType.Edges && result.Right.IsReinforcementNessessary) || position.Common.SupportType == ESupportType.Corner && (result.Left.IsReinforcementNessessary || result.Right.IsReinforcementNessessary))
+            if ((position.Common.SupportType == ESupportType.EndSupport && result.Right.IsReinforcementNessessary) || position.Common.SupportType == ESupportType.IntermediatesSupports && (result.Left.IsReinforcementNessessary || result.Right.IsReinforcementNessessary))
             {
-                if (position.Common.SupportType == ESupportType.Corner)
+                if (position.Common.SupportType == ESupportType.IntermediatesSupports)
                 {
                     sb.AppendLine(string.Format("------------------ {0} ------------------", HDB_SRessource.LeftSide));
 
@@ -209,8 +209,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                         // resistances. Any other input type leaves the numbers out.
                         switch (position.Common.ShearReinforcementInputType)
                         {
-                            case EShearReinforcementInputType.Both:
-                            case EShearReinforcementInputType.Vd:
+                            case EShearReinforcementInputType.InputVd:
                                 {
                                     sb.Append(string.Format("Vd = {0:0.##} {1};   ", result.Left.Vd, this.m_measurementService.PointloadUnit.Symbol));
                                     sb.Append(string.Format("VRd,c = {0:0.##} {1};   ", result.Left.VRdc, this.m_measurementService.PointloadUnit.Symbol));
@@ -219,7 +218,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                                     sb.Append(string.Format("A,s,Vd = {0:0} {1}", result.Left.AsVd, Surface.mm2.Symbol));
                                     break;
                                 }
-                            case EShearReinforcementInputType.VRds:
+                            case EShearReinforcementInputType.InputAswReq:
                                 {
                                     sb.Append(string.Format("VRd,c = {0:0.##} {1};   ", result.Left.VRdc, this.m_measurementService.PointloadUnit.Symbol));
                                     sb.Append(string.Format("VRd,s = {0:0.##} {1};   ", result.Left.VRds, this.m_measurementService.PointloadUnit.Symbol));
@@ -261,8 +260,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
 
                     switch (position.Common.ShearReinforcementInputType)
                     {
-                        case EShearReinforcementInputType.Both:
-                        case EShearReinforcementInputType.Vd:
+                        case EShearReinforcementInputType.InputVd:
                             {
                                 sb.Append(string.Format("Vd = {0:0.##} {1};   ", result.Right.Vd, this.m_measurementService.PointloadUnit.Symbol));
                                 sb.Append(string.Format("VRd,c = {0:0.##} {1};   ", result.Right.VRdc, this.m_measurementService.PointloadUnit.Symbol));
@@ -271,7 +269,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                                 sb.Append(string.Format("A,s,Vd = {0:0} {1}", result.Right.AsVd, Surface.mm2.Symbol));
                                 break;
                             }
-                        case EShearReinforcementInputType.VRds:
+                        case EShearReinforcementInputType.InputAswReq:
                             {
                                 sb.Append(string.Format("VRd,c = {0:0.##} {1};   ", result.Right.VRdc, this.m_measurementService.PointloadUnit.Symbol));
                                 sb.Append(string.Format("VRd,s = {0:0.##} {1};   ", result.Right.VRds, this.m_measurementService.PointloadUnit.Symbol));

@@ -1,0 +1,85 @@
+Imports SellaVia.Measurement
+Imports SOLRITO.Contracts
+Imports SOLRITO.Project
+Imports Xunit
+
+Namespace SOLRITOCalculationTests
+
+    ''' <summary>
+    ''' The calculation service as the commands find it in the program's container, on an inner
+    ''' square column 400 x 400 mm in a slab h = 250 mm, d = 210 mm, C30/37, rho = 1.0 %, load
+    ''' increase 5 % (the inputs of the kernel tests).
+    ''' </summary>
+    Public Class CalculationServiceTests
+
+        ' The validation (040) is not in the build: the tests bring a switched-off one.
+        Private Class Validation
+            Implements IValidationService
+            Public Property Enabled As Boolean Implements IValidationService.Enabled
+            Public ReadOnly Property IsSuccess As Boolean = True Implements IValidationService.IsSuccess
+            Public ReadOnly Property HasWarnings As Boolean Implements IValidationService.HasWarnings
+            Public ReadOnly Property Messages As IEnumerable(Of IValidationMessage) = {} Implements IValidationService.Messages
+            Public Sub refresh() Implements IValidationService.refresh
+            End Sub
+            Public Sub AddExternalMessage(message As IValidationMessage) Implements IValidationService.AddExternalMessage
+            End Sub
+            Public Sub RemoveExternalMessage(message As IValidationMessage) Implements IValidationService.RemoveExternalMessage
+            End Sub
+            Public Sub Attach(client As IValidationServiceFocusListener) Implements IAttachableService(Of IValidationServiceFocusListener).Attach
+            End Sub
+            Public Sub Detach(client As IValidationServiceFocusListener) Implements IAttachableService(Of IValidationServiceFocusListener).Detach
+            End Sub
+            Public Sub Attach(client As IValidationServiceMessageListener) Implements IAttachableService(Of IValidationServiceMessageListener).Attach
+            End Sub
+            Public Sub Detach(client As IValidationServiceMessageListener) Implements IAttachableService(Of IValidationServiceMessageListener).Detach
+            End Sub
+            Public Sub OnFocusChanged(ByRef sender As Object, propertyName As String) Implements IValidationServiceFocusListener.OnFocusChanged
+            End Sub
+            Public Sub ModelPropertyChanged(sender As Object, e As ComponentModel.PropertyChangedEventArgs) Implements SellaVia.Common.IView.ModelPropertyChanged
+            End Sub
+            Public Sub OnApplicationServiceLoadFinished(sender As IApplicationService) Implements IService.OnApplicationServiceLoadFinished
+            End Sub
+            Public Sub Dispose() Implements IDisposable.Dispose
+            End Sub
+        End Class
+
+        Private Shared Function NewCalculation(designCode As String, vEd As Double, ByRef position As HDBPosition) As ICalculationService
+            Dim services As New ApplicationServices(ApplicationRuntime.Production)
+            services.AddService(New Validation)
+            services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly})
+            position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
+            position.Common.UnitCase = 1
+            position.Geometry.Column.a(Linear.mm) = 400
+            position.Geometry.Column.b(Linear.mm) = 400
+            position.Geometry.Slab.h(Linear.mm) = 250
+            position.Geometry.Slab.dm(Linear.mm) = 210
+            position.Geometry.Slab.Concrete = "C30/37"
+            position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.0
+            position.Loads.StaticLoad.VEd(Pointload.kN) = vEd
+            position.Loads.StaticLoad.LoadIncreasePercent = 5
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+            position.Common.DesignCode = designCode
+            Return DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService)
+        End Function
+
+        <Fact>
+        Public Sub Ec2PositionIsCalculatedAndGetsItsResults()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("EC2FRA", 400, position)
+            calculation.Start()
+
+            ' vRd,c = 0.18/1.5 k (rho fck)^(1/3) d with k = 1 + sqrt(200/d); u1 = 4 a + 2 pi 2 d.
+            Dim vRdc = 0.12 * (1 + Math.Sqrt(200 / 210.0)) * (1.0 * 30) ^ (1 / 3) * 210
+            Dim u1 = 4 * 400 + 2 * Math.PI * 2 * 210
+            Assert.True(calculation.Status.OK)
+            Dim results = Assert.IsType(Of SOLRITO.Results.EC2CalculationResult)(position.Results)
+            Assert.Equal(0, results.ErrorID)
+            ' Results are shown in kN: 1.05 * 400 kN stays below VRd,c.
+            Assert.Equal(vRdc * u1 / 1000, results.VRdCt, 3)
+            Assert.False(results.IsReinforcementRequired)
+        End Sub
+
+    End Class
+
+End Namespace
