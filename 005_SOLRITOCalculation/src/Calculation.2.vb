@@ -35,7 +35,7 @@ Public Class CalculationStrategyProvider
 
     _InputAssignment = New SOLRITO.Calculation.InputAssignment(serviceContainer, CalculationKernelService)
     ' The setter also resolves ViewController, which model changes and write-back depend on.
-    ServiceContainer = serviceContainer
+    Me.ServiceContainer = serviceContainer
 
     m_CalculationService = serviceContainer.GetService(Of SOLRITO.Contracts.ICalculationService)
     ' Attach adds these same handlers again, so every Attach needs a matching Detach to avoid

@@ -192,7 +192,7 @@ Public Class PririraOptions
                ValueString("JointParallelToFDB", m_jointParallelToFDB) & ValueString("JointPerpendicularToFDB", m_jointPerpendicularToFDB) &
                ValueString("JointHorizontalAlignment", m_jointHorizontalAlignment) & ValueString("JointVerticalAlignment", m_jointVerticalAlignment) &
                ValueString("UpperLoopOfDiagonals", UpperLoopOfDiagonals(Linear.mm)) & ValueString("DistanceToFaceOfColumn", DistanceToFaceOfColumn(Linear.mm)) &
-               ValueString("SurfaceRoughness", m_surfaceRoughness)
+               ValueString("SurfaceRoughness", m_surfaceRoughness) & GetInputXMLValues()
     End Function
 
     Public Overrides Sub SetXMLValues(xmlNode As XmlNode)
@@ -206,6 +206,7 @@ Public Class PririraOptions
         m_surfaceRoughness = ReadValue(xmlNode, "SurfaceRoughness", m_surfaceRoughness)
         UpperLoopOfDiagonals(Linear.mm) = ReadValue(xmlNode, "UpperLoopOfDiagonals", UpperLoopOfDiagonals(Linear.mm))
         DistanceToFaceOfColumn(Linear.mm) = ReadValue(xmlNode, "DistanceToFaceOfColumn", DistanceToFaceOfColumn(Linear.mm))
+        SetInputXMLValues(xmlNode)
     End Sub
 
 End Class

@@ -130,7 +130,7 @@ namespace SOLRITO.ViewModel
             // other code leaves the list empty and the index unchanged.
             switch (sDesignCode)
             {
-                case "SOLRITO + DIN 1045-1":
+                case "HDB + DIN 1045-1":
                 case "EC2FRA":
                 case "EC2ITA":
                 case "EC2SWE":

@@ -218,7 +218,7 @@ namespace SOLRITO.ViewModel
                     case "ETAD":
                         {
                             Model.IsPunchingShearforceVisible = Model.IsConstructiveReinforcement;
-                            Model.PunchingShearforceVarname = VarNameService[1, "StaticLoad.PunchingShearforceEarthquake"];
+                            Model.PunchingShearforceVarname = VarNameService["StaticLoad.PunchingShearforceEarthquake"];
                             break;
                         }
                     default:

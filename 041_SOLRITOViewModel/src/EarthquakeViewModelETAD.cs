@@ -30,13 +30,13 @@ namespace SOLRITO.ViewModel
             m_measurementService = ApplicationServices.GetInstance().GetService<AppMeasureUnit>();
             m_sigma0Formula = new VarnameOperand()
             {
-                Name = m_varnameService[1, "StaticLoad.Sigma0"].Name,
-                Index = m_varnameService[1, "StaticLoad.Sigma0"].Index
+                Name = m_varnameService["StaticLoad.Sigma0"].Name,
+                Index = m_varnameService["StaticLoad.Sigma0"].Index
             };
             m_PunchingShearforceEarthquakeVarname = new VarnameOperand()
             {
-                Name = m_varnameService[1, "StaticLoad.PunchingShearforceEarthquake"].Name,
-                Index = m_varnameService[1, "StaticLoad.PunchingShearforceEarthquake"].Index
+                Name = m_varnameService["StaticLoad.PunchingShearforceEarthquake"].Name,
+                Index = m_varnameService["StaticLoad.PunchingShearforceEarthquake"].Index
             };
             // Must run after the lists and services are set, because it fills the list and derives
             // the starting zone index from the punching-force visibility.
@@ -149,7 +149,7 @@ namespace SOLRITO.ViewModel
         {
             get
             {
-                return m_varnameService[1, "StaticLoad.Sigma0"];
+                return m_varnameService["StaticLoad.Sigma0"];
             }
         }
 

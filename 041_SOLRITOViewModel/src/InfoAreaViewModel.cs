@@ -223,7 +223,7 @@ namespace SOLRITO.ViewModel
         {
             switch (Position.Common.DesignCode)
             {
-                case "SOLRITO + DIN 1045-1":
+                case "HDB + DIN 1045-1":
                     if (specificResults == null || specificResults.GetType() != typeof(HDBDIN_1045_1SpecificResults))
                     {
                         specificResults = new HDBDIN_1045_1SpecificResults(resultFlowDocument);

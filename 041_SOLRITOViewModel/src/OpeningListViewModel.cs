@@ -222,7 +222,7 @@ namespace SOLRITO.ViewModel
                 .OfType<OpeningViewModel>()
                 .Select(o => o.Opening)
                 .ToList()
-                .ForEach(Position.Geometry.OpeningsList.Remove);
+                .ForEach(o => Position.Geometry.OpeningsList.Remove(o));
             }
         }
 

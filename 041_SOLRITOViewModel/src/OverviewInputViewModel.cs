@@ -150,7 +150,7 @@ namespace SOLRITO.ViewModel
         {
             switch (Position.Common.DesignCode)
             {
-                case "SOLRITO + DIN 1045-1":
+                case "HDB + DIN 1045-1":
                 case "ÖNorm97":
                 case "ETA":
                 case "ETAD":
@@ -220,7 +220,7 @@ namespace SOLRITO.ViewModel
         {
             switch (Position.Common.DesignCode)
             {
-                case "SOLRITO + DIN 1045-1":
+                case "HDB + DIN 1045-1":
                 case "DIN 1045-1":
                 case "EC2FRA":
                 case "EC2ITA":

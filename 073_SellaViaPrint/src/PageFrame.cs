@@ -112,6 +112,17 @@ namespace SellaVia
             OutTextRow();
         }
 
+        /// <summary>Plain text from where the row stands; crlf then goes to the next row.</summary>
+        public void OutTextRow(Graphics g, string text, bool crlf)
+        {
+            FitRow();
+            if (OnPage(Row))
+                g.DrawString(text, Font, Brushes.Black, m_x, RowTop(Row));
+            m_x += g.MeasureString(text, Font).Width;
+            if (crlf)
+                OutTextRow();
+        }
+
         /// <summary>Plain text at x on the given row; the current row stays.</summary>
         public void OutTextRow(Graphics g, float x, float row, string text)
         {

@@ -17,7 +17,10 @@ namespace Pririra.Contracts
         bool IsReinforcementRequired { get; }
     }
 
-    /// <summary>The result of a calculation with lattice girders to an ETA: perimeters (u, ua,req, d) and resistances.</summary>
+    /// <summary>
+    /// The result of a calculation with lattice girders to an ETA: perimeters (u, ua,req, d), the
+    /// load increase factors β and β_red, the inner and outer perimeter checks and resistances.
+    /// </summary>
     public interface IETAResults : IResults
     {
         double ucrit { get; }
@@ -27,7 +30,10 @@ namespace Pririra.Contracts
         double VRdc_max { get; }
         double VRdmax_u0 { get; }
         double VEd_x_BetaFactor { get; }
-        IOuterPerimeterResultBase OuterPerimeter { get; }
+        double BetaFactor { get; }
+        double BetaRed { get; }
+        IInnerPerimeterResultETA<SOLRITO.Contracts.EnumDictionary.PerimeterType> InnerPerimeter { get; }
+        IOuterPerimeterResultETA<SOLRITO.Contracts.EnumDictionary.PerimeterType> OuterPerimeter { get; }
     }
 
     /// <summary>The results of a calculation with static and seismic load cases.</summary>

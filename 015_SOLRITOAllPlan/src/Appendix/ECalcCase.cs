@@ -1,8 +1,8 @@
 namespace SOLRITO.AllPlan.Appendix
 {
     /// <summary>
-    /// Calculation cases, compared with a position's unit case by number: the side cases 1 to 7
-    /// and the column ends 8 to 10.
+    /// Calculation cases, numbered in this order from 0 and compared by number with a position's
+    /// unit case.
     /// </summary>
     public enum ECalcCase
     {

@@ -82,6 +82,7 @@ namespace SOLRITO.AllPlan.Tests
                 + "<Element><Marking value=\"HDB-10/125-2/230\"/><DistanceToInsertPoint value=\"0\"/><Length value=\"230\"/>"
                 + "<Anchor><Distance value=\"57.5\"/><Diameter value=\"10\"/><Height value=\"125\"/></Anchor>"
                 + "<Anchor><Distance value=\"115\"/><Diameter value=\"10\"/><Height value=\"125\"/></Anchor></Element></StudRail></StudRailList></CAD></Position>");
+            var rails = position.CAD.StudRailList;
             position.CAD.SetXMLValues(cad.DocumentElement);
 
             Assert.True(Service.Save.CanExecute(null));
@@ -91,6 +92,7 @@ namespace SOLRITO.AllPlan.Tests
             object core = Service.GetType().GetField("allPlanCore", field).GetValue(Service);
             Type writer = core.GetType().Assembly.GetType("SOLRITO.AllPlan.AllPlanSaveXML");
             writer.GetMethod("Save").Invoke(Activator.CreateInstance(writer, ApplicationServices.GetInstance(), core.GetType().GetField("analysisModel", field).GetValue(core)), new object[] { file });
+            position.CAD.StudRailList = rails;
 
             var doc = new XmlDocument();
             doc.Load(file);

@@ -83,9 +83,9 @@ namespace SOLRITO.Validation.Tests
         {
             position.Geometry.Slab.h[Linear.mm] = 320;
             position.Geometry.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.Angled_Slab;
-            foreach (var m in service.Messages) Console.WriteLine($"{m.ID} {m.Type} {m.PropertyName} | {m.DepencyProperty} | {m.Text}");
-            Console.WriteLine(service.HasWarnings + " " + service.IsSuccess);
-            Assert.True(false);
+            Assert.Equal(new[] { "The slab height was set to 500 mm for this slab type." }, Texts("Slab.h"));
+            Assert.True(service.HasWarnings);
+            Assert.True(service.IsSuccess);
         }
     }
 }

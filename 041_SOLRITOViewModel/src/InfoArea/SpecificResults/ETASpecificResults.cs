@@ -382,7 +382,7 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                 case ErrorCodeCatalog.HdBLargerThenMaxplate:
                     fd.WriteFLine(
                         string.Format(ResultRessource.TheRequiredLatticeGirderHeightOf0MmExceedsTheMaxPermissible,
-                            position.Geometry.Slab.h.mm - position.Geometry.Slab.Co.mm - position.Geometry.Slab.Cu.mm));
+                            position.Geometry.Slab.h[SellaVia.Measurement.Linear.mm] - position.Geometry.Slab.Co[SellaVia.Measurement.Linear.mm] - position.Geometry.Slab.Cu[SellaVia.Measurement.Linear.mm]));
                     break;
                 case ErrorCodeCatalog.RhoGreaterThanMaxRho:
                     fd.WriteFLine(
