@@ -5,6 +5,7 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
 using Microsoft.Win32;
+using SellaVia.WPF.Controlls;
 
 namespace SellaVia.Data.WPF
 {
@@ -19,6 +20,7 @@ namespace SellaVia.Data.WPF
         private readonly Button m_import;
         private readonly HashSet<DataElement> m_unchecked = new HashSet<DataElement>();
         private bool m_filling;
+        private ILanguageChangeCommand m_languageChangeCommand;
 
         public ProjectExplorer(StructureData data)
         {
@@ -55,6 +57,22 @@ namespace SellaVia.Data.WPF
 
         public string FilterForFileDialog { get; set; }
 
+        /// <summary>The program's language change; after a change the tree is built anew.</summary>
+        public ILanguageChangeCommand LanguageChangeCommand
+        {
+            get { return m_languageChangeCommand; }
+            set
+            {
+                if (m_languageChangeCommand == value)
+                    return;
+                if (m_languageChangeCommand != null)
+                    m_languageChangeCommand.Executed -= OnLanguageChanged;
+                m_languageChangeCommand = value;
+                if (m_languageChangeCommand != null)
+                    m_languageChangeCommand.Executed += OnLanguageChanged;
+            }
+        }
+
         /// <summary>The positions whose box is checked.</summary>
         public List<DataElement> CheckedDataElements
         {
@@ -71,6 +89,11 @@ namespace SellaVia.Data.WPF
         {
             if (!(m_data.SelectedElement is StructurePosition))
                 m_data.SelectedElement = m_data.CurrentComponent.List.OfType<StructurePosition>().FirstOrDefault() ?? Positions(m_data.RootComponent).FirstOrDefault();
+        }
+
+        private void OnLanguageChanged(object sender, System.Globalization.CultureInfo newCulture, System.Globalization.CultureInfo oldCulture)
+        {
+            Fill();
         }
 
         private static Button CreateButton(string text, RoutedEventHandler click)

@@ -46,7 +46,7 @@ Namespace SOLRITOCalculationTests
         Private Shared Function NewCalculation(designCode As String, vEd As Double, ByRef position As HDBPosition) As ICalculationService
             Dim services As New ApplicationServices(ApplicationRuntime.Production)
             services.AddService(New Validation)
-            services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly})
+            services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly, GetType(SOLRITO.Perimeter.PerimeterService).Assembly})
             position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 400
@@ -78,6 +78,82 @@ Namespace SOLRITOCalculationTests
             ' Results are shown in kN: 1.05 * 400 kN stays below VRd,c.
             Assert.Equal(vRdc * u1 / 1000, results.VRdCt, 3)
             Assert.False(results.IsReinforcementRequired)
+        End Sub
+
+        <Fact>
+        Public Sub ClearRemovesTheResults()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("EC2FRA", 400, position)
+            calculation.Start()
+            Assert.NotNull(position.Results)
+
+            calculation.Clear()
+
+            Assert.Null(position.Results)
+        End Sub
+
+        <Fact>
+        Public Sub UnknownDesignCodeEndsInTheErrorStatus()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("XYZ", 400, position)
+            calculation.Start()
+
+            ' No kernel class belongs to the code: the service's own status, not OK, and no results.
+            Assert.IsType(Of SOLRITO.Calculation.Status)(calculation.Status)
+            Assert.False(calculation.Status.OK)
+            Assert.Null(position.Results)
+        End Sub
+
+        <Fact>
+        Public Sub AnsweredRequestIsAppliedToThePositionAndTheRunRepeated()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("DIN 1045-1", 400, position)
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 0.1
+            Dim asked As IParameterRequest(Of YesNoRequest) = Nothing
+            AddHandler calculation.Requesting, Sub(sender, e)
+                                                   asked = DirectCast(e.Request, IParameterRequest(Of YesNoRequest))
+                                                   asked.Answer = YesNoRequest.Yes
+                                               End Sub
+
+            calculation.Start()
+
+            ' 0.1 % is below the minimum for the minimum moments: Yes takes that minimum as the
+            ' ratio of the position, and the repeated run passes.
+            Assert.Equal("RohGreaterEqualMinRoh", asked.ID)
+            Assert.Equal(asked.Params("min_roh_M"), position.Geometry.Slab.RhoProvider.GetRoh())
+            Assert.True(asked.Params("min_roh_M") > 0.1)
+            Assert.True(calculation.Status.OK)
+            Assert.IsType(Of SOLRITO.Results.DIN10451CalculationResult)(position.Results)
+        End Sub
+
+        <Fact>
+        Public Sub HdbsPositionIsCalculatedOnBothSides()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("EC2D", 0, position)
+            ' A 200 mm static height slab of C30/37 over a 300 mm wall, beff = 1 m, 10 kN/m2 on both
+            ' sides and 150 kN/m (left) and 200 kN/m (right) at the support.
+            position.Common.UnitCase = EUnitCase.VectorBased
+            position.Common.SupportType = ESupportType.IntermediatesSupports
+            Dim hdbs As SOLRITO.Contracts.HDBS.IPositionHDBS = position
+            hdbs.Geometry.Slab.H(Linear.mm) = 250
+            hdbs.Geometry.Slab.D(Linear.mm) = 200
+            hdbs.Geometry.Support.T(Linear.mm) = 300
+            hdbs.Material.Concrete = "C30/37"
+            hdbs.Material.RhoL = 1.0
+            hdbs.Material.GrainSize(Linear.mm) = 32
+            hdbs.Loads.Left.VEd(Lineload.kN_m) = 150
+            hdbs.Loads.Right.VEd(Lineload.kN_m) = 200
+            hdbs.Loads.Left.DistributedGdQd(Distributedload.kN_m2) = 10
+            hdbs.Loads.Right.DistributedGdQd(Distributedload.kN_m2) = 10
+
+            calculation.Start()
+
+            ' VRd,c = 0.15 / 1.5 k (rho fck)^(1/3) d beff with k = 2, shown in kN.
+            Dim vRdc = 0.1 * 2 * (1.0 * 30) ^ (1 / 3) * 200
+            Assert.True(calculation.Status.OK)
+            Dim results = Assert.IsType(Of SOLRITO.Results.EC2CalculationResultHDBS)(position.Results)
+            Assert.Equal(vRdc, results.Left.VRdc, 3)
+            Assert.Equal(vRdc, results.Right.VRdc, 3)
         End Sub
 
     End Class
