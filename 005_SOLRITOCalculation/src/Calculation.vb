@@ -530,9 +530,7 @@ Public Class Calculation
         If Me.m_PlusService IsNot Nothing AndAlso Me.m_PlusService.Enabled AndAlso Me.m_PlusService.Allow_FDBII Then
 
             ' A new Pririra provider is created on every call while the option is allowed.
-            ' The lattice-girder provider factory stands under the HDB-Z name: the same factory
-            ' and the same ETA calculations per design code.
-            Me.PririraCalculationStrategyProvider = HdbZ.Calculation.Factories.CalculationStrategyProviderFactory.GetCalculationStrategyProvider(Me.m_serviceContainer, Me)
+            Me.PririraCalculationStrategyProvider = Pririra.Calculation.Factories.CalculationStrategyProviderFactory.GetCalculationStrategyProvider(Me.m_serviceContainer, Me)
 
             Me.PririraCalculationStrategyProvider.Clear()
 

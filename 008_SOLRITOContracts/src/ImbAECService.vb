@@ -32,3 +32,14 @@ Public Interface ImbAECService
     Sub Save()
 
 End Interface
+
+''' <summary>
+''' The start of the program from the partner tool RIB. The one service behind it is also the
+''' ImbAECService, which loads, calculates, prints and saves.
+''' </summary>
+Public Interface IRibService
+    Inherits IService
+
+    Sub Init(args As String())
+
+End Interface

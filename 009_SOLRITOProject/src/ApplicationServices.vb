@@ -110,10 +110,24 @@ Public Class ApplicationServices
     End Function
 
     Private Shared Function LoadableTypes(assembly As Assembly) As IEnumerable(Of Type)
+        Dim types As IEnumerable(Of Type)
         Try
-            Return assembly.GetTypes()
+            types = assembly.GetTypes()
         Catch ex As ReflectionTypeLoadException
-            Return ex.Types.Where(Function(t) t IsNot Nothing)
+            types = ex.Types.Where(Function(t) t IsNot Nothing)
+        End Try
+        Return types.Where(AddressOf CanLoad)
+    End Function
+
+    ''' <summary>
+    ''' A type whose base or fields cannot be loaded on this machine (e.g. a WPF view model where no
+    ''' WPF is installed) is no service either.
+    ''' </summary>
+    Private Shared Function CanLoad(type As Type) As Boolean
+        Try
+            Return GetType(IService).IsAssignableFrom(type) OrElse True
+        Catch ex As TypeLoadException
+            Return False
         End Try
     End Function
 

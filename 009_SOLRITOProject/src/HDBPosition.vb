@@ -50,6 +50,9 @@ Public Class HDBPosition
     ''' <summary>The calculation options of the design code; they follow it.</summary>
     Public ReadOnly Property Options As New PositionOptions
 
+    ''' <summary>The slab's flexural reinforcement that the grid service lays; the dialog of the grid service sets it.</summary>
+    Public Property ReinforcementGridOptions As Contracts.IReinforcementGridOptions = New ReinforcementGridOptions() With {.NomCx = 30, .NomCy = 30}
+
     ''' <summary>The rails the arrangement placed; Nothing until it ran.</summary>
     Public Property RailList As Contracts.IRailList Implements Contracts.IBasePosition.RailList
 
@@ -128,6 +131,7 @@ Public Class HDBPosition
         sb.Append("<BondProof>").Append(LatticeBeam.GetXMLValues()).Append("</BondProof>")
         sb.Append("<Pririra>").Append(Pririra.GetXMLValues()).Append("</Pririra>")
         sb.Append("<Options>").Append(Options.GetXMLValues()).Append("</Options>")
+        sb.Append("<ReinforcementGridOptions>").Append(ReinforcementGridOptions.GetXMLValues()).Append("</ReinforcementGridOptions>")
         sb.Append(SellaVia.XML.ValueString("IsHDBS", m_isHDBS.ToString()))
         sb.Append("<GeometryS>").Append(m_geometryS.GetXMLValues()).Append("</GeometryS>")
         sb.Append("<LoadsS>").Append(m_loadsS.GetXMLValues()).Append("</LoadsS>")
@@ -148,6 +152,7 @@ Public Class HDBPosition
         LatticeBeam.SetXMLValues(xmlNode.SelectSingleNode("BondProof"))
         Pririra.SetXMLValues(xmlNode.SelectSingleNode("Pririra"))
         Options.SetXMLValues(xmlNode.SelectSingleNode("Options"))
+        ReinforcementGridOptions.SetXMLValues(xmlNode.SelectSingleNode("ReinforcementGridOptions"))
         m_isHDBS = SellaVia.XML.GetAttributes(xmlNode.SelectSingleNode("IsHDBS"), "value", Common.UnitCase = Contracts.EUnitCase.VectorBased)
         m_geometryS.SetXMLValues(xmlNode.SelectSingleNode("GeometryS"))
         m_loadsS.SetXMLValues(xmlNode.SelectSingleNode("LoadsS"))

@@ -92,6 +92,19 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
         End Set
     End Property
 
+    ''' <summary>The distances rs to the zero moment the calculation used.</summary>
+    Public ReadOnly Property rs_x As Double
+        Get
+            Return m_rs_x
+        End Get
+    End Property
+
+    Public ReadOnly Property rs_y As Double
+        Get
+            Return m_rs_y
+        End Get
+    End Property
+
     Public Property msdx_Input As Double
         Get
             Return m_mSd_x_Input

@@ -26,14 +26,13 @@ Friend MustInherit Class APrintingSubject
     Public Property OptimizedForFax As Boolean Implements IPrintingSubject.OptimizedForFax
 
     ''' <summary>
-    ''' The page of the last row laid out by the last Draw: the current row when it holds text,
-    ''' else the row before it.
+    ''' The page the row stands on after the last Draw. A part laid out only on its own page (the
+    ''' drawing of the results) has moved the row onto that page, so it is counted before it is
+    ''' drawn.
     ''' </summary>
     Public ReadOnly Property PageCount As Integer Implements IPrintingSubject.PageCount
         Get
-            Dim lastRow As Single = PageFrame.Row
-            If PageFrame.Current.X <= PageFrame.ClientBound.Left Then lastRow -= 1
-            Return System.Math.Max(1, PageFrame.PageOfRow(System.Math.Max(1, lastRow)))
+            Return System.Math.Max(1, PageFrame.PageOfRow(PageFrame.Row))
         End Get
     End Property
 

@@ -69,7 +69,15 @@ Public Class SpecificPrintingFactory
     ''' Runs once, before first use, and scans only this assembly.
     ''' </summary>
     Shared Sub New()
-        For Each t As Type In GetType(SpecificPrintingFactory).Assembly.GetTypes
+        Dim types As Type()
+        Try
+            types = GetType(SpecificPrintingFactory).Assembly.GetTypes
+        Catch ex As Reflection.ReflectionTypeLoadException
+            ' Types whose references cannot be loaded (the WPF converter where WPF is missing) are
+            ' left out; the report printers need none of them.
+            types = ex.Types.Where(Function(type) type IsNot Nothing).ToArray()
+        End Try
+        For Each t As Type In types
             If t.GetInterface("ISpecificPrinting") IsNot Nothing Then
                 Dim attribs As Object() = t.GetCustomAttributes(GetType(HdbSpecificPrintingAttribute), False)
                 If attribs.Length > 0 Then
@@ -154,8 +162,6 @@ Public Class SpecificPrintingFactory
                         Exit For
                     End If
                 Next
-
-                bGeo = (ca.GeometryCases.IndexOf(geometryCase.Trim()) < 0)
             End If
 
             '---------------------------------

@@ -29,7 +29,6 @@ Public Class SpecificPrintingSIA262_2013
                 .OutTextRow(g, My.Resources.InputRessource.NoShearReinforcementRequired)
             Else
                 PrintElements(g, result)
-                .OutTextRow()
             End If
             .LineRow(g)
         End With

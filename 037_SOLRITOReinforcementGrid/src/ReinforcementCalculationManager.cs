@@ -79,13 +79,13 @@ namespace SOLRITO.ReinforcementGrid
                 // Grid span for slabs: twice 7 × the larger of dm and DmY, plus the larger column
                 // side; for dm = 20, DmY = 16 and a column of 400 × 300 this is 2·140 + 400 = 680
                 // mm. Y uses the same span, so the grid is square.
-                _reinforcementGridXDimension = Math.Max(_slab.dm.get_Value(Linear.mm), _slab.DmY.get_Value(Linear.mm)) * 7.0 * 2.0 + Math.Max(_position.Geometry.Column.get_a(Linear.mm), _position.Geometry.Column.get_b(Linear.mm));
+                _reinforcementGridXDimension = Math.Max(_slab.dm.get_Value(Linear.mm), _slab.DmY.get_Value(Linear.mm)) * 7.0 * 2.0 + Math.Max(_position.Geometry.Column.get_a(Linear.mm), _position.Geometry.Column[Linear.mm]);
                 _reinforcementGridYDimension = _reinforcementGridXDimension;
             }
             else
             {
-                _reinforcementGridXDimension = _slab.get_SingleFoundationLX(Linear.mm);
-                _reinforcementGridYDimension = _slab.get_SingleFoundationLY(Linear.mm);
+                _reinforcementGridXDimension = _slab.SingleFoundationLX.get_Value(Linear.mm);
+                _reinforcementGridYDimension = _slab.SingleFoundationLY.get_Value(Linear.mm);
             }
 
             // Running layer heights, changed as each layer is placed: the lower one starts at the
@@ -881,11 +881,11 @@ namespace SOLRITO.ReinforcementGrid
             double dmx = _position.Geometry.Slab.dm.get_Value(Linear.mm) * 7;
             double dmy = dmx;
             double a = _position.Geometry.Column.get_a(Linear.mm);
-            double b = _position.Geometry.Column.get_b(Linear.mm);
+            double b = _position.Geometry.Column[Linear.mm];
             double ex = _position.Geometry.Column.get_c(Linear.mm);
             double ey = _position.Geometry.Column.get_e(Linear.mm);
-            double lx = _position.Geometry.Slab.get_SingleFoundationLX(Linear.mm);
-            double ly = _position.Geometry.Slab.get_SingleFoundationLY(Linear.mm);
+            double lx = _position.Geometry.Slab.SingleFoundationLX.get_Value(Linear.mm);
+            double ly = _position.Geometry.Slab.SingleFoundationLY.get_Value(Linear.mm);
 
             // UnitCase picks the outline: interior, edge or corner column. At a free edge the
             // outline ends at the column face plus ex/ey minus the cover.
@@ -1161,7 +1161,7 @@ namespace SOLRITO.ReinforcementGrid
             List<PointF> points = new List<PointF>();
             for (int i = 0; i < this._clippingPolygon.Count; i++)
             {
-                points.Add(new PointF((float)this._clippingPolygon.get_Point(i).X, (float)this._clippingPolygon.get_Point(i).Y));
+                points.Add(new PointF((float)this._clippingPolygon[i].X, (float)this._clippingPolygon[i].Y));
             }
 
             Vector3D lastPoint = bar.InsertionPoint + bar.Direction * bar.Length;
@@ -1182,7 +1182,7 @@ namespace SOLRITO.ReinforcementGrid
                         List<PointF> openingPoints = new List<PointF>();
                         for (int i = 0; i < this._openingClippingPolygons[0].Count; i++)
                         {
-                            openingPoints.Add(new PointF((float)this._openingClippingPolygons[0].get_Point(i).X, (float)this._openingClippingPolygons[0].get_Point(i).Y));
+                            openingPoints.Add(new PointF((float)this._openingClippingPolygons[0][i].X, (float)this._openingClippingPolygons[0][i].Y));
                         }
                         var linesOutsideOpenings = PolygonIntersectsLines.GetLinesOutSidePolygon(new PointF(onePointList[0].X, onePointList[0].Y), new PointF(onePointList[onePointList.Count - 1].X, onePointList[onePointList.Count - 1].Y), openingPoints);
                         this.clipOpenings(linesOutsideOpenings, ref pointLists);
@@ -1271,7 +1271,7 @@ namespace SOLRITO.ReinforcementGrid
                         List<PointF> openingPoints = new List<PointF>();
                         for (int i = 0; i < openingBounds.Count; i++)
                         {
-                            openingPoints.Add(new PointF((float)openingBounds.get_Point(i).X, (float)openingBounds.get_Point(i).Y));
+                            openingPoints.Add(new PointF((float)openingBounds[i].X, (float)openingBounds[i].Y));
                         }
                         List<List<PointF>> lineList;
                         // tmpPoints holds the segment shortened by earlier openings, so later

@@ -14,7 +14,8 @@ using SellaVia;
 
 namespace SOLRITO.ReinforcementGrid
 {
-    public class ReinforcementGridService : IReinforcementGridService
+    [Service]
+    public class ReinforcementGridService : IReinforcementGridService, IView
     {
         private IViewController viewController;
         private ReinforcementOptions _reinforcementOptionsDialog;
@@ -73,7 +74,7 @@ namespace SOLRITO.ReinforcementGrid
             _calculationManager.Calculated += _calculationManager_Calculated;
             // Results are calculated eagerly only at design time. Other runtimes get their first
             // results from an "IModel" change.
-            if (sender.CurrentRuntime == CalculationRuntime.DesignTime)
+            if (sender.CurrentRuntime == ApplicationRuntime.DesignTime)
                 _calculationManager.CalculateResults(_reinforcementGridOptions);
         }
         public string Name

@@ -22,7 +22,7 @@ namespace SOLRITO.ReinforcementGrid
         // Returns a new list on every read, so a caller that edits it changes only its own copy.
         // The names are written out here and are not taken from MeshValues. A mesh type added in
         // the static constructor does not show up in this list unless it is also added here.
-        return new List<string>{ "Q 188 A/B", "Q 257 A" , "Q 335 A" , "Q 424 A" , "Q 524 A" , "Q 636 A" , "R 188 A" , "R 257 A"  , "R 335 A" , "R 424 A" , "R 524 A"  };
+        return new List<string>{ "Q 188 A/B", "Q 257 A/B" , "Q 335 A/B" , "Q 424 A/B" , "Q 524 A/B" , "Q 636 A/B" , "R 188 A/B" , "R 257 A/B"  , "R 335 A/B" , "R 424 A/B" , "R 524 A/B"  };
       }
     }
     /// <summary>

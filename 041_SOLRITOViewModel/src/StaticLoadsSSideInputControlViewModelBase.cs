@@ -25,9 +25,4 @@ namespace SOLRITO.ViewModel
     public interface IViewModelHDBSRight
     {
     }
-
-    /// <summary>A view model that a page takes as its DataContext.</summary>
-    public interface IViewModel
-    {
-    }
 }

@@ -3,13 +3,8 @@ using System.Windows;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
 using SOLRITO.Windows;
-using SOLRITO.ViewModel.Formwork;
-using SOLRITO.ViewModel.StairReinforces;
-using SOLRITO.ViewModel.ReinforceDetails;
-using SellaVia.WPF;
 using SellaVia.WPF.Controlls;
 using SellaVia.Common;
-using SOLRITO.ViewModel.Measurement;
 
 namespace SOLRITO.Windows
 {

@@ -7,10 +7,8 @@ using SOLRITO.Contracts;
 using SellaVia.Kernel.Serialization;
 using Microsoft.Win32;
 using SellaVia.Kernel;
-using SellaVia.WPF;
 using SOLRITO.ViewModel;
 using SellaVia;
-using HDB.Commands;
 
 #endregion
 

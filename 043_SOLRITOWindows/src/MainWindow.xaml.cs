@@ -14,7 +14,6 @@ using SellaVia.Data;
 using SellaVia;
 using SellaVia.Common;
 using System.ComponentModel;
-using SellaVia.WPF;
 using System.Windows.Threading;
 using AvalonDock;
 using System.Windows.Controls.Primitives;

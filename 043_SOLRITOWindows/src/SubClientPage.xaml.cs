@@ -6,7 +6,6 @@ using System.ComponentModel;
 using SOLRITO.Project;
 using SOLRITO.Contracts;
 using SellaVia.Common;
-using SOLRITO.ViewModel.Component;
 using System.Linq;
 using Pririra.Contracts;
 

@@ -1,14 +1,10 @@
 using SOLRITO.ViewModel;
-using SellaVia.WPF;
 using System;
 using System.Collections.Generic;
-using HDB.WPF;
 using System.Windows.Controls;
 using System.Windows;
-using HDB.Measurement;
 using System.Windows.Input;
 using System.Windows.Media;
-using SOLRITO.ViewModel.Measurement;
 
 namespace SOLRITO.Windows
 {

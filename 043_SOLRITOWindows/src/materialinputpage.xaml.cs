@@ -1,6 +1,4 @@
 using SOLRITO.ViewModel;
-using HDB.WPF;
-using SellaVia.WPF;
 using System.Windows.Controls;
 
 namespace SOLRITO.Windows

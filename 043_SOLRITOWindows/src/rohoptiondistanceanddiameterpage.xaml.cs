@@ -1,6 +1,5 @@
 using ASFrame.Extensions;
 using SOLRITO.ViewModel;
-using SellaVia.WPF.GridControl;
 using System;
 using System.Collections.Generic;
 using System.Threading;

@@ -1,7 +1,5 @@
 using SOLRITO.ViewModel;
-using HDB.WPF;
 using SellaVia.Measurement;
-using SellaVia.WPF;
 
 namespace SOLRITO.Windows
 {

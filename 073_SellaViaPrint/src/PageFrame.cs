@@ -104,7 +104,7 @@ namespace SellaVia
         }
 
         /// <summary>Plain text at the row's start, then the next row.</summary>
-        public void OutTextRow(Graphics g, string text)
+        public virtual void OutTextRow(Graphics g, string text)
         {
             FitRow();
             if (OnPage(Row))
@@ -113,7 +113,7 @@ namespace SellaVia
         }
 
         /// <summary>Plain text from where the row stands; crlf then goes to the next row.</summary>
-        public void OutTextRow(Graphics g, string text, bool crlf)
+        public virtual void OutTextRow(Graphics g, string text, bool crlf)
         {
             FitRow();
             if (OnPage(Row))
@@ -123,16 +123,17 @@ namespace SellaVia
                 OutTextRow();
         }
 
-        /// <summary>Plain text at x on the given row; the current row stays.</summary>
-        public void OutTextRow(Graphics g, float x, float row, string text)
+        /// <summary>Plain text at x on the given row (an append to a row begun without crlf), then the row after it.</summary>
+        public virtual void OutTextRow(Graphics g, float x, float row, string text)
         {
             if (OnPage(row))
                 g.DrawString(text, Font, Brushes.Black, x, RowTop(row));
-            m_x = x + g.MeasureString(text, Font).Width;
+            Row = row;
+            OutTextRow();
         }
 
         /// <summary>Marked-up text (see FString) from where the row stands; crlf then goes to the next row.</summary>
-        public void OutTextRowf(Graphics g, string text, bool crlf = true)
+        public virtual void OutTextRowf(Graphics g, string text, bool crlf = true)
         {
             FitRow();
             m_x = m_fstring.Render(text, g, Font, Brushes.Black, m_x, RowTop(Row), ClientBound.Left, OnPage(Row));
@@ -140,10 +141,12 @@ namespace SellaVia
                 OutTextRow();
         }
 
-        /// <summary>Marked-up text at x on the given row; the current row stays.</summary>
-        public void OutTextRowf(Graphics g, float x, float row, string text)
+        /// <summary>Marked-up text at x on the given row (an append to a row begun without crlf), then the row after it.</summary>
+        public virtual void OutTextRowf(Graphics g, float x, float row, string text)
         {
-            m_x = m_fstring.Render(text, g, Font, Brushes.Black, x, RowTop(row), ClientBound.Left, OnPage(row));
+            m_fstring.Render(text, g, Font, Brushes.Black, x, RowTop(row), ClientBound.Left, OnPage(row));
+            Row = row;
+            OutTextRow();
         }
 
         /// <summary>Marked-up text broken into rows at word ends to fit the client width; each row is put into format.</summary>

@@ -127,7 +127,7 @@ namespace SOLRITO.TestWriter.Strategies
 
             sb.AppendLine("Assert.AreEqual(" + cs.BetaFak.ToString(ci) + ", HDBDIN.BetaFak, 0.0001)");
             sb.AppendLine("Assert.AreEqual(" + cs.h.ToString(ci) + ", HDBDIN.h, 0.0001) '[mm]");
-            sb.AppendLine("Assert.AreEqual(" + cs.d.ToString(ci) + ", HDBDIN.d, 0.0001) '[mm]");
+            sb.AppendLine("Assert.AreEqual(" + cs.dm.ToString(ci) + ", HDBDIN.dm, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + cs.a.ToString(ci) + ", HDBDIN.a, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + cs.b.ToString(ci) + ", HDBDIN.b, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + cs.c.ToString(ci) + ", HDBDIN.c, 0.0001) '[mm]");
@@ -205,8 +205,8 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine("Assert.AreEqual(" + results[i].Asw.ToString(ci) + ", list(" + i + ").Asw , 0.0001) '[cm²/m]");
                 sb.AppendLine("Assert.AreEqual(" + results[i].VEda.ToString(ci) + ", list(" + i + ").VEda , 0.0001) '[kN/m]");
                 // BetaRed is asserted only when either load-increase option is active.
-                if (cs.beta_From != SOLRITO.Calculation.Kernel.EnumDictionary.eLEF_InputCalculation.Disabled
-                    || cs.Abmin_ua != SOLRITO.Calculation.Kernel.EnumDictionary.eLEF_Abmin_ua.Disabled)
+                if (cs.beta_From != SOLRITO.Calculation.Kernel.EnumDictionary.eLEF_InputCalculation.LEF_Input
+                    || cs.Abmin_ua != SOLRITO.Calculation.Kernel.EnumDictionary.eLEF_Abmin_ua.LEF_ua_NONE)
                 {
                     sb.AppendLine("Assert.AreEqual(" + results[i].BetaRed.ToString(ci) + ", list(" + i + ").BetaRed , 0.0001) '[-]");
                 }

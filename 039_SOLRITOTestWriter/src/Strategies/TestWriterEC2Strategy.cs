@@ -65,7 +65,7 @@ namespace SOLRITO.TestWriter.Strategies
             }
             sb.AppendLine($"Assert.AreEqual({calc.BetaFak.ToString(ci)}, EC2.BetaFak, 0.0001)");
             sb.AppendLine($"Assert.AreEqual({calc.h.ToString(ci)}, EC2.h, 0.0001) '[mm]");
-            sb.AppendLine($"Assert.AreEqual({calc.d.ToString(ci)}, EC2.d, 0.0001) '[mm]");
+            sb.AppendLine($"Assert.AreEqual({calc.dm.ToString(ci)}, EC2.dm, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({calc.a.ToString(ci)}, EC2.a, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({calc.b.ToString(ci)}, EC2.b, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({calc.c.ToString(ci)}, EC2.c, 0.0001) '[mm]");
@@ -98,7 +98,7 @@ namespace SOLRITO.TestWriter.Strategies
 
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseEC2.kx.ToString(ci)}, loadIncreaseCalcualtion.kx, 0.0001)");
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseEC2.ky.ToString(ci)}, loadIncreaseCalcualtion.ky, 0.0001)");
-                sb.AppendLine($"Assert.AreEqual({loadIncreaseEC2.get_W1x(SellaVia.Measurement.Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1x(Surface.cm2), 0.0001)");
+                sb.AppendLine($"Assert.AreEqual({loadIncreaseEC2[SellaVia.Measurement.Surface.cm2].ToString(ci)}, loadIncreaseCalcualtion.W1x(Surface.cm2), 0.0001)");
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseEC2.get_W1y(SellaVia.Measurement.Surface.cm2).ToString(ci)}, loadIncreaseCalcualtion.W1y(Surface.cm2), 0.0001)");
                 sb.AppendLine($"Assert.AreEqual({loadIncreaseEC2.LoadIncrease.ToString(ci)}, loadIncreaseCalcualtion.LoadIncrease, 0.0001)");
                 sb.AppendLine($"");
@@ -113,23 +113,23 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine();
             }
             sb.AppendLine("'innerer Rundschnitt");
-            sb.AppendLine($"Assert.AreEqual({calc.u0.ToString(ci)}, EC2.u0, 0.0001) '[mm]");
+            sb.AppendLine($"Assert.AreEqual({calc.U0.ToString(ci)}, EC2.U0, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({calc.ucrit.ToString(ci)}, EC2.ucrit, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({calc.kappa.ToString(ci)}, EC2.kappa, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({(calc.VEd / 1000.0).ToString(ci)}, EC2.VEd / 1000, 0.0001) '[kN]");
             if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.FullSlab || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Pririra)
             {
-                sb.AppendLine($"Assert.AreEqual({(calc.IVRdC11 / 1000.0).ToString(ci)}, EC2.IVRdC11 / 1000, 0.0001) '[kN]");
+                sb.AppendLine($"Assert.AreEqual({(calc.VRdC11 / 1000.0).ToString(ci)}, EC2.VRdC11 / 1000, 0.0001) '[kN]");
             }
-            sb.AppendLine($"Assert.AreEqual({(calc.VRd_max_SOLRITO / 1000.0).ToString(ci)}, EC2.VRd_max_SOLRITO / 1000, 0.0001) '[kN]");
+            sb.AppendLine($"Assert.AreEqual({(calc.VRd_max_HDB / 1000.0).ToString(ci)}, EC2.VRd_max_HDB / 1000, 0.0001) '[kN]");
             sb.AppendLine("");
             sb.AppendLine("'äußerer Rundschnitt");
             sb.AppendLine($"Assert.AreEqual({calc.vRd_ct_m_crit.ToString(ci)}, EC2.vRd_ct_m_crit, 0.0001) '[kN]");
             // Lengths are divided by 10 for the cm comment; for example 1250 becomes 125.
-            sb.AppendLine($"Assert.AreEqual({(calc.ua_SOLRITO / 10.0).ToString(ci)}, EC2.ua_SOLRITO / 10, 0.0001) '[cm]");
-            sb.AppendLine($"Assert.AreEqual({(calc.erf_ls_SOLRITO / 10.0).ToString(ci)}, EC2.erf_ls_SOLRITO / 10, 0.0001) '[cm]");
+            sb.AppendLine($"Assert.AreEqual({(calc.ua_HDB / 10.0).ToString(ci)}, EC2.ua_HDB / 10, 0.0001) '[cm]");
+            sb.AppendLine($"Assert.AreEqual({(calc.erf_ls_HDB / 10.0).ToString(ci)}, EC2.erf_ls_HDB / 10, 0.0001) '[cm]");
             sb.AppendLine("");
-            sb.AppendLine($"Assert.AreEqual({(calc.VRd_ct_a_SOLRITO / 1000.0).ToString(ci)}, EC2.VRd_ct_a_SOLRITO / 1000, 0.0001) '[kN]");
+            sb.AppendLine($"Assert.AreEqual({(calc.VRd_ct_a_HDB / 1000.0).ToString(ci)}, EC2.VRd_ct_a_HDB / 1000, 0.0001) '[kN]");
             sb.AppendLine($"Assert.AreEqual({(calc.VRd_sy / 1000.0).ToString(ci)}, EC2.VRd_sy / 1000, 0.0001) '[kN]");
             sb.AppendLine("");
             sb.AppendLine("'Typen");
@@ -217,7 +217,7 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine($"LatticeGriderServiceability.LatticeGriderType = SOLRITO.Contracts.ELatticeGriderType.{gs.LatticeGriderType}");
                 sb.AppendLine($"LatticeGriderServiceability.ds(Linear.mm) = {gs.get_ds(Linear.mm).ToString(ci)} 'Durchmesser Diagonalstab");
                 sb.AppendLine($"LatticeGriderServiceability.b(Linear.mm) = {gs.get_b(Linear.mm).ToString(ci)} 'Abstand der Diagonalgruppen");
-                sb.AppendLine($"LatticeGriderServiceability.Alfa(Degree.DEG) = {gs.get_Alfa(Degree.DEG).ToString(ci)} 'Neigung der Diagonalen");
+                sb.AppendLine($"LatticeGriderServiceability.Alfa(Degree.DEG) = {gs[Degree.DEG].ToString(ci)} 'Neigung der Diagonalen");
                 sb.AppendLine($"LatticeGriderServiceability.fyk(Distributedload.MN_m2) = {gs.get_fyk(Distributedload.MN_m2).ToString(ci)} 'Streckgrenze");
                 // The carrier spacing r is written only for the serviceability girder; the girder
                 // against shear has no such line.
@@ -237,7 +237,7 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine($"LatticeGriderAgainstShear.LatticeGriderType = SOLRITO.Contracts.ELatticeGriderType.{gq.LatticeGriderType}");
                 sb.AppendLine($"LatticeGriderAgainstShear.ds(Linear.mm) = {gq.get_ds(Linear.mm).ToString(ci)} 'Durchmesser Diagonalstab");
                 sb.AppendLine($"LatticeGriderAgainstShear.b(Linear.mm) = {gq.get_b(Linear.mm).ToString(ci)} 'Abstand der Diagonalgruppen");
-                sb.AppendLine($"LatticeGriderAgainstShear.Alfa(Degree.DEG) = {gq.get_Alfa(Degree.DEG).ToString(ci)} 'Neigung der Diagonalen");
+                sb.AppendLine($"LatticeGriderAgainstShear.Alfa(Degree.DEG) = {gq[Degree.DEG].ToString(ci)} 'Neigung der Diagonalen");
                 sb.AppendLine($"LatticeGriderAgainstShear.fyk(Distributedload.MN_m2) = {gq.get_fyk(Distributedload.MN_m2).ToString(ci)} 'Streckgrenze");
             }
             else

@@ -45,7 +45,7 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine("'DURA Stahlpilz");
                 // Values are formatted with the culture in ci so the generated code always gets
                 // the same decimal separator regardless of the machine's regional settings.
-                sb.AppendLine($"Pos.StealShearHead.c(Linear.cm) = {position.StealShearHead.c(Linear.cm).ToString(ci)}"); //Abstand von Kolumnenkante zu FRB, maximaler
+                sb.AppendLine($"Pos.StealShearHead.c(Linear.cm) = {position.StealShearHead[Linear.cm].ToString(ci)}"); //Abstand von Kolumnenkante zu FRB, maximaler
                 sb.AppendLine($"Pos.StealShearHead.IsWithFailureReinforcement = {position.StealShearHead.IsWithFailureReinforcement.ToString(ci)}"); //Pilzart 
                 // Marking is written inside quotes because the generated test assigns it as a
                 // string literal.
@@ -564,7 +564,7 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine($"Assert.AreEqual({(strategy.SIGMA_0 * 1000).ToString(ci)}, strategy.SIGMA_0 * 1000, 0.0001) '[kN/m²]");
             sb.AppendLine($"Assert.AreEqual({strategy.BetaFak.ToString(ci)}, strategy.BetaFak, 0.0001)");
             sb.AppendLine($"Assert.AreEqual({strategy.h.ToString(ci)}, strategy.h, 0.0001) '[mm]");
-            sb.AppendLine($"Assert.AreEqual({strategy.d.ToString(ci)}, strategy.d, 0.0001) '[mm]");
+            sb.AppendLine($"Assert.AreEqual({strategy.dm.ToString(ci)}, strategy.dm, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({strategy.a.ToString(ci)}, strategy.a, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({strategy.b.ToString(ci)}, strategy.b, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({strategy.c.ToString(ci)}, strategy.c, 0.0001) '[mm]");
@@ -625,7 +625,7 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine($"Assert.AreEqual({strategy.max_u0_d.ToString(ci)}, strategy.max_u0_d, 0.0001) "); //Ausgabe in m, da Projektwert
             }
             if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
-                sb.AppendLine($"Assert.AreEqual({(strategy.IVRdC11 / 1000).ToString(ci)}, strategy.IVRdC11 / 1000, 0.0001) '[kN]");
+                sb.AppendLine($"Assert.AreEqual({(strategy.VRdC11 / 1000).ToString(ci)}, strategy.VRdC11 / 1000, 0.0001) '[kN]");
             sb.AppendLine($"Assert.AreEqual({(strategy.VRd_max_HDB / 1000.0).ToString(ci)}, strategy.VRd_max_HDB / 1000, 0.0001) '[kN]");
             sb.AppendLine();
 
@@ -699,7 +699,7 @@ namespace SOLRITO.TestWriter.Strategies
             // access below throws.
             var strategy = CalculationService.CalculationStrategy as HDBSCalculationEC2;
             // Only an intermediate support has a left side; the right side is always asserted.
-            if (positionHDBS.Common.SupportType == ESupportType.IntermediateSupport)
+            if (positionHDBS.Common.SupportType == ESupportType.IntermediatesSupports)
             {
                 sb.AppendLine("//Ergebnisse auf der linken Seite");
                 var calculation = strategy.Left;
@@ -898,13 +898,13 @@ namespace SOLRITO.TestWriter.Strategies
             StringBuilder sb = new StringBuilder();
             sb.AppendLine("//Belastung");
             //IntermediateSupport
-            if (positionHDBS.Common.SupportType == ESupportType.IntermediateSupport)
+            if (positionHDBS.Common.SupportType == ESupportType.IntermediatesSupports)
             {
                 sb.AppendLine("//Belastung auf der linken Seite");
                 //Shear Input Type
                 switch (positionHDBS.Common.ShearReinforcementInputType)
                 {
-                    case EShearReinforcementInputType.Load:
+                    case EShearReinforcementInputType.Calculation:
                         sb.AppendLine($"Pos.Loads.Left.VEd[Lineload.kN_m] = {positionHDBS.Loads.Left.VEd.Value(Lineload.kN_m).ToString(ci)}; //Auflagerlast");
                         sb.AppendLine($"Pos.Loads.Left.DistributedGdQd[Distributedload.kN_m2] = {positionHDBS.Loads.Left.DistributedGdQd.Value(Distributedload.kN_m2).ToString(ci)}; //Flächenlast");
                         // A load option other than line or point load writes no position-specific
@@ -926,13 +926,13 @@ namespace SOLRITO.TestWriter.Strategies
                                 break;
                         }
                         break;
-                    case EShearReinforcementInputType.RequiredShearReinforcement:
+                    case EShearReinforcementInputType.InputAswReq:
                         // Required-reinforcement input replaces the load input entirely, which is
                         // why VEd is not written in this case.
                         sb.AppendLine($"Pos.Loads.Left.RequiredShearReinforcement[Surface.mm2] = {positionHDBS.Loads.Left.RequiredShearReinforcement.Value(Surface.mm2).ToString(ci)};");
                         sb.AppendLine($"Pos.Loads.Left.AreaLength[Linear.mm] = {positionHDBS.Loads.Left.AreaLength.Value(Linear.mm).ToString(ci)};");
                         break;
-                    case EShearReinforcementInputType.RequiredShearReinforcementWithShearForce:
+                    case EShearReinforcementInputType.InputVd:
                         sb.AppendLine($"Pos.Loads.Left.VEd[Lineload.kN_m] = {positionHDBS.Loads.Left.VEd.Value(Lineload.kN_m).ToString(ci)};");
                         sb.AppendLine($"Pos.Loads.Left.AreaLength[Linear.mm] = {positionHDBS.Loads.Left.AreaLength.Value(Linear.mm).ToString(ci)};");
                         break;
@@ -942,7 +942,7 @@ namespace SOLRITO.TestWriter.Strategies
             //Shear Input Type 
             switch (positionHDBS.Common.ShearReinforcementInputType)
             {
-                case EShearReinforcementInputType.Load:
+                case EShearReinforcementInputType.Calculation:
                     sb.AppendLine($"Pos.Loads.Right.VEd[Lineload.kN_m] = {positionHDBS.Loads.Right.VEd.Value(Lineload.kN_m).ToString(ci)}; //Auflagerlast");
                     sb.AppendLine($"Pos.Loads.Right.DistributedGdQd[Distributedload.kN_m2] = {positionHDBS.Loads.Right.DistributedGdQd.Value(Distributedload.kN_m2).ToString(ci)}; //Flächenlast");
                     switch (positionHDBS.Loads.Right.LoadOption)
@@ -962,11 +962,11 @@ namespace SOLRITO.TestWriter.Strategies
                             break;
                     }
                     break;
-                case EShearReinforcementInputType.RequiredShearReinforcement:
+                case EShearReinforcementInputType.InputAswReq:
                     sb.AppendLine($"Pos.Loads.Right.RequiredShearReinforcement[Surface.mm2] = {positionHDBS.Loads.Right.RequiredShearReinforcement.Value(Surface.mm2).ToString(ci)};");
                     sb.AppendLine($"Pos.Loads.Right.AreaLength[Linear.mm] = {positionHDBS.Loads.Right.AreaLength.Value(Linear.mm).ToString(ci)};");
                     break;
-                case EShearReinforcementInputType.RequiredShearReinforcementWithShearForce:
+                case EShearReinforcementInputType.InputVd:
                     sb.AppendLine($"Pos.Loads.Right.VEd[Lineload.kN_m] = {positionHDBS.Loads.Right.VEd.Value(Lineload.kN_m).ToString(ci)};");
                     sb.AppendLine($"Pos.Loads.Right.AreaLength[Linear.mm] = {positionHDBS.Loads.Right.AreaLength.Value(Linear.mm).ToString(ci)};");
                     break;

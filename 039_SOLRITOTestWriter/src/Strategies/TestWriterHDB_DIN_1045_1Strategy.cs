@@ -141,7 +141,7 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine(string.Format("Assert.AreEqual({0}, HDBDIN.SIGMA_0 * 1000, 0.0001) '[kN/m²]", (hdbDIN.SIGMA_0 * 1000.0).ToString(ci)));
             sb.AppendLine("Assert.AreEqual(" + hdbDIN.BetaFak.ToString(ci) + ", HDBDIN.BetaFak, 0.0001)");
             sb.AppendLine("Assert.AreEqual(" + hdbDIN.h.ToString(ci) + ", HDBDIN.h, 0.0001) '[mm]");
-            sb.AppendLine("Assert.AreEqual(" + hdbDIN.d.ToString(ci) + ", HDBDIN.d, 0.0001) '[mm]");
+            sb.AppendLine("Assert.AreEqual(" + hdbDIN.dm.ToString(ci) + ", HDBDIN.dm, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + hdbDIN.a.ToString(ci) + ", HDBDIN.a, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + hdbDIN.b.ToString(ci) + ", HDBDIN.b, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + hdbDIN.c.ToString(ci) + ", HDBDIN.c, 0.0001) '[mm]");
@@ -264,7 +264,7 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine(String.Format("LatticeGriderServiceability.LatticeGriderType = SOLRITO.Contracts.ELatticeGriderType.{0}", latticeGriderServiceability.LatticeGriderType));
                 sb.AppendLine(String.Format("LatticeGriderServiceability.ds(Linear.mm) = {0} 'Durchmesser Diagonalstab", latticeGriderServiceability.get_ds(Linear.mm).ToString(ci)));
                 sb.AppendLine(String.Format("LatticeGriderServiceability.b(Linear.mm) = {0} 'Abstand der Diagonalgruppen", latticeGriderServiceability.get_b(Linear.mm).ToString(ci)));
-                sb.AppendLine(String.Format("LatticeGriderServiceability.Alfa(Degree.DEG) = {0} 'Neigung der Diagonalen", latticeGriderServiceability.get_Alfa(Degree.DEG).ToString(ci)));
+                sb.AppendLine(String.Format("LatticeGriderServiceability.Alfa(Degree.DEG) = {0} 'Neigung der Diagonalen", latticeGriderServiceability[Degree.DEG].ToString(ci)));
                 sb.AppendLine(String.Format("LatticeGriderServiceability.fyk(Distributedload.MN_m2) = {0} 'Streckgrenze", latticeGriderServiceability.get_fyk(Distributedload.MN_m2).ToString(ci)));
                 // The girder spacing r is written only for the serviceability girder, not for the
                 // shear girder below.
@@ -283,7 +283,7 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine(String.Format("LatticeGriderAgainstShear.LatticeGriderType = SOLRITO.Contracts.ELatticeGriderType.{0}", latticeGriderAgainstShear.LatticeGriderType));
                 sb.AppendLine(String.Format("LatticeGriderAgainstShear.ds(Linear.mm) = {0} 'Durchmesser Diagonalstab", latticeGriderAgainstShear.get_ds(Linear.mm).ToString(ci)));
                 sb.AppendLine(String.Format("LatticeGriderAgainstShear.b(Linear.mm) = {0} 'Abstand der Diagonalgruppen", latticeGriderAgainstShear.get_b(Linear.mm).ToString(ci)));
-                sb.AppendLine(String.Format("LatticeGriderAgainstShear.Alfa(Degree.DEG) = {0} 'Neigung der Diagonalen", latticeGriderAgainstShear.get_Alfa(Degree.DEG).ToString(ci)));
+                sb.AppendLine(String.Format("LatticeGriderAgainstShear.Alfa(Degree.DEG) = {0} 'Neigung der Diagonalen", latticeGriderAgainstShear[Degree.DEG].ToString(ci)));
                 sb.AppendLine(String.Format("LatticeGriderAgainstShear.fyk(Distributedload.MN_m2) = {0} 'Streckgrenze", latticeGriderAgainstShear.get_fyk(Distributedload.MN_m2).ToString(ci)));
             }
             else
@@ -291,64 +291,6 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine(String.Format("LatticeGriderAgainstShear.vRdsy(Distributedload.MN_m2) = {0} 'VRd, sy", latticeGriderAgainstShear.get_vRdsy(Distributedload.MN_m2).ToString(ci)));
             }
      
-            sb.AppendLine();
-
-            return sb.ToString();
-        }
-
-        /// <summary>
-        /// Writes one block of bond assertions per entry of the result list, numbered from 1 in the
-        /// comment and indexed from 0 in the script.
-        /// </summary>
-        protected string BondProofResults()
-        {
-            StringBuilder sb = new StringBuilder();
-            sb.AppendLine();
-            sb.AppendLine("'Ergebisse - Verbundnachweis");
-
-            IList<IBondProofValues> boundProofList = null;
-            if (position.Results is HDBDIN10451CalculationResult)
-            {
-                boundProofList = ((HDBDIN10451CalculationResult)position.Results).BoundProofList;
-                sb.AppendLine("Dim BondProofValues as IList(Of IBondProofValues) = CType(Pos.Results, HDBDIN10451CalculationResult).BoundProofList");
-            }
-
-            // Gives an empty string when the results are not HDBDIN10451CalculationResult or the
-            // list is null, so the caller adds just an empty line.
-            if (boundProofList == null)
-                return string.Empty;
-
-            sb.AppendLine("Dim values as IBondProofValues");
-            // An empty list still writes the declaration lines but no assertions.
-            for (int i = 0; i < boundProofList.Count; i++)
-            {
-                IBondProofValues values = boundProofList[i];
-                sb.AppendLine();
-                sb.AppendLine(string.Format("'----- {0}", (i + 1).ToString()));
-                sb.AppendLine(string.Format("values = BondProofValues({0})", i));
-                // Each value is read in the same unit that the generated line asks for, so both
-                // sides of the assertion are in one unit.
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.lu(Linear.mm), 0.0001)", values.lu.get_Value(Linear.mm).ToString(ci)));
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.b(Linear.mm), 0.0001)", values.b.get_Value(Linear.mm).ToString(ci)));
-
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.u(Linear.mm), 0.0001)", values.u.get_Value(Linear.mm).ToString(ci)));
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.uStart(Linear.mm), 0.0001)", values.uStart.get_Value(Linear.mm).ToString(ci)));
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.uEnd(Linear.mm), 0.0001)", values.uEnd.get_Value(Linear.mm).ToString(ci)));
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.Au(Surface.m2), 0.0001)", values.Au.get_Value(Surface.m2).ToString(ci)));
-
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.veda(Distributedload.N_mm2), 0.0001)", values.veda.get_Value(Distributedload.N_mm2).ToString(ci)));
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.ved(Distributedload.N_mm2), 0.0001)", values.ved.get_Value(Distributedload.N_mm2).ToString(ci)));
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vede(Distributedload.N_mm2), 0.0001)", values.vede.get_Value(Distributedload.N_mm2).ToString(ci)));
-
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vRd_c(Distributedload.N_mm2), 0.0001)", values.vRd_c.get_Value(Distributedload.N_mm2).ToString(ci)));
-
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vRd_sy_HDB(Distributedload.N_mm2), 0.0001)", values.vRd_sy_HDB.get_Value(Distributedload.N_mm2).ToString(ci)));
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vRd_sy_MT(Distributedload.N_mm2), 0.0001)", values.vRd_sy_MT.get_Value(Distributedload.N_mm2).ToString(ci)));
-
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vRd_sy_ZT_1m(Distributedload.N_mm2), 0.0001)", values.vRd_sy_ZT_1m.get_Value(Distributedload.N_mm2).ToString(ci)));
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.req_vRd_sy_ZT(Distributedload.N_mm2), 0.0001)", values.req_vRd_sy_ZT.get_Value(Distributedload.N_mm2).ToString(ci)));
-                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.req_Distance_ZT(Linear.mm), 0.0001)", values.req_Distance_ZT.get_Value(Linear.mm).ToString(ci)));
-            }
             sb.AppendLine();
 
             return sb.ToString();

@@ -42,8 +42,8 @@ namespace SOLRITO.TestWriter.Strategies
             if (position.Geometry.Slab.SlabType == SlabTyp.Foundation)
             {
                 sb.AppendLine("'Fundamentabmessungen");
-                sb.AppendLine("Pos.Geometry.Slab.SingleFoundationLX(Linear.cm) = " + position.Geometry.Slab.get_SingleFoundationLX(Linear.cm).ToString(ci));
-                sb.AppendLine("Pos.Geometry.Slab.SingleFoundationLY(Linear.cm) = " + position.Geometry.Slab.get_SingleFoundationLY(Linear.cm).ToString(ci));
+                sb.AppendLine("Pos.Geometry.Slab.SingleFoundationLX(Linear.cm) = " + position.Geometry.Slab.SingleFoundationLX[Linear.cm].ToString(ci));
+                sb.AppendLine("Pos.Geometry.Slab.SingleFoundationLY(Linear.cm) = " + position.Geometry.Slab.SingleFoundationLY[Linear.cm].ToString(ci));
                 sb.AppendLine();
             }
             else
@@ -87,7 +87,7 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine("Assert.AreEqual(" + ((double)SIA262.SIGMA_0 * 1000).ToString(ci) + ", SIA262.SIGMA_0 * 1000, 0.0001) '[kN/m²]");
             sb.AppendLine("Assert.AreEqual(" + SIA262.ke.ToString(ci) + ", SIA262.ke, 0.0001)");
             sb.AppendLine("Assert.AreEqual(" + SIA262.h.ToString(ci) + ", SIA262.h, 0.0001) '[mm]");
-            sb.AppendLine("Assert.AreEqual(" + SIA262.d.ToString(ci) + ", SIA262.d, 0.0001) '[mm]");
+            sb.AppendLine("Assert.AreEqual(" + SIA262.dm.ToString(ci) + ", SIA262.dm, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + SIA262.dm_x.ToString(ci) + ", SIA262.dm_x, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + SIA262.dm_y.ToString(ci) + ", SIA262.dm_y, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + SIA262.a.ToString(ci) + ", SIA262.a, 0.0001) '[mm]");
@@ -271,9 +271,11 @@ namespace SOLRITO.TestWriter.Strategies
 
             switch (PerimeterOptions.InnerOptions)
             {
-                // In standard mode, only the spread lengths LA to LD and the column type drive the
-                // calculation. Moments and eccentricities are written only in eccentric mode.
-                case EInputOptionsInner.Standart:
+                // With the load increase factor ke as entered (options 0 and 1, as the kernel takes
+                // them), only the spread lengths LA to LD and the column type drive the calculation.
+                // Moments and eccentricities are written only for the eccentric load (2 and 3).
+                case (int)SIA2622013CalcOption.InnerPerimeterOptions.AreaLoad:
+                case (int)SIA2622013CalcOption.InnerPerimeterOptions.Shearheads:
 
                     var spread = position.Loads.StaticLoad.CalcOptions.GetCalcOption<ISIA262WithSpreadCalculation>();
 
@@ -287,7 +289,8 @@ namespace SOLRITO.TestWriter.Strategies
                     sb.AppendLine("CalcOption.ColumnType = Contracts.EnumDictionary.ColumnTypeKeSIA." + spread.ColumnType.ToString());
                     break;
 
-                case EInputOptionsInner.eccentricLoad:
+                case (int)SIA2622013CalcOption.InnerPerimeterOptions.ExactDeterminedLoad:
+                case (int)SIA2622013CalcOption.InnerPerimeterOptions.Momentenschwerpunkt:
                     sb.AppendLine("Pos.Loads.StaticLoad.Mx(PointMoment.kNm) = " + position.Loads.StaticLoad.get_Mx(PointMoment.kNm).ToString(ci));
                     sb.AppendLine("Pos.Loads.StaticLoad.M_Y(PointMoment.kNm) = " + position.Loads.StaticLoad.get_M_Y(PointMoment.kNm).ToString(ci));
                     sb.AppendLine("Pos.Loads.StaticLoad.eOutOfCenter(Linear.mm) = " + position.Loads.StaticLoad.get_eOutOfCenter(Linear.mm).ToString(ci));
@@ -297,8 +300,7 @@ namespace SOLRITO.TestWriter.Strategies
                     sb.AppendLine("Pos.Loads.StaticLoad.IsMoment = " + position.Loads.StaticLoad.IsMoment.ToString());
                     break;
 
-                // Without a perimeter, no further load option values are written.
-                case EInputOptionsInner.NoPerimeter: break;
+                // Any other option writes no further load option values.
                 default:
                     break;
             }
@@ -353,7 +355,7 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine();
 
             sb.AppendLine("'Stahl");
-            sb.AppendLine("Pos.Geometry.Slab.Steel = ESteelGrad." + position.Geometry.Slab.Steel?.ToString());
+            sb.AppendLine("Pos.Geometry.Slab.Steel = ESteelGrad." + position.Geometry.Slab.Steel.ToString());
             sb.AppendLine();
             return sb.ToString();
         }
@@ -362,7 +364,7 @@ namespace SOLRITO.TestWriter.Strategies
         {
             var sb = new StringBuilder(base.Concrete());
             sb.AppendLine("'Stahlpilz");
-            sb.AppendLine("Pos.StealShearHead.c(Linear.mm) = " + position.StealShearHead.get_c(Linear.mm).ToString(ci));
+            sb.AppendLine("Pos.StealShearHead.c(Linear.mm) = " + position.StealShearHead[Linear.mm].ToString(ci));
             sb.AppendLine("Pos.StealShearHead.IsOpeningBottom = " + position.StealShearHead.IsOpeningBottom.ToString());
             sb.AppendLine("Pos.StealShearHead.IsOpeningLeft = " + position.StealShearHead.IsOpeningLeft.ToString());
             sb.AppendLine("Pos.StealShearHead.IsOpeningRight = " + position.StealShearHead.IsOpeningRight.ToString());

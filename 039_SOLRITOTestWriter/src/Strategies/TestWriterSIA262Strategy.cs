@@ -1,4 +1,5 @@
 using SOLRITO.Calculation.Kernel;
+using SOLRITO.Calculation.Kernel.HDB974;
 using static SOLRITO.Calculation.Kernel.EnumDictionary;
 using SOLRITO.Calculation.Kernel.SOLMENIA;
 using SOLRITO.Contracts;
@@ -80,7 +81,7 @@ namespace SOLRITO.TestWriter.Strategies
             // is valid code, whatever the machine culture is.
             sb.AppendLine("Assert.AreEqual(" + sia262v.ke.ToString(ci) + ", SIA262.ke, 0.0001)");
             sb.AppendLine("Assert.AreEqual(" + sia262v.h.ToString(ci) + ", SIA262.h, 0.0001) '[mm]");
-            sb.AppendLine("Assert.AreEqual(" + sia262v.d.ToString(ci) + ", SIA262.d, 0.0001) '[mm]");
+            sb.AppendLine("Assert.AreEqual(" + sia262v.dm.ToString(ci) + ", SIA262.dm, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + sia262v.dm_x.ToString(ci) + ", SIA262.dm_x, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + sia262v.dm_y.ToString(ci) + ", SIA262.dm_y, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + sia262v.a.ToString(ci) + ", SIA262.a, 0.0001) '[mm]");
@@ -124,7 +125,7 @@ namespace SOLRITO.TestWriter.Strategies
                         break;
                     case 2:
                         sb.AppendLine("'---- VRd,a");
-                        sb.AppendLine("Assert.AreEqual(" + sia262v.ua_SOLRITO.ToString(ci) + ", SIA262.ua_SOLRITO, 0.0001) 'u crit[mm]");
+                        sb.AppendLine("Assert.AreEqual(" + sia262v.ua_HDB.ToString(ci) + ", SIA262.ua_HDB, 0.0001) 'u crit[mm]");
                         break;
                     case 3:
                         sb.AppendLine("'---- vorh. VRd,a");
@@ -134,7 +135,7 @@ namespace SOLRITO.TestWriter.Strategies
 
                 // The expected value is scaled to kNm in this process, and the generated call is
                 // scaled identically. {1} is the index and {0} is only the label in the comment.
-                sb.AppendLine("Assert.AreEqual(" + (sia262v.get_m0d_x(i) / 1000).ToString(ci) + string.Format(", SIA262.m0d_x({1}) / 1000, 0.0001) 'm0d_x({0}) [kNm]", value, i));
+                sb.AppendLine("Assert.AreEqual(" + (sia262v[i] / 1000).ToString(ci) + string.Format(", SIA262.m0d_x({1}) / 1000, 0.0001) 'm0d_x({0}) [kNm]", value, i));
                 sb.AppendLine("Assert.AreEqual(" + (sia262v.get_m0d_y(i) / 1000).ToString(ci) + string.Format(", SIA262.m0d_y({1}) / 1000, 0.0001) 'm0d_y({0}) [kNm]", value, i));
                 sb.AppendLine("Assert.AreEqual(" + (sia262v.get_mRd_x(i) / 1000).ToString(ci) + string.Format(", SIA262.mRd_x({1}) / 1000, 0.0001) 'mRd_x({0}) [kNm]", value, i));
                 sb.AppendLine("Assert.AreEqual(" + (sia262v.get_mRd_y(i) / 1000).ToString(ci) + string.Format(", SIA262.mRd_y({1}) / 1000, 0.0001) 'mRd_y({0}) [kNm]", value, i));
@@ -153,7 +154,7 @@ namespace SOLRITO.TestWriter.Strategies
 
             sb.AppendLine("'Nachweis im äußeren Rundschnitt");
             // Dividing by 10 turns mm into cm on both sides. For example, 235 mm becomes 23.5 cm.
-            sb.AppendLine("Assert.AreEqual(" + (sia262v.erf_ls_SOLRITO / 10).ToString(ci) + ", SIA262.erf_ls_SOLRITO / 10, 0.0001) '[cm]");
+            sb.AppendLine("Assert.AreEqual(" + (sia262v.erf_ls_HDB / 10).ToString(ci) + ", SIA262.erf_ls_HDB / 10, 0.0001) '[cm]");
             sb.AppendLine();
             sb.AppendLine("'Typen");
             // The element count is compared exactly, without a tolerance.
@@ -258,7 +259,7 @@ namespace SOLRITO.TestWriter.Strategies
         {
             StringBuilder sb = new StringBuilder(base.Concrete());
             sb.AppendLine("'Stahlpilz");
-            sb.AppendLine("Pos.StealShearHead.c(Linear.mm) = " + position.StealShearHead.get_c(Linear.mm).ToString(ci));
+            sb.AppendLine("Pos.StealShearHead.c(Linear.mm) = " + position.StealShearHead[Linear.mm].ToString(ci));
             sb.AppendLine("Pos.StealShearHead.IsOpeningBottom = " + position.StealShearHead.IsOpeningBottom.ToString());
             sb.AppendLine("Pos.StealShearHead.IsOpeningLeft = " + position.StealShearHead.IsOpeningLeft.ToString());
             sb.AppendLine("Pos.StealShearHead.IsOpeningRight = " + position.StealShearHead.IsOpeningRight.ToString());
@@ -288,16 +289,16 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine("Calculation.Start();");
             sb.AppendLine();
             sb.AppendLine("//--------------------- Ergebnisse\n");
-            sb.AppendLine("HDBSCalculationSIA262 SIA262 = Calculation.CalculationStrategy as HDBSCalculationSIA262;");
+            sb.AppendLine("SOLMENIACalculationSIA262 SIA262 = Calculation.CalculationStrategy as SOLMENIACalculationSIA262;");
             sb.AppendLine("ISIA262ResultHDBSValues results;");
             sb.AppendLine();
 
-            HDBSCalculationSIA262 sia262 = CalculationService.CalculationStrategy as HDBSCalculationSIA262;
+            SOLMENIACalculationSIA262 sia262 = CalculationService.CalculationStrategy as SOLMENIACalculationSIA262;
             ISIA262ResultHDBSValues svalues;
 
             // The right side is always written. The left side is only added in front when the
             // support type is Left. LoadsHDBS uses the same rule for inputs.
-            if (positionHDBS.Common.SupportType == ESupportType.Left)
+            if (positionHDBS.Common.SupportType == ESupportType.IntermediatesSupports)
             {
                 sb.AppendLine("//Ergebnisse auf der linken Seite");
                 // svalues holds the side being written, so the interface-level asserts below read
@@ -316,13 +317,13 @@ namespace SOLRITO.TestWriter.Strategies
                 // With any other type, only the common values are compared.
                 switch (positionHDBS.Common.ShearReinforcementInputType)
                 {
-                    case EShearReinforcementInputType.LoadAndArea:
+                    case EShearReinforcementInputType.Calculation:
                         sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Left.Vd, 0.0001);", sia262.Left.Vd.ToString(ci)));
                         sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Left.req_As_sw_m2, 0.0001);", sia262.Left.req_As_sw_m2.ToString(ci)));
                         sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Left.AsVd, 0.0001);", sia262.Left.AsVd.ToString(ci)));
                         break;
 
-                    case EShearReinforcementInputType.AreaAndLength:
+                    case EShearReinforcementInputType.InputVd:
                         sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Left.req_As_sw_m2, 0.0001);", sia262.Left.req_As_sw_m2.ToString(ci)));
                         sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Left.AsVd, 0.0001);", sia262.Left.AsVd.ToString(ci)));
 
@@ -359,13 +360,13 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Right.VRds, 0.0001);", sia262.Right.VRds.ToString(ci)));
             switch (positionHDBS.Common.ShearReinforcementInputType)
             {
-                case EShearReinforcementInputType.LoadAndArea:
+                case EShearReinforcementInputType.Calculation:
                     sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Right.Vd, 0.0001);", sia262.Right.Vd.ToString(ci)));
                     sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Right.req_As_sw_m2, 0.0001);", sia262.Right.req_As_sw_m2.ToString(ci)));
                     sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Right.AsVd, 0.0001);", sia262.Right.AsVd.ToString(ci)));
                     break;
 
-                case EShearReinforcementInputType.AreaAndLength:
+                case EShearReinforcementInputType.InputVd:
                     sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Right.req_As_sw_m2, 0.0001);", sia262.Right.req_As_sw_m2.ToString(ci)));
                     sb.AppendLine(string.Format("Assert.AreEqual({0}, SIA262.Right.AsVd, 0.0001);", sia262.Right.AsVd.ToString(ci)));
 
@@ -455,12 +456,12 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine("//Belastung");
             // The left loads are written first, and only for Left support. The right loads are
             // written in every case, matching the result asserts.
-            if (positionHDBS.Common.SupportType == ESupportType.Left)
+            if (positionHDBS.Common.SupportType == ESupportType.IntermediatesSupports)
             {
                 sb.AppendLine("//Belastung auf der linken Seite");
                 switch (positionHDBS.Common.ShearReinforcementInputType)
                 {
-                    case EShearReinforcementInputType.LoadAndArea:
+                    case EShearReinforcementInputType.Calculation:
                         {
                             sb.AppendLine(string.Format("Pos.Loads.Left.VEd[Lineload.kN_m] = {0}; //Auflagerlast",
                                 positionHDBS.Loads.Left.VEd[Lineload.kN_m].ToString(ci)));
@@ -494,7 +495,7 @@ namespace SOLRITO.TestWriter.Strategies
 
                     // Area input sets the required reinforcement and its length directly, without
                     // a support load.
-                    case EShearReinforcementInputType.Area:
+                    case EShearReinforcementInputType.InputAswReq:
                         {
                             sb.AppendLine(string.Format("Pos.Loads.Left.RequiredShearReinforcement[Surface.mm2] = {0};",
                                 positionHDBS.Loads.Left.RequiredShearReinforcement[Surface.mm2].ToString(ci)));
@@ -505,7 +506,7 @@ namespace SOLRITO.TestWriter.Strategies
 
                     // This input type sets the support load and length but no distributed or
                     // single loads.
-                    case EShearReinforcementInputType.AreaAndLength:
+                    case EShearReinforcementInputType.InputVd:
                         {
                             sb.AppendLine(string.Format("Pos.Loads.Left.VEd[Lineload.kN_m] = {0};",
                                 positionHDBS.Loads.Left.VEd[Lineload.kN_m].ToString(ci)));
@@ -518,7 +519,7 @@ namespace SOLRITO.TestWriter.Strategies
             }
             switch (positionHDBS.Common.ShearReinforcementInputType)
             {
-                case EShearReinforcementInputType.LoadAndArea:
+                case EShearReinforcementInputType.Calculation:
                     {
                         sb.AppendLine(string.Format("Pos.Loads.Right.VEd[Lineload.kN_m] = {0}; //Auflagerlast",
                             positionHDBS.Loads.Right.VEd[Lineload.kN_m].ToString(ci)));
@@ -548,7 +549,7 @@ namespace SOLRITO.TestWriter.Strategies
                         break;
                     }
 
-                case EShearReinforcementInputType.Area:
+                case EShearReinforcementInputType.InputAswReq:
                     {
                         sb.AppendLine(string.Format("Pos.Loads.Right.RequiredShearReinforcement[Surface.mm2] = {0};",
                             positionHDBS.Loads.Right.RequiredShearReinforcement[Surface.mm2].ToString(ci)));
@@ -557,7 +558,7 @@ namespace SOLRITO.TestWriter.Strategies
                         break;
                     }
 
-                case EShearReinforcementInputType.AreaAndLength:
+                case EShearReinforcementInputType.InputVd:
                     {
                         sb.AppendLine(string.Format("Pos.Loads.Right.VEd[Lineload.kN_m] = {0};",
                             positionHDBS.Loads.Right.VEd[Lineload.kN_m].ToString(ci)));

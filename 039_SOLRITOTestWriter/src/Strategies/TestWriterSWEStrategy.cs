@@ -55,7 +55,7 @@ namespace SOLRITO.TestWriter.Strategies
             // SIGMA_0 times 1000 gives kN/m². For example, 0.012 becomes 12.
             sb.AppendLine(String.Format("Assert.AreEqual({0}, SWE.SIGMA_0 * 1000, 0.0001) '[kN/m²]", (cs.SIGMA_0 * 1000).ToString(ci)));
             sb.AppendLine("Assert.AreEqual(" + cs.h.ToString(ci) + ", SWE.h, 0.0001) '[mm]");
-            sb.AppendLine("Assert.AreEqual(" + cs.d.ToString(ci) + ", SWE.d, 0.0001) '[mm]");
+            sb.AppendLine("Assert.AreEqual(" + cs.dm.ToString(ci) + ", SWE.dm, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + cs.a.ToString(ci) + ", SWE.a, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + cs.b.ToString(ci) + ", SWE.b, 0.0001) '[mm]");
             sb.AppendLine("Assert.AreEqual(" + cs.c.ToString(ci) + ", SWE.c, 0.0001) '[mm]");

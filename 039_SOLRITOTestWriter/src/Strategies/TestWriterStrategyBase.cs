@@ -5,6 +5,7 @@ using SellaVia.Common;
 using SellaVia.Measurement;
 using SellaVia.TestWriter.Contracts;
 using System;
+using System.Collections.Generic;
 using System.Globalization;
 using System.Text;
 using System.Text.RegularExpressions;
@@ -136,7 +137,7 @@ namespace SOLRITO.TestWriter.Strategies
 
             sb.AppendLine("'Stützenabmessung");
             sb.AppendLine("Pos.Geometry.Column.a(Linear.cm) = " + position.Geometry.Column.get_a(Linear.cm).ToString(ci));
-            sb.AppendLine("Pos.Geometry.Column.B(Linear.cm) = " + position.Geometry.Column.b.Value(Linear.cm).ToString(ci));
+            sb.AppendLine("Pos.Geometry.Column.B(Linear.cm) = " + position.Geometry.Column[Linear.cm].ToString(ci));
             sb.AppendLine("Pos.Geometry.Column.c(Linear.cm) = " + position.Geometry.Column.get_c(Linear.cm).ToString(ci));
             sb.AppendLine("Pos.Geometry.Column.e(Linear.cm) = " + position.Geometry.Column.get_e(Linear.cm).ToString(ci));
             sb.AppendLine();
@@ -343,5 +344,62 @@ namespace SOLRITO.TestWriter.Strategies
             return sb.ToString();
         }
 
+        /// <summary>
+        /// Writes one block of bond assertions per entry of the results' bond proof list, numbered from
+        /// 1 in the comment and indexed from 0 in the script.
+        /// </summary>
+        protected string BondProofResults()
+        {
+            StringBuilder sb = new StringBuilder();
+            sb.AppendLine();
+            sb.AppendLine("'Ergebisse - Verbundnachweis");
+
+            IList<IBondProofValues> boundProofList = null;
+            if (position.Results is IBondProofResults)
+            {
+                boundProofList = ((IBondProofResults)position.Results).BoundProofList;
+                sb.AppendLine("Dim BondProofValues as IList(Of IBondProofValues) = CType(Pos.Results, IBondProofResults).BoundProofList");
+            }
+
+            // Gives an empty string when the results hold no bond proof or the list is null, so
+            // the caller adds just an empty line.
+            if (boundProofList == null)
+                return string.Empty;
+
+            sb.AppendLine("Dim values as IBondProofValues");
+            // An empty list still writes the declaration lines but no assertions.
+            for (int i = 0; i < boundProofList.Count; i++)
+            {
+                IBondProofValues values = boundProofList[i];
+                sb.AppendLine();
+                sb.AppendLine(string.Format("'----- {0}", (i + 1).ToString()));
+                sb.AppendLine(string.Format("values = BondProofValues({0})", i));
+                // Each value is read in the same unit that the generated line asks for, so both
+                // sides of the assertion are in one unit.
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.lu(Linear.mm), 0.0001)", values.lu.get_Value(Linear.mm).ToString(ci)));
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.b(Linear.mm), 0.0001)", values.b.get_Value(Linear.mm).ToString(ci)));
+
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.u(Linear.mm), 0.0001)", values.u.get_Value(Linear.mm).ToString(ci)));
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.uStart(Linear.mm), 0.0001)", values.uStart.get_Value(Linear.mm).ToString(ci)));
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.uEnd(Linear.mm), 0.0001)", values.uEnd.get_Value(Linear.mm).ToString(ci)));
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.Au(Surface.m2), 0.0001)", values.Au.get_Value(Surface.m2).ToString(ci)));
+
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.veda(Distributedload.N_mm2), 0.0001)", values.veda.get_Value(Distributedload.N_mm2).ToString(ci)));
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.ved(Distributedload.N_mm2), 0.0001)", values.ved.get_Value(Distributedload.N_mm2).ToString(ci)));
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vede(Distributedload.N_mm2), 0.0001)", values.vede.get_Value(Distributedload.N_mm2).ToString(ci)));
+
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vRd_c(Distributedload.N_mm2), 0.0001)", values.vRd_c.get_Value(Distributedload.N_mm2).ToString(ci)));
+
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vRd_sy_HDB(Distributedload.N_mm2), 0.0001)", values.vRd_sy_HDB.get_Value(Distributedload.N_mm2).ToString(ci)));
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vRd_sy_MT(Distributedload.N_mm2), 0.0001)", values.vRd_sy_MT.get_Value(Distributedload.N_mm2).ToString(ci)));
+
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.vRd_sy_ZT_1m(Distributedload.N_mm2), 0.0001)", values.vRd_sy_ZT_1m.get_Value(Distributedload.N_mm2).ToString(ci)));
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.req_vRd_sy_ZT(Distributedload.N_mm2), 0.0001)", values.req_vRd_sy_ZT.get_Value(Distributedload.N_mm2).ToString(ci)));
+                sb.AppendLine(string.Format("Assert.AreEqual({0}, values.req_Distance_ZT(Linear.mm), 0.0001)", values.req_Distance_ZT.get_Value(Linear.mm).ToString(ci)));
+            }
+            sb.AppendLine();
+
+            return sb.ToString();
+        }
     }
 }

@@ -2,11 +2,8 @@ using System;
 using System.Windows.Input;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
-using SOLRITO.Windows.Controls;
 using SellaVia.Common;
-using SellaVia.WPF.Containers;
 using SellaVia.WPF.Controlls;
-using SOLRITO.Windows.Windows.PlusOption;
 
 namespace SOLRITO.Windows.Commands
 {

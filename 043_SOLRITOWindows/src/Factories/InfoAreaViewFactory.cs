@@ -2,9 +2,6 @@ using System.Windows;
 using SellaVia.WPF.Controlls;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
-using SOLRITO.Windows.Controls;
-using SOLRITO.Windows.Pages.Start;
-using SellaVia.WPF.Containers;
 
 namespace SOLRITO.Windows.Factories
 {

@@ -5,8 +5,6 @@ using System.Windows;
 using SOLRITO.Contracts;
 using SOLRITO.Project;
 using SOLRITO.Windows.Properties;
-using SellaVia.WPF.Containers;
-using SOLRITO.Windows.Controls;
 
 namespace SOLRITO.Windows.Factories
 {

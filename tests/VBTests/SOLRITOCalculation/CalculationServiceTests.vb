@@ -133,7 +133,7 @@ Namespace SOLRITOCalculationTests
             ' A 200 mm static height slab of C30/37 over a 300 mm wall, beff = 1 m, 10 kN/m2 on both
             ' sides and 150 kN/m (left) and 200 kN/m (right) at the support.
             position.Common.UnitCase = EUnitCase.VectorBased
-            position.Common.SupportType = ESupportType.IntermediatesSupports
+            position.Common.SupportType = SOLRITO.Contracts.HDBS.ESupportType.IntermediatesSupports
             Dim hdbs As SOLRITO.Contracts.HDBS.IPositionHDBS = position
             hdbs.Geometry.Slab.H(Linear.mm) = 250
             hdbs.Geometry.Slab.D(Linear.mm) = 200

@@ -97,24 +97,29 @@ Namespace SOLRITOGraphic2DTests
 
         Private ReadOnly m_calculation As New Calculation()
         Private ReadOnly m_app As New ApplicationServices(ApplicationRuntime.Production)
-        Private ReadOnly m_graphic As Graphic2D
+        Private ReadOnly m_controller As IViewController
+        Private ReadOnly m_position As HDBPosition
         Private ReadOnly m_bitmap As New Bitmap(1000, 1700)
+        Private m_graphic As Graphic2D
 
         Public Sub New()
             m_app.AddService(m_calculation)
             m_app.LoadServices({GetType(ApplicationServices).Assembly, GetType(ArrangementService).Assembly, GetType(SOLRITO.Perimeter.PerimeterService).Assembly,
                                 GetType(SOLRITO.Extended.VarNameService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, GetType(Graphic2D).Assembly})
-            Dim controller = DirectCast(m_app.GetService(GetType(IViewController)), IViewController)
-            Dim position = DirectCast(controller.Model, HDBPosition)
-            position.Common.UnitCase = 1
-            position.Geometry.Column.a(Linear.mm) = 400
-            position.Geometry.Column.b(Linear.mm) = 300
+            m_controller = DirectCast(m_app.GetService(GetType(IViewController)), IViewController)
+            m_position = DirectCast(m_controller.Model, HDBPosition)
+            m_position.Common.UnitCase = 1
+            m_position.Geometry.Column.a(Linear.mm) = 400
+            m_position.Geometry.Column.b(Linear.mm) = 300
+        End Sub
 
+        ''' <summary>The graphic on the controller's position, shown, after a calculation placed the rails.</summary>
+        Private Sub Show(Optional calculate As Boolean = True)
             m_graphic = New Graphic2D(New GraphicProviderFactory().GetGraphicProvider(m_app))
             m_graphic.Picture.Viewport.SetPictureControls(m_bitmap)
             m_graphic.Picture.Viewport.Enabled = True
-            controller.Refresh()
-            m_calculation.Finish(New Results(Directions.Select(Function(d) d * 300).ToArray()))
+            m_controller.Refresh()
+            If calculate Then m_calculation.Finish(New Results(Directions.Select(Function(d) d * 300).ToArray()))
         End Sub
 
         Private Sub Render()
@@ -144,6 +149,7 @@ Namespace SOLRITOGraphic2DTests
 
         <Fact>
         Public Sub PlanShowsTheColumnAndTheRailsAtTheirPlaces()
+            Show()
             Render()
             Dim centre = ColumnCentre()
 
@@ -167,6 +173,7 @@ Namespace SOLRITOGraphic2DTests
 
         <Fact>
         Public Sub DimensionLinesOfTheColumnShowItsSidesInTheDisplayUnit()
+            Show()
             Dim texts = Parts(Of vp_Dimensional_Line)(Plan()).Where(Function(l) l.ID = "a" OrElse l.ID = "b") _
                 .ToDictionary(Function(l) l.ID, Function(l) l.Collection.OfType(Of vp_Text).First().Text)
 
@@ -177,6 +184,7 @@ Namespace SOLRITOGraphic2DTests
 
         <Fact>
         Public Sub DxfExportHoldsTheColumnAndTheRailsWhereTheyAreDrawn()
+            Show()
             Dim file As String = Path.GetTempFileName()
             m_graphic.Picture.DXF(file)
             Dim lines As String() = IO.File.ReadAllLines(file).Select(Function(l) l.Trim()).ToArray()
@@ -201,6 +209,7 @@ Namespace SOLRITOGraphic2DTests
 
         <Fact>
         Public Sub ChangedColumnColourOptionRecoloursTheDrawing()
+            Show()
             Dim options = DirectCast(m_app.GetService(GetType(IOptionsService)), IOptionsService)
             options.SetValue(options.Options2D.ColumnColorOption, Color.Blue)
             Render()
@@ -210,11 +219,31 @@ Namespace SOLRITOGraphic2DTests
 
         <Fact>
         Public Sub ClearedCalculationTakesTheRailsOffThePlan()
+            Show()
             m_calculation.Clear()
             Render()
 
             Assert.Empty(Parts(Of StudRailPlan)(Plan()))
             Assert.Equal(Color.LightGray.ToArgb(), ColorAt(ColumnCentre() + Directions(0) * (30 + 12.4)))
+        End Sub
+
+        <Fact>
+        Public Sub HdbsPositionShowsItsWallWithTheSlabBesideIt()
+            ' An HDB-S position (unit case 101) on a wall T = 250 mm under a slab H = 250 mm, 1000 mm
+            ' wide: without rails the slab reaches 6 H = 150 cm beyond the wall face.
+            m_position.Common.UnitCase = 101
+            m_position.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.FullSlab
+            Show(False)
+            Render()
+
+            Dim plan = m_graphic.Picture.Collection.OfType(Of HDBS.GeoPlan).Single()
+            Dim wall = Parts(Of HDBS.WallPlan)(plan).Single().Bounds
+            Dim slab = Parts(Of HDBS.StructuralComponentPlan)(plan).Single().Bounds
+            Assert.Equal(New SizeF(25, 100), wall.Size)
+            Assert.Equal(New SizeF(25 + 150, 100), slab.Size)
+            Assert.Equal(wall.Left, slab.Left)
+            Assert.Equal(Color.LightGray.ToArgb(), ColorAt(New Vector2D(wall.Left + 5, wall.Bottom - 5)))
+            Assert.Empty(m_graphic.Picture.Collection.OfType(Of GeoPlan))
         End Sub
 
     End Class

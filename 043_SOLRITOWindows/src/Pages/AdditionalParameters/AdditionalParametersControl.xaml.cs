@@ -1,6 +1,5 @@
 using System.Windows;
 using System.Windows.Controls;
-using SOLRITO.Windows.Controls;
 using SOLRITO.ViewModel;
 
 namespace SOLRITO.Windows.Pages.AdditionalParameters

@@ -4,7 +4,6 @@ using System.Windows.Controls;
 using System.Globalization;
 using SOLRITO.ViewModel;
 using SOLRITO.Windows.Commands;
-using SOLRITO.Windows.Controls;
 using SellaVia.Common;
 using SellaVia.WPF.Controlls;
 

@@ -1,0 +1,10 @@
+namespace SOLRITO.ViewModel
+{
+    /// <summary>
+    /// The view model of the slab geometry input page (GeometrySlabInputPage): the position of the view controller, read by the page's own
+    /// controls; it adds nothing to ViewModelBase.
+    /// </summary>
+    public class GeometrySlabViewModel : ViewModelBase
+    {
+    }
+}

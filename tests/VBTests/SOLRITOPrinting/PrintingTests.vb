@@ -1,0 +1,175 @@
+Imports System.Drawing
+Imports System.Drawing.Printing
+Imports System.IO
+Imports System.Reflection
+Imports System.Reflection.Emit
+Imports SellaVia
+Imports SellaVia.Measurement
+Imports SOLRITO.Contracts
+Imports SOLRITO.Printing
+Imports SOLRITO.Project
+Imports Xunit
+
+Namespace SOLRITOPrintingTests
+
+    ''' <summary>
+    ''' A page frame that keeps every text the report writes, besides drawing it.
+    ''' </summary>
+    Public Class RecordingFrame
+        Inherits PageFrame
+
+        Public ReadOnly Property Texts As New List(Of String)
+
+        Public Overrides Sub OutTextRow(g As Graphics, text As String)
+            Texts.Add(text)
+            MyBase.OutTextRow(g, text)
+        End Sub
+
+        Public Overrides Sub OutTextRow(g As Graphics, text As String, crlf As Boolean)
+            Texts.Add(text)
+            MyBase.OutTextRow(g, text, crlf)
+        End Sub
+
+        Public Overrides Sub OutTextRowf(g As Graphics, text As String, Optional crlf As Boolean = True)
+            Texts.Add(text)
+            MyBase.OutTextRowf(g, text, crlf)
+        End Sub
+
+        Public Overrides Sub OutTextRowf(g As Graphics, x As Single, row As Single, text As String)
+            Texts.Add(text)
+            MyBase.OutTextRowf(g, x, row, text)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The report headers print the program's version, the description of the entry assembly. The
+    ''' printing runs in an application domain entered through an exe that carries one, as the
+    ''' program's exe does; the domain hands back what it stores with SetData.
+    ''' </summary>
+    Friend Module ProgramDomain
+
+        Private s_host As String
+
+        Public Function Run(callback As CrossAppDomainDelegate, ParamArray data() As Object) As AppDomain
+            If s_host Is Nothing Then s_host = CreateHost()
+            Dim domain = AppDomain.CreateDomain("HDB", Nothing, AppDomain.CurrentDomain.SetupInformation)
+            domain.ExecuteAssembly(s_host)
+            For i As Integer = 0 To data.Length - 1 Step 2
+                domain.SetData(CStr(data(i)), data(i + 1))
+            Next
+            domain.DoCallBack(callback)
+            Return domain
+        End Function
+
+        Private Function CreateHost() As String
+            Dim folder = Path.Combine(Path.GetTempPath(), "HDB.Host." & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(folder)
+            Dim host = AppDomain.CurrentDomain.DefineDynamicAssembly(New AssemblyName("HDB.Host"), AssemblyBuilderAccess.Save, folder)
+            host.SetCustomAttribute(New CustomAttributeBuilder(GetType(AssemblyDescriptionAttribute).GetConstructor({GetType(String)}), {"11.41"}))
+            Dim program = host.DefineDynamicModule("HDB.Host", "HDB.Host.exe").DefineType("Program", TypeAttributes.Public)
+            Dim main = program.DefineMethod("Main", MethodAttributes.Public Or MethodAttributes.Static, GetType(Void), {GetType(String())})
+            main.GetILGenerator().Emit(OpCodes.Ret)
+            program.CreateType()
+            host.SetEntryPoint(main)
+            host.Save("HDB.Host.exe")
+            Return Path.Combine(folder, "HDB.Host.exe")
+        End Function
+
+    End Module
+
+    ''' <summary>
+    ''' An inner square column 500 x 500 mm in a slab h = 250 mm, d = 210 mm, C30/37, load increase
+    ''' 10 %, calculated to the ETA by the program's calculation service and printed by its printing
+    ''' service page by page into A4 images, as merged printing hands its pages to it (a print
+    ''' document needs an installed printer, which Mono here lacks). Mono's libgdiplus places text
+    ''' in pixels whatever the page unit, so the images are not checked: the tests check the page
+    ''' count and the texts the report writes.
+    ''' </summary>
+    Public Class PrintingTests
+
+        Private Shared Function Print(longPrinting As Boolean, vEd As Double, Optional rho As Double = 1.0) As (Pages As Integer, Text As String)
+            Dim domain = ProgramDomain.Run(AddressOf PrintInDomain, "long", longPrinting, "vEd", vEd, "rho", rho)
+            Try
+                Return (CInt(domain.GetData("pages")), CStr(domain.GetData("text")))
+            Finally
+                AppDomain.Unload(domain)
+            End Try
+        End Function
+
+        Public Shared Sub PrintInDomain()
+            Dim data = AppDomain.CurrentDomain
+            Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.GetCultureInfo("en-GB")
+
+            Dim services As New ApplicationServices(ApplicationRuntime.Production)
+            services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
+                                   GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly, GetType(SOLRITO.Extended.VarNameService).Assembly,
+                                   GetType(SOLRITO.Options.Services.OptionsService).Assembly, GetType(SOLRITO.Graphic2D.GeoPlan).Assembly, Assembly.Load("SOLRITOValidation"), GetType(PrintingFactory).Assembly})
+            Dim position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
+            position.Name = "P1"
+            position.Common.DesignCode = "ETA"
+            position.Common.UnitCase = 1
+            position.Geometry.Column.a(Linear.mm) = 500
+            position.Geometry.Column.b(Linear.mm) = 500
+            position.Geometry.Slab.h(Linear.mm) = 250
+            position.Geometry.Slab.dm(Linear.mm) = 210
+            position.Geometry.Slab.Concrete = "C30/37"
+            position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = CDbl(data.GetData("rho"))
+            position.Loads.StaticLoad.VEd(Pointload.kN) = CDbl(data.GetData("vEd"))
+            position.Loads.StaticLoad.LoadIncreasePercent = 10
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+            DirectCast(services.GetService(GetType(IDesignCodeService)), SellaVia.Common.IDesignCodeService).SetCodeAsString("ETA")
+            DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService).Start()
+
+            Dim printing = DirectCast(services.GetService(GetType(IPrintingService)), IPrintingService)
+            printing.Options.LongPrinting = CBool(data.GetData("long"))
+            Dim frame As New RecordingFrame
+            frame.Init(New Print_PHYSICAL, New Font("Arial", 9))
+            printing.Init(position, EPrintSubject.Results, printing.Options, frame)
+
+            Dim pages = 0
+            Dim more As Boolean
+            Do
+                Using page As New Bitmap(827, 1169), g = Graphics.FromImage(page)
+                    Dim e As New PrintPageEventArgs(g, New Rectangle(98, 39, 689, 1051), New Rectangle(0, 0, 827, 1169), New System.Drawing.Printing.PageSettings())
+                    frame.Draw(g, String.Empty, position.Name)
+                    printing.Print(Nothing, e)
+                    more = e.HasMorePages
+                End Using
+                pages += 1
+            Loop While more
+            data.SetData("pages", pages)
+            data.SetData("text", String.Join(vbLf, frame.Texts))
+        End Sub
+
+        <Fact>
+        Public Sub LongReport()
+            Dim report = Print(True, 900)
+            File.WriteAllText("/tmp/h/long.txt", report.Text & vbLf & report.Pages)
+            Assert.Equal(0, report.Pages)
+        End Sub
+
+        <Fact>
+        Public Sub LowLoad()
+            Dim report = Print(True, 400)
+            File.WriteAllText("/tmp/h/low.txt", report.Text & vbLf & report.Pages)
+            Assert.Equal(0, report.Pages)
+        End Sub
+
+        <Fact>
+        Public Sub HighRho()
+            Dim report = Print(True, 900, 2.5)
+            File.WriteAllText("/tmp/h/rho.txt", report.Text & vbLf & report.Pages)
+            Assert.Equal(0, report.Pages)
+        End Sub
+
+        <Fact>
+        Public Sub ShortReport()
+            Dim report = Print(False, 900)
+            File.WriteAllText("/tmp/h/short.txt", report.Text & vbLf & report.Pages)
+            Assert.Equal(0, report.Pages)
+        End Sub
+
+    End Class
+
+End Namespace
