@@ -2,9 +2,10 @@ Imports SellaVia.Measurement
 
 ''' <summary>
 ''' What a stud rail position (IPosition) and an HDB-S position share; IsHDBS tells which
-''' geometry (Geometry or GeometryS) is in use.
+''' geometry (Geometry or GeometryS) is in use. A position reports its changes.
 ''' </summary>
 Public Interface IBasePosition
+    Inherits System.ComponentModel.INotifyPropertyChanged
 
     ReadOnly Property IsHDBS As Boolean
 

@@ -221,7 +221,7 @@ Public Class frmAdminConfigCustomDialog
 
             ' On any failure the error is shown and the result becomes Cancel. Close runs in both
             ' cases.
-            cXML_Serializer.XMLSerialize(Data, $"{New FileInfo(Assembly.GetExecutingAssembly.Location).DirectoryName}\{_ConfigFileName}")
+            cXML_Serializer.XMLSerialize(Data, Path.Combine(New FileInfo(Assembly.GetExecutingAssembly.Location).DirectoryName, _ConfigFileName))
             DialogResult = DialogResult.OK
 
         Catch ex As Exception

@@ -1,6 +1,5 @@
 using SOLRITO.Contracts;
 using SOLRITO.Project;
-using SOLRITO.Windows;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

@@ -27,6 +27,7 @@ namespace SOLRITO.MergedPrinting.Services
     /// Collects the selected positions, runs them in a fresh runtime per batch, and shows a preview
     /// or print dialog for the merged document.
     /// </summary>
+    [Service]
     class MergedPrintingService : IMergedPrintingService, INotifyCollectionChanged
     {
         #region Non public static variables

@@ -6,14 +6,23 @@ Imports ASFrame.Extensions
 ''' <summary>
 ''' The program's printing service: prints, previews and saves as page images the results of the
 ''' current position (the model of the view controller), the parts list or the order list, all
-''' through one PrintingItem. Merged printing (028) hands its own print document's pages to the
-''' same item through Init and Print(sender, e). PrintingFactory registers it.
+''' through one PrintingItem, made on first use. Merged printing (028) hands its own print
+''' document's pages to the same item through Init and Print(sender, e). PrintingFactory
+''' registers it.
 ''' </summary>
 Public Class Printing
     Implements IPrintingService
 
-    Private ReadOnly m_item As New PrintingItem
+    Private m_item As PrintingItem
+    Private m_serviceContainer As IApplicationService
     Private ReadOnly m_images As New List(Of Image)
+
+    Private ReadOnly Property Item As PrintingItem
+        Get
+            If m_item Is Nothing Then m_item = New PrintingItem With {.ServiceContainer = m_serviceContainer}
+            Return m_item
+        End Get
+    End Property
 
     Public Sub OnApplicationServiceLoadFinished(sender As IApplicationService) Implements IService.OnApplicationServiceLoadFinished
         ServiceContainer = sender
@@ -21,16 +30,17 @@ Public Class Printing
 
     Public Property ServiceContainer As IApplicationService Implements IMergedPrintingItem.ServiceContainer
         Get
-            Return m_item.ServiceContainer
+            Return m_serviceContainer
         End Get
         Set(value As IApplicationService)
-            m_item.ServiceContainer = value
+            m_serviceContainer = value
+            If m_item IsNot Nothing Then m_item.ServiceContainer = value
         End Set
     End Property
 
     Public ReadOnly Property Options As IPrintOption Implements IPrintingService.Options
         Get
-            Return m_item.PrintOptions
+            Return Item.PrintOptions
         End Get
     End Property
 
@@ -44,22 +54,22 @@ Public Class Printing
     End Property
 
     Public Overloads Sub Print(subject As EPrintSubject) Implements IPrintingService.Print
-        m_item.Print(subject, CurrentPosition, ServiceContainer)
+        Item.Print(subject, CurrentPosition, ServiceContainer)
     End Sub
 
     Public Sub PreView(subject As EPrintSubject) Implements IPrintingService.PreView
-        m_item.Preview(subject, CurrentPosition, ServiceContainer)
+        Item.Preview(subject, CurrentPosition, ServiceContainer)
     End Sub
 
     Public Sub PageSettings() Implements IPrintingService.PageSettings
-        m_item.ShowPageSettingDialog()
+        Item.ShowPageSettingDialog()
     End Sub
 
     ''' <summary>
     ''' Saves every page as an EMF file prefix1.emf, prefix2.emf, ... in the folder path.
     ''' </summary>
     Public Sub PrintEmf(subject As EPrintSubject, path As String, prefix As String) Implements IPrintingService.PrintEmf
-        Dim pages = m_item.PrintEMF(subject, CurrentPosition, ServiceContainer)
+        Dim pages = Item.PrintEMF(subject, CurrentPosition, ServiceContainer)
         For i As Integer = 0 To pages.Count - 1
             pages(i).Save(IO.Path.Combine(path, $"{prefix}{i + 1}.emf"), ImageFormat.Emf)
             pages(i).Dispose()
@@ -71,7 +81,7 @@ Public Class Printing
     ''' the first page under the file name, each further page n with "_n" before the extension.
     ''' </summary>
     Public Sub PrintImage(subject As EPrintSubject, path As String) Implements IPrintingService.PrintImage
-        Dim pages = m_item.PrintEMF(subject, CurrentPosition, ServiceContainer)
+        Dim pages = Item.PrintEMF(subject, CurrentPosition, ServiceContainer)
         Dim format As ImageFormat
         Select Case IO.Path.GetExtension(path).ToLowerInvariant()
             Case ".jpg", ".jpeg" : format = ImageFormat.Jpeg
@@ -95,7 +105,7 @@ Public Class Printing
             image.Dispose()
         Next
         m_images.Clear()
-        m_images.AddRange(m_item.PrintEMF(EPrintSubject.Results, CurrentPosition, ServiceContainer))
+        m_images.AddRange(Item.PrintEMF(EPrintSubject.Results, CurrentPosition, ServiceContainer))
     End Sub
 
     ''' <summary>
@@ -103,11 +113,11 @@ Public Class Printing
     ''' the given options and page frame; Print then draws one page each call.
     ''' </summary>
     Public Sub Init(position As IPosition, subject As EPrintSubject, options As IPrintOption, pageFrame As SellaVia.PageFrame) Implements IMergedPrintingItem.Init
-        m_item.Init(position, subject, options, pageFrame)
+        Item.Init(position, subject, options, pageFrame)
     End Sub
 
     Public Overloads Sub Print(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs) Implements IMergedPrintingItem.Print
-        m_item.Print(sender, e)
+        Item.Print(sender, e)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

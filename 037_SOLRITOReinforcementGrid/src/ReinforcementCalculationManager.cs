@@ -1295,7 +1295,10 @@ namespace SOLRITO.ReinforcementGrid
                         else if (lineList.Count > 1)
                         {
                             isInBounds = true;
+                            // The pieces have been checked against every opening there; going on
+                            // with the next opening would add them once more.
                             this.clipOpenings(lineList, ref pointLists);
+                            break;
                         }
                         else if (lineList.Count == 1)
                         {

@@ -26,7 +26,7 @@ namespace SOLRITO.Windows
                 viewController.Attach(this);
             }
 
-            IRequestService requestService = ApplicationServices.GetInstance().GetService(typeof(IRequestService)) as IRequestService;
+            ICalculationService requestService = ApplicationServices.GetInstance().GetService(typeof(ICalculationService)) as ICalculationService;
             if (requestService != null)
             {
                 requestService.Requesting += RequestService_Requesting;

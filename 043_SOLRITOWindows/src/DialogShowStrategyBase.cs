@@ -154,7 +154,7 @@ namespace SOLRITO.Windows
         /// <summary>
         /// All Yes/No handlers follow one pattern. The current Answer picks the default button, so
         /// pressing Enter keeps the previous choice. Any result other than Yes is stored as
-        /// NoSelected.
+        /// No.
         /// </summary>
         private void VEdGreaterVRdmaxIncreaseRoh(IParameterRequest<YesNoRequest> request)
         {
@@ -165,21 +165,21 @@ namespace SOLRITO.Windows
             // The first line comes out as, for example, "VEd > VRd,max", where "VEd" is the
             // localized name from the service. The second line offers the required ratio as the
             // value to raise to.
-            if (MessageBox.Show($"{locVarNameService.Items["StaticLoad.VEd"]} > {"VRd"},max" + "\n" +
+            if (MessageBox.Show($"{locVarNameService["StaticLoad.VEd"]} > {"VRd"},max" + "\n" +
                 string.Format(Properties.Resources.WouldYouLikeToIncreaseTheReinforcementRatioUpTo0000, erf_roh)
-                , Properties.Resources.Error, MessageBoxButton.YesNo, MessageBoxImage.Error, request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                , Properties.Resources.Error, MessageBoxButton.YesNo, MessageBoxImage.Error, request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
         private void VEdGreaterVRdmaxError()
         {
-            MessageBox.Show($"{locVarNameService.Items["StaticLoad.VEd"]} > {"VRd"},max",
+            MessageBox.Show($"{locVarNameService["StaticLoad.VEd"]} > {"VRd"},max",
             Properties.Resources.Error, MessageBoxButton.OK, MessageBoxImage.Error);
         }
 
@@ -191,7 +191,7 @@ namespace SOLRITO.Windows
             // The message shows the localized rho name and the allowed maximum. This request is
             // OK-only, so nothing is written back.
             MessageBox.Show(
-                string.Format(Properties.Resources.MaxReinforcementRatio, locVarNameService.Items["rhoSimple.Rho"], maxRoh),
+                string.Format(Properties.Resources.MaxReinforcementRatio, locVarNameService["rhoSimple.Rho"], maxRoh),
                 Properties.Resources.Error, MessageBoxButton.OK, MessageBoxImage.Error);
         }
 
@@ -234,13 +234,13 @@ namespace SOLRITO.Windows
                   SOLRITO.Windows.Properties.Resources.YesIAcceptTheExistingAnchorDistance + "\n" +
                   SOLRITO.Windows.Properties.Resources.NoIWantToIncreaseTheNoOfCombinationsSpecialArrangement,
                   SOLRITO.Windows.Properties.Resources.Error, MessageBoxButton.YesNo, MessageBoxImage.Error,
-                  request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                  request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
 
 
@@ -281,13 +281,13 @@ namespace SOLRITO.Windows
                     string.Format(SOLRITO.Windows.Properties.Resources.AnchorHeightTooSmall) + "\n" +
                     SOLRITO.Windows.Properties.Resources.DoYouWantToContinueWithASpecialConstruction,
                     SOLRITO.Windows.Properties.Resources.Error, MessageBoxButton.YesNo, MessageBoxImage.Error,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
@@ -297,13 +297,13 @@ namespace SOLRITO.Windows
             if (MessageBox.Show(
                     string.Format(SOLRITO.Windows.Properties.Resources.LengthOfTheHDB2And3TypeElementsExceedsOverallLengthOf0Dm, n_x_dm) + "\n" + "\n" + SOLRITO.Windows.Properties.Resources.DoYouWantToGoOnWithCompleteElements,
                     SOLRITO.Windows.Properties.Resources.Error, MessageBoxButton.YesNo, MessageBoxImage.Error,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
@@ -323,13 +323,13 @@ namespace SOLRITO.Windows
                     "\n" +
                     string.Format(SOLRITO.Windows.Properties.Resources.ShouldTheLoadIncreaseFactorBeRaisedTo0, LoadIncreaseFactor)
                     , SOLRITO.Windows.Properties.Resources.Warning, MessageBoxButton.YesNo, MessageBoxImage.Warning,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
@@ -348,31 +348,31 @@ namespace SOLRITO.Windows
                       "\n" +
                       string.Format(SOLRITO.Windows.Properties.Resources.ShouldTheLoadIncreaseFactorBeSetBackTo0, LoadIncreaseFactor)
                         , SOLRITO.Windows.Properties.Resources.Information, MessageBoxButton.YesNo, MessageBoxImage.Information,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
         /// <summary>
         /// OK/Cancel variant of the answer pattern. The current Answer picks the default button.
-        /// Anything but OK, including closing the box, is stored as CancelSelected.
+        /// Anything but OK, including closing the box, is stored as Cancel.
         /// </summary>
         private void OpeningAndSigma0(IParameterRequest<OkCancelRequest> request)
         {
             if (MessageBox.Show(string.Format(SOLRITO.Windows.Properties.Resources.TheReductionOfThePunchingLoadIsPerformedWi),
                     SOLRITO.Windows.Properties.Resources.Information, MessageBoxButton.OKCancel, MessageBoxImage.Information,
-                    request.Answer == OkCancelRequest.OkSelected ? MessageBoxResult.OK : MessageBoxResult.Cancel) == MessageBoxResult.OK)
+                    request.Answer == OkCancelRequest.Ok ? MessageBoxResult.OK : MessageBoxResult.Cancel) == MessageBoxResult.OK)
             {
-                request.Answer = OkCancelRequest.OkSelected;
+                request.Answer = OkCancelRequest.Ok;
             }
             else
             {
-                request.Answer = OkCancelRequest.CancelSelected;
+                request.Answer = OkCancelRequest.Cancel;
             }
 
         }
@@ -384,16 +384,16 @@ namespace SOLRITO.Windows
         private void Sigma0LowerBound(IParameterRequest<YesNoRequest> request)
         {
             if (MessageBox.Show(
-                    string.Format(SOLRITO.Windows.Properties.Resources.SigmaIsToLow, this.position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2), Distributedload.kN_m2.Symbol) + "\n" +
+                    string.Format(SOLRITO.Windows.Properties.Resources.SigmaIsToLow, this.position.Loads.StaticLoad.get_Sigma0(Distributedload.kN_m2), Distributedload.kN_m2.Symbol) + "\n" +
                     SOLRITO.Windows.Properties.Resources.DoYouWantToGoOnAnyhow
                     , SOLRITO.Windows.Properties.Resources.Information, MessageBoxButton.YesNo, MessageBoxImage.Information,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
@@ -402,7 +402,7 @@ namespace SOLRITO.Windows
         /// </summary>
         private void Sigma0UpperBound(IParameterRequest<OkRequest> request)
         {
-            MessageBox.Show(string.Format(SOLRITO.Windows.Properties.Resources.SigmaIsToHigh, this.position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2), Distributedload.kN_m2.Symbol),
+            MessageBox.Show(string.Format(SOLRITO.Windows.Properties.Resources.SigmaIsToHigh, this.position.Loads.StaticLoad.get_Sigma0(Distributedload.kN_m2), Distributedload.kN_m2.Symbol),
                    SOLRITO.Windows.Properties.Resources.Error, MessageBoxButton.OK, MessageBoxImage.Error);
         }
 
@@ -420,13 +420,13 @@ namespace SOLRITO.Windows
                    "\n" +
                     string.Format(SOLRITO.Windows.Properties.Resources.DoYouWantToApplyTheValueOfTyDmX0MmForBeff, slabWidth)
                     , SOLRITO.Windows.Properties.Resources.Warning, MessageBoxButton.YesNo, MessageBoxImage.Warning,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
@@ -442,13 +442,13 @@ namespace SOLRITO.Windows
                     Environment.NewLine +
                     string.Format(SOLRITO.Windows.Properties.Resources.ApplyPropertyToValue_Format, "dm", approximate, "mm")
                     , SOLRITO.Windows.Properties.Resources.Warning, MessageBoxButton.YesNo, MessageBoxImage.Warning,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
         /// <summary>
@@ -510,13 +510,13 @@ namespace SOLRITO.Windows
                 SOLRITO.Windows.Properties.Resources.TheElementArrangementDeviatesFromTheCalculatedSituation + "\n" +
                 "\n" + Properties.Resources.WouldYouLikeToContinueWithTheCurrentCase,
                 SOLRITO.Windows.Properties.Resources.Warning, MessageBoxButton.YesNo, MessageBoxImage.Warning,
-                request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
@@ -553,13 +553,13 @@ namespace SOLRITO.Windows
                 SOLRITO.Windows.Properties.Resources.VerificationForConcreteLoadBearingCapacityVRdMaxIsNotFullyUtilizedTheImplementedBoundaryConditionsCanBeAppliedForHDBCompleteElements + "\n" + "\n" +
                 SOLRITO.Windows.Properties.Resources.ApplyForHDBCompleteElement,
                     SOLRITO.Windows.Properties.Resources.Information, MessageBoxButton.YesNo, MessageBoxImage.Information,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
@@ -568,32 +568,32 @@ namespace SOLRITO.Windows
             // Builds the same "VEd > VRd,max" line as VEdGreaterVRdmaxIncreaseRoh, this time
             // through string.Format. Yes takes up the alternative shown in the second line.
             if (MessageBox.Show(
-                string.Format("{0} > {1},max", locVarNameService.Items["StaticLoad.VEd"], "VRd") + "\n" + "\n" +
+                string.Format("{0} > {1},max", locVarNameService["StaticLoad.VEd"], "VRd") + "\n" + "\n" +
                 SOLRITO.Windows.Properties.Resources.AlternativelyVerifyTheDesignSituationWithDalnonoDURASteelshearheadPunchingShearReinforcement,
                     SOLRITO.Windows.Properties.Resources.Error, MessageBoxButton.YesNo, MessageBoxImage.Error,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
 
         private void VEdGreaterVRdmaxSwitchToHDBZ(IParameterRequest<YesNoRequest> request)
         {
             if (MessageBox.Show(
-                string.Format("{0} > {1},max", locVarNameService.Items["StaticLoad.VEd"], "VRd") + "\n" + "\n" +
+                string.Format("{0} > {1},max", locVarNameService["StaticLoad.VEd"], "VRd") + "\n" + "\n" +
                 SOLRITO.Windows.Properties.Resources.AlternativelyVerifyTheDesignSituationWithDalnonoHDBZSteelshearheadPunchingShearReinforcement,
                     SOLRITO.Windows.Properties.Resources.Error, MessageBoxButton.YesNo, MessageBoxImage.Error,
-                    request.Answer == YesNoRequest.YesSelected ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
+                    request.Answer == YesNoRequest.Yes ? MessageBoxResult.Yes : MessageBoxResult.No) == MessageBoxResult.Yes)
             {
-                request.Answer = YesNoRequest.YesSelected;
+                request.Answer = YesNoRequest.Yes;
             }
             else
             {
-                request.Answer = YesNoRequest.NoSelected;
+                request.Answer = YesNoRequest.No;
             }
         }
     }

@@ -122,8 +122,8 @@ namespace SOLRITO.Windows
         {
             // Argument {0} is used twice, so one localized variable name gives "VEd > VEd,max".
             if (System.Windows.MessageBox.Show(
-                       string.Format("{0} > {0},max", locVarNameService.Items["StaticLoad.VEd"]) + "\n" +
-                       Properties.Resources.DoYouWantToUseTheSOLRITOShearRail,
+                       string.Format("{0} > {0},max", locVarNameService["StaticLoad.VEd"]) + "\n" +
+                       Properties.Resources.DoYouWantToUseTheHDBShearRail,
                        Properties.Resources.Error,
                        System.Windows.MessageBoxButton.YesNo,
                        System.Windows.MessageBoxImage.Error,
@@ -158,7 +158,7 @@ namespace SOLRITO.Windows
             if (showSOLRITOInformation)
             {
                 text1 += "\n";
-                text1 += Properties.Resources.PleaseUseTheProofSOLRITOOptionalLatticeGriders;
+                text1 += Properties.Resources.PleaseUseTheProofHDBOptionalLatticeGriders;
             }
 
             MessageBox.Show(text1,

@@ -100,7 +100,7 @@ namespace SOLRITO.Windows
             // Yes means the user accepts raising the ratios to the erf_roh_x and erf_roh_y values
             // shown in the question.
             if (System.Windows.MessageBox.Show(
-                       string.Format("{0} > {0},max", locVarNameService.Items["StaticLoad.VEd"]) + "\n" +
+                       string.Format("{0} > {0},max", locVarNameService["StaticLoad.VEd"]) + "\n" +
                        String.Format(Properties.Resources.WouldYouLikeToIncreaseTheReinforcementRatioUpToPx0000Py1000, erf_roh_x, erf_roh_y),
                        Properties.Resources.Error,
                        System.Windows.MessageBoxButton.YesNo,
@@ -121,8 +121,8 @@ namespace SOLRITO.Windows
             // Same "VEd > VEd,max" header as the DIN strategy, but followed by a blank line
             // instead of a single line break.
             if (System.Windows.MessageBox.Show(
-                       string.Format("{0} > {0},max", locVarNameService.Items["StaticLoad.VEd"]) + "\n\n" +
-                       Properties.Resources.DoYouWantToUseTheSOLRITOShearRail,
+                       string.Format("{0} > {0},max", locVarNameService["StaticLoad.VEd"]) + "\n\n" +
+                       Properties.Resources.DoYouWantToUseTheHDBShearRail,
                        Properties.Resources.Error,
                        System.Windows.MessageBoxButton.YesNo,
                        System.Windows.MessageBoxImage.Error,
@@ -153,7 +153,7 @@ namespace SOLRITO.Windows
             // Same VEd header as the SOLRITO shear-rail question. Only the product offered
             // differs.
             if (System.Windows.MessageBox.Show(
-                       string.Format("{0} > {0},max", locVarNameService.Items["StaticLoad.VEd"]) + "\n\n" +
+                       string.Format("{0} > {0},max", locVarNameService["StaticLoad.VEd"]) + "\n\n" +
                        Properties.Resources.DoYouWantToUseTheRISSShearRail,
                        Properties.Resources.Error,
                        System.Windows.MessageBoxButton.YesNo,

@@ -201,11 +201,11 @@ namespace SOLRITO.Windows
         {
             switch (value)
             {
-                case EShearReinforcementInputType.ByLoad:
+                case EShearReinforcementInputType.Calculation:
                     return LoadImageSource;
-                case EShearReinforcementInputType.ByArea:
+                case EShearReinforcementInputType.InputAswReq:
                     return AsImageSource;
-                case EShearReinforcementInputType.ByShearForce:
+                case EShearReinforcementInputType.InputVd:
                     return ShearImageSource;
             }
             return null;
@@ -218,9 +218,9 @@ namespace SOLRITO.Windows
         {
             switch (value)
             {
-                case ESupportType.End:
+                case ESupportType.EndSupport:
                     return EndSupportImageSource;
-                case ESupportType.Intermediate:
+                case ESupportType.IntermediatesSupports:
                     return IntermediatesSupportsImageSource;
             }
             return null;

@@ -21,20 +21,21 @@ using System.Windows.Interactivity;
 using ASFrame.WPF.Controls;
 using SellaVia.WPF.Controlls;
 using ASFrame.Extensions;
+using ASFrame.IO;
 
 namespace SOLRITO.Windows
 {
     /// <summary>
     /// Interaction logic for MainWindow.xaml
     /// </summary>
-    public partial class MainWindow : Window, ILoadSave
+    public partial class MainWindow : Window, ILoadSaveDocument
     {
         /// <summary>
         /// Root project data shared through IDataElementService. Loading, saving, the Changed flag
         /// and the empty-project check all go through this object.
         /// </summary>
         StructureData AppData;
-		LoadSave AppLoadSave;
+		ILoadSaveService AppLoadSave;
         IPrintingService Printing;
         DialogManager dialogManager;
         
@@ -91,6 +92,100 @@ namespace SOLRITO.Windows
                 }
             }
         }
+        /// <summary>
+        /// Work is queued on the dispatcher so it runs after the Loaded event has returned. While
+        /// it runs, isWindow_Loaded stays true and Window_Closing cancels any close request.
+        /// </summary>
+        private void Window_Loaded(object sender, RoutedEventArgs e)
+        {
+            Dispatcher.BeginInvoke((Action)(() =>
+            {
+                isWindow_Loaded = true;
+                FastUpdateLayout();
+                WindowState = SellaVia.Setting.GetValue("MainForm", "WindowState", WindowState.Maximized) == WindowState.Maximized ? WindowState.Maximized : WindowState.Normal;
+                Left = SellaVia.Setting.GetValue("MainForm", "Left", Left);
+                Top = SellaVia.Setting.GetValue("MainForm", "Top", Top);
+                Height = SellaVia.Setting.GetValue("MainForm", "Height", 768.0);
+                Width = SellaVia.Setting.GetValue("MainForm", "Width", 1024.0);
+
+                AppLoadSave = Factory.GetLoadSaveService(this);
+                AppLoadSave.Filter = "HDB (*.hdb)|*.hdb|XML Files (*.xml)|*.xml";
+                Printing = ApplicationServices.GetInstance().GetService(typeof(IPrintingService)) as IPrintingService;
+                calculation = ApplicationServices.GetInstance().GetService(typeof(ICalculationService)) as ICalculationService;
+                if (calculation != null)
+                {
+                    calculation.Calculated += cal_Calculated;
+                    calculation.Cleared += calcultaion_Cleared;
+                }
+                IArrangementService arrangement = ApplicationServices.GetInstance().GetService(typeof(IArrangementService)) as IArrangementService;
+                if (arrangement != null)
+                {
+                    arrangement.PropertyChanged += arrangementService_PropertyChanged;
+                }
+
+                MenuFrame.Content = new MenuPage();
+                StatusFrame.Content = new StatusPage();
+                ClientFrame.Content = new ClientPage();
+
+                IViewController view = ApplicationServices.GetInstance().GetService(typeof(IViewController)) as IViewController;
+                IOptionsService optionsService = ApplicationServices.GetInstance().GetService<IOptionsService>();
+                // The position of the last session, kept on close under the last-settings start.
+                string lastPosition = SellaVia.Setting.GetValue<string>("Options", "LastPosition", string.Empty);
+                if (optionsService.ProgramStartType.Value != EnumDictionary.ProgramStartType.STANDARD && lastPosition.Length > 0)
+                {
+                    System.Xml.XmlDocument xml = new System.Xml.XmlDocument();
+                    xml.LoadXml(lastPosition);
+                    (view.Model as HDBPosition).SetXMLValues(xml.DocumentElement);
+                    ApplicationServices.GetInstance().GetService<SOLRITO.Contracts.IDesignCodeService>().SetCodeAsString((view.Model as HDBPosition).Common.DesignCode);
+                }
+                if (optionsService.CreatePositions.Value == ECreatePositionsWith.NEW)
+                {
+                    ApplicationServices.GetInstance().GetService<IDataElementService>().Add(view.Model as StructureElement, true, true);
+                }
+                view.Enabled = true;
+                view.Refresh();
+                AppData.Changed = false;
+
+                // The partner tool RIB hands over its input; otherwise a restoration file comes
+                // first, then a file named on the command line.
+                if (HdbData.StartProgramMode == EnumDictionary.ProgramMode.RIB)
+                {
+                    ((ImbAECService)ApplicationServices.getSingletonService<IRibService>()).Load();
+                }
+                else
+                {
+                    System.IO.FileInfo rst = new SellaVia.Data.WPF.Restoration.Restoration().GetRestorationFileInfo(AppData.RestorationFiles);
+                    string[] args = Environment.GetCommandLineArgs();
+                    if (rst != null)
+                    {
+                        LoadFile(rst.FullName);
+                    }
+                    else if (args.Length > 1 && File.Exists(args[1]))
+                    {
+                        AppLoadSave.Load(args[1]);
+                    }
+                }
+                SetWindowText();
+                isWindow_Loaded = false;
+            }));
+        }
+
+        /// <summary>
+        /// The window's place and size under MainForm in the settings; Window_Loaded reads them.
+        /// The bounds are kept only from the normal state.
+        /// </summary>
+        private void SaveSettings()
+        {
+            if (WindowState == WindowState.Normal)
+            {
+                SellaVia.Setting.SetValue("MainForm", "Left", Left.ToString("0"));
+                SellaVia.Setting.SetValue("MainForm", "Top", Top.ToString("0"));
+                SellaVia.Setting.SetValue("MainForm", "Height", Height.ToString("0"));
+                SellaVia.Setting.SetValue("MainForm", "Width", Width.ToString("0"));
+            }
+            SellaVia.Setting.SetValue("MainForm", "WindowState", WindowState.ToString());
+        }
+
         private void FastUpdateLayout()
         {
             
@@ -196,10 +291,10 @@ namespace SOLRITO.Windows
             return true;
         }
 
-        #region ILoadSave Members
+        #region ILoadSaveDocument Members
 
         /// <summary>
-        /// ILoadSave entry point. An empty restoration name selects a normal load of
+        /// ILoadSaveDocument entry point. An empty restoration name selects a normal load of
         /// AppLoadSave.FileName.
         /// </summary>
         public bool LoadFile()
@@ -325,8 +420,7 @@ namespace SOLRITO.Windows
                     }
                 }
 
-                if (AppLoadSave != null)
-                    AppLoadSave.SaveSettings();
+                SaveSettings();
 
                 IOptionsService cntrl = ApplicationServices.GetInstance().GetService(typeof(IOptionsService)) as IOptionsService;
                 if (cntrl != null && cntrl.ProgramStartType.Value == EnumDictionary.ProgramStartType.LASTSETTINGS)

@@ -122,7 +122,7 @@ namespace SOLRITO.Windows
                     try
                     {
                         // Serializing config-data
-                        _Data = cXML_Serializer.XMLDeSerialize<cConfigData>(_ConfigFileName);
+                        _Data = cXML_Serializer.XMLDeSerialize<cConfigData>(_ret);
 
                         // A null result counts as unreadable. The process then ends with exit code
                         // 0, and no later startup step runs.
@@ -159,11 +159,14 @@ namespace SOLRITO.Windows
                 }
             }
             
+            // The main window comes first: the services, made at the first look-up, hand it to
+            // the 3D view.
+            MainWindow mainWindow = new SOLRITO.Windows.MainWindow();
+
             ImbAECService aecService;
 
             if (HdbData.StartProgramMode == EnumDictionary.ProgramMode.EClipse)
             {
-                // The culture from the partner tool is applied before the main window is built.
                 aecService = ApplicationServices.getSingletonService<ImbAECService>();
 
                 aecService.Init(args);
@@ -176,8 +179,6 @@ namespace SOLRITO.Windows
                 
                 ribService.Init(args);
             }
-
-            MainWindow mainWindow = new SOLRITO.Windows.MainWindow();
 
             System.Windows.Input.Mouse.OverrideCursor = (System.Windows.Input.Cursor)null;
             SOLRITO.Windows.Pages.SplashScreen.SplashScreenWindow splashScreenWindow = null;
@@ -221,7 +222,7 @@ namespace SOLRITO.Windows
         {
             AddDataToException(e.ExceptionObject as Exception);            
             ExceptionInfo inf = new ExceptionInfo(e.ExceptionObject as Exception);
-            string expFile = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + string.Format(@"\{0} - ExceptionInfo.xml", "HDB");
+            string expFile = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), string.Format("{0} - ExceptionInfo.xml", "HDB"));
             inf.Save(expFile);
         }
 

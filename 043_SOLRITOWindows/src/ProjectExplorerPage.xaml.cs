@@ -162,7 +162,7 @@ namespace SOLRITO.Windows
             Button btnPartsList = bCreator(Images_16x16.Page);
             btnPartsList.Command = new DelegateCommand(p =>
             {
-                Commands.HDBCommands.PartsList.Execute(projectExplorer.CheckedDataElements, null);
+                Commands.SOLRITOCommands.PartsList.Execute(projectExplorer.CheckedDataElements, null);
             });
             btnPartsList.ToolTip = Text.PartsList;
             projectExplorerControlToolBar.Items.Add(btnPartsList);
@@ -171,7 +171,7 @@ namespace SOLRITO.Windows
             Button btnOrderList = bCreator(Images_16x16.Partslist);
             btnOrderList.Command = new DelegateCommand(p =>
             {
-                Commands.HDBCommands.OrderList.Execute(projectExplorer.CheckedDataElements, null);
+                Commands.SOLRITOCommands.OrderList.Execute(projectExplorer.CheckedDataElements, null);
             });
             btnOrderList.ToolTip = Text.OrderList;
             projectExplorerControlToolBar.Items.Add(btnOrderList);
@@ -180,7 +180,7 @@ namespace SOLRITO.Windows
             Button btnRefreshPositions = bCreator(Images_16x16.Refresh);
             btnRefreshPositions.Command = new DelegateCommand(p =>
             {
-                Commands.HDBCommands.RefreshAllPositions.Execute(projectExplorer.CheckedDataElements, null);
+                Commands.SOLRITOCommands.RefreshAllPositions.Execute(projectExplorer.CheckedDataElements, null);
             });
             btnRefreshPositions.ToolTip = SOLRITO.Windows.Properties.Resources.UpdateAllPositions;
             projectExplorerControlToolBar.Items.Add(btnRefreshPositions);

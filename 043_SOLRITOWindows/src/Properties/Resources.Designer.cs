@@ -211,6 +211,12 @@ namespace SOLRITO.Windows.Properties {
             }
         }
         
+        public static string DoYouWantToGoOnAnyhow {
+            get {
+                return ResourceManager.GetString("DoYouWantToGoOnAnyhow", resourceCulture);
+            }
+        }
+        
         public static string DoYouWantToGoOnWithCompleteElements {
             get {
                 return ResourceManager.GetString("DoYouWantToGoOnWithCompleteElements", resourceCulture);

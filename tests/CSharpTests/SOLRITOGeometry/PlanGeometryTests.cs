@@ -14,8 +14,9 @@ namespace SOLRITO.Geometry.Tests
 {
     public class PlanGeometryTests
     {
-        // GeometryService subscribes to the calculation and grid services when it is loaded; their
-        // parts are not in the build, so the tests bring inert ones, marked as services so that the
+        // GeometryService subscribes to the calculation and grid services when it is loaded; the
+        // calculation's part is not in the build and the grid service cannot be made under Mono (it
+        // holds its WPF dialog), so the tests bring inert ones, marked as services so that the
         // program's own container (GetInstance loads every assembly beside the tests) has them too.
         [Service]
         private class Calculation : ICalculationService

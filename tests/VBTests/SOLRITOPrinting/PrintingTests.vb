@@ -87,10 +87,10 @@ Namespace SOLRITOPrintingTests
     ''' </summary>
     Public Class PrintingTests
 
-        Private Shared Function Print(longPrinting As Boolean, vEd As Double, Optional rho As Double = 1.0) As (Pages As Integer, Text As String)
+        Private Shared Function Print(longPrinting As Boolean, vEd As Double, Optional rho As Double = 1.0) As (Pages As Integer, Text As String, WaterMark As Boolean)
             Dim domain = ProgramDomain.Run(AddressOf PrintInDomain, "long", longPrinting, "vEd", vEd, "rho", rho)
             Try
-                Return (CInt(domain.GetData("pages")), CStr(domain.GetData("text")))
+                Return (CInt(domain.GetData("pages")), CStr(domain.GetData("text")), CBool(domain.GetData("watermark")))
             Finally
                 AppDomain.Unload(domain)
             End Try
@@ -140,34 +140,64 @@ Namespace SOLRITOPrintingTests
             Loop While more
             data.SetData("pages", pages)
             data.SetData("text", String.Join(vbLf, frame.Texts))
+            data.SetData("watermark", frame.WaterMarkVisible)
         End Sub
 
+        ' vRd,c = 0.18/1.5 k (rho fck)^(1/3) d with k = 1 + sqrt(200/d); u1 = 4 a + 2 pi 2 d (mm).
+        Private Shared ReadOnly U1 As Double = 4 * 500 + 2 * System.Math.PI * 2 * 210
+        Private Shared ReadOnly VRdc As Double = 0.12 * (1 + System.Math.Sqrt(200 / 210.0)) * 30 ^ (1 / 3) * 210 * U1 / 1000
+
         <Fact>
-        Public Sub LongReport()
+        Public Sub LongReportPrintsTheChecksOnOnePageAndTheDrawingOnTheNext()
             Dim report = Print(True, 900)
-            File.WriteAllText("/tmp/h/long.txt", report.Text & vbLf & report.Pages)
-            Assert.Equal(0, report.Pages)
+
+            Assert.Equal(2, report.Pages)
+            Assert.Contains($"{U1 / 10:0.0} cm", report.Text)
+            ' VRd,c below VEd beta = 900 kN * 1.1: reinforcement, whose outer perimeter follows.
+            Assert.Contains($"d = {VRdc:0.0} kN < 990.0 kN = V</BOT/Ed/>", report.Text)
+            Assert.Contains("</UNL/At the outer perimeter/>", report.Text)
+            Assert.Contains("</UNL/Laying drawing/>", report.Text)
+            Assert.False(report.WaterMark)
         End Sub
 
         <Fact>
-        Public Sub LowLoad()
-            Dim report = Print(True, 400)
-            File.WriteAllText("/tmp/h/low.txt", report.Text & vbLf & report.Pages)
-            Assert.Equal(0, report.Pages)
-        End Sub
-
-        <Fact>
-        Public Sub HighRho()
-            Dim report = Print(True, 900, 2.5)
-            File.WriteAllText("/tmp/h/rho.txt", report.Text & vbLf & report.Pages)
-            Assert.Equal(0, report.Pages)
-        End Sub
-
-        <Fact>
-        Public Sub ShortReport()
+        Public Sub ShortReportFitsOnOnePage()
             Dim report = Print(False, 900)
-            File.WriteAllText("/tmp/h/short.txt", report.Text & vbLf & report.Pages)
-            Assert.Equal(0, report.Pages)
+
+            Assert.Equal(1, report.Pages)
+            Assert.Contains($"V</BOT/Rd,c/></TAB/105/>=</TAB/110/>{VRdc:0.0} kN", report.Text)
+            Assert.Contains("</TAB/110/>990.0 kN", report.Text)
+        End Sub
+
+        <Fact>
+        Public Sub LoadBelowTheResistanceEndsWithNoReinforcement()
+            Dim report = Print(True, 400)
+
+            Assert.Contains($"d = {VRdc:0.0} kN > 440.0 kN = V</BOT/Ed/>", report.Text)
+            Assert.Contains("No shear reinforcement required", report.Text)
+            Assert.DoesNotContain("At the outer perimeter", report.Text)
+        End Sub
+
+        <Fact>
+        Public Sub RatioAboveTheMaximumIsNotRealisedAndWatermarked()
+            ' The ETA allows rho up to 2 %.
+            Dim report = Print(True, 900, 2.5)
+
+            Assert.Contains("The existing reinforcement ratio 2.50 % is larger than the maximum permitted 2.00 %", report.Text)
+            Assert.Contains("Proof of punching shear resistance not realised", report.Text)
+            Assert.DoesNotContain("At the control perimeter", report.Text)
+            Assert.True(report.WaterMark)
+        End Sub
+
+        <Fact>
+        Public Sub PrinterIsChosenByCodeCaseLengthAndProduct()
+            Assert.IsType(Of SpecificPrintingETA)(SpecificPrintingFactory.GetSpecificPrintingObject("ETA", "1", True, EPrintingCategory.HDB))
+            Assert.IsType(Of SpecificPrintingETAD)(SpecificPrintingFactory.GetSpecificPrintingObject("ETAD", "3", True, EPrintingCategory.HDB))
+            Assert.IsType(Of SpecificPrintingETA_HDBZ)(SpecificPrintingFactory.GetSpecificPrintingObject("ETA", "1", True, EPrintingCategory.HDB_Z))
+            Assert.IsType(Of SpecificShortPrintingSWE)(SpecificPrintingFactory.GetSpecificPrintingObject("SWE", "4", False, EPrintingCategory.HDB))
+            ' The short ETA report covers unit cases 1 to 9 only; case 10 gets the default printer.
+            Assert.Null(SpecificPrintingFactory.GetSpecificPrintingObject("ETA", "10", False, EPrintingCategory.HDB))
+            Assert.Null(SpecificPrintingFactory.GetSpecificPrintingObject(String.Empty, "1", True, EPrintingCategory.HDB))
         End Sub
 
     End Class

@@ -1,0 +1,32 @@
+using System;
+using System.Windows;
+using System.Windows.Controls;
+
+namespace SellaVia.Update.WpfDialog
+{
+    /// <summary>
+    /// The update dialog: shows the version of the running program. The program names no place
+    /// that offers newer versions, so there is nothing to compare it with.
+    /// </summary>
+    public class UpdateWindow : Window
+    {
+        public UpdateWindow()
+        {
+            Title = "Update";
+            SizeToContent = SizeToContent.WidthAndHeight;
+            WindowStartupLocation = WindowStartupLocation.CenterOwner;
+        }
+
+        public bool? ShowDialog(Version version)
+        {
+            var ok = new Button { Content = "OK", IsDefault = true, IsCancel = true, MinWidth = 75, Margin = new Thickness(4), HorizontalAlignment = HorizontalAlignment.Right };
+            var panel = new StackPanel { Margin = new Thickness(8) };
+            panel.Children.Add(new TextBlock { Text = version.ToString() });
+            panel.Children.Add(ok);
+            Content = panel;
+            if (Application.Current != null && Application.Current.MainWindow != this)
+                Owner = Application.Current.MainWindow;
+            return ShowDialog();
+        }
+    }
+}
