@@ -2,10 +2,9 @@ Imports SellaVia.Measurement
 
 ''' <summary>
 ''' What a stud rail position (IPosition) and an HDB-S position share; IsHDBS tells which
-''' geometry (Geometry or GeometryS) is in use. A position reports its changes.
+''' geometry (Geometry or GeometryS) is in use.
 ''' </summary>
 Public Interface IBasePosition
-    Inherits System.ComponentModel.INotifyPropertyChanged
 
     ReadOnly Property IsHDBS As Boolean
 

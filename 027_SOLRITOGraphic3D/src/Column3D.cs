@@ -1,5 +1,6 @@
 using SOLRITO.Contracts;
 using SOLRITO.Project;
+using SOLRITO.Windows;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

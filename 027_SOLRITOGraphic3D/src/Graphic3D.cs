@@ -11,6 +11,7 @@ using System.Windows.Media;
 using System.Windows.Media.Media3D;
 
 using SOLRITO.Project;
+using SOLRITO.Windows;
 using SOLRITO.Contracts.Calculation;
 using SOLRITO.Contracts.EnumDictionary;
 using Petzold.Media3D;

@@ -25,7 +25,7 @@ namespace SOLRITO.Graphic3D
 		public static readonly DependencyProperty EdgesRightProperty = EdgesRightKey.DependencyProperty;
 
 		private IGeometry m_vGeometry;
-		private SolritoSlabMesh m_mesh = new SolritoSlabMesh();
+		private HdbSlabMesh m_mesh = new HdbSlabMesh();
 		private GeometryModel3D m_geometry = new GeometryModel3D();
 
 		public Slab3D()

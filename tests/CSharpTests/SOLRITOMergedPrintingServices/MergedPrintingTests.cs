@@ -56,7 +56,7 @@ namespace SOLRITO.MergedPrinting.Tests
             Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("en-GB");
             var services = new ApplicationServices(ApplicationRuntime.Production);
             services.LoadServices(new[] {
-                typeof(ApplicationServices).Assembly, typeof(SOLRITO.Calculation.CalculationFactory).Assembly, typeof(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
+                typeof(ApplicationServices).Assembly, Assembly.Load("SOLRITOCalculation"), typeof(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                 typeof(SOLRITO.Perimeter.PerimeterService).Assembly, typeof(SOLRITO.Arrangement.StudrailPositionService).Assembly, typeof(SOLRITO.Extended.VarNameService).Assembly,
                 typeof(SOLRITO.Options.Services.OptionsService).Assembly, typeof(SOLRITO.Graphic2D.GeoPlan).Assembly, Assembly.Load("SOLRITOValidation"),
                 typeof(SOLRITO.Printing.PrintingFactory).Assembly, Assembly.Load("SOLRITOMergedPrintingServices") });
