@@ -1,10 +1,13 @@
+Imports System.ComponentModel
 Imports SellaVia.Measurement
 
 ''' <summary>
 ''' What a stud rail position (IPosition) and an HDB-S position share; IsHDBS tells which
-''' geometry (Geometry or GeometryS) is in use.
+''' geometry (Geometry or GeometryS) is in use. A position reports its changes, which the 3D
+''' view follows.
 ''' </summary>
 Public Interface IBasePosition
+    Inherits INotifyPropertyChanged
 
     ReadOnly Property IsHDBS As Boolean
 

@@ -160,7 +160,7 @@ namespace SOLRITO.Graphic3D
 
 		protected double getColumnWidth(HDBPosition position)
 		{
-			return position.Geometry.Column.a.Value(LinearUnit);
+			return position.Geometry.Column.get_a(LinearUnit);
 		}
 
 		protected double getColumnHeight(HDBPosition position)
@@ -174,12 +174,12 @@ namespace SOLRITO.Graphic3D
 				case 3:
 				case 4:
 				case 10:
-					return position.Geometry.Column.b.Value(LinearUnit);
+					return position.Geometry.Column[LinearUnit];
 
 				case 5:
 				case 6:
 				case 7:
-					return position.Geometry.Column.a.Value(LinearUnit);
+					return position.Geometry.Column.get_a(LinearUnit);
 			}
 
 			return 0;

@@ -339,8 +339,8 @@ namespace SOLRITO.Graphic3D
             // helper, and the results are divided by 1000 back into metres.
             Double dSlabX = Slab.X * 1000,
                 dSlabZ = Slab.Z * 1000,
-                dColumnC = oColumn.get(Measurement.Linear.mm, oColumn.c),
-                dColumnE = oColumn.get(Measurement.Linear.mm, oColumn.e),
+                dColumnC = oColumn.get_c(Linear.mm),
+                dColumnE = oColumn.get_e(Linear.mm),
                 dSupportX = Slab.Column.X * 1000,
                 dSupportZ = Slab.Column.Z * 1000,
                 dAngleE = Slab.AngleE,

@@ -20,7 +20,6 @@ using SellaVia.Common;
 using SOLRITO.Contracts;
 using Pririra.Graphic3D;
 using System.Windows.Controls.Primitives;
-using SellaVia.Controls;
 using Hardcodet.Util.Dependencies;
 
 namespace SOLRITO.Graphic3D

@@ -5,7 +5,7 @@ using System.Windows;
 using System.Windows.Media;
 using System.Windows.Media.Media3D;
 
-namespace SOLRITO.Graphic3D
+namespace SOLRITO.Graphic3D.Mesh
 {
     class OvalColumnMesh : MeshGeneratorBase
     {

@@ -8,9 +8,8 @@ using System.Collections.Generic;
 using System.Windows.Media;
 using System.Windows.Media.Media3D;
 using Petzold.Media3D;
-using SOLRITO.Graphic3D.PlateElement;
 
-namespace SOLRITO.Graphic3D
+namespace SOLRITO.Graphic3D.NetGen
 {
     public class PolyMeshNetGenBox : MeshNetGenBox
     {

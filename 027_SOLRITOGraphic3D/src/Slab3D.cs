@@ -25,7 +25,7 @@ namespace SOLRITO.Graphic3D
 		public static readonly DependencyProperty EdgesRightProperty = EdgesRightKey.DependencyProperty;
 
 		private IGeometry m_vGeometry;
-		private HdbSlabMesh m_mesh = new HdbSlabMesh();
+		private SolritoSlabMesh m_mesh = new SolritoSlabMesh();
 		private GeometryModel3D m_geometry = new GeometryModel3D();
 
 		public Slab3D()
@@ -173,8 +173,8 @@ namespace SOLRITO.Graphic3D
 			m_mesh.BottomOpen = virtualSlab.BottomOpen;
 			m_mesh.AngleC = virtualSlab.AngleC;
 			m_mesh.AngleE = virtualSlab.AngleE;
-			m_mesh.C = m_vGeometry.Position.Geometry.Column.c(LinearUnit);
-			m_mesh.E = m_vGeometry.Position.Geometry.Column.e(LinearUnit);
+			m_mesh.C = m_vGeometry.Position.Geometry.Column.get_c(LinearUnit);
+			m_mesh.E = m_vGeometry.Position.Geometry.Column.get_e(LinearUnit);
 			m_mesh.ColumnBoundsX = virtualSlab.Column.X;
 			m_mesh.ColumnBoundsY = virtualSlab.Column.Z;
 

@@ -1,6 +1,5 @@
 using SOLRITO.Contracts;
 using SOLRITO.Project;
-using SellaVia.Controls.Media3D;
 using SellaVia.Measurement;
 using Petzold.Media3D;
 using System.Windows.Media.Media3D;

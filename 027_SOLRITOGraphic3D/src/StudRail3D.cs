@@ -158,8 +158,8 @@ namespace SOLRITO.Graphic3D
         element.IsDown = IsDown;
 
         // DistanceToInsertPoint is in mm and becomes the element's X offset in view units.
-        double offset = ((Measurement<Linear>)Measurement<Linear>.Create(value.DistanceToInsertPoint,
-          Linear.mm)).Value(LinearUnit);
+        double offset = Linear.Create(value.DistanceToInsertPoint,
+          Linear.mm).Value(LinearUnit);
       element.Transformation.OffsetX = offset;
 
       return element;
@@ -420,8 +420,8 @@ namespace SOLRITO.Graphic3D
         {
           Center = 
             {
-              OffsetX = ((Measurement<Linear>) Measurement<Linear>.Create(value.Distance,
-                SellaVia.Measurement.Linear.mm)).Value(LinearUnit) + offsetX,
+              OffsetX = Linear.Create(value.Distance,
+                SellaVia.Measurement.Linear.mm).Value(LinearUnit) + offsetX,
               OffsetY = -(AnchorTemplate.Geometry.Bounds.SizeY / 2)
             },
           Transformation =
@@ -465,12 +465,12 @@ namespace SOLRITO.Graphic3D
     {
       if (element != null)
       {
-        double width = ((Measurement<Linear>)Measurement<Linear>.Create(element.Length, Linear.mm)).Value(
+        double width = Linear.Create(element.Length, Linear.mm).Value(
           LinearUnit);
-        double height = ((Measurement<Linear>)Measurement<Linear>.Create(element.StripThickness,
-          Linear.mm)).Value(LinearUnit);
-        double length = ((Measurement<Linear>)Measurement<Linear>.Create(element.StripWidth,
-          Linear.mm)).Value(LinearUnit);
+        double height = Linear.Create(element.StripThickness,
+          Linear.mm).Value(LinearUnit);
+        double length = Linear.Create(element.StripWidth,
+          Linear.mm).Value(LinearUnit);
 
         return new Vector3D(width, height, length);
       }

@@ -7,7 +7,7 @@ using SOLRITO.Project;
 using ASFrame.Extensions;
 using Pririra.Graphic3D;
 using Hardcodet.Util.Dependencies;
-using SOLRITO.Windows.Commands;
+//TMP using SOLRITO.Windows.Commands;
 using SellaVia.WPF.Controlls;
 
 namespace SOLRITO.Graphic3D

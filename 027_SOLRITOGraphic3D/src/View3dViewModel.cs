@@ -1,6 +1,3 @@
-using Pririra.Calculation.EnumDictionary;
-using Pririra.Controls;
-using Pririra.Project;
 using SOLRITO.Contracts.Calculation;
 using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 
+using SOLRITO.Contracts;
 using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using Petzold.Media3D;
@@ -147,7 +148,7 @@ namespace SOLRITO.Graphic3D
                 // Isolated slabs take the single-foundation length and ignore the unit case.
                 if (m_slab.SlabType == SlabTyp.hdbIsolatedSlab)
                 {
-                    return m_slab.get_SingleFoundationLX(LinearUnit);
+                    return m_slab.SingleFoundationLX.get_Value(LinearUnit);
                 }
                 switch (m_position.Common.UnitCase)
                 {
@@ -167,15 +168,15 @@ namespace SOLRITO.Graphic3D
                     case 7:
                         return m_slab.dm.get_Value(LinearUnit) * 6 + m_column.get_a(LinearUnit) + m_column.get_c(LinearUnit);
                     case 8:
-                        return m_slab.dm.get_Value(LinearUnit) * 6 + Math.Max(m_column.get_a(LinearUnit), m_column.get_b(LinearUnit));
+                        return m_slab.dm.get_Value(LinearUnit) * 6 + Math.Max(m_column.get_a(LinearUnit), m_column[LinearUnit]);
                     case 9:
                         if (m_column.IsEdgeLeft || m_column.IsEdgeRight)
-                            return m_slab.dm.get_Value(LinearUnit) * 6 + m_column.get_b(LinearUnit);
+                            return m_slab.dm.get_Value(LinearUnit) * 6 + m_column[LinearUnit];
                         else
                             return m_slab.dm.get_Value(LinearUnit) * 6 + m_column.get_a(LinearUnit);
                     case 10:
                         return m_slab.dm.get_Value(LinearUnit) * 6 * 2 + m_column.get_a(LinearUnit) +
-                            (m_column.get_a(LinearUnit) > m_column.get_b(LinearUnit) ? m_column.get_b(LinearUnit) : 0);
+                            (m_column.get_a(LinearUnit) > m_column[LinearUnit] ? m_column[LinearUnit] : 0);
                     default:
                         return 0;
                 }
@@ -207,17 +208,17 @@ namespace SOLRITO.Graphic3D
             {
                 if (m_slab.SlabType == SlabTyp.hdbIsolatedSlab)
                 {
-                    return m_slab.get_SingleFoundationLY(LinearUnit);
+                    return m_slab.SingleFoundationLY.get_Value(LinearUnit);
                 }
 
                 switch (m_position.Common.UnitCase)
                 {
                     case 1:
                     case 3:
-                        return m_slab.dm.get_Value(LinearUnit) * 6 * 2 + m_column.get_b(LinearUnit);
+                        return m_slab.dm.get_Value(LinearUnit) * 6 * 2 + m_column[LinearUnit];
                     case 2:
                     case 4:
-                        return m_slab.dm.get_Value(LinearUnit) * 6 + m_column.get_b(LinearUnit) + m_column.get_e(LinearUnit);
+                        return m_slab.dm.get_Value(LinearUnit) * 6 + m_column[LinearUnit] + m_column.get_e(LinearUnit);
                     case 5:
                         return m_slab.dm.get_Value(LinearUnit) * 6 * 2 + m_column.get_a(LinearUnit);
                     case 6:
@@ -228,15 +229,15 @@ namespace SOLRITO.Graphic3D
                     case 7:
                         return m_slab.dm.get_Value(LinearUnit) * 6 + m_column.get_a(LinearUnit) + m_column.get_e(LinearUnit);
                     case 8:
-                        return m_slab.dm.get_Value(LinearUnit) * 6 + Math.Max(m_column.get_a(LinearUnit), m_column.get_b(LinearUnit));
+                        return m_slab.dm.get_Value(LinearUnit) * 6 + Math.Max(m_column.get_a(LinearUnit), m_column[LinearUnit]);
                     case 9:
                         if (m_column.IsEdgeLeft || m_column.IsEdgeRight)
                             return m_slab.dm.get_Value(LinearUnit) * 6 + m_column.get_a(LinearUnit);
                         else
-                            return m_slab.dm.get_Value(LinearUnit) * 6 + m_column.get_b(LinearUnit);
+                            return m_slab.dm.get_Value(LinearUnit) * 6 + m_column[LinearUnit];
                     case 10:
-                        return m_slab.dm.get_Value(LinearUnit) * 6 * 2 + m_column.get_b(LinearUnit) +
-                            (m_column.get_b(LinearUnit) > m_column.get_a(LinearUnit) ? m_column.get_a(LinearUnit) : 0);
+                        return m_slab.dm.get_Value(LinearUnit) * 6 * 2 + m_column[LinearUnit] +
+                            (m_column[LinearUnit] > m_column.get_a(LinearUnit) ? m_column.get_a(LinearUnit) : 0);
                     default:
                         return 0;
                 }

@@ -1,5 +1,4 @@
 using Pririra.Graphic3D;
-using Pririra.MathLibrary;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.EnumDictionary;
 using SellaVia.Measurement;
@@ -7,7 +6,6 @@ using SOLRITO.Project;
 using System;
 using System.Linq;
 using System.Text;
-using static SOLRITO.Project.CalculationMethodConfiguration;
 
 namespace SOLRITO.Graphic3D
 {
@@ -40,7 +38,7 @@ namespace SOLRITO.Graphic3D
             get
             {
                 if (m_column != null)
-                    return m_column.a(LinearUnit);
+                    return m_column.get_a(LinearUnit);
                 return 0;
             }
         }
@@ -66,11 +64,11 @@ namespace SOLRITO.Graphic3D
                 if (isEdge())
                 {
                     if (m_column != null)
-                        return m_column.b(LinearUnit);
+                        return m_column[LinearUnit];
                     return 0;
                 }
                 if (m_column != null)
-                    return m_column.a(LinearUnit);
+                    return m_column.get_a(LinearUnit);
                 return 0;
             }
         }
@@ -78,7 +76,7 @@ namespace SOLRITO.Graphic3D
         {
             get
             {
-                ECalculationMethod cmBaseType = m_position.Common.UnitCase;
+                EUnitCase cmBaseType = (EUnitCase)m_position.Common.UnitCase;
                 return 0;
             }
         }
@@ -93,7 +91,7 @@ namespace SOLRITO.Graphic3D
             get
             {
                 double YRotation = 0;
-                if (m_position.Common.UnitCase == ECalculationMethod.ECalculationMethod8)
+                if (m_position.Common.UnitCase == (int)EUnitCase.CRF3)
                 {
                     if (m_column.IsEdgeLeft && m_column.IsEdgeUp)
                         YRotation = 0;
@@ -104,12 +102,12 @@ namespace SOLRITO.Graphic3D
                     else if (m_column.IsEdgeLeft && m_column.IsEdgeDown)
                         YRotation = 90;
                 }
-                else if (m_position.Common.UnitCase == ECalculationMethod.ECalculationMethod9)
+                else if (m_position.Common.UnitCase == (int)EUnitCase.CRF4)
                 {
                     if (m_column.IsEdgeLeft || m_column.IsEdgeRight)
                         YRotation += 90;
                 }
-                else if (m_position.Common.UnitCase == ECalculationMethod.ECalculationMethod10)
+                else if (m_position.Common.UnitCase == (int)EUnitCase.Typ_10)
                 {
                     YRotation += Z > X ? 90 : 0;
                 }
@@ -121,7 +119,7 @@ namespace SOLRITO.Graphic3D
         {
             get
             {
-                ECalculationMethod cmBaseType = m_position.Common.UnitCase;
+                EUnitCase cmBaseType = (EUnitCase)m_position.Common.UnitCase;
                 return 0;
             }
         }
@@ -134,21 +132,21 @@ namespace SOLRITO.Graphic3D
         {
             get
             {
-                switch (m_position.Common.UnitCase)
+                switch ((EUnitCase)m_position.Common.UnitCase)
                 {
-                    case ECalculationMethod.ECalculationMethod1:
-                    case ECalculationMethod.ECalculationMethod2:
-                    case ECalculationMethod.ECalculationMethod10: return (m_vSlab.X - X) / 2.0;
-                    case ECalculationMethod.ECalculationMethod3:
-                    case ECalculationMethod.ECalculationMethod4: if (m_column.IsEdgeLeft) return m_column.c(LinearUnit); return m_vSlab.X - X - m_column.c(LinearUnit);
-                    case ECalculationMethod.ECalculationMethod5: return (m_vSlab.X - Z) / 2.0;
-                    case ECalculationMethod.ECalculationMethod6: if ( m_column.IsEdgeLeft) return m_column.e(LinearUnit);
-                                       if (m_column.IsEdgeRight) return m_vSlab.X - Z - m_column.e(LinearUnit); return (m_vSlab.X - Z) / 2.0;
-                    case ECalculationMethod.ECalculationMethod7: if (m_column.IsEdgeLeft) return m_column.c(LinearUnit); return m_vSlab.X - Z - m_column.c(LinearUnit);
+                    case EUnitCase.Typ_1:
+                    case EUnitCase.Typ_2:
+                    case EUnitCase.Typ_10: return (m_vSlab.X - X) / 2.0;
+                    case EUnitCase.Typ_3:
+                    case EUnitCase.Typ_4: if (m_column.IsEdgeLeft) return m_column.get_c(LinearUnit); return m_vSlab.X - X - m_column.get_c(LinearUnit);
+                    case EUnitCase.Typ_5: return (m_vSlab.X - Z) / 2.0;
+                    case EUnitCase.Typ_6: if ( m_column.IsEdgeLeft) return m_column.get_e(LinearUnit);
+                                       if (m_column.IsEdgeRight) return m_vSlab.X - Z - m_column.get_e(LinearUnit); return (m_vSlab.X - Z) / 2.0;
+                    case EUnitCase.Typ_7: if (m_column.IsEdgeLeft) return m_column.get_c(LinearUnit); return m_vSlab.X - Z - m_column.get_c(LinearUnit);
                     // The larger of X and Z is used so the footprint still ends flush with the far
                     // slab edge after the 90/180/270 turn.
-                    case ECalculationMethod.ECalculationMethod8: if (m_column.IsEdgeLeft) return 0; return m_vSlab.X - System.Math.Max(X,Z);
-                    case ECalculationMethod.ECalculationMethod9: if (m_column.IsEdgeLeft) return 0; if (m_column.IsEdgeRight) return m_vSlab.X - Z; return (m_vSlab.Z - Z) / 2.0;
+                    case EUnitCase.CRF3: if (m_column.IsEdgeLeft) return 0; return m_vSlab.X - System.Math.Max(X,Z);
+                    case EUnitCase.CRF4: if (m_column.IsEdgeLeft) return 0; if (m_column.IsEdgeRight) return m_vSlab.X - Z; return (m_vSlab.Z - Z) / 2.0;
 
                     default: return 0;
                 }
@@ -181,8 +179,8 @@ namespace SOLRITO.Graphic3D
                     string.Equals( m_position.Common.DesignCode , "SIA 262:2013" , StringComparison.InvariantCultureIgnoreCase ) ||
                     string.Equals( m_position.Common.DesignCode , "SIA 262:2013 03" , StringComparison.InvariantCultureIgnoreCase ))
                 {
-                    total += (isTop() ? - m_position.Geometry.Column.PenetrationDepth(LinearUnit)
-                        : m_position.Geometry.Column.PenetrationDepth(LinearUnit));
+                    total += (isTop() ? - m_position.Geometry.Column.get_PenetrationDepth(LinearUnit)
+                        : m_position.Geometry.Column.get_PenetrationDepth(LinearUnit));
                 }
 
                 return total;
@@ -196,19 +194,19 @@ namespace SOLRITO.Graphic3D
         {
             get
             {
-                ECalculationMethod method = m_position.Common.UnitCase;
+                EUnitCase method = (EUnitCase)m_position.Common.UnitCase;
                 switch (method)
                 {
-                    case ECalculationMethod.ECalculationMethod1:
-                    case ECalculationMethod.ECalculationMethod3:
-                    case ECalculationMethod.ECalculationMethod10: return (m_vSlab.Z - Z) / 2.0;
-                    case ECalculationMethod.ECalculationMethod2:
-                    case ECalculationMethod.ECalculationMethod4: if (m_column.IsEdgeUp) return m_column.e(LinearUnit); return m_vSlab.Z - Z - m_column.e(LinearUnit);
-                    case ECalculationMethod.ECalculationMethod5: return (m_vSlab.X - X) / 2.0;
-                    case ECalculationMethod.ECalculationMethod6: if (m_column.IsEdgeUp) return m_column.e(LinearUnit); if (m_column.IsEdgeDown) return m_vSlab.Z - Z - m_column.e(LinearUnit); return (m_vSlab.Z - Z) / 2.0;
-                    case ECalculationMethod.ECalculationMethod7: if (m_column.IsEdgeUp) return m_column.c(LinearUnit); return m_vSlab.Z - Z - m_column.c(LinearUnit);
-                    case ECalculationMethod.ECalculationMethod8: if (m_column.IsEdgeUp) return 0; return m_vSlab.Z - System.Math.Max(X, Z);
-                    case ECalculationMethod.ECalculationMethod9: if (m_column.IsEdgeUp) return 0; if (m_column.IsEdgeDown) return m_vSlab.Z - Z; return (m_vSlab.Z - X) / 2.0;
+                    case EUnitCase.Typ_1:
+                    case EUnitCase.Typ_3:
+                    case EUnitCase.Typ_10: return (m_vSlab.Z - Z) / 2.0;
+                    case EUnitCase.Typ_2:
+                    case EUnitCase.Typ_4: if (m_column.IsEdgeUp) return m_column.get_e(LinearUnit); return m_vSlab.Z - Z - m_column.get_e(LinearUnit);
+                    case EUnitCase.Typ_5: return (m_vSlab.X - X) / 2.0;
+                    case EUnitCase.Typ_6: if (m_column.IsEdgeUp) return m_column.get_e(LinearUnit); if (m_column.IsEdgeDown) return m_vSlab.Z - Z - m_column.get_e(LinearUnit); return (m_vSlab.Z - Z) / 2.0;
+                    case EUnitCase.Typ_7: if (m_column.IsEdgeUp) return m_column.get_c(LinearUnit); return m_vSlab.Z - Z - m_column.get_c(LinearUnit);
+                    case EUnitCase.CRF3: if (m_column.IsEdgeUp) return 0; return m_vSlab.Z - System.Math.Max(X, Z);
+                    case EUnitCase.CRF4: if (m_column.IsEdgeUp) return 0; if (m_column.IsEdgeDown) return m_vSlab.Z - Z; return (m_vSlab.Z - X) / 2.0;
 
                     default: return 0;
                 }
@@ -222,12 +220,12 @@ namespace SOLRITO.Graphic3D
         {
             get
             {
-                switch (m_position.Common.UnitCase)
+                switch ((EUnitCase)m_position.Common.UnitCase)
                 {
 
-                    case ECalculationMethod.ECalculationMethod8:
+                    case EUnitCase.CRF3:
                         return GeoType.Edge;
-                    case ECalculationMethod.ECalculationMethod10:
+                    case EUnitCase.Typ_10:
                         return GeoType.Oval;
                     default:
                         return GeoType.Box;
@@ -247,9 +245,9 @@ namespace SOLRITO.Graphic3D
         /// </summary>
         public bool isEdge()
         {
-            if (m_position.Common.UnitCase == ECalculationMethod.ECalculationMethod5 ||
-                m_position.Common.UnitCase == ECalculationMethod.ECalculationMethod6 ||
-                m_position.Common.UnitCase == ECalculationMethod.ECalculationMethod7)
+            if (m_position.Common.UnitCase == (int)EUnitCase.Typ_5 ||
+                m_position.Common.UnitCase == (int)EUnitCase.Typ_6 ||
+                m_position.Common.UnitCase == (int)EUnitCase.Typ_7)
                 return false;
 
             return true;

@@ -109,13 +109,22 @@ Public Class SpecificPrintingETA
             PrintLine(g, $"{V("V", "Rd,c")}+ </SYM/D/>V</BOT/Ed/> = </ITA/max/> {{{V("v", "Rd,c,1")}; {V("v", "Rd,c,2")}}} {Dot}{V("u", UIndex)}{Dot}d = {V(results.InnerPerimeter.VRdcAddDeltaVEd, unit, True)}", GetCompareChar(results.InnerPerimeter.VRdcAddDeltaVEd, load), loadText)
 
             If results.IsReinforcementRequired Then
+                ' To the ETA itself the resistance at the column perimeter u0 may limit the load
+                ' that needs no reinforcement.
+                If Pos.Common.DesignCode = "ETA" AndAlso results.VRdmax_u0 < load AndAlso results.VRdCt >= results.VEdBetaFactor Then
+                    .OutTextRow(False)
+                    .OutTextMultiRowf(g, String.Format(My.Resources.InputRessource.ThePunchingShearResistanceWithoutShearRein, results.VRdmax_u0.ToString(locAppMeasureUnit.Format(unit)), unit.Symbol))
+                    .OutTextRow(False)
+                End If
                 PrintLine(g, $"V</bot/Rd,max/> = {V(results.VRdMaxHDB, unit, True)}", GetCompareChar(results.VRdMaxHDB, load), loadText)
             End If
 
             If Not results.IsReinforcementRequired And results.ErrorID = 0 Then
-                .OutTextRow(False)
-                .OutTextMultiRowf(g, My.Resources.InputRessource.MaximumAllowedPunchingShearWebCrushingLimi)
-                PrintLine(g, results.VRdmax_u0_Formula, "", results.VRdmax_u0.ToString($"{locAppMeasureUnit.Format(unit)} {unit.Symbol}"), True)
+                If Pos.Common.DesignCode = "ETA" Then
+                    .OutTextRow(False)
+                    .OutTextMultiRowf(g, My.Resources.InputRessource.MaximumAllowedPunchingShearWebCrushingLimi)
+                    PrintLine(g, results.VRdmax_u0_Formula, "", results.VRdmax_u0.ToString($"{locAppMeasureUnit.Format(unit)} {unit.Symbol}"), True)
+                End If
                 .OutTextRow(False)
                 .LineRow(g)
                 .OutTextRow(g, My.Resources.InputRessource.NoShearReinforcementRequired)

@@ -68,7 +68,7 @@ namespace SOLRITO.Windows
                         // leaves the project unchanged.
                         if (mySame != null)
                         {
-                            if (MessageBox.Show(Resources.WouldYouLikeToOverrideTheExistingPosition, Resources.Information,
+                            if (MessageBox.Show(Properties.Resources.WouldYouLikeToOverrideTheExistingPosition, Properties.Resources.Information,
                                     MessageBoxButton.YesNo, MessageBoxImage.Asterisk) == MessageBoxResult.Yes)
                             {
                                 mScontroller.ReplaceDataElement(mySame, pos);
@@ -95,7 +95,7 @@ namespace SOLRITO.Windows
                                 {
                                     // Any answer other than No continues with the rename; No
                                     // cancels the apply.
-                                    if (MessageBox.Show(Resources.PositionWithSameNameAlreadyExists, Resources.Information,
+                                    if (MessageBox.Show(Properties.Resources.PositionWithSameNameAlreadyExists, Properties.Resources.Information,
                                                 MessageBoxButton.YesNo, MessageBoxImage.Question) != MessageBoxResult.No)
                                     {
                                         break;

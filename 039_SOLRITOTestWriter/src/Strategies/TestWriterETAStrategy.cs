@@ -1,4 +1,5 @@
 using SOLRITO.Calculation.Kernel;
+using SOLRITO.Calculation.Kernel.ETA;
 using SOLRITO.Calculation.Kernel.SOLMENIA;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.HDBS;

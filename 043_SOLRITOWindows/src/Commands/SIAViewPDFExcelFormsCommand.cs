@@ -66,7 +66,7 @@ namespace SOLRITO.Windows.Commands
 		{
 			FileInfo executableFileInfo = new FileInfo(Application.ExecutablePath);
 			// Forms are read from a "Forms" folder beside the executable.
-			string filePath = executableFileInfo.DirectoryName + "\\Forms\\";
+			string filePath = Path.Combine(executableFileInfo.DirectoryName, "Forms");
 			CultureInfo ci = Thread.CurrentThread.CurrentUICulture;
 
 			try
@@ -75,11 +75,11 @@ namespace SOLRITO.Windows.Commands
 				// Any other UI language, for example English, uses the "DE-" keys.
 				if (c == "DE" || c == "FR" || c == "IT")
 				{
-					filePath += fileNames[string.Format("{0}-{1}", ci.TwoLetterISOLanguageName.ToUpper(), parameter.ToString())];
+					filePath = Path.Combine(filePath, fileNames[string.Format("{0}-{1}", ci.TwoLetterISOLanguageName.ToUpper(), parameter.ToString())]);
 				}
 				else
 				{
-					filePath += fileNames[string.Format("{0}-{1}", "DE", parameter.ToString())];
+					filePath = Path.Combine(filePath, fileNames[string.Format("{0}-{1}", "DE", parameter.ToString())]);
 				}
 				// Opens the file with whatever application Windows associates with its extension.
 				System.Diagnostics.Process.Start(filePath);

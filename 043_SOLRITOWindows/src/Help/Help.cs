@@ -212,12 +212,8 @@ namespace SOLRITO.Windows.Help
 		{
 			String helpFilePath = string.Empty;
             // The argument is not used; the path depends only on the startup folder and the
-            // resource name. For example, "C:\App" becomes "C:\App\Help\" followed by the file
-            // name.
-            helpFilePath = System.Windows.Forms.Application.StartupPath.Trim();
-            if (helpFilePath[helpFilePath.Length - 1] != '\\')
-                helpFilePath += "\\";
-            helpFilePath = helpFilePath + "Help\\" + SOLRITO.Windows.Properties.Resources.HelpFile;
+            // resource name: the file in the folder Help beside the program.
+            helpFilePath = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath.Trim(), "Help", SOLRITO.Windows.Properties.Resources.HelpFile);
             return helpFilePath;
 		}
 	}

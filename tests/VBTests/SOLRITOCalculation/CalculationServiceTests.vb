@@ -12,41 +12,10 @@ Namespace SOLRITOCalculationTests
     ''' </summary>
     Public Class CalculationServiceTests
 
-        ' The validation (040) is not in the build: the tests bring a switched-off one.
-        Private Class Validation
-            Implements IValidationService
-            Public Property Enabled As Boolean Implements IValidationService.Enabled
-            Public ReadOnly Property IsSuccess As Boolean = True Implements IValidationService.IsSuccess
-            Public ReadOnly Property HasWarnings As Boolean Implements IValidationService.HasWarnings
-            Public ReadOnly Property Messages As IEnumerable(Of IValidationMessage) = {} Implements IValidationService.Messages
-            Public Sub refresh() Implements IValidationService.refresh
-            End Sub
-            Public Sub AddExternalMessage(message As IValidationMessage) Implements IValidationService.AddExternalMessage
-            End Sub
-            Public Sub RemoveExternalMessage(message As IValidationMessage) Implements IValidationService.RemoveExternalMessage
-            End Sub
-            Public Sub Attach(client As IValidationServiceFocusListener) Implements IAttachableService(Of IValidationServiceFocusListener).Attach
-            End Sub
-            Public Sub Detach(client As IValidationServiceFocusListener) Implements IAttachableService(Of IValidationServiceFocusListener).Detach
-            End Sub
-            Public Sub Attach(client As IValidationServiceMessageListener) Implements IAttachableService(Of IValidationServiceMessageListener).Attach
-            End Sub
-            Public Sub Detach(client As IValidationServiceMessageListener) Implements IAttachableService(Of IValidationServiceMessageListener).Detach
-            End Sub
-            Public Sub OnFocusChanged(ByRef sender As Object, propertyName As String) Implements IValidationServiceFocusListener.OnFocusChanged
-            End Sub
-            Public Sub ModelPropertyChanged(sender As Object, e As ComponentModel.PropertyChangedEventArgs) Implements SellaVia.Common.IView.ModelPropertyChanged
-            End Sub
-            Public Sub OnApplicationServiceLoadFinished(sender As IApplicationService) Implements IService.OnApplicationServiceLoadFinished
-            End Sub
-            Public Sub Dispose() Implements IDisposable.Dispose
-            End Sub
-        End Class
-
         Private Shared Function NewCalculation(designCode As String, vEd As Double, ByRef position As HDBPosition) As ICalculationService
             Dim services As New ApplicationServices(ApplicationRuntime.Production)
-            services.AddService(New Validation)
-            services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly, GetType(SOLRITO.Perimeter.PerimeterService).Assembly})
+            services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
+                                   GetType(SOLRITO.Perimeter.PerimeterService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
             position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 400

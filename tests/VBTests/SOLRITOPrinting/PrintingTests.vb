@@ -190,6 +190,11 @@ Namespace SOLRITOPrintingTests
         End Sub
 
         <Fact>
+        Public Sub PrintingServiceIsFoundByTheProgram()
+            Assert.IsType(Of SOLRITO.Printing.Printing)(ApplicationServices.GetInstance().GetService(GetType(IPrintingService)))
+        End Sub
+
+        <Fact>
         Public Sub PrinterIsChosenByCodeCaseLengthAndProduct()
             Assert.IsType(Of SpecificPrintingETA)(SpecificPrintingFactory.GetSpecificPrintingObject("ETA", "1", True, EPrintingCategory.HDB))
             Assert.IsType(Of SpecificPrintingETAD)(SpecificPrintingFactory.GetSpecificPrintingObject("ETAD", "3", True, EPrintingCategory.HDB))
