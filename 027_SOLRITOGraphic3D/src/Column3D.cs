@@ -235,16 +235,16 @@ namespace SOLRITO.Graphic3D
             }
             else
             {
-                Mesh.CylinderMesh oMesh;
+                CylinderMesh oMesh;
                 // A cylinder is built whenever the column is not an edge column; its radius is
                 // half of X and its length is Y.
-                if (!(m_mesh is Mesh.CylinderMesh))
+                if (!(m_mesh is CylinderMesh))
                 {
-                    oMesh = new Mesh.CylinderMesh();
+                    oMesh = new CylinderMesh();
                 }
                 else
                 {
-                    oMesh = m_mesh as Mesh.CylinderMesh;
+                    oMesh = m_mesh as CylinderMesh;
                 }
 
                 oMesh.Radius = Column.X / 2;
@@ -339,8 +339,8 @@ namespace SOLRITO.Graphic3D
             // helper, and the results are divided by 1000 back into metres.
             Double dSlabX = Slab.X * 1000,
                 dSlabZ = Slab.Z * 1000,
-                dColumnC = oColumn.get_c(Linear.mm),
-                dColumnE = oColumn.get_e(Linear.mm),
+                dColumnC = oColumn.get_c(SellaVia.Measurement.Linear.mm),
+                dColumnE = oColumn.get_e(SellaVia.Measurement.Linear.mm),
                 dSupportX = Slab.Column.X * 1000,
                 dSupportZ = Slab.Column.Z * 1000,
                 dAngleE = Slab.AngleE,

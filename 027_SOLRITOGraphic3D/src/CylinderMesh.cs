@@ -3,7 +3,7 @@ using SOLRITO.Graphic3D.Mesh;
 using System.Windows;
 using System.Windows.Media.Media3D;
 
-namespace SOLRITO.Graphic3D.Mesh
+namespace SOLRITO.Graphic3D
 {
     /// <summary>
     /// 柱体Mesh
