@@ -21,7 +21,7 @@ Public Class frmDataTextRequest
     Private Sub btnSaveToFile_Click(sender As System.Object, e As System.EventArgs) Handles btnSaveToFile.Click
         FolderBrowserDialog.SelectedPath = System.Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
         If FolderBrowserDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            _FilePath = String.Format("{0}\{1}", FolderBrowserDialog.SelectedPath, _FileName)
+            _FilePath = IO.Path.Combine(FolderBrowserDialog.SelectedPath, _FileName)
             Try
                 ' Write errors are ignored; the file check below decides Saved. An existing file
                 ' is overwritten.
