@@ -36,7 +36,7 @@ namespace SOLRITO.Graphic
 
         public IViewArea Graphic2D { get; private set; }
 
-        public IHDB2DGraphicController SOLRITO2DGraphicController { get; private set; }
+        public IHDB2DGraphicController HDB2DGraphicController { get; private set; }
 
         private ISteelShearHead2DFactory Factory2D { get; set; }
 
@@ -59,7 +59,7 @@ namespace SOLRITO.Graphic
 
             // The controller is assigned before Graphic2D, so a set Graphic2D means the controller
             // is set too.
-            SOLRITO2DGraphicController = graphic2D.SOLRITO2DGraphicController;
+            HDB2DGraphicController = graphic2D.HDB2DGraphicController;
             Graphic2D = graphic2D;
 
             Factory3D = new HDGraphic3D.SteelShearHead3DFactory(sender);

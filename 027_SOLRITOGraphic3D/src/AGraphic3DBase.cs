@@ -114,6 +114,15 @@ namespace SOLRITO.Graphic3D
 					new Action<DependencyObject, DependencyPropertyKey, T>(SetValue), obj, dpk, value);
 		}
 
+		/// <summary>
+		/// The same reads and writes on this element.
+		/// </summary>
+		[DebuggerStepThrough]
+		protected T GetValue<T>(DependencyProperty dp) => GetValue<T>(this, dp);
+
+		[DebuggerStepThrough]
+		protected void SetValue<T>(DependencyPropertyKey dpk, T value) => SetValue(this, dpk, value);
+
 		#region Add/Remove Model
 
 		/// <summary>

@@ -455,9 +455,9 @@ namespace SOLRITO.Graphic3D
                                 // height 10, c = 3 on a top slab gives (30 - 10) / 2 - 3 = 7.
                                 double offsetY = 0d;
                                 if (SlabIsTop(DataContext.Geometry.Slab.SlabType))
-                                    offsetY = ((DataContext.Geometry.Slab.h.Value(LinearUnit) - shearHead.Content.Bounds.SizeY) / 2) - (DataContext.StealShearHead.c.Value(LinearUnit));
+                                    offsetY = ((DataContext.Geometry.Slab.h.Value(LinearUnit) - shearHead.Content.Bounds.SizeY) / 2) - (DataContext.StealShearHead[LinearUnit]);
                                 else
-                                    offsetY = -((DataContext.Geometry.Slab.h.Value(LinearUnit) - shearHead.Content.Bounds.SizeY) / 2) + (DataContext.StealShearHead.c.Value(LinearUnit));
+                                    offsetY = -((DataContext.Geometry.Slab.h.Value(LinearUnit) - shearHead.Content.Bounds.SizeY) / 2) + (DataContext.StealShearHead[LinearUnit]);
                                 // OffsetY must be set before AddOpenings so the openings follow
                                 // the final head position.
                                 shearHead.Transformation.OffsetY = offsetY;

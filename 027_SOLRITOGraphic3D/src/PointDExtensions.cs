@@ -21,6 +21,12 @@ namespace SOLRITO.Graphic3D {
 				.ToList();
 		}
 		/// <summary>
+		/// Sorts around the mean of the points themselves.
+		/// </summary>
+		public static List<PointD> SortClockwise(this List<PointD> points) {
+			return points.SortClockwise(new PointD(points.Average(p => p.X), points.Average(p => p.Y)));
+		}
+		/// <summary>
 		/// Same key in descending order; points at equal angles keep no promised order against each
 		/// other.
 		/// </summary>

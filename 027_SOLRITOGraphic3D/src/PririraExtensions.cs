@@ -18,7 +18,7 @@ namespace SOLRITO.Graphic3D
       // Positions of any other product, or without results, yield null rather than throwing.
       if (Equals((object) position.Common.Product, (object) EProduct.eXtraMurEta))
       {
-        ICalculationResult results = position.Results;
+        ICalculationResult results = position.Results as ICalculationResult;
         if (results != null)
           return results.GetPririraEtaResults();
       }

@@ -105,8 +105,8 @@ namespace SOLRITO.Graphic3D
     {
       // Hooked on load rather than in the constructor, then refreshed once so the current culture
       // applies at once.
-      LanguageChangeCommand = CommandProvider.cmdCultureChange;
-      OnLanguageChanged(this, CommandProvider.cmdCultureChange.CurrentCulture, null);
+      //TMP2 LanguageChangeCommand = CommandProvider.cmdCultureChange;
+      //TMP2 OnLanguageChanged(this, CommandProvider.cmdCultureChange.CurrentCulture, null);
     }
     #endregion
 

@@ -227,7 +227,7 @@ namespace SOLRITO.Windows
                 {
                     // Looks up the existing item by its index Tag so that only its header is
                     // replaced.
-                    MenuItem plugInMenuItem = plugInMenu.Items.Cast<MenuItem>().Where((MenuItem item) => { return item.Tag.ToString() == i.ToString(); }).FirstOrDefault();
+                    MenuItem plugInMenuItem = plugInMenu.Items.OfType<MenuItem>().Where((MenuItem item) => { return i.ToString().Equals(item.Tag); }).FirstOrDefault();
 
                      string Name = Properties.Resources.ResourceManager.GetString(plugInService.List[i].Name);
                     if (Name != null)

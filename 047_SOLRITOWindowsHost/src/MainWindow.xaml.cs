@@ -14,7 +14,6 @@ using SOLRITO.Windows.Commands;
 using System.IO;
 using Telerik.Windows;
 using Telerik.Windows.Controls.ChromeTabs;
-using SOLRITO.Windows.Controls.Tabs;
 using SOLRITO.Windows.Host.Commands;
 using SOLRITO.Windows.Docking;
 

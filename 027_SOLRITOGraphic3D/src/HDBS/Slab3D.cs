@@ -91,9 +91,9 @@ namespace SOLRITO.Graphic3D.HDBS
             this.m_geometry.Geometry = this.m_mesh.Geometry;
             this.Add(this.m_geometry);
 
-            // Starting faces until a data context is set; they match a cantilever without an L
+            // Starting faces until a data context is set; they match an end support without an L
             // console.
-            m_mesh.ClosedSides = EBoxSide.Bottom | EBoxSide.Back | EBoxSide.Top | EBoxSide.Right;
+            m_mesh.ClosedSides = EBoxSide.Bottom | EBoxSide.Rear | EBoxSide.Top | EBoxSide.Right;
 
             AutoRefresh = true;
         }
@@ -288,10 +288,10 @@ namespace SOLRITO.Graphic3D.HDBS
         /// </summary>
         protected EBoxSide getClosedSide(IPositionHDBS position)
         {
-            // A cantilever also closes the right end. Other support types leave it open, where the
+            // An end support also closes the right end. Other support types leave it open, where the
             // slab continues.
-            var closedSide = (position.Common.SupportType == ESupportType.Cantilever ? EBoxSide.Bottom | EBoxSide.Back | EBoxSide.Top | EBoxSide.Right
-              : EBoxSide.Bottom | EBoxSide.Back | EBoxSide.Top);
+            var closedSide = (position.Common.SupportType == ESupportType.EndSupport ? EBoxSide.Bottom | EBoxSide.Rear | EBoxSide.Top | EBoxSide.Right
+              : EBoxSide.Bottom | EBoxSide.Rear | EBoxSide.Top);
             if (position.Geometry.Slab.SlabWidthOption == ESlabWidthOption.LConsole)
             {
                 // An L console closes the front and the left sides as well.
@@ -307,9 +307,9 @@ namespace SOLRITO.Graphic3D.HDBS
             double x = 0;
             double y = 0;
             double z = 0;
-            // Only a bearing rail can extend unevenly to both sides, so only that support type
+            // Only an intermediate support can extend unevenly to both sides, so only that support type
             // moves the centre along x. Other types keep x at 0.
-            if (position.Common.SupportType == ESupportType.BearingRail)
+            if (position.Common.SupportType == ESupportType.IntermediatesSupports)
             {
                 var left = 0d;
                 var right = 0d;
@@ -335,7 +335,7 @@ namespace SOLRITO.Graphic3D.HDBS
             var left = 0d;
             var right = 0d;
             getBoxLength(position, out left, out right);
-            // Length is the total span across both sides. For a bearing rail with no rails, D =
+            // Length is the total span across both sides. For an intermediate support with no rails, D =
             // 200 and H = 250 (in LinearUnit): left = -1200 - 250 = -1450, right = 1450, so x =
             // 2900.
             var x = Math.Abs(left) + Math.Abs(right);
@@ -355,9 +355,9 @@ namespace SOLRITO.Graphic3D.HDBS
             var length = 6 * position.Geometry.Slab.D.get_Value(LinearUnit);
             if (!this.getRailLength(position, RailList, out left, out right))
             {
-                if (position.Common.SupportType == ESupportType.BearingRail)
+                if (position.Common.SupportType == ESupportType.IntermediatesSupports)
                 {
-                    // Only a bearing rail reaches out on the left side by default.
+                    // Only an intermediate support reaches out on the left side by default.
                     left = -length;
                 }
                 right = length;
@@ -388,10 +388,10 @@ namespace SOLRITO.Graphic3D.HDBS
                     // only widen the left end.
                     switch (position.AnchorConfig.Alignment)
                     {
-                        case EAnchorAlignment.Start:
+                        case EAnchorAlignment.Plumb:
                             if (item.InsertPoint.X >= 0)
                             {
-                                // With start alignment, a rail runs from its insert point outward
+                                // With plumb alignment, a rail runs from its insert point outward
                                 // by its length, so its far end sets the reach.
                                 right = Math.Max(right, Linear.Create((item.InsertPoint.X + item.Length), Linear.mm).get_Value(LinearUnit));
                             }
@@ -401,10 +401,10 @@ namespace SOLRITO.Graphic3D.HDBS
                             }
 
                             break;
-                        case EAnchorAlignment.Center:
+                        case EAnchorAlignment.Parallel:
                             if (item.InsertPoint.X >= 0)
                             {
-                                // With centre alignment, only the insert point counts toward the
+                                // With parallel alignment, only the insert point counts toward the
                                 // reach, not the rail length.
                                 right = Math.Max(right, Linear.Create(item.InsertPoint.X, Linear.mm).get_Value(LinearUnit));
                             }

@@ -147,15 +147,15 @@ namespace SOLRITO.Graphic3D.HDBS
             return new Vector3D(T, L, B);
         }
         /// <summary>
-        /// Puts the box just below the slab edge, or above it for a bottom plate, and for a column
+        /// Puts the box just below the slab edge, or above it for a bottom plate, and at an end support
         /// flush with the slab's negative X edge.
         /// </summary>
         protected Point3D getBoxCenter(IPositionHDBS position)
         {
             var size = this.getBoxSize(position);
-            // Example: slab X 200 and thickness 30 give x = -100 + 15 = -85, so the column's outer
+            // Example: slab X 200 and thickness 30 give x = -100 + 15 = -85, so the support's outer
             // face meets the slab edge.
-            var x = position.Common.SupportType == ESupportType.Column ? this.SlabSize.X * (-0.5) + size.X * 0.5 : 0;
+            var x = position.Common.SupportType == ESupportType.EndSupport ? this.SlabSize.X * (-0.5) + size.X * 0.5 : 0;
             // Example: slab Y 20 and height 30 give y = -10 - 15 = -25, so the box top touches the
             // slab's lower face.
             var y = this.SlabSize.Y * (-0.5) - size.Y * 0.5;

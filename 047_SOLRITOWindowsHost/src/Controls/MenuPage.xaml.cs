@@ -23,7 +23,7 @@ using System;
 using System.Linq;
 using System.Collections.Generic;
 using System.Resources;
-using HDBProjExpl = global::SOLRITO.Windows.Host.Controls.ProjectExplorerPage;
+using HDBProjExpl = global::SOLRITO.Windows.ProjectExplorerPage;
 using System.Windows.Input;
 using System.Windows.Interop;
 

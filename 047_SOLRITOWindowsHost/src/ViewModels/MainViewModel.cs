@@ -21,7 +21,6 @@ namespace SOLRITO.Windows.Host.ViewModels
     using System.Windows.Controls;
     using System.Windows.Input;
     using System.Windows.Threading;
-    using SOLRITO.Windows.Host.Views;
     using SOLRITO.Windows.Commands;
     using Pririra.Contracts;
     using Telerik.Windows.Controls.Navigation;

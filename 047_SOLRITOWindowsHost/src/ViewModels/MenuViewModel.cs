@@ -16,7 +16,6 @@ using ASFrame.IO;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
-using HDB.Special;
 using SOLRITO.ViewModel;
 using ASFrame.WPF.Controls;
 using SOLRITO.ViewModel.Ressource;
