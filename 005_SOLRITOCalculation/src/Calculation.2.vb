@@ -253,12 +253,12 @@ Public Class CalculationStrategyProvider
       Case "ETAD"
         If _Position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.ETA Then
           ' The ETA arrangement wraps the kernel ETAD calculation in variants, while other
-          ' arrangements use it directly.
+          ' arrangements use the class from the ETA namespace.
           _DesignCodeCalculation = New Kernel.ETAVariantsCalculation(
           ServiceContainer,
           New Kernel.ETADCalculation(ServiceContainer, CalculationKernelService))
         Else
-          _DesignCodeCalculation = New Kernel.ETADCalculation(ServiceContainer, CalculationKernelService)
+          _DesignCodeCalculation = New Kernel.ETA.ETADCalculation(ServiceContainer, CalculationKernelService)
         End If
       Case "ETAA"
         _DesignCodeCalculation = New Kernel.ETAACalculation(ServiceContainer, CalculationKernelService)

@@ -84,7 +84,7 @@ Partial Public Class InputAssignment
         ElseIf _DesignCodeCalculation.GetType Is GetType(Ec2SweCalculation) Then
             EC2SWE_Assignment()
         ElseIf _DesignCodeCalculation.GetType Is GetType(ETACalculation) OrElse
-           _DesignCodeCalculation.GetType Is GetType(ETADCalculation) OrElse
+           _DesignCodeCalculation.GetType Is GetType(ETA.ETADCalculation) OrElse
            _DesignCodeCalculation.GetType Is GetType(ETAACalculation) Then
             ETAD_Assignment()
         ElseIf _DesignCodeCalculation.GetType Is GetType(ETANORCalculation) Then

@@ -11,4 +11,7 @@ Public Interface ICommon
 
     Property Product As EProduct
 
+    ''' <summary>The ID of the design code, e.g. "ETAD" or "SIA 262".</summary>
+    Property DesignCode As String
+
 End Interface

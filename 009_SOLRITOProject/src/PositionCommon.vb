@@ -25,7 +25,7 @@ Public Class PositionCommon
     End Sub
 
     ''' <summary>The ID of the design code, e.g. "ETAD" or "SIA 262".</summary>
-    Public Property DesignCode As String Implements Contracts.HDBS.ICommon.DesignCode
+    Public Property DesignCode As String Implements ICommon.DesignCode, Contracts.HDBS.ICommon.DesignCode
         Get
             Return m_designCode
         End Get

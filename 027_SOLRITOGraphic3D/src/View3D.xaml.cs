@@ -7,7 +7,7 @@ using SOLRITO.Project;
 using ASFrame.Extensions;
 using Pririra.Graphic3D;
 using Hardcodet.Util.Dependencies;
-//TMP using SOLRITO.Windows.Commands;
+using SOLRITO.Windows.Commands;
 using SellaVia.WPF.Controlls;
 
 namespace SOLRITO.Graphic3D
@@ -105,8 +105,8 @@ namespace SOLRITO.Graphic3D
     {
       // Hooked on load rather than in the constructor, then refreshed once so the current culture
       // applies at once.
-      //TMP2 LanguageChangeCommand = CommandProvider.cmdCultureChange;
-      //TMP2 OnLanguageChanged(this, CommandProvider.cmdCultureChange.CurrentCulture, null);
+      LanguageChangeCommand = CommandProvider.cmdCultureChange;
+      OnLanguageChanged(this, CommandProvider.cmdCultureChange.CurrentCulture, null);
     }
     #endregion
 

@@ -1,4 +1,4 @@
-// Stand-in for Telerik UI for WPF: ChildrenOfType<T>, the elements of a type below an element, from its visual and logical trees.
+// Stand-in for Telerik UI for WPF: ChildrenOfType<T> and FindChildByType<T>, the elements of a type below an element (all, or the first), from its visual and logical trees.
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows;
@@ -11,6 +11,11 @@ namespace Telerik.Windows.Controls
         public static IEnumerable<T> ChildrenOfType<T>(this DependencyObject element) where T : DependencyObject
         {
             return Descendants(element, new HashSet<DependencyObject>()).OfType<T>();
+        }
+
+        public static T FindChildByType<T>(this DependencyObject element) where T : DependencyObject
+        {
+            return element.ChildrenOfType<T>().FirstOrDefault();
         }
 
         private static IEnumerable<DependencyObject> Descendants(DependencyObject element, HashSet<DependencyObject> seen)

@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Runtime.Serialization.Formatters.Binary
+Imports ASFrame.Extensions
 Imports SOLRITO.Contracts
 Imports SOLRITO.Contracts.Calculation
 Imports SOLRITO.Project
@@ -271,7 +272,7 @@ Namespace ETA
 
         Public ReadOnly Property AnchorDistanceZoneC As Double Implements IAnchorDistanceZoneC.AnchorDistanceZoneC
             Get
-                Return ArrangedCalculation.AnchorDistanceZoneC
+                Return DirectCast(ArrangedCalculation, IAnchorDistanceZoneC).AnchorDistanceZoneC
             End Get
         End Property
 

@@ -69,29 +69,29 @@ namespace SOLRITO.Windows.Host.ViewModels
             this.CommandBindings.Add(new CommandBinding(ApplicationCommands.Close, ApplicationCommandsClose_Executed));
             this.CommandBindings.Add(new CommandBinding(ApplicationCommands.Print, ApplicationCommandsPrint_Executed, ApplicationCommandsPrint_CanExecute));
             this.CommandBindings.Add(new CommandBinding(ApplicationCommands.PrintPreview, ApplicationCommandsPreview_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.PrintExport, HDBCommandsPrintExport_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.PageSettings, HDBCommandsPageSettings_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.PartsList, HDBCommandsPartsList_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.OrderList, HDBCommandsOrderList_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.Calculation, HDBCommandsCalculation_Executed, HDBCommandsCalculation_CanExecute));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.DeleteCalculation, HDBCommandsDeleteCalculation_Executed, HDBCommandsDeleteCalculation_CanExecute));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.Apply, HDBCommandsApply_Executed, HDBCommandsApply_CanExecute));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.TenderSpecification, HDBCommandsTenderSpecification_Executed, HDBCommandsTenderSpecification_CanExecute));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.Options, HDBCommandsOptions_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.Contact, HDBCommandsContact_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.UpdateCheck, HDBCommandsUpdateCheck_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.About, HDBCommandsAbout_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.Log, HDBCommandsLog_Executed));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.CADExport, HDBCommandsCADExport_Executed, HDBCommandsCADExport_CanExecute));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.PrintExport, HDBCommandsPrintExport_Executed));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.PageSettings, HDBCommandsPageSettings_Executed));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.PartsList, HDBCommandsPartsList_Executed));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.OrderList, HDBCommandsOrderList_Executed));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.Calculation, HDBCommandsCalculation_Executed, HDBCommandsCalculation_CanExecute));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.DeleteCalculation, HDBCommandsDeleteCalculation_Executed, HDBCommandsDeleteCalculation_CanExecute));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.Apply, HDBCommandsApply_Executed, HDBCommandsApply_CanExecute));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.TenderSpecification, HDBCommandsTenderSpecification_Executed, HDBCommandsTenderSpecification_CanExecute));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.Options, HDBCommandsOptions_Executed));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.Contact, HDBCommandsContact_Executed));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.UpdateCheck, HDBCommandsUpdateCheck_Executed));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.About, HDBCommandsAbout_Executed));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.Log, HDBCommandsLog_Executed));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.CADExport, HDBCommandsCADExport_Executed, HDBCommandsCADExport_CanExecute));
             this.CommandBindings.Add(new CommandBinding(CommandProvider.cmdPlusOptions, HDBCommandsPlusOptions_Executed, HDBCommandsPlusOptions_CanExecute));
-            this.CommandBindings.Add(new CommandBinding(HDBCommands.RefreshAllPositions, HDBCommandsOrderList_RefreshAllPositions));
+            this.CommandBindings.Add(new CommandBinding(SOLRITOCommands.RefreshAllPositions, HDBCommandsOrderList_RefreshAllPositions));
 
-            // Class-level registration makes the routed commands handled for every MainViewModel,
-            // not only through this collection.
-            foreach (var binding in this.CommandBindings)
+            // Class-level registration makes the routed commands handled in every host MainWindow,
+            // whose elements the commands are raised from.
+            foreach (CommandBinding binding in this.CommandBindings)
             {
                 // Register the CommandBinding
-                CommandManager.RegisterClassCommandBinding(typeof(MainViewModel), binding);
+                CommandManager.RegisterClassCommandBinding(typeof(MainWindow), binding);
             }
 
             Application.Current.MainWindow.Closing += Window_Closing;

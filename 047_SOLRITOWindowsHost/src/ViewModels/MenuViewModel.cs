@@ -1344,7 +1344,7 @@ namespace SOLRITO.Windows.Host.ViewModels
 
 			// Keeps the active ETA code selected in the group; otherwise the first ETA code
 			// becomes the default.
-			if (this.designCodeService.Code.ID.Contains("ETA"))
+			if (((IHDBDesignCode)this.designCodeService.Code).ID.Contains("ETA"))
 				group.SelectedDesignCode = (IHDBDesignCode)this.designCodeService.Code;
 			else
 				group.SelectedDesignCode = group.DesignCodes.First();
