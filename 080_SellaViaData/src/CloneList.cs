@@ -6,6 +6,7 @@ namespace SellaVia.Data
     /// <summary>
     /// A list whose Clone copies every item that can be cloned and keeps the others.
     /// </summary>
+    [Serializable]
     public class CloneList<T> : List<T>, ICloneable
     {
         public CloneList<T> Clone()
