@@ -160,8 +160,10 @@ namespace SOLRITO.Windows
             }
             
             // The main window comes first: the services, made at the first look-up, hand it to
-            // the 3D view.
-            MainWindow mainWindow = new SOLRITO.Windows.MainWindow();
+            // the 3D view. The ribbon host (047, HDB.Windows.Host) is the main window where it lies
+            // beside the program: it holds the ribbon, the docking layouts and the themes.
+            Type hostWindow = Type.GetType("SOLRITO.Windows.Host.MainWindow, HDB.Windows.Host");
+            Window mainWindow = hostWindow != null ? (Window)Activator.CreateInstance(hostWindow) : new SOLRITO.Windows.MainWindow();
 
             ImbAECService aecService;
 
