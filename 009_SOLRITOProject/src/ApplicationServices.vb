@@ -88,7 +88,13 @@ Public Class ApplicationServices
         For Each type As Type In assemblies.SelectMany(AddressOf LoadableTypes)
             If type.IsAbstract OrElse type.IsInterface OrElse type.GetConstructor(Type.EmptyTypes) Is Nothing Then Continue For
             If GetType(IServiceFactory).IsAssignableFrom(type) Then
-                Dim service As IService = DirectCast(Activator.CreateInstance(type), IServiceFactory).CreateService()
+                Dim service As IService = Nothing
+                ' Like a type that cannot be loaded, a service whose fields cannot be loaded on this
+                ' machine (a WPF view where no WPF is installed) is no service.
+                Try
+                    service = DirectCast(Activator.CreateInstance(type), IServiceFactory).CreateService()
+                Catch ex As TypeLoadException
+                End Try
                 If service IsNot Nothing Then AddService(service)
             ElseIf IsCreatable(type) AndAlso type.GetCustomAttributes(GetType(Contracts.ServiceAttribute), False).Length > 0 Then
                 AddService(DirectCast(Activator.CreateInstance(type), IService))

@@ -45,14 +45,14 @@ Public Class Geometry
     End Function
 
     Public Overrides Function GetXMLValues() As String
-        Return "<Slab>" & Slab.GetXMLValues() & "</Slab><Column>" & Column.GetXMLValues() & "</Column>" & OpeningsList.GetXMLValues()
+        Return "<Slab>" & Slab.GetXMLValues() & "</Slab><Column>" & Column.GetXMLValues() & "</Column><Openings>" & OpeningsList.GetXMLValues() & "</Openings>"
     End Function
 
     Public Overrides Sub SetXMLValues(xmlNode As XmlNode)
         If xmlNode Is Nothing Then Return
         Slab.SetXMLValues(xmlNode.SelectSingleNode("Slab"))
         Column.SetXMLValues(xmlNode.SelectSingleNode("Column"))
-        OpeningsList.SetXMLValues(xmlNode)
+        OpeningsList.SetXMLValues(xmlNode.SelectSingleNode("Openings"))
     End Sub
 
 End Class

@@ -11,8 +11,10 @@ Imports SellaVia.Data
 ''' refills the parts' lists first. Two positions are equal when they write the same XML.
 ''' The same position holds the parts of an HDB-S slab on a wall (GeometryS, LoadsS, MaterialS,
 ''' AnchorConfigS); IsHDBS tells which family is in use and follows the unit case 101.
+''' A list of calculations (the Allplan exchange) names the position SOLRITO_CALCULATION.
 ''' </summary>
 <Serializable>
+<Xml.Serialization.XmlRoot("SOLRITO_CALCULATION")>
 Public Class HDBPosition
     Inherits StructurePosition
     Implements IModel, Contracts.IPosition, Contracts.HDBS.IPositionHDBS

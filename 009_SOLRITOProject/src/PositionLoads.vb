@@ -32,13 +32,13 @@ Public Class PositionLoads
     End Function
 
     Public Overrides Function GetXMLValues() As String
-        Return "<StaticLoad>" & StaticLoad.GetXMLValues() & "</StaticLoad><DynamicLoad>" & DynamicLoad.GetXMLValues() & "</DynamicLoad>"
+        Return "<Static>" & StaticLoad.GetXMLValues() & "</Static><Dynamic>" & DynamicLoad.GetXMLValues() & "</Dynamic>"
     End Function
 
     Public Overrides Sub SetXMLValues(xmlNode As XmlNode)
         If xmlNode Is Nothing Then Return
-        StaticLoad.SetXMLValues(xmlNode.SelectSingleNode("StaticLoad"))
-        DynamicLoad.SetXMLValues(xmlNode.SelectSingleNode("DynamicLoad"))
+        StaticLoad.SetXMLValues(xmlNode.SelectSingleNode("Static"))
+        DynamicLoad.SetXMLValues(xmlNode.SelectSingleNode("Dynamic"))
     End Sub
 
 End Class

@@ -225,14 +225,15 @@ Public Class Slab
             ' The provider is made again from its type; a type this program lacks keeps the current one.
             Dim rhoType As Type = GetType(Slab).Assembly.GetType(rhoNode.Attributes("type")?.Value, False)
             If rhoType IsNot Nothing AndAlso GetType(IRho).IsAssignableFrom(rhoType) Then RhoProvider = DirectCast(Activator.CreateInstance(rhoType), IRho)
-            m_rhoProvider.SetXMLValues(rhoNode)
         End If
+        ' Without a RhoProvider node the current one reads its values from the slab itself.
+        m_rhoProvider.SetXMLValues(If(rhoNode, xmlNode))
         m_materialOptions.SetXMLValues(xmlNode)
     End Sub
 
     Private Function Lengths() As Dictionary(Of String, IMeasurementProperty(Of Linear))
         Return New Dictionary(Of String, IMeasurementProperty(Of Linear)) From {
-            {"h", h}, {"dm", dm}, {"DmY", DmY}, {"co", Co}, {"cu", Cu},
+            {"h", h}, {"Dm", dm}, {"DmY", DmY}, {"co", Co}, {"cu", Cu},
             {"SingleFoundationLX", SingleFoundationLX}, {"SingleFoundationLY", SingleFoundationLY}}
     End Function
 

@@ -40,8 +40,8 @@ namespace SOLRITO.AllPlan.UI
             // display unit.
             MeasurementUnitControler.LinearUnit = SellaVia.Measurement.Linear.mm;
 
-            m_viewPort.PrinterMeasure = vp_Viewport.eLongMeasure.e_mm;
-            m_viewPort.SecondaryLMeasure = vp_Viewport.eLongMeasure.e_mm;
+            m_viewPort.PrinterMeasure = vp_Viewport.eLongMeasure.e_MM;
+            m_viewPort.SecondaryLMeasure = vp_Viewport.eLongMeasure.e_MM;
 
             // The viewport calls back for conversion and symbol on each use, so a later change of
             // LinearUnit takes effect without re-registering.

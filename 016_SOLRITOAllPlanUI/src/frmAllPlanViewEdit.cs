@@ -36,6 +36,10 @@ namespace SOLRITO.AllPlan.UI
             {
                 return base.Picture;
             }
+            set
+            {
+                base.Picture = value;
+            }
         }
         /// <summary>
         /// This hides the base member with new. Code holding the form through a base-class

@@ -1715,15 +1715,15 @@ Partial Public Class Ec2FraCalculation
             ' distance, and Fall 4 and 7 have two.
             Select Case m_Fall
                Case 1, 5
-                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.CircleSpiral3x
+                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.InnerColumn
                Case 2, 3, 6
-                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.Rectangular
+                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.OuterColumn
                Case 4, 7
-                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.Points
+                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.OuterCornerColumn
                Case 8
-                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.U
+                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.BladeColumn
                Case 9
-                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.U3
+                  m_PerimeterType = Contracts.EnumDictionary.PerimeterType.Tension
             End Select
 
             IsBladeColumn()

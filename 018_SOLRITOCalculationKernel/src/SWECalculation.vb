@@ -582,13 +582,13 @@ Public Class SWECalculation
                 'Innen
                 detNueValuesInternalRectangle()
             Case 2
-                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.OuterColumn Then
                     detNueValues_EdgeUpDown()
                 Else
                     detNueValuesInternalRectangle()
                 End If
             Case 3
-                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.OuterColumn Then
                     detNueValues_EdgeLeftRight()
                 Else
                     detNueValuesInternalRectangle()
@@ -634,7 +634,7 @@ Public Class SWECalculation
             Case 5
                 detNueValuesInternalRound()
             Case 6
-                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.OuterColumn Then
                     detNueValues_EdgeRound()
                 Else
                     detNueValuesInternalRound()
@@ -798,14 +798,14 @@ Public Class SWECalculation
     End Sub
 
     ''' <summary>
-    ''' Only the edge_updown, edge_updown_Inner and edge_updown_Outer perimeter types are
+    ''' Only the OuterColumn, edge_updown_Inner and edge_updown_Outer perimeter types are
     ''' accepted; any other throws NotSupportedException.
     ''' </summary>
     Private Sub detNueValues_EdgeRound()
 
         Dim Dd As Double, Bd As Double, mu As Double
 
-        If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown _
+        If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.OuterColumn _
                 Or m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner Then
             Dd = m_A + m_d
             Bd = m_A + m_d / 2 + m_E
@@ -1023,7 +1023,7 @@ Public Class SWECalculation
 
             Case 2
                 'Randstütze U_parallel
-                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InnerColumn Then
                     Get_u_BHB = (Me.B_id + 2 * ls) * Math.PI
                 Else
                     Get_u_BHB = (Me.B_id + 2 * ls) * Math.PI / 2 + Me.B_id + 2 * m_E
@@ -1033,7 +1033,7 @@ Public Class SWECalculation
 
             Case 3
                 'Randstütze U_senkrecht
-                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InternRound Then
+                If m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.InnerColumn Then
                     Get_u_BHB = (Me.B_id + 2 * ls) * Math.PI
                 Else
                     Get_u_BHB = (Me.B_id + 2 * ls) * Math.PI / 2 + Me.B_id + 2 * m_c

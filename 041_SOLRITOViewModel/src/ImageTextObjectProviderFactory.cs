@@ -35,37 +35,37 @@ namespace SOLRITO.ViewModel
             switch ((EDesignCode)code.ContryCode)
             {
                 case EDesignCode.ECC:
-                    return @"/SOLRITO.Windows;component/Images/Flags/EU.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/EU.bmp";
                 case EDesignCode.NED:
-                    return @"/SOLRITO.Windows;component/Images/Flags/Niederlande.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/Niederlande.bmp";
                 case EDesignCode.BEL:
-                    return @"/SOLRITO.Windows;component/Images/Flags/Belgien.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/Belgien.bmp";
                 case EDesignCode.FRA:
-                    return @"/SOLRITO.Windows;component/Images/Flags/FRA.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/FRA.bmp";
                 case EDesignCode.ESP:
-                    return @"/SOLRITO.Windows;component/Images/Flags/Spanien.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/Spanien.bmp";
                 case EDesignCode.HUN:
-                    return @"/SOLRITO.Windows;component/Images/Flags/Ungarn.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/Ungarn.bmp";
                 case EDesignCode.ITA:
-                    return @"/SOLRITO.Windows;component/Images/Flags/ITA.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/ITA.bmp";
                 case EDesignCode.CHE:
-                    return @"/SOLRITO.Windows;component/Images/Flags/Swiss.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/Swiss.bmp";
                 case EDesignCode.CZE:
-                    return @"/SOLRITO.Windows;component/Images/Flags/CSR.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/CSR.bmp";
                 case EDesignCode.AUT:
-                    return @"/SOLRITO.Windows;component/Images/Flags/Austria.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/Austria.bmp";
                 case EDesignCode.GBR:
-                    return @"/SOLRITO.Windows;component/Images/Flags/GBR.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/GBR.bmp";
                 case EDesignCode.SWE:
-                    return @"/SOLRITO.Windows;component/Images/Flags/Sweden.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/Sweden.bmp";
                 // This is the only flag stored as png; the file name must match the resource
                 // exactly.
                 case EDesignCode.NOR:
-                    return @"/SOLRITO.Windows;component/Images/Flags/NOR.png";
+                    return @"/HDB.Windows;component/Images/Flags/NOR.png";
                 case EDesignCode.POL:
-                    return @"/SOLRITO.Windows;component/Images/Flags/Polen.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/Polen.bmp";
                 case EDesignCode.GER:
-                    return @"/SOLRITO.Windows;component/Images/Flags/Germany.bmp";
+                    return @"/HDB.Windows;component/Images/Flags/Germany.bmp";
                 default:
                     throw new ArgumentException(@"Norm nicht gefunden", "code");
             }
@@ -109,13 +109,13 @@ namespace SOLRITO.ViewModel
             switch (typ)
             {
                 case SlabTyp.BottomPlate:
-                    return @"/SOLRITO.Windows;component/Images/SlabTypes/Bodenplatte.bmp";
+                    return @"/HDB.Windows;component/Images/SlabTypes/Bodenplatte.bmp";
                 case SlabTyp.CastInSituSlab:
-                    return @"/SOLRITO.Windows;component/Images/SlabTypes/Ortbetondecke.bmp";
+                    return @"/HDB.Windows;component/Images/SlabTypes/Ortbetondecke.bmp";
                 case SlabTyp.PrefabricatedSlab:
-                    return @"/SOLRITO.Windows;component/Images/SlabTypes/Elementdecke.bmp";
+                    return @"/HDB.Windows;component/Images/SlabTypes/Elementdecke.bmp";
                 case SlabTyp.SingleFoundation:
-                    return @"/SOLRITO.Windows;component/Images/SlabTypes/Einzelfundament.bmp";
+                    return @"/HDB.Windows;component/Images/SlabTypes/Einzelfundament.bmp";
                 default:
                     throw new ArgumentException(@"Plattentyp nicht gefunden", "typ");
             }
@@ -153,9 +153,9 @@ namespace SOLRITO.ViewModel
             switch (placing)
             {
                 case EElementPlacing.UP:
-                    return @"/SOLRITO.Windows;component/Images/BuildInSite/Einbau_von_oben.bmp";
+                    return @"/HDB.Windows;component/Images/BuildInSite/Einbau_von_oben.bmp";
                 case EElementPlacing.DOWN:
-                    return @"/SOLRITO.Windows;component/Images/BuildInSite/Einbau_von_unten.bmp";
+                    return @"/HDB.Windows;component/Images/BuildInSite/Einbau_von_unten.bmp";
                 default:
                     throw new ArgumentException(@"Einbaulage nicht gefunden", "placing");
             }
@@ -202,7 +202,7 @@ namespace SOLRITO.ViewModel
         }
         
         /// <summary>
-        /// Unlisted SOLRITOArt values fall back to the SOLRITO2er3er icon instead of throwing,
+        /// Unlisted SOLRITOArt values fall back to the HDB2er3er icon instead of throwing,
         /// matching the text fallback.
         /// </summary>
         private static string getSOLRITOTypeImageSource(HDBArt typ)
@@ -210,20 +210,20 @@ namespace SOLRITO.ViewModel
             switch (typ)
             {
                 case HDBArt.HDB2er3er:
-                    return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITO2er3er.ico";
+                    return @"/HDB.Windows;component/Images/ElementTypes/HDB2er3er.ico";
                 case HDBArt.SOLRITOCompl2er3er:
-                    return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITOComplete.ico";
+                    return @"/HDB.Windows;component/Images/ElementTypes/HDBComplete.ico";
                 case HDBArt.SOLRITOFirst:
-                    return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITO-F.ico";
+                    return @"/HDB.Windows;component/Images/ElementTypes/HDB-F.ico";
                 case HDBArt.RISSDL:
                 case HDBArt.RissDLP:
-                    return @"/SOLRITO.Windows;component/Images/ElementTypes/RISS-DL.png";
+                    return @"/HDB.Windows;component/Images/ElementTypes/RISS-DL.png";
                 case HDBArt.SchubkopfAussen:
-                    return @"/SOLRITO.Windows;component/Images/ElementTypes/RISS-Stern.png";
+                    return @"/HDB.Windows;component/Images/ElementTypes/RISS-Stern.png";
                 case HDBArt.HDBZ:
-                    return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITO-Z.ico";
+                    return @"/HDB.Windows;component/Images/ElementTypes/HDB-Z.ico";
                 default:
-                    return @"/SOLRITO.Windows;component/Images/ElementTypes/SOLRITO2er3er.ico";
+                    return @"/HDB.Windows;component/Images/ElementTypes/HDB2er3er.ico";
             }
         }
 
@@ -299,9 +299,9 @@ namespace SOLRITO.ViewModel
             switch (alignment)
             {
                 case SOLRITO.Contracts.HDBS.EAnchorAlignment.Plumb:
-                    return @"/SOLRITO.Windows;component/Images/HDBS/AnchorAlignment/plumb.png";
+                    return @"/HDB.Windows;component/Images/HDBS/AnchorAlignment/plumb.png";
                 case SOLRITO.Contracts.HDBS.EAnchorAlignment.Parallel:
-                    return @"/SOLRITO.Windows;component/Images/HDBS/AnchorAlignment/parallel.png";
+                    return @"/HDB.Windows;component/Images/HDBS/AnchorAlignment/parallel.png";
                 default:
                     throw new ArgumentException(@"Ankerausrichtung nicht gefunden", "alignment");
             }

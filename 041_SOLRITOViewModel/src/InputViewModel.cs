@@ -25,7 +25,7 @@ namespace SOLRITO.ViewModel
 		private IOptionsService optionsService;
 		private ScrollBarVisibility horizontalScrollBarVisibility;
 		private bool calculationEnabled = true;
-		private string resizingButtonImageSource = "/SOLRITO.Windows;component/Images/Max.png";
+		private string resizingButtonImageSource = "/HDB.Windows;component/Images/Max.png";
 		private ViewModelBase activeInputViewModel;
 		private TabInputViewModel tabInputViewModel;
 		private OverviewInputViewModel overviewInputViewModel;
@@ -82,13 +82,13 @@ namespace SOLRITO.ViewModel
 			{
 				maxHeight = int.MaxValue;
 				horizontalScrollBarVisibility = ScrollBarVisibility.Auto;
-				resizingButtonImageSource = "/SOLRITO.Windows;component/Images/Min.png";
+				resizingButtonImageSource = "/HDB.Windows;component/Images/Min.png";
 			}
 			else
 			{
 				maxHeight = 680;
 				horizontalScrollBarVisibility = ScrollBarVisibility.Disabled;
-				resizingButtonImageSource = "/SOLRITO.Windows;component/Images/Max.png";
+				resizingButtonImageSource = "/HDB.Windows;component/Images/Max.png";
 			}
 			// Next/back must be set after the active view is chosen, because both are disabled
 			// outside tab mode.
@@ -207,7 +207,7 @@ namespace SOLRITO.ViewModel
 				MaxHeight = int.MaxValue;
 				ActiveInputViewModel = overviewInputViewModel;
 				HorizontalScrollBarVisibility = ScrollBarVisibility.Auto;
-				ResizingButtonImageSource = "/SOLRITO.Windows;component/Images/Min.png";
+				ResizingButtonImageSource = "/HDB.Windows;component/Images/Min.png";
 
 				SellaVia.Setting.SetValue("Options", "InputArea", "Overview");
 			}
@@ -216,7 +216,7 @@ namespace SOLRITO.ViewModel
 				MaxHeight = 640;
 				ActiveInputViewModel = tabInputViewModel;
 				HorizontalScrollBarVisibility = ScrollBarVisibility.Disabled;
-				ResizingButtonImageSource = "/SOLRITO.Windows;component/Images/Max.png";
+				ResizingButtonImageSource = "/HDB.Windows;component/Images/Max.png";
 
 				SellaVia.Setting.SetValue("Options", "InputArea", "TabPages");
 			}

@@ -127,6 +127,8 @@ namespace SOLRITO.Windows.Docking
         {
             if (m_dock != null)
             {
+                // The HDB folder in the application data may not exist yet at the first start.
+                Directory.CreateDirectory(Path.GetDirectoryName(m_layoutFileProvider.Value.ConfigFilePath));
                 using (FileStream stream = File.Open(m_layoutFileProvider.Value.ConfigFilePath, FileMode.Create, FileAccess.Write))
                 {
                     m_dock.SaveLayout(stream);
@@ -148,7 +150,7 @@ namespace SOLRITO.Windows.Docking
         public void LoadUserLayout()
         {
             var cmd = new LoadUserLayoutCommand(m_layoutController);
-            if (cmd != null)
+            if (cmd.CanExecute(m_dock))
             {
                 cmd.Execute(m_dock);
             }

@@ -2444,7 +2444,7 @@ namespace HdbZ.Calculation.ETA
             {
                 case EnumDictionary.SlabTyp.Constructional_raft:
                 case EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil:
-                    V_Ed_max = this.m_VRdMaxPreFactor * (m_vRd_ct_m_crit / (this.m_CRdc_ucrit * (this.m_CRdc_VRdMax * this.m_ucrit)));
+                    V_Ed_max = this.m_VRdMaxPreFactor * (m_vRd_ct_m_crit / this.m_CRdc_ucrit * this.m_CRdc_VRdMax * this.m_ucrit);
                     break;
                 case EnumDictionary.SlabTyp.Constructional_soil_and_raft:
                     if (IsSigma0Auto)

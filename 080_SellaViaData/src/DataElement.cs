@@ -6,6 +6,7 @@ using System.Reflection;
 using System.Security;
 using System.Text;
 using System.Xml;
+using System.Xml.Serialization;
 
 namespace SellaVia.Data
 {
@@ -113,7 +114,8 @@ namespace SellaVia.Data
                 if (!s_types.TryGetValue(node.Name, out type))
                 {
                     type = s_assemblies.SelectMany(GetTypes)
-                        .FirstOrDefault(t => t.Name == node.Name && !t.IsAbstract && typeof(DataElement).IsAssignableFrom(t));
+                        .FirstOrDefault(t => !t.IsAbstract && typeof(DataElement).IsAssignableFrom(t)
+                            && (t.Name == node.Name || t.GetCustomAttribute<XmlRootAttribute>(false)?.ElementName == node.Name));
                     if (type != null)
                         s_types.Add(node.Name, type);
                 }

@@ -57,8 +57,15 @@ namespace SellaVia.Data
         public override void SetXMLValues(XmlNode xmlNode)
         {
             Comment = xmlNode.SelectSingleNode("Comment")?.Attributes?["value"]?.Value ?? string.Empty;
+            ReadElements(xmlNode.SelectSingleNode("Elements"));
+        }
+
+        /// <summary>
+        /// Puts the elements that the child nodes describe in the place of the list's elements.
+        /// </summary>
+        internal void ReadElements(XmlNode elements)
+        {
             List.Clear();
-            XmlNode elements = xmlNode.SelectSingleNode("Elements");
             if (elements == null)
                 return;
             foreach (XmlNode child in elements.ChildNodes)

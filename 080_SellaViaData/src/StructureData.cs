@@ -318,7 +318,9 @@ namespace SellaVia.Data
             XmlElement root = doc.DocumentElement;
             XmlNode project = root.SelectSingleNode("PROJECT/StructureProject");
             XmlNode data = root.SelectSingleNode("DATA/StructureComponent");
-            if (data == null)
+            // A document of positions straight in its CALCULATION_LIST (as the Allplan exchange writes it).
+            XmlNode list = root.SelectSingleNode("CALCULATION_LIST");
+            if (data == null && list == null)
                 throw new InvalidDataException(root.Name);
             bool allowing = AllowingSendEvents;
             AllowingSendEvents = false;
@@ -327,7 +329,10 @@ namespace SellaVia.Data
                 Project = new StructureProject { TreeChanged = OnTreeChanged };
                 if (project != null)
                     Project.ReadXML(project);
-                RootComponent.ReadXML(data);
+                if (data != null)
+                    RootComponent.ReadXML(data);
+                else
+                    RootComponent.ReadElements(list);
                 HeaderReadAppendXMLString?.Invoke(doc);
                 ReadAppendXMLString?.Invoke(doc);
             }

@@ -1,5 +1,6 @@
 using SOLRITO.Calculation.Kernel;
 using SOLRITO.Calculation.Kernel.ETA;
+using ETADCalculation = SOLRITO.Calculation.Kernel.ETA.ETADCalculation;
 using SOLRITO.Calculation.Kernel.SOLMENIA;
 using SOLRITO.Contracts;
 using SOLRITO.Contracts.HDBS;

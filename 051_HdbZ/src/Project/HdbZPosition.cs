@@ -103,17 +103,25 @@ namespace HdbZ.Project
             PerimeterPoint2 = Place(new Vector2D(0, half));
         }
 
-        /// <summary>Ring first, then the polar angle of the insert point, then the direction.</summary>
-        public int CompareTo(ISimpleHDBZPosition other)
+        public int CompareTo(ISimpleHDBZPosition other) => Compare(this, other);
+
+        /// <summary>
+        /// Ring first, then the polar angle of the insert point, then the direction, as 048's gap
+        /// markers (BreakPoint) compare: negative angles are shifted by 2 pi, so both orders agree
+        /// in one sorted list.
+        /// </summary>
+        internal static int Compare(ISimpleHDBZPosition position, ISimpleHDBZPosition other)
         {
-            if (other == this) return 0;
-            int ring = RingNumber.CompareTo(other.RingNumber);
+            if (other == position) return 0;
+            int ring = position.RingNumber.CompareTo(other.RingNumber);
             if (ring != 0) return ring;
-            double thisAngle = System.Math.Round(InsertPoint.Angle, 5);
+            double thisAngle = System.Math.Round(position.InsertPoint.Angle, 5);
+            if (thisAngle < 0) thisAngle = (thisAngle + 2 * System.Math.PI) % 360;
             double otherAngle = System.Math.Round(other.InsertPoint.Angle, 5);
+            if (otherAngle < 0) otherAngle = (otherAngle + 2 * System.Math.PI) % 360;
             if (System.Math.Abs(thisAngle - otherAngle) < 0.0001)
             {
-                thisAngle = Direction.Angle;
+                thisAngle = position.Direction != null ? position.Direction.Angle : 0;
                 otherAngle = other.Direction != null ? other.Direction.Angle : 0;
             }
             return thisAngle.CompareTo(otherAngle);

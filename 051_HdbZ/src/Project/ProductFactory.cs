@@ -103,6 +103,8 @@ namespace HdbZ.Project
             public UnitVector2D Direction { get; set; }
 
             public int RingNumber { get; set; }
+
+            public int CompareTo(ISimpleHDBZPosition other) => HdbZPosition.Compare(this, other);
         }
     }
 }

@@ -30,7 +30,8 @@ namespace SOLRITO.AllPlan.Tests
 
         /// <summary>
         /// A slab of 6 x 4 m and 250 mm, a 400 mm column in the middle and a 300 mm column 350 mm
-        /// from the left edge, each on a point support; the agent point lies on the second column.
+        /// from the left edge, each on a point support; the agent point lies on the second column,
+        /// and a 200 x 400 mm opening 500 mm to its right.
         /// </summary>
         private static string ModelFile(string storedAttributes = "")
         {
@@ -42,7 +43,8 @@ namespace SOLRITO.AllPlan.Tests
                 + $"<noi:ARCH_SLAB><noi:GEO_GROUNDPLAN>{Rectangle(3000, 2000, 6000, 4000)}</noi:GEO_GROUNDPLAN><noi:HEIGHTDEFINITION_STYLE>"
                 + "<noi:HEIGHTDEFINITION_TOP_LEVEL><noi:RELATION_TO_PLANE offsetValue=\"250\"/></noi:HEIGHTDEFINITION_TOP_LEVEL>"
                 + "<noi:HEIGHTDEFINITION_BOTTOM_LEVEL><noi:RELATION_TO_PLANE offsetValue=\"0\"/></noi:HEIGHTDEFINITION_BOTTOM_LEVEL>"
-                + "</noi:HEIGHTDEFINITION_STYLE></noi:ARCH_SLAB>"
+                + "</noi:HEIGHTDEFINITION_STYLE>"
+                + $"<noi:OWNED_OBJECTS><noi:ARCH_SLABOPENING><noi:GEO_GROUNDPLAN>{Rectangle(1000, 2000, 200, 400)}</noi:GEO_GROUNDPLAN></noi:ARCH_SLABOPENING></noi:OWNED_OBJECTS></noi:ARCH_SLAB>"
                 + Column(3000, 2000, 400) + Column(500, 2000, 300)
                 + "<noi:FEM_MESH><noi:FEM_MESH_STYLE norm=\"eNORM_DIN_1045_1\"><noi:FEM_MATERIAL_SETTINGS materialNr=\"1\" name=\"C30/37\"/></noi:FEM_MESH_STYLE>"
                 + "<noi:OWNED_FEM_SUPPORTS>" + Support(3000, 2000, 100, -900) + Support(500, 2000, 420, -380) + "</noi:OWNED_FEM_SUPPORTS></noi:FEM_MESH>"
@@ -51,6 +53,25 @@ namespace SOLRITO.AllPlan.Tests
         }
 
         private static string Value(XmlNode node, string path) => node.SelectSingleNode(path + "/@value")?.Value;
+
+        /// <summary>
+        /// Lays one rail of two anchors at the position of the view and writes it back into the file.
+        /// </summary>
+        private static void WriteBack(HDBPosition position, string file)
+        {
+            var cad = new XmlDocument();
+            cad.LoadXml("<Position><CAD><StudRailList><StudRail><InsertPointX value=\"150\"/><InsertPointY value=\"0\"/><Angle value=\"0\"/>"
+                + "<Element><Marking value=\"HDB-10/125-2/230\"/><DistanceToInsertPoint value=\"0\"/><Length value=\"230\"/>"
+                + "<Anchor><Distance value=\"57.5\"/><Diameter value=\"10\"/><Height value=\"125\"/></Anchor>"
+                + "<Anchor><Distance value=\"115\"/><Diameter value=\"10\"/><Height value=\"125\"/></Anchor></Element></StudRail></StudRailList></CAD></Position>");
+            position.CAD.SetXMLValues(cad.DocumentElement);
+            // The command's method also closes the WPF application in Allplan mode, which Mono
+            // cannot load: the writer it calls is driven with the service's analysed model.
+            const BindingFlags field = BindingFlags.NonPublic | BindingFlags.Instance;
+            object core = Service.GetType().GetField("allPlanCore", field).GetValue(Service);
+            Type writer = core.GetType().Assembly.GetType("SOLRITO.AllPlan.AllPlanSaveXML");
+            writer.GetMethod("Save").Invoke(Activator.CreateInstance(writer, ApplicationServices.GetInstance(), core.GetType().GetField("analysisModel", field).GetValue(core)), new object[] { file });
+        }
 
         [Fact]
         public void TheClickedOfTwoColumnsBecomesThePositionOfTheProjectDocument()
@@ -71,27 +92,56 @@ namespace SOLRITO.AllPlan.Tests
         }
 
         [Fact]
+        public void TheProgramOpensTheModelAsThePositionOfTheClickedColumn()
+        {
+            var services = ApplicationServices.GetInstance();
+            var data = (HdbData)((IDataElementService)services.GetService(typeof(IDataElementService))).Root;
+            data.Load(ModelFile());
+
+            // The view shows a copy of the position the document holds, with 015's values.
+            var position = (HDBPosition)((IViewController)services.GetService(typeof(IViewController))).Model;
+            Assert.Same(data.SelectedElement, data.RootComponent.List.Single());
+            Assert.Equal(new[] { 300.0, 350.0 }, new[] { position.Geometry.Column.get_a(Linear.mm), position.Geometry.Column.get_c(Linear.mm) });
+            Assert.True(position.Geometry.Column.IsEdgeLeft);
+            Assert.Equal(3, position.Common.UnitCase);
+            Assert.Equal(new[] { 250.0, 220.0 }, new[] { position.Geometry.Slab.h.get_Value(Linear.mm), position.Geometry.Slab.dm.get_Value(Linear.mm) });
+            Assert.Equal(420, position.Loads.StaticLoad.get_VEd(Pointload.kN));
+            // The opening about the column's centre.
+            var opening = position.Geometry.OpeningsList.Single();
+            Assert.Equal(new[] { 500.0, 0, 200, 400 }, new[] { opening.get_xs(Linear.mm), opening.get_ys(Linear.mm), opening.get_dx(Linear.mm), opening.get_dy(Linear.mm) });
+        }
+
+        [Fact]
+        public void TheDesignWrittenBackOpensAgainWithItsRails()
+        {
+            var services = ApplicationServices.GetInstance();
+            var data = (HdbData)((IDataElementService)services.GetService(typeof(IDataElementService))).Root;
+            var viewController = (IViewController)services.GetService(typeof(IViewController));
+            string file = ModelFile();
+            data.Load(file);
+            var position = (HDBPosition)viewController.Model;
+            position.Text = "P7";
+            position.Loads.StaticLoad.set_VEd(Pointload.kN, 500);
+            WriteBack(position, file);
+
+            // Started from Allplan again, the program opens the design stored beside the rails.
+            data.Load(file);
+            position = (HDBPosition)viewController.Model;
+            Assert.Equal(new[] { "P7", "HDB-10/125-2/230" }, new[] { position.Text, position.CAD.StudRailList[0].Elements[0].Marking });
+            Assert.Equal(500, position.Loads.StaticLoad.get_VEd(Pointload.kN));
+            Assert.Equal(300, position.Geometry.Column.get_a(Linear.mm));
+        }
+
+        [Fact]
         public void TheRailsOfThePositionAreWrittenBackAtTheClickedColumn()
         {
             string file = ModelFile();
             Service.Load(file);
             var position = (HDBPosition)((IViewController)ApplicationServices.GetInstance().GetService(typeof(IViewController))).Model;
             position.Geometry.Slab.Co.set_Value(Linear.mm, 30);
-            var cad = new XmlDocument();
-            cad.LoadXml("<Position><CAD><StudRailList><StudRail><InsertPointX value=\"150\"/><InsertPointY value=\"0\"/><Angle value=\"0\"/>"
-                + "<Element><Marking value=\"HDB-10/125-2/230\"/><DistanceToInsertPoint value=\"0\"/><Length value=\"230\"/>"
-                + "<Anchor><Distance value=\"57.5\"/><Diameter value=\"10\"/><Height value=\"125\"/></Anchor>"
-                + "<Anchor><Distance value=\"115\"/><Diameter value=\"10\"/><Height value=\"125\"/></Anchor></Element></StudRail></StudRailList></CAD></Position>");
             var rails = position.CAD.StudRailList;
-            position.CAD.SetXMLValues(cad.DocumentElement);
-
             Assert.True(Service.Save.CanExecute(null));
-            // The command's method also closes the WPF application in Allplan mode, which Mono
-            // cannot load: the writer it calls is driven with the service's analysed model.
-            const BindingFlags field = BindingFlags.NonPublic | BindingFlags.Instance;
-            object core = Service.GetType().GetField("allPlanCore", field).GetValue(Service);
-            Type writer = core.GetType().Assembly.GetType("SOLRITO.AllPlan.AllPlanSaveXML");
-            writer.GetMethod("Save").Invoke(Activator.CreateInstance(writer, ApplicationServices.GetInstance(), core.GetType().GetField("analysisModel", field).GetValue(core)), new object[] { file });
+            WriteBack(position, file);
             position.CAD.StudRailList = rails;
 
             var doc = new XmlDocument();

@@ -35,7 +35,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.Tests
             hdbs.Loads.Right.VEd[Lineload.kN_m] = 200;
             hdbs.Loads.Left.DistributedGdQd[Distributedload.kN_m2] = 10;
             hdbs.Loads.Right.DistributedGdQd[Distributedload.kN_m2] = 10;
-            provider = CalculationStrategyProviderFactory.GetCalculationStrategyProvider(services);
+            provider = Factories.CalculationStrategyProviderFactory.GetCalculationStrategyProvider(services);
         }
 
         [Fact]

@@ -50,6 +50,38 @@ Namespace SOLRITOCalculationTests
         End Sub
 
         <Fact>
+        Public Sub SwePositionTakesItsResistanceFromTheSlabLoad()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("SWE", 300, position)
+            ' 1.0 % lies above the SWE maximum 25 fcd / fyd = 0.98 %; sigma0 = 20 kN/m2.
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 0.5
+            position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = 20
+            calculation.Start()
+
+            ' Safety class 3: fst = fyk / (1.15 1.2), fcc = 29 / 1.8; B_id = 2/pi (a + b); the moment
+            ' zero points lie c = sqrt(VEd / sigma0) / 2 apart, rs >= c/2 gives alpha = 1 and
+            ' zeta = 1.6 - d/1000 + 0.15; VRd = 0.54 zeta alpha fv1,id d pi (B_id + d).
+            Dim fst = 500 / (1.15 * 1.2)
+            Dim k = 1 / (0.57 + 0.43 * (29 / 1.8 / 13) * Math.Sqrt(400 / fst))
+            Dim bId = 2 / Math.PI * 800
+            Dim c = 0.5 * Math.Sqrt(300000 / 0.02)
+            Dim fv1Id = 2 * 0.005 * fst / ((1 + bId / 210) * (1 - bId / c)) * (3 + 2 * k * 0.5) / (3 + 3 * k * 0.5)
+            Dim results = Assert.IsType(Of SOLRITO.Results.SWECalculationResult)(position.Results)
+            Assert.True(calculation.Status.OK)
+            Assert.Equal(0.54 * 1.54 * fv1Id * 210 * Math.PI * (bId + 210) / 1000, results.VRdBHB, 6)
+            Assert.False(results.IsReinforcementRequired)
+
+            ' 480 kN lies above VRd and below VRd,max: studs are needed.
+            position.Loads.StaticLoad.VEd(Pointload.kN) = 480
+            calculation.Start()
+
+            results = Assert.IsType(Of SOLRITO.Results.SWECalculationResult)(position.Results)
+            Assert.True(calculation.Status.OK)
+            Assert.True(results.IsReinforcementRequired)
+            Assert.True(results.AnchorCount16 > 0)
+        End Sub
+
+        <Fact>
         Public Sub ClearRemovesTheResults()
             Dim position As HDBPosition = Nothing
             Dim calculation = NewCalculation("EC2FRA", 400, position)

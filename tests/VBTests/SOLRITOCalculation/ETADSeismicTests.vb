@@ -1,18 +1,25 @@
 Imports SellaVia.Measurement
+Imports SOLRITO.Calculation.Kernel
 Imports SOLRITO.Contracts
 Imports SOLRITO.Project
+Imports SOLRITO.Results
 Imports Xunit
 
 Namespace SOLRITOCalculationTests
 
+    ''' <summary>
+    ''' ETAD positions calculated through the calculation service as the commands find it: an inner
+    ''' square column 400 x 400 mm in a slab h = 250 mm, d = 210 mm, C30/37, rho = 1.0 %, 600 kN static
+    ''' load; with the DIN 4149 flag the earthquake punching shear force is calculated as well.
+    ''' </summary>
     Public Class ETADSeismicTests
 
-        <Fact>
-        Public Sub Explore()
+        Private Shared Function Calculate(isLoadDin4149 As Boolean, vEdEarthquake As Double, ByRef position As HDBPosition) As ICalculationService
             Dim services As New ApplicationServices(ApplicationRuntime.Production)
             services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
-                                   GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
-            Dim position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
+                                   GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly,
+                                   GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
+            position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 400
             position.Geometry.Column.b(Linear.mm) = 400
@@ -22,76 +29,65 @@ Namespace SOLRITOCalculationTests
             position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
             DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.0
             position.Loads.StaticLoad.VEd(Pointload.kN) = 600
-            position.Loads.StaticLoad.LoadIncreasePercent = 5
-            position.Loads.StaticLoad.IsLoadDin4149 = True
-            position.Loads.StaticLoad.PunchingShearforceEarthquake(Pointload.kN) = 700
-            position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+            position.Loads.StaticLoad.IsLoadDin4149 = isLoadDin4149
+            position.Loads.StaticLoad.PunchingShearforceEarthquake(Pointload.kN) = vEdEarthquake
+            position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.HDB2er3er
             position.Common.DesignCode = "ETAD"
             DirectCast(services.GetService(GetType(IDesignCodeService)), SellaVia.Common.IDesignCodeService).SetCodeAsString("ETAD")
             Dim calculation = DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService)
-            AddHandler calculation.Requesting, Sub(s, e) Console.WriteLine("REQ " & e.Request.ToString() & " " & CType(e.Request, Object).GetType().Name)
-            Dim vs = DirectCast(services.GetService(GetType(IValidationService)), IValidationService)
-            Console.WriteLine("VAL " & (vs Is Nothing).ToString())
-            If vs IsNot Nothing Then
-            vs.refresh()
-            Console.WriteLine("VAL " & vs.IsSuccess & vs.Enabled)
-            End If
-            Try
-            calculation.Start() : calculation.CalculationStrategy.Start()
-            Catch ex As Exception
-            Console.WriteLine("EXC " & ex.ToString())
-            End Try
             calculation.Start()
-            Walk(DirectCast(calculation.CalculationStrategy, SOLRITO.Calculation.Kernel.ETA.ETADCalculation).BaseCalculation, "base", New HashSet(Of Object)(), 0)
-            Dim st = calculation.CalculationStrategy
-            Console.WriteLine("STRATEGY " & If(st Is Nothing, "null", st.GetType().FullName) & " OK=" & calculation.Status.OK)
-            Console.WriteLine("RESULTS " & If(position.Results Is Nothing, "null", position.Results.GetType().FullName))
-            Dim r = TryCast(position.Results, SOLRITO.Results.ETADCalculationResult)
-            If r IsNot Nothing Then
-                Dim sr = CType(r.StaticResults, SOLRITO.Results.ETACalculationResult)
-                Dim er = CType(r.SeismicResults, SOLRITO.Results.ETACalculationResult)
-                Console.WriteLine($"ERR {r.ErrorID} static {sr.ErrorID} {sr.VEd} {sr.VEdBetaFactor} req={sr.IsReinforcementRequired} {sr.TypeIn} {sr.DecisiveReinforcement}")
-                If er IsNot Nothing Then Console.WriteLine($"seis {er.ErrorID} {er.VEd} {er.VEdBetaFactor} req={er.IsReinforcementRequired} {er.TypeIn} {er.DecisiveReinforcement}")
-                Dim k = CType(st, SOLRITO.Calculation.Kernel.ETA.ETADCalculation)
-                Dim b = CType(k.BaseCalculation, SOLRITO.Calculation.Kernel.ETACalculation)
-                Console.WriteLine($"base AsC {b.AsC} ls {b.erf_ls_HDB} n {b.Elementanzahl} zcf {b.zcf} zdf {b.zdf} beta {b.BetaFak}")
-                If k.SeismicCalculation IsNot Nothing Then
-                    Dim c = CType(k.SeismicCalculation, SOLRITO.Calculation.Kernel.ETACalculation)
-                    Console.WriteLine($"seis AsC {c.AsC} ls {c.erf_ls_HDB} n {c.Elementanzahl} zcf {c.zcf} zdf {c.zdf} din {c.DIN4149} {c.minRohDIN4149}")
-                End If
-            End If
+            Return calculation
+        End Function
+
+        <Fact>
+        Public Sub SeismicLoadCaseIsCalculatedAndDecidesTheCommonArrangement()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = Calculate(True, 700, position)
+
+            Assert.True(calculation.Status.OK)
+            Dim results = Assert.IsType(Of ETADCalculationResult)(position.Results)
+            Assert.Equal(0, results.ErrorID)
+            Dim staticResults = DirectCast(results.StaticResults, ETACalculationResult)
+            Dim seismicResults = Assert.IsType(Of ETACalculationResult)(results.SeismicResults)
+            Assert.Equal(600, staticResults.VEd, 6)
+            Assert.Equal(700, seismicResults.VEd, 6)
+
+            ' DIN 4149 asks for 2 anchors at 0.93 per mille (C30/37) over 0.75 d on the perimeter at
+            ' 3.5 h: 2 * 0.00093 * 157.5 * (4 * 400 + 2 pi 875) = 2079 mm2, more than the seismic load
+            ' needs (1.1 * 700 kN * 1.01 / 434.8 = 1789 mm2) and the static one (1533 mm2).
+            Dim seismic = DirectCast(DirectCast(calculation.CalculationStrategy, ETA.ETADCalculation).SeismicCalculation, ETACalculation)
+            Dim asDin4149 = 2 * 0.00093 * 0.75 * 210 * (4 * 400 + 2 * Math.PI * 875)
+            Assert.Equal(asDin4149, seismic.AsC, 6)
+            ' The seismic case decides, and both cases are arranged with its rails.
+            Assert.Equal(EDecisiveCalculation.Seismic, staticResults.DecisiveReinforcement)
+            Assert.Equal(EDecisiveCalculation.Seismic, seismicResults.DecisiveReinforcement)
+            Assert.Equal(seismicResults.TypeIn, staticResults.TypeIn)
+            Assert.Same(seismic.StudrailPositions, DirectCast(calculation.CalculationStrategy, ICalculationResults).StudrailPositions)
         End Sub
 
-        Private Shared Sub Walk(o As Object, path As String, seen As HashSet(Of Object), depth As Integer)
-            If o Is Nothing OrElse depth > 40 Then Return
-            Dim t = o.GetType()
-            If t.IsPrimitive OrElse TypeOf o Is String OrElse t.IsEnum Then Return
-            If seen.Contains(o) Then Return
-            seen.Add(o)
-            If Not t.IsSerializable AndAlso Not GetType([Delegate]).IsAssignableFrom(t) Then
-                Console.WriteLine("NONSER " & path & " : " & t.FullName)
-            End If
-            If TypeOf o Is [Delegate] Then
-                For Each d In DirectCast(o, [Delegate]).GetInvocationList()
-                    Walk(d.Target, path & ".target(" & d.Method.Name & ")", seen, depth + 1)
-                Next
-                Return
-            End If
-            If TypeOf o Is Array Then
-                Dim i = 0
-                For Each x In DirectCast(o, Array)
-                    Walk(x, path & "[" & i & "]", seen, depth + 1) : i += 1
-                Next
-                Return
-            End If
-            Dim tt = t
-            While tt IsNot Nothing
-                For Each f In tt.GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
-                    If f.IsNotSerialized Then Continue For
-                    Walk(f.GetValue(o), path & "." & f.Name, seen, depth + 1)
-                Next
-                tt = tt.BaseType
-            End While
+        <Fact>
+        Public Sub SeismicErrorIsThePositionsErrorWhenTheStaticCasePasses()
+            Dim position As HDBPosition = Nothing
+            ' 1.1 * 1200 kN exceeds VRd,max = 1.4 VRd,c even at the largest ratio of 2 %: error 10.
+            Dim calculation = Calculate(True, 1200, position)
+
+            Dim results = Assert.IsType(Of ETADCalculationResult)(position.Results)
+            Assert.Equal(0, results.StaticResults.ErrorID)
+            Assert.Equal(10, results.SeismicResults.ErrorID)
+            Assert.Equal(10, results.ErrorID)
+            Assert.False(calculation.Status.OK)
+        End Sub
+
+        <Fact>
+        Public Sub WithoutDin4149TheStaticCaseRunsAlone()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = Calculate(False, 700, position)
+
+            Assert.True(calculation.Status.OK)
+            Dim results = Assert.IsType(Of ETADCalculationResult)(position.Results)
+            Assert.Null(results.SeismicResults)
+            Assert.Null(DirectCast(calculation.CalculationStrategy, ETA.ETADCalculation).SeismicCalculation)
+            Assert.Equal(EDecisiveCalculation.None, DirectCast(results.StaticResults, ETACalculationResult).DecisiveReinforcement)
         End Sub
 
     End Class

@@ -72,7 +72,7 @@ Namespace SOLRITOCalculationKernelTests
         Public Sub Ec2ResistanceWithoutShearReinforcement()
             Dim c = Calculate(Ec2, 400000, 1.0)
 
-            ' vRd,c = 0.18/1.5 k (rho fck)^(1/3) d with k = 1 + sqrt(200/d); u1 = 4 a + 2 pi 2 d.
+            ' vRd,c = 0.18/1.5 k (rho fck)^(1/3) d with k = 1 + sqrt(200/d); u1 = 4 a + 2 pi 2 d; VRd,max = 13.5 sqrt(d/u0) vRd,c u0, u0 = 4 a.
             Dim k = 1 + Math.Sqrt(200 / 210.0)
             Dim vRdc = 0.12 * k * (1.0 * 30) ^ (1 / 3) * 210
             Dim u1 = 4 * 400 + 2 * Math.PI * 2 * 210
@@ -80,6 +80,7 @@ Namespace SOLRITOCalculationKernelTests
             Assert.Equal(vRdc, c.vRd_ct_m_crit, 6)
             Assert.Equal(u1, c.ucrit, 6)
             Assert.Equal(vRdc * u1, c.VRd_ct, 3)
+            Assert.Equal(13.5 * Math.Sqrt(210 / 1600.0) * vRdc * 1600, c.VRd_max_HDB, 3)
             Assert.False(c.Is_As_necessary)
             Assert.Equal(0, c.Elementanzahl)
         End Sub

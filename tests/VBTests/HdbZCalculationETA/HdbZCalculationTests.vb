@@ -1,0 +1,116 @@
+Imports SellaVia.Measurement
+Imports SOLRITO.Contracts
+Imports SOLRITO.Project
+Imports Xunit
+
+Namespace HdbZCalculationETATests
+
+    ''' <summary>
+    ''' HDB-Z positions as the program calculates them: the calculation service (005) takes 049's
+    ''' provider for the element type HDB-Z, which copies the position into 050's calculation for
+    ''' its design code. An inner square column 600 x 600 mm in a ground slab (050's
+    ''' Constructional_soil, soil pressure 0, not iterated), d = h - 50 mm, C30/37, rho = 1.0 %.
+    ''' </summary>
+    Public Class HdbZCalculationTests
+
+        Private Shared Function NewCalculation(designCode As String, h As Double, vEd As Double, ByRef position As HDBPosition) As ICalculationService
+            Dim services As New ApplicationServices(ApplicationRuntime.Production)
+            services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
+                                   GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
+            position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
+            position.Common.Product = EProduct.HdbZ
+            position.Common.UnitCase = 1
+            position.Geometry.Column.a(Linear.mm) = 600
+            position.Geometry.Column.b(Linear.mm) = 600
+            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Constructional_soil
+            position.Geometry.Slab.h(Linear.mm) = h
+            position.Geometry.Slab.dm(Linear.mm) = h - 50
+            position.Geometry.Slab.Concrete = "C30/37"
+            position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.0
+            position.Loads.StaticLoad.VEd(Pointload.kN) = vEd
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
+            position.Common.DesignCode = designCode
+            Return DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService)
+        End Function
+
+        ' VRd,c = 2 CRdc k (rho fck)^(1/3) d u1 with k = 1 + sqrt(200/d), u1 = 4a + 2 pi d at d = 250 mm.
+        Private Shared ReadOnly u1 As Double = 4 * 600 + 2 * Math.PI * 250
+        Private Shared Function VRdc(cRdc As Double) As Double
+            Return 2 * cRdc * (1 + Math.Sqrt(200 / 250.0)) * 30 ^ (1 / 3) * 250 * u1
+        End Function
+
+        <Fact>
+        Public Sub EtaPositionIsCalculatedAndItsElementsArranged()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("ETA", 300, 2300, position)
+
+            calculation.Start()
+
+            Assert.True(calculation.Status.OK)
+            Dim results = Assert.IsType(Of HdbZ.Results.ETAResults)(position.Results)
+            ' Shown in cm and kN. CRdc = 0.18 / 1.5; u0 = 4a. 2300 kN lies above VRd,c and the level below which HDB
+            ' is offered instead, and below VRd,max,u0 = 0.4 * 0.6 (1 - fck / 250) fcd u0 d, fcd = fck / 1.5.
+            Assert.Equal(240, results.InnerPerimeter.u0, 6)
+            Assert.Equal(u1 / 10, results.InnerPerimeter.u1, 6)
+            Assert.Equal(VRdc(0.12) / 1000, results.InnerPerimeter.VRdc, 3)
+            Assert.Equal(0.4 * 0.6 * (1 - 30 / 250.0) * 20 * 2400 * 250 / 1000, results.VRdmax_u0, 3)
+            ' h = 300 mm takes dA = 10 mm; the required length 0.8 d gives two rings, of 16 elements each.
+            Assert.Equal(32, position.CAD.HdbZPositions.Count)
+            Assert.Equal(16, position.CAD.HdbZPositions.Where(Function(p) p.RingNumber = 2).Count())
+            Assert.Equal("HDB-Z 10/300/30/30", position.CAD.HdbZPositions(0).ElementName)
+        End Sub
+
+        <Fact>
+        Public Sub AustrianVariantTakesItsCoefficientAndMaximumRatio()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("ETAA", 300, 2300, position)
+
+            calculation.Start()
+
+            ' CRdc = 0.15 / 1.5; max rho = 0.4 fcd / (550 / 1.15) = 1.67 % with fcd = 30 / 1.5.
+            Assert.IsType(Of HdbZ.Calculation.ETA.CalculationA)(calculation.CalculationStrategy)
+            Assert.True(calculation.Status.OK)
+            Dim results = Assert.IsType(Of HdbZ.Results.ETAResults)(position.Results)
+            Assert.Equal(VRdc(0.1) / 1000, results.InnerPerimeter.VRdc, 3)
+            Assert.Equal(1.67, results.MaxRho, 6)
+        End Sub
+
+        <Fact>
+        Public Sub RaftLoadIsCheckedAgainstVRdmax()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("ETA", 300, 1500, position)
+            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Constructional_raft
+
+            calculation.Start()
+
+            ' A raft: VRd,max = 2.35 VRd,c (d below 1000 mm), VRd,c = CRdc k (rho fck)^(1/3) d on u1 = 4a + 2 pi 1.5 d.
+            Dim vRdmax = 2.35 * VRdc(0.12) / 2 * (4 * 600 + 2 * Math.PI * 375) / u1
+            Assert.True(calculation.Status.OK)
+            Assert.Equal(vRdmax / 1000, DirectCast(position.Results, HdbZ.Results.ETAResults).InnerPerimeter.VRdmax, 3)
+
+            ' Above it the ratio that suffices, rho (VEd / VRd,max)^3 = 1.04 %, rounded up, is offered;
+            ' its first option takes it and the run is repeated.
+            position.Loads.StaticLoad.VEd(Pointload.kN) = 2000
+            calculation.Start()
+
+            Assert.True(calculation.Status.OK)
+            Assert.Equal(1.05, position.Geometry.Slab.RhoProvider.GetRoh(), 6)
+        End Sub
+
+        <Fact>
+        Public Sub SlabBelowTheElementHeightsEndsInError40()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("ETA", 200, 1400, position)
+
+            calculation.Start()
+
+            ' The smallest element (dA = 10 mm) needs h from 250 mm: no element is left to arrange.
+            Assert.False(calculation.Status.OK)
+            Assert.Equal(40, Assert.IsType(Of HdbZ.Results.ETAResults)(position.Results).ErrorID)
+            Assert.Null(position.CAD.HdbZPositions)
+        End Sub
+
+    End Class
+
+End Namespace
