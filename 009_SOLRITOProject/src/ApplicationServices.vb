@@ -71,6 +71,15 @@ Public Class ApplicationServices
     End Property
 
     ''' <summary>
+    ''' As the registry; asked for the container's own interface (036 makes its update runtime
+    ''' through it), the container answers itself.
+    ''' </summary>
+    Public Shadows Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
+        If serviceType Is GetType(Contracts.IApplicationService) Then Return Me
+        Return MyBase.GetService(serviceType)
+    End Function
+
+    ''' <summary>
     ''' A separate container with new services from the same assemblies.
     ''' </summary>
     Public Function CreateNewRuntime() As Contracts.IApplicationService Implements Contracts.IApplicationService.CreateNewRuntime

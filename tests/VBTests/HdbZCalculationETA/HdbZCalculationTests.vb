@@ -34,10 +34,11 @@ Namespace HdbZCalculationETATests
             Return DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService)
         End Function
 
-        ' VRd,c = 2 CRdc k (rho fck)^(1/3) d u1 with k = 1 + sqrt(200/d), u1 = 4a + 2 pi d at d = 250 mm.
+        ' vRd,c u = CRdc k (rho fck)^(1/3) d u with k = 1 + sqrt(200/d), d = 250 mm. The ground
+        ' slab takes twice that on u1 = 4a + 2 pi d.
         Private Shared ReadOnly u1 As Double = 4 * 600 + 2 * Math.PI * 250
-        Private Shared Function VRdc(cRdc As Double) As Double
-            Return 2 * cRdc * (1 + Math.Sqrt(200 / 250.0)) * 30 ^ (1 / 3) * 250 * u1
+        Private Shared Function VRdc(cRdc As Double, u As Double) As Double
+            Return cRdc * (1 + Math.Sqrt(200 / 250.0)) * 30 ^ (1 / 3) * 250 * u
         End Function
 
         <Fact>
@@ -53,7 +54,7 @@ Namespace HdbZCalculationETATests
             ' is offered instead, and below VRd,max,u0 = 0.4 * 0.6 (1 - fck / 250) fcd u0 d, fcd = fck / 1.5.
             Assert.Equal(240, results.InnerPerimeter.u0, 6)
             Assert.Equal(u1 / 10, results.InnerPerimeter.u1, 6)
-            Assert.Equal(VRdc(0.12) / 1000, results.InnerPerimeter.VRdc, 3)
+            Assert.Equal(2 * VRdc(0.12, u1) / 1000, results.InnerPerimeter.VRdc, 3)
             Assert.Equal(0.4 * 0.6 * (1 - 30 / 250.0) * 20 * 2400 * 250 / 1000, results.VRdmax_u0, 3)
             ' h = 300 mm takes dA = 10 mm; the required length 0.8 d gives two rings, of 16 elements each.
             Assert.Equal(32, position.CAD.HdbZPositions.Count)
@@ -72,7 +73,7 @@ Namespace HdbZCalculationETATests
             Assert.IsType(Of HdbZ.Calculation.ETA.CalculationA)(calculation.CalculationStrategy)
             Assert.True(calculation.Status.OK)
             Dim results = Assert.IsType(Of HdbZ.Results.ETAResults)(position.Results)
-            Assert.Equal(VRdc(0.1) / 1000, results.InnerPerimeter.VRdc, 3)
+            Assert.Equal(2 * VRdc(0.1, u1) / 1000, results.InnerPerimeter.VRdc, 3)
             Assert.Equal(1.67, results.MaxRho, 6)
         End Sub
 
@@ -84,13 +85,13 @@ Namespace HdbZCalculationETATests
 
             calculation.Start()
 
-            ' A raft: VRd,max = 2.35 VRd,c (d below 1000 mm), VRd,c = CRdc k (rho fck)^(1/3) d on u1 = 4a + 2 pi 1.5 d.
-            Dim vRdmax = 2.35 * VRdc(0.12) / 2 * (4 * 600 + 2 * Math.PI * 375) / u1
+            ' A raft: VRd,max = 2.35 VRd,c (d below 1000 mm), VRd,c on u1 = 4a + 2 pi 1.5 d.
+            Dim vRdmax = 2.35 * VRdc(0.12, 4 * 600 + 2 * Math.PI * 375)
             Assert.True(calculation.Status.OK)
             Assert.Equal(vRdmax / 1000, DirectCast(position.Results, HdbZ.Results.ETAResults).InnerPerimeter.VRdmax, 3)
 
             ' Above it the ratio that suffices, rho (VEd / VRd,max)^3 = 1.04 %, rounded up, is offered;
-            ' its first option takes it and the run is repeated.
+            ' the request's first option (its default) takes it and the run is repeated.
             position.Loads.StaticLoad.VEd(Pointload.kN) = 2000
             calculation.Start()
 
