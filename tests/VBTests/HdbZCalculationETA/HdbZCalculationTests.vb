@@ -50,8 +50,9 @@ Namespace HdbZCalculationETATests
 
             Assert.True(calculation.Status.OK)
             Dim results = Assert.IsType(Of HdbZ.Results.ETAResults)(position.Results)
-            ' Shown in cm and kN. CRdc = 0.18 / 1.5; u0 = 4a. 2300 kN lies above VRd,c and the level below which HDB
-            ' is offered instead, and below VRd,max,u0 = 0.4 * 0.6 (1 - fck / 250) fcd u0 d, fcd = fck / 1.5.
+            ' Shown in cm and kN. CRdc = 0.18 / 1.5; u0 = 4a. 2300 kN lies above VRd,c and the level
+            ' below which HDB is offered instead, and below VRd,max,u0 = 0.4 * 0.6 (1 - fck / 250) fcd u0 d
+            ' with fcd = fck / 1.5.
             Assert.Equal(240, results.InnerPerimeter.u0, 6)
             Assert.Equal(u1 / 10, results.InnerPerimeter.u1, 6)
             Assert.Equal(2 * VRdc(0.12, u1) / 1000, results.InnerPerimeter.VRdc, 3)

@@ -8,34 +8,6 @@ Namespace SOLRITOArrangementTests
 
     Public Class StudrailPositionTests
 
-        ' The arrangement service subscribes to the calculation service and unsubscribes when it
-        ' is disposed; that part is not in the build, so the tests bring an inert one, marked as a
-        ' service so that the program's own container (GetInstance loads every assembly beside the
-        ' tests) has it too.
-        <Service>
-        Private Class Calculation
-            Implements ICalculationService
-            Public ReadOnly Property Status As IStatus Implements ICalculationService.Status
-            Public ReadOnly Property IsBusy As Boolean Implements ICalculationService.IsBusy
-            Public ReadOnly Property CalculationStrategy As ICalculationStrategy Implements ICalculationService.CalculationStrategy
-            Public ReadOnly Property PririraCalculationStrategy As ICalculationStrategy Implements ICalculationService.PririraCalculationStrategy
-            Public Event Calculated(sender As Object, e As EventArgs) Implements ICalculationService.Calculated
-            Public Event Started As EventHandler Implements ICalculationService.Started
-            Public Event Cleared As EventHandler Implements ICalculationService.Cleared
-            Public Event Requesting(sender As Object, e As RequestEventArgs) Implements IRequesting.Requesting
-            Public Sub Clear() Implements ICalculationService.Clear
-            End Sub
-            Public Sub Start() Implements ICalculationService.Start
-            End Sub
-            Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
-                Return Nothing
-            End Function
-            Public Sub OnApplicationServiceLoadFinished(sender As IApplicationService) Implements IService.OnApplicationServiceLoadFinished
-            End Sub
-            Public Sub Dispose() Implements IDisposable.Dispose
-            End Sub
-        End Class
-
         ''' <summary>The position service as the program finds it, on the controller's position.</summary>
         Private Shared Function NewService(unitCase As Integer, ByRef position As HDBPosition) As IStudrailPositionService
             Dim services As New ApplicationServices(ApplicationRuntime.Production)

@@ -10,52 +10,43 @@ Namespace SOLRITOCalculationKernelTests
 
     ''' <summary>
     ''' ETA calculations on an inner square column 500 x 500 mm in a slab h = 250 mm, d = 210 mm,
-    ''' C30/37, rho = 1.0 %, load increase 10 %, driven as the calculation service drives the kernel:
-    ''' the program's perimeter and stud rail position services on the view controller's position,
-    ''' kernel services, the design code's calculation, the input, Refresh, Start.
+    ''' C30/37, rho = 1.0 %, load increase 10 %, as the program calculates them: the position of the
+    ''' view controller, calculated by the program's calculation service, which hands its input to
+    ''' the design code's kernel calculation with the program's perimeter and stud rail position
+    ''' services. VEd in kN.
     ''' </summary>
     Public Class ETACalculationTests
 
-        Private Shared Function Calculate(make As Func(Of ApplicationServices, CalculationKernelServices, ETACalculation), designCode As String, vEd As Double, Optional rho As Double = 1.0) As ETACalculation
+        ''' <summary>The position calculated; the calculation strategy of the service (seismic: under DIN 4149, VEd also the earthquake force).</summary>
+        Friend Shared Function Strategy(designCode As String, vEd As Double, rho As Double, seismic As Boolean) As ICalculationStrategy
             Dim app As New ApplicationServices(ApplicationRuntime.Production)
-            app.LoadServices({GetType(ApplicationServices).Assembly, GetType(PerimeterService).Assembly, GetType(StudrailPositionService).Assembly})
-            Dim kernel As New CalculationKernelServices(app)
-            Dim calculation = make(app, kernel)
-            app.AddService(SOLRITOResultsTests.KernelResult.Create(Of ICalculationService)(New Dictionary(Of String, Object) From {{"CalculationStrategy", calculation}}))
-
+            app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
+                              GetType(PerimeterService).Assembly, GetType(StudrailPositionService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
             Dim position = DirectCast(DirectCast(app.GetService(GetType(IViewController)), IViewController).Model, HDBPosition)
-            position.Common.DesignCode = designCode
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 500 : position.Geometry.Column.b(Linear.mm) = 500
-
-            Dim column = kernel.GetService(Of clsSOLRITO_Stütze)(GetType(clsSOLRITO_Stütze))
-            column.Fall = "fall1" : column.d = 50 : column.b = 50
-            Dim slab = kernel.GetService(Of clsSOLRITO_Platte)(GetType(clsSOLRITO_Platte))
-            slab.d0 = 25 : slab.hm = 21 : slab.mue = rho : slab.beton = "C30/37"
-
-            With calculation
-                .Clear()
-                .UnitCase = 1 : .h = 250 : .dm = 210 : .a = 500 : .b = 500
-                .VEd = vEd : .beta = 10
-                .RhoProvider = New rhoSimple()
-                .roh = rho : .roh_crit = rho
-                .Beton = "C30/37"
-                .DesignCode = designCode
-                .hA_PenetrationDepth = 0
-                .WithHDB = True
-                .HDBArt = EnumDictionary.eHDBArt.HDB2er3er
-                .Set_select_ds(True, True, True, True, True, True, False, True)
-                DirectCast(calculation, IRefresh).Refresh()
-                .Start()
-            End With
-            Return calculation
+            position.Geometry.Slab.h(Linear.mm) = 250 : position.Geometry.Slab.dm(Linear.mm) = 210 : position.Geometry.Slab.DmY(Linear.mm) = 210
+            position.Geometry.Slab.Concrete = "C30/37"
+            position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = rho
+            position.Loads.StaticLoad.VEd(Pointload.kN) = vEd
+            position.Loads.StaticLoad.LoadIncreasePercent = 10
+            position.Loads.StaticLoad.IsLoadDin4149 = seismic
+            position.Loads.StaticLoad.PunchingShearforceEarthquake(Pointload.kN) = vEd
+            position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.HDB2er3er
+            position.Common.DesignCode = designCode
+            Dim calculation = DirectCast(app.GetService(GetType(ICalculationService)), ICalculationService)
+            calculation.Start()
+            Return calculation.CalculationStrategy
         End Function
 
-        Private Shared ReadOnly Eta As Func(Of ApplicationServices, CalculationKernelServices, ETACalculation) = Function(a, k) New ETACalculation(a, k)
+        Private Shared Function Calculate(designCode As String, vEd As Double, Optional rho As Double = 1.0) As ETACalculation
+            Return DirectCast(Strategy(designCode, vEd, rho, False), ETACalculation)
+        End Function
 
         <Fact>
         Public Sub EtaResistanceWithoutShearReinforcement()
-            Dim c = Calculate(Eta, "ETA", 400000)
+            Dim c = Calculate("ETA", 400)
 
             ' kappa = 1 + sqrt(200/d); CRd,c = 0.18/1.5 (u0 = 4 a = 2000 lies between 4 d and 12 d);
             ' vRd,c = CRd,c kappa (rho fck)^(1/3) d; u1 at 2 d: 4 a + 2 pi 2 d.
@@ -74,7 +65,7 @@ Namespace SOLRITOCalculationKernelTests
 
         <Fact>
         Public Sub EtaLargerLoadNeedsTwelveStudRails()
-            Dim c = Calculate(Eta, "ETA", 900000)
+            Dim c = Calculate("ETA", 900)
 
             ' As = 1.1 VEd nue / fyd with nue = 1 + 0.6 (d - 200) / 600 and fyd = 500 / 1.15.
             Assert.True(c.IsOk)
@@ -90,8 +81,8 @@ Namespace SOLRITOCalculationKernelTests
         Public Sub EtaSpainRaisesTheLowerBoundOfBetaRed()
             ' beta_red = max(beta / (1.2 + beta ls / (40 d)), lower bound): below 1 here, so the bound
             ' decides, 1.1 in the ETA and 1.15 in its Spanish annex.
-            Dim europe = Calculate(Eta, "ETA", 900000)
-            Dim spain = Calculate(Function(a, k) New ETAESCalculation(a, k), "ETAES", 900000)
+            Dim europe = Calculate("ETA", 900)
+            Dim spain = Calculate("ETAES", 900)
 
             Assert.True(europe.IsOk And spain.IsOk)
             Assert.Equal(1.1, europe.BetaRed, 9)
@@ -102,8 +93,8 @@ Namespace SOLRITOCalculationKernelTests
         Public Sub EtaAustriaRefusesARatioAboveItsMaximum()
             ' ETAA limits rho to 0.4 fcd / fyd = 0.4 * 20 / 434.8 = 1.84 %, the ETA to 2 %: 1.9 % ends in
             ' error 1100, not in an exception.
-            Dim austria = Calculate(Function(a, k) New ETAACalculation(a, k), "ETAA", 900000, 1.9)
-            Dim europe = Calculate(Eta, "ETA", 900000, 1.9)
+            Dim austria = Calculate("ETAA", 900, 1.9)
+            Dim europe = Calculate("ETA", 900, 1.9)
 
             Assert.Equal(1.84, austria.max_roh, 9)
             Assert.False(austria.IsOk)

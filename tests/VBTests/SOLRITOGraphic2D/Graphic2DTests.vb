@@ -13,89 +13,21 @@ Namespace SOLRITOGraphic2DTests
 
     ''' <summary>
     ''' The program's 2D graphic as its graphic service makes it, on an application container with
-    ''' the program's services: a 400 x 300 mm column, and four stud rails of one element
-    ''' "HDB 10/125-2/250" placed 300 mm from its centre by a finished calculation. The viewport
-    ''' draws into a bitmap, as the 2D window has it draw into its picture box.
+    ''' the program's services: a 400 x 300 mm column in a slab h = 250 mm, d = 210 mm, C30/37,
+    ''' rho = 1.0 %, VEd = 800 kN + 5 %, whose stud rails the program's calculation service places
+    ''' (EC2FRA). The viewport draws into a bitmap, as the 2D window has it draw into its picture box.
     ''' </summary>
     Public Class Graphic2DTests
 
         ''' <summary>
-        ''' The calculation service the graphics listen to; its part (005) is not in the build, so
-        ''' the test brings one that reports a finished or cleared calculation.
+        ''' The side rails of the A12 arrangement the calculation takes (cm from the column centre):
+        ''' on the faces, at the middle of each half side, pointing away from the column.
         ''' </summary>
-        Private Class Calculation
-            Implements ICalculationService, IStatus
-            Private m_results As ICalculationStrategy
-            Public ReadOnly Property Status As IStatus Implements ICalculationService.Status
-                Get
-                    Return Me
-                End Get
-            End Property
-            Public ReadOnly Property OK As Boolean = True Implements IStatus.OK
-            Public ReadOnly Property IsBusy As Boolean Implements ICalculationService.IsBusy
-            Public ReadOnly Property CalculationStrategy As ICalculationStrategy Implements ICalculationService.CalculationStrategy
-                Get
-                    Return m_results
-                End Get
-            End Property
-            Public ReadOnly Property PririraCalculationStrategy As ICalculationStrategy Implements ICalculationService.PririraCalculationStrategy
-            Public Event Calculated(sender As Object, e As EventArgs) Implements ICalculationService.Calculated
-            Public Event Started As EventHandler Implements ICalculationService.Started
-            Public Event Cleared As EventHandler Implements ICalculationService.Cleared
-            Public Event Requesting(sender As Object, e As RequestEventArgs) Implements IRequesting.Requesting
-            Public Sub Finish(results As ICalculationStrategy)
-                m_results = results
-                RaiseEvent Calculated(Me, EventArgs.Empty)
-            End Sub
-            Public Sub Clear() Implements ICalculationService.Clear
-                m_results = Nothing
-                RaiseEvent Cleared(Me, EventArgs.Empty)
-            End Sub
-            Public Sub Start() Implements ICalculationService.Start
-            End Sub
-            Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
-                Return Nothing
-            End Function
-            Public Sub OnApplicationServiceLoadFinished(sender As IApplicationService) Implements IService.OnApplicationServiceLoadFinished
-            End Sub
-            Public Sub Dispose() Implements IDisposable.Dispose
-            End Sub
-        End Class
+        Private Shared ReadOnly SideRails As (Start As Vector2D, Direction As Vector2D)() = {
+            (New Vector2D(20, 7.5), New Vector2D(1, 0)), (New Vector2D(20, -7.5), New Vector2D(1, 0)), (New Vector2D(-20, 7.5), New Vector2D(-1, 0)), (New Vector2D(-20, -7.5), New Vector2D(-1, 0)),
+            (New Vector2D(10, 15), New Vector2D(0, 1)), (New Vector2D(-10, 15), New Vector2D(0, 1)), (New Vector2D(10, -15), New Vector2D(0, -1)), (New Vector2D(-10, -15), New Vector2D(0, -1))}
 
-        ''' <summary>Results of an HDB calculation: one rail per place, pointing away from the column.</summary>
-        Private Class Results
-            Implements ICalculationResultsHDB, ICalculationStrategy
-            Private ReadOnly m_positions As New StudrailPositions("HDB")
-            Public Sub New(ParamArray places As Vector2D())
-                For Each place In places
-                    m_positions.PositionList.Add(New StudrailPosition(place, place / place.Length))
-                Next
-            End Sub
-            Public ReadOnly Property IsReinforcementNessessary As Boolean = True Implements ICalculationResults.IsReinforcementNessessary
-            Public ReadOnly Property StudrailPositions As IStudrailPositions Implements ICalculationResults.StudrailPositions
-                Get
-                    Return m_positions
-                End Get
-            End Property
-            Public ReadOnly Property StudrailType As String = "HDB" Implements ICalculationResults.StudrailType
-            Public ReadOnly Property StudrailTypeInside As String = "HDB 10/125-2/250" Implements ICalculationResultsHDB.StudrailTypeInside
-            Public ReadOnly Property StudrailTypeOutside As String Implements ICalculationResultsHDB.StudrailTypeOutside
-            Public ReadOnly Property StudrailTypeBetween As String Implements ICalculationResultsHDB.StudrailTypeBetween
-            Public ReadOnly Property PermissibleAnchorDistanceInSide As Double Implements ICalculationResultsHDB.PermissibleAnchorDistanceInSide
-            Public ReadOnly Property PermissibleAnchorDistanceOutSide As Double Implements ICalculationResultsHDB.PermissibleAnchorDistanceOutSide
-            Public ReadOnly Property Status As IStatus Implements ICalculationStrategy.Status
-            Public Sub Start() Implements ICalculationStrategy.Start
-            End Sub
-            Public Sub Refresh() Implements ICalculationStrategy.Refresh
-            End Sub
-            Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
-                Return Nothing
-            End Function
-        End Class
-
-        Private Shared ReadOnly Directions As Vector2D() = {New Vector2D(1, 0), New Vector2D(0, 1), New Vector2D(-1, 0), New Vector2D(0, -1)}
-
-        Private ReadOnly m_calculation As New Calculation()
+        Private ReadOnly m_calculation As ICalculationService
         Private ReadOnly m_app As New ApplicationServices(ApplicationRuntime.Production)
         Private ReadOnly m_controller As IViewController
         Private ReadOnly m_position As HDBPosition
@@ -103,14 +35,24 @@ Namespace SOLRITOGraphic2DTests
         Private m_graphic As Graphic2D
 
         Public Sub New()
-            m_app.AddService(m_calculation)
             m_app.LoadServices({GetType(ApplicationServices).Assembly, GetType(ArrangementService).Assembly, GetType(SOLRITO.Perimeter.PerimeterService).Assembly,
-                                GetType(SOLRITO.Extended.VarNameService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, GetType(Graphic2D).Assembly})
+                                GetType(SOLRITO.Extended.VarNameService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, GetType(Graphic2D).Assembly,
+                                GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
+            m_calculation = DirectCast(m_app.GetService(GetType(ICalculationService)), ICalculationService)
             m_controller = DirectCast(m_app.GetService(GetType(IViewController)), IViewController)
             m_position = DirectCast(m_controller.Model, HDBPosition)
             m_position.Common.UnitCase = 1
             m_position.Geometry.Column.a(Linear.mm) = 400
             m_position.Geometry.Column.b(Linear.mm) = 300
+            m_position.Geometry.Slab.h(Linear.mm) = 250
+            m_position.Geometry.Slab.dm(Linear.mm) = 210
+            m_position.Geometry.Slab.Concrete = "C30/37"
+            m_position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+            DirectCast(m_position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.0
+            m_position.Loads.StaticLoad.VEd(Pointload.kN) = 800
+            m_position.Loads.StaticLoad.LoadIncreasePercent = 5
+            m_position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+            m_position.Common.DesignCode = "EC2FRA"
         End Sub
 
         ''' <summary>The graphic on the controller's position, shown, after a calculation placed the rails.</summary>
@@ -119,7 +61,7 @@ Namespace SOLRITOGraphic2DTests
             m_graphic.Picture.Viewport.SetPictureControls(m_bitmap)
             m_graphic.Picture.Viewport.Enabled = True
             m_controller.Refresh()
-            If calculate Then m_calculation.Finish(New Results(Directions.Select(Function(d) d * 300).ToArray()))
+            If calculate Then m_calculation.Start()
         End Sub
 
         Private Sub Render()
@@ -158,16 +100,18 @@ Namespace SOLRITOGraphic2DTests
             Dim column = Parts(Of SupportPlan)(Plan()).Single().Bounds
             Assert.Equal(New SizeF(40, 30), column.Size)
             Assert.Equal(Color.Gray.ToArgb(), ColorAt(centre + New Vector2D(-12, -8)))
-            ' Each rail's strip runs on its axis from 30 cm out, (250 - 2) / 10 = 24.8 cm long: drawn
-            ' over the slab there, the slab showing beyond its end.
+            ' 1.05 * 800 kN lies above VRd,c = 0.12 k (rho fck)^(1/3) d u1 = 625 kN, u1 = 2 (a + b) + 4 pi d:
+            ' the kernel takes A12 of "HDB-12/195-3/450", three anchors 150 mm apart from 75 mm. Each
+            ' strip runs from the face (450 - 2) / 10 = 44.8 cm out, its middle anchor 22.5 cm along
+            ' over the slab, the slab showing beyond its end.
             Dim strips = Parts(Of StudRailPlan)(Plan()).Select(Function(r) Parts(Of vp_Rectangle)(r).Single().Bounds).ToList()
-            Assert.Equal(4, strips.Count)
-            For Each direction In Directions
-                Dim startPoint = centre + direction * 30, endPoint = centre + direction * 54.8
+            Assert.Equal(12, strips.Count)
+            For Each rail In SideRails
+                Dim startPoint = centre + rail.Start, endPoint = startPoint + rail.Direction * 44.8
                 Assert.Contains(strips, Function(s) Math.Abs(s.Left - Math.Min(startPoint.X, endPoint.X)) < 0.01 AndAlso Math.Abs(s.Right - Math.Max(startPoint.X, endPoint.X)) < 0.01 AndAlso
                                     Math.Abs(s.Top - Math.Min(startPoint.Y, endPoint.Y)) < 0.01 AndAlso Math.Abs(s.Bottom - Math.Max(startPoint.Y, endPoint.Y)) < 0.01)
-                Assert.NotEqual(Color.LightGray.ToArgb(), ColorAt(centre + direction * 42.4))
-                Assert.Equal(Color.LightGray.ToArgb(), ColorAt(centre + direction * 57))
+                Assert.NotEqual(Color.LightGray.ToArgb(), ColorAt(startPoint + rail.Direction * 22.5))
+                Assert.Equal(Color.LightGray.ToArgb(), ColorAt(startPoint + rail.Direction * 47))
             Next
         End Sub
 
@@ -203,8 +147,8 @@ Namespace SOLRITOGraphic2DTests
             Dim rectangles = polylines.Where(Function(p) p.Count = 4).Select(Function(p) RectangleF.FromLTRB(p.Min(Function(q) q.X), p.Min(Function(q) q.Y), p.Max(Function(q) q.X), p.Max(Function(q) q.Y))).ToList()
 
             Assert.Contains(RectangleF.FromLTRB(CSng(c.X - 20), CSng(c.Y - 15), CSng(c.X + 20), CSng(c.Y + 15)), rectangles)
-            ' The strip of the rail to the right: 30 to 54.8 cm from the centre, about its axis.
-            Assert.Contains(rectangles, Function(r) Math.Abs(r.Left - (c.X + 30)) < 0.01 AndAlso Math.Abs(r.Right - (c.X + 54.8)) < 0.01 AndAlso Math.Abs((r.Top + r.Bottom) / 2 - c.Y) < 0.01)
+            ' The strip of the upper rail to the right: 20 to 64.8 cm from the centre, about its axis.
+            Assert.Contains(rectangles, Function(r) Math.Abs(r.Left - (c.X + 20)) < 0.01 AndAlso Math.Abs(r.Right - (c.X + 64.8)) < 0.01 AndAlso Math.Abs((r.Top + r.Bottom) / 2 - (c.Y + 7.5)) < 0.01)
         End Sub
 
         <Fact>
@@ -224,7 +168,7 @@ Namespace SOLRITOGraphic2DTests
             Render()
 
             Assert.Empty(Parts(Of StudRailPlan)(Plan()))
-            Assert.Equal(Color.LightGray.ToArgb(), ColorAt(ColumnCentre() + Directions(0) * (30 + 12.4)))
+            Assert.Equal(Color.LightGray.ToArgb(), ColorAt(ColumnCentre() + SideRails(0).Start + SideRails(0).Direction * 22.5))
         End Sub
 
         <Fact>

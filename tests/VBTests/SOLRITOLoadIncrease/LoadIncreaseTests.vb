@@ -1,5 +1,4 @@
 Imports SellaVia.Measurement
-Imports SOLRITO.Calculation.Kernel
 Imports SOLRITO.Contracts
 Imports SOLRITO.LoadIncrease
 Imports SOLRITO.Project
@@ -9,8 +8,9 @@ Namespace SOLRITOLoadIncreaseTests
 
     ''' <summary>
     ''' The load increase service as the program loads it: the position is the view controller's
-    ''' model, the column sizes come from the kernel calculation that the calculation service holds;
-    ''' a change of the design code makes the service pick its provider. Loads in kN and kNm.
+    ''' model, the column sizes come from the kernel calculation that the program's calculation
+    ''' service holds; a change of the design code makes the service pick its provider. Loads in kN
+    ''' and kNm.
     ''' </summary>
     Public Class LoadIncreaseTests
 
@@ -25,14 +25,13 @@ Namespace SOLRITOLoadIncreaseTests
         ''' <summary>Square column of side a mm, dm in mm, load 400 kN with the moments Mx, My.</summary>
         Private Shared Function Services(designCode As String, calcOption As ICalcOption, unitCase As Integer, a As Double, dm As Double, mx As Double, my As Double) As ApplicationServices
             Dim app As New ApplicationServices(ApplicationRuntime.Production)
-            app.LoadServices({GetType(ApplicationServices).Assembly, GetType(LoadIncreaseService).Assembly})
-            Dim calculation As New Ec2FraCalculation(app, New CalculationKernelServices(app))
-            calculation.UnitCase = unitCase : calculation.dm = dm : calculation.a = a : calculation.b = a
-            app.AddService(SOLRITOResultsTests.KernelResult.Create(Of ICalculationService)(New Dictionary(Of String, Object) From {{"CalculationStrategy", calculation}}))
+            app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(LoadIncreaseService).Assembly})
 
             Dim p = Position(app)
             p.Loads.StaticLoad.CalcOptions.Add(calcOption)
             p.Common.UnitCase = unitCase
+            ' Sides as given: with the automatic influence width case 9 derives b from dm.
+            p.Geometry.Column.IsAutoInfluence = False
             p.Geometry.Column.a(Linear.mm) = a : p.Geometry.Column.b(Linear.mm) = a
             p.Geometry.Slab.dm(Linear.mm) = dm
             p.Loads.StaticLoad.VEd(Pointload.kN) = 400

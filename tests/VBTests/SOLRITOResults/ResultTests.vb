@@ -26,8 +26,7 @@ Namespace SOLRITOResultsTests
         ''' <summary>The program's services, with the load-increase service that the results ask for.</summary>
         Private Shared Function NewServices() As ApplicationServices
             Dim services As New ApplicationServices(ApplicationRuntime.Production)
-            services.LoadServices({GetType(ApplicationServices).Assembly})
-            services.AddService(KernelResult.Create(Of ILoadIncreaseService)(Values("LoadIncreaseProvider", Nothing)))
+            services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly})
             Return services
         End Function
 
