@@ -255,7 +255,7 @@ namespace HdbZ.Calculation.ETA
                 AswMin10d_prov = (3.2 * n1 + 1.6 * n2) * Math.Pow(m_dA, 2);
                 switch (SlabType)
                 {
-                    case SOLRITO.Contracts.EnumDictionary.SlabTyp.SystemSlab:
+                    case SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate:
                         if (!IsSoilPressureIterative)
                         {
                             VRdcs_total = VRdcs + m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * BetaFactor;
@@ -265,7 +265,7 @@ namespace HdbZ.Calculation.ETA
                             VRdcs_total = VRdcs + m_Acrit * m_SIGMA_0 * BetaFactor;
                         }
                         break;
-                    case SlabTyp.FlachGruendung:
+                    case SlabTyp.SingleFoundation:
                         if (m_IsSigma0Auto)
                         {
                             VRdcs_total = VRdcs / (1 - (m_Acrit / (m_lx * m_ly)));

@@ -412,7 +412,7 @@ namespace HdbZ.Calculation.ETA
             get
             {
                 double vRdc1 = m_CRdc_ucrit * m_kappa * Math.Pow(roh_crit * fck, 1.0 / 3.0);
-                if (SlabType == EnumDictionary.SlabTyp.Constructional_soil || SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft)
+                if (SlabType == EnumDictionary.SlabTyp.BottomPlate || SlabType == EnumDictionary.SlabTyp.SingleFoundation)
                 {
                     vRdc1 *= 2.0 * m_dm_crit / m_ls_Acrit;
                 }
@@ -428,7 +428,7 @@ namespace HdbZ.Calculation.ETA
         {
             get
             {
-                if (SlabType == EnumDictionary.SlabTyp.Constructional_soil)
+                if (SlabType == EnumDictionary.SlabTyp.BottomPlate)
                 {
                     if (IsSoilPressureIterative)
                     {
@@ -827,10 +827,10 @@ namespace HdbZ.Calculation.ETA
             double V_Ed_max = m_VEd;
             switch (SlabType)
             {
-                case EnumDictionary.SlabTyp.Constructional_soil:
+                case EnumDictionary.SlabTyp.BottomPlate:
                     V_Ed_max = m_VEd - ColumnArea * m_SIGMA_0;
                     break;
-                case EnumDictionary.SlabTyp.Constructional_soil_and_raft:
+                case EnumDictionary.SlabTyp.SingleFoundation:
                     if (IsSigma0Auto)
                     {
                         // An automatic SIGMA_0 takes the column's share of the foundation.
@@ -1005,7 +1005,7 @@ namespace HdbZ.Calculation.ETA
         /// </summary>
         protected bool IsSIGMALowerLimitOK()
         {
-            if (SlabType.Equals(EnumDictionary.SlabTyp.Constructional_soil_and_raft) && IsSigma0Auto == false)
+            if (SlabType.Equals(EnumDictionary.SlabTyp.SingleFoundation) && IsSigma0Auto == false)
             {
                 double VEd_Div_AFund = m_VEdInput / (m_lx * m_ly) * 0.5;
 
@@ -1040,7 +1040,7 @@ namespace HdbZ.Calculation.ETA
         {
             // Obergrenze für Sigmo0
 
-            if (SlabType.Equals(EnumDictionary.SlabTyp.Constructional_soil_and_raft) && !IsSigma0Auto)
+            if (SlabType.Equals(EnumDictionary.SlabTyp.SingleFoundation) && !IsSigma0Auto)
             {
                 double VEd_Div_AFund = m_VEdInput / (m_lx * m_ly) * 1.4;
                 if (m_SIGMA_0 > VEd_Div_AFund)
@@ -1224,7 +1224,7 @@ namespace HdbZ.Calculation.ETA
         /// </summary>
         protected bool IsSingleFoundationlsAcritOK()
         {
-            if (SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft && m_ls_Acrit > m_ax + 0.001)
+            if (SlabType == EnumDictionary.SlabTyp.SingleFoundation && m_ls_Acrit > m_ax + 0.001)
             {
                 if (!IsDataWritingBack)
                 {
@@ -1323,12 +1323,12 @@ namespace HdbZ.Calculation.ETA
 
             if (VEddynMax > 0.001 && m_VEddynMax_Vrdct <= m_LimitDynSigmaMin_fcdflat)
             {
-                if ((this.SlabType == EnumDictionary.SlabTyp.Constructional_soil ||
-                    this.SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft) ||
+                if ((this.SlabType == EnumDictionary.SlabTyp.BottomPlate ||
+                    this.SlabType == EnumDictionary.SlabTyp.SingleFoundation) ||
                     !(m_vEdcrit_m > m_vRd_ct_m_crit))
                 {
-                    if ((this.SlabType != EnumDictionary.SlabTyp.Constructional_soil &&
-                        this.SlabType != EnumDictionary.SlabTyp.Constructional_soil_and_raft) ||
+                    if ((this.SlabType != EnumDictionary.SlabTyp.BottomPlate &&
+                        this.SlabType != EnumDictionary.SlabTyp.SingleFoundation) ||
                         !((m_VEd_BetaFak > VRdc)))
                     {
                         if (!((m_VEd_BetaFak +
@@ -1474,19 +1474,19 @@ namespace HdbZ.Calculation.ETA
             // For rafts with u0 < 4 d, except geometry cases 8 and 9, this replaces the value set
             // above. Example: u0 / d = 3 gives 0.12 * 0.9 = 0.108.
             if (
-                (GeoCase != 8 && GeoCase != 9) && (this.SlabType == EnumDictionary.SlabTyp.Constructional_raft ||
+                (GeoCase != 8 && GeoCase != 9) && (this.SlabType == EnumDictionary.SlabTyp.CastInSituSlab ||
                  this.SlabType == EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil) &&
                 (m_u0 / m_dm_crit < 4.0))
             {
                 m_CRdc_ucrit = Math.Max(0.18 / m_GAMMA_C * (0.1 * m_u0 / m_dm_crit + 0.6), 0.15 / m_GAMMA_C);
             }
-            else if (this.SlabType == EnumDictionary.SlabTyp.Constructional_soil ||
-                     this.SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft)
+            else if (this.SlabType == EnumDictionary.SlabTyp.BottomPlate ||
+                     this.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 // Soil slabs use 0.10, raised by 1.2 to 0.12 unless the code is ETAD or a
                 // foundation slab has ax / d at most 2.
                 this.m_CRdc_ucrit = 0.15 / this.m_GAMMA_C;
-                if (DesignCode != "ETAD" && !(SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft && m_ax / d <= 2.0))
+                if (DesignCode != "ETAD" && !(SlabType == EnumDictionary.SlabTyp.SingleFoundation && m_ax / d <= 2.0))
                 {
                     this.m_CRdc_ucrit *= 1.2;
                 }
@@ -1499,7 +1499,7 @@ namespace HdbZ.Calculation.ETA
             // therefore uses the value from the general coefficient rules.
             r = m_vRd_ct_m_crit;
 
-            if (DesignCode == "ETAD" && (this.SlabType == EnumDictionary.SlabTyp.Constructional_raft ||
+            if (DesignCode == "ETAD" && (this.SlabType == EnumDictionary.SlabTyp.CastInSituSlab ||
                                          this.SlabType == EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil) &&
                 (GeoCase == 2 || GeoCase == 3 || GeoCase == 4 || GeoCase == 6 || GeoCase == 7))
             {
@@ -1548,7 +1548,7 @@ namespace HdbZ.Calculation.ETA
 
             switch (SlabType)
             {
-                case EnumDictionary.SlabTyp.Constructional_soil_and_raft:
+                case EnumDictionary.SlabTyp.SingleFoundation:
                     Get_VRdc_acrit();
                     // For a foundation slab VRdc is not allowed below the floor times ucrit. When
                     // the floor governs and SIGMA_0 is automatic, SIGMA_0 is solved again so that
@@ -1569,7 +1569,7 @@ namespace HdbZ.Calculation.ETA
                     m_VEd = m_VEd - m_Acrit * m_SIGMA_0;
 
                     break;
-                case EnumDictionary.SlabTyp.Constructional_soil:
+                case EnumDictionary.SlabTyp.BottomPlate:
                     if (!IsSoilPressureIterative)
                     {
                         m_ucrit = Calculation_u(m_dm_crit);
@@ -1717,7 +1717,7 @@ namespace HdbZ.Calculation.ETA
         {
             switch (SlabType)
             {
-                case EnumDictionary.SlabTyp.Constructional_raft:
+                case EnumDictionary.SlabTyp.CastInSituSlab:
                 case EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil:
                     m_VRdMaxPreFactor = Math.Min(2.35, Math.Max(1.5, MathPlus.Interpolation(1000.0, 2.35, 1600.0, 1.5, d)));
                     if (this.DIN4149)
@@ -1728,7 +1728,7 @@ namespace HdbZ.Calculation.ETA
                     VRdmax = m_VRdMaxPreFactor * r * m_ucrit;
 
                     break;
-                case EnumDictionary.SlabTyp.Constructional_soil_and_raft:
+                case EnumDictionary.SlabTyp.SingleFoundation:
                     m_VRdMaxPreFactor = Math.Min(2.35, Math.Max(1.5, MathPlus.Interpolation(1000.0, 2.35, 1600.0, 1.5, d)));
 
                     if (DIN4149)
@@ -1746,7 +1746,7 @@ namespace HdbZ.Calculation.ETA
                     }
 
                     break;
-                case EnumDictionary.SlabTyp.Constructional_soil:
+                case EnumDictionary.SlabTyp.BottomPlate:
 
                     m_VRdMaxPreFactor = Math.Min(2.35, Math.Max(1.5, MathPlus.Interpolation(1000.0, 2.35, 1600.0, 1.5, d)));
                     if (DIN4149)
@@ -1785,7 +1785,7 @@ namespace HdbZ.Calculation.ETA
             Calculation_u0_VRd_max();
 
             double red = 0.6 * (1.0 - fck / 250.0);
-            if (SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft && IsSigma0Auto)
+            if (SlabType == EnumDictionary.SlabTyp.SingleFoundation && IsSigma0Auto)
             {
                 m_VRd_max_u0 = 0.4 * red * fcd * m_u0_VRd_max * m_dm_crit / (1.0 - m_ASt_u0 / (m_lx * m_ly));
             }
@@ -1942,7 +1942,7 @@ namespace HdbZ.Calculation.ETA
                 m_ua = PerimeterService[m_PerimeterID].Net[Linear.mm];
 
                 Calculation_VRdc_a();
-                if (SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft)
+                if (SlabType == EnumDictionary.SlabTyp.SingleFoundation)
                 {
                     // The required length exceeds the space to the foundation edge.
                     // Calculation_Arrangement then drops the outer perimeter.
@@ -2009,17 +2009,17 @@ namespace HdbZ.Calculation.ETA
             {
                 switch (SlabType)
                 {
-                    case EnumDictionary.SlabTyp.Constructional_raft:
+                    case EnumDictionary.SlabTyp.CastInSituSlab:
                     case EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil:
                         PerimeterCalculation.SetUcritPerimeter(2.0 * d_crit);
                         break;
-                    case EnumDictionary.SlabTyp.Constructional_soil_and_raft:
+                    case EnumDictionary.SlabTyp.SingleFoundation:
                         if (m_ls_Acrit > 0)
                             PerimeterCalculation.SetUiPerimeter("ucrit", m_ls_Acrit, false);
                         else
                             PerimeterCalculation.SetUiPerimeter("ucrit", 0.8 * d, false);
                         break;
-                    case EnumDictionary.SlabTyp.Constructional_soil:
+                    case EnumDictionary.SlabTyp.BottomPlate:
                         if (m_ls_Acrit > 0)
                             PerimeterCalculation.SetUiPerimeter("ucrit", m_ls_Acrit, false);
                         else
@@ -2231,7 +2231,7 @@ namespace HdbZ.Calculation.ETA
 
             this.m_PerimeterID = "tmp";
 
-            if (SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft)
+            if (SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 if (IsSigma0Auto)
                 {
@@ -2378,12 +2378,12 @@ namespace HdbZ.Calculation.ETA
         /// </summary>
         protected bool IsShearReinforcementNecessary()
         {
-            if ((this.SlabType == EnumDictionary.SlabTyp.Constructional_soil ||
-                 this.SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft) ||
+            if ((this.SlabType == EnumDictionary.SlabTyp.BottomPlate ||
+                 this.SlabType == EnumDictionary.SlabTyp.SingleFoundation) ||
                 !(m_vEdcrit_m > m_vRd_ct_m_crit))
             {
-                if ((this.SlabType != EnumDictionary.SlabTyp.Constructional_soil &&
-                     this.SlabType != EnumDictionary.SlabTyp.Constructional_soil_and_raft) ||
+                if ((this.SlabType != EnumDictionary.SlabTyp.BottomPlate &&
+                     this.SlabType != EnumDictionary.SlabTyp.SingleFoundation) ||
                     !((m_VEd_BetaFak > VRdc)))
                 {
                     if (!((m_VEd_BetaFak +
@@ -2442,11 +2442,11 @@ namespace HdbZ.Calculation.ETA
 
             switch (this.SlabType)
             {
-                case EnumDictionary.SlabTyp.Constructional_raft:
+                case EnumDictionary.SlabTyp.CastInSituSlab:
                 case EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil:
                     V_Ed_max = this.m_VRdMaxPreFactor * (m_vRd_ct_m_crit / this.m_CRdc_ucrit * this.m_CRdc_VRdMax * this.m_ucrit);
                     break;
-                case EnumDictionary.SlabTyp.Constructional_soil_and_raft:
+                case EnumDictionary.SlabTyp.SingleFoundation:
                     if (IsSigma0Auto)
                     {
                         V_Ed_max = this.m_VRdMaxPreFactor * VRdc_HDBZ / (1.0 - this.m_Acrit / (this.m_lx * this.m_ly));
@@ -2456,7 +2456,7 @@ namespace HdbZ.Calculation.ETA
                         V_Ed_max = this.m_VRdMaxPreFactor * VRdc_HDBZ + (this.m_Acrit * this.m_SIGMA_0 * this.BetaFactor);
                     }
                     break;
-                case EnumDictionary.SlabTyp.Constructional_soil:
+                case EnumDictionary.SlabTyp.BottomPlate:
                     if (!IsSoilPressureIterative)
                     {
                         V_Ed_max = this.m_VRdMaxPreFactor * VRdc_HDBZ + this.m_SIGMA_0_RedFactor * this.m_Acrit * this.m_SIGMA_0 * this.BetaFactor;
@@ -2615,7 +2615,7 @@ namespace HdbZ.Calculation.ETA
         /// </summary>
         protected bool Calculation_Arrangement()
         {
-            if (SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft && m_erf_ls > m_maxls + 0.01)
+            if (SlabType == EnumDictionary.SlabTyp.SingleFoundation && m_erf_ls > m_maxls + 0.01)
             {
                 m_IsUaRequired = false;
 
@@ -2642,7 +2642,7 @@ namespace HdbZ.Calculation.ETA
         {
             double VEd = m_VEd;
             bool back;
-            if (SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft)
+            if (SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 if (IsSigma0Auto)
                 {
@@ -2676,7 +2676,7 @@ namespace HdbZ.Calculation.ETA
             m_BETA_red = BetaFactor;
             m_VRdc_a = m_vRd_ct_m_a * m_ua;
 
-            if (this.SlabType == EnumDictionary.SlabTyp.Constructional_soil)
+            if (this.SlabType == EnumDictionary.SlabTyp.BottomPlate)
             {
                 if (UseBottomPlateWithBETA_red)
                 {
@@ -2687,7 +2687,7 @@ namespace HdbZ.Calculation.ETA
                     m_VEd_out = m_VEdInput - m_SIGMA_0 * m_Acrit_lsw / m_BETA_red;
                 }
             }
-            else if (this.SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft)
+            else if (this.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 if (IsSigma0Auto)
                 {
@@ -3032,7 +3032,7 @@ namespace HdbZ.Calculation.ETA
             }
 
             // Berechnung erforderliche Einbindetiefe t_erf bei Bodenplatten am Rand mit HDB-Z
-            if (this.SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft)
+            if (this.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 m_ax = (m_lx - a) / 2;
                 // Foundation slabs support only cases 1, 5 and 10. m_ax is the smaller clear
@@ -3062,7 +3062,7 @@ namespace HdbZ.Calculation.ETA
                 m_zcf = 0.8;
                 m_maxls = m_ax - m_DistanceFactor_ua * d;
             }
-            else if (this.SlabType == EnumDictionary.SlabTyp.Constructional_soil)
+            else if (this.SlabType == EnumDictionary.SlabTyp.BottomPlate)
             {
                 if (IsSoilPressureIterative == false)
                 {
@@ -3332,7 +3332,7 @@ namespace HdbZ.Calculation.ETA
             double plusfactor2 = 1.0;
             switch (SlabType)
             {
-                case EnumDictionary.SlabTyp.Constructional_soil:
+                case EnumDictionary.SlabTyp.BottomPlate:
                     if (DesignCode == "ETAD")
                         plusfactor2 = 1.2;
 
@@ -3341,7 +3341,7 @@ namespace HdbZ.Calculation.ETA
                     else
                         switchLevel = plusfactor * System.Math.Max(plusfactor2 * vRdc1_m2, vmin_m2) * m_ucrit * d + m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * BetaFactor;
                     break;
-                case EnumDictionary.SlabTyp.Constructional_soil_and_raft:
+                case EnumDictionary.SlabTyp.SingleFoundation:
                     if (DesignCode == "ETAD" && m_ax / d > 2)
                         plusfactor2 = 1.2;
 
@@ -3376,7 +3376,7 @@ namespace HdbZ.Calculation.ETA
         /// </summary>
         virtual protected void Calculation_Minimum_Bar_Length()
         {
-            if (SlabType == EnumDictionary.SlabTyp.Constructional_soil_and_raft)
+            if (SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 return;
             }

@@ -8,8 +8,8 @@ Namespace HdbZCalculationETATests
     ''' <summary>
     ''' HDB-Z positions as the program calculates them: the calculation service (005) takes 049's
     ''' provider for the element type HDB-Z, which copies the position into 050's calculation for
-    ''' its design code. An inner square column 600 x 600 mm in a ground slab (050's
-    ''' Constructional_soil, soil pressure 0, not iterated), d = h - 50 mm, C30/37, rho = 1.0 %.
+    ''' its design code. An inner square column 600 x 600 mm in a ground slab
+    ''' (BottomPlate, soil pressure 0, not iterated), d = h - 50 mm, C30/37, rho = 1.0 %.
     ''' </summary>
     Public Class HdbZCalculationTests
 
@@ -22,7 +22,7 @@ Namespace HdbZCalculationETATests
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 600
             position.Geometry.Column.b(Linear.mm) = 600
-            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Constructional_soil
+            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
             position.Geometry.Slab.h(Linear.mm) = h
             position.Geometry.Slab.dm(Linear.mm) = h - 50
             position.Geometry.Slab.Concrete = "C30/37"
@@ -82,11 +82,11 @@ Namespace HdbZCalculationETATests
         Public Sub RaftLoadIsCheckedAgainstVRdmax()
             Dim position As HDBPosition = Nothing
             Dim calculation = NewCalculation("ETA", 300, 1500, position)
-            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Constructional_raft
+            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab
 
             calculation.Start()
 
-            ' A raft: VRd,max = 2.35 VRd,c (d below 1000 mm), VRd,c on u1 = 4a + 2 pi 1.5 d.
+            ' A cast-in-situ slab: VRd,max = 2.35 VRd,c (d below 1000 mm), VRd,c on u1 = 4a + 2 pi 1.5 d.
             Dim vRdmax = 2.35 * VRdc(0.12, 4 * 600 + 2 * Math.PI * 375)
             Assert.True(calculation.Status.OK)
             Assert.Equal(vRdmax / 1000, DirectCast(position.Results, HdbZ.Results.ETAResults).InnerPerimeter.VRdmax, 3)

@@ -53,7 +53,7 @@ Namespace SOLRITOProjectUpdateTests
             result.Common.UnitCase = 1
             result.Geometry.Column.a(Linear.mm) = 600
             result.Geometry.Column.b(Linear.mm) = 600
-            result.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Constructional_soil
+            result.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
             result.Geometry.Slab.h(Linear.mm) = 300
             result.Geometry.Slab.dm(Linear.mm) = 250
             result.Geometry.Slab.Concrete = "C30/37"
