@@ -175,7 +175,7 @@ namespace SOLRITO.ReinforcementGrid
                     // CancellationPending is never checked in DoWork, so the old run keeps going
                     // to its end; a new worker is made so the new run starts at once.
                     m_worker.CancelAsync();
-                    SolritoApplication.DoEvents();
+                    HdbApplication.DoEvents();
 
                     // The Cancel ist working asynchron (in background). That's why that can takes some time, until the 
                     // Background Worker is cancelt. To be sure we create a new one explicitly.
