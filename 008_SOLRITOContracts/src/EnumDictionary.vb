@@ -186,11 +186,8 @@ Namespace EnumDictionary
         Grade3
         Grade5
         CSD
-        SystemSlab
-        frei
         Foundation
         SlabFoundation
-        FlachGruendung
         Grundkoerper
         Foot
         Pad
@@ -202,13 +199,6 @@ Namespace EnumDictionary
         EinzelnFundamentplatte
         MittigeFundamentplatte
         PilesSupport
-        Liner
-        Liner_MP
-        Liner_SP
-        Constructional_raft
-        Constructional_soil
-        Constructional_soil_and_raft
-        Stiff_raft_and_constructional_soil
     End Enum
 
     ''' <summary>Element type of an arrangement (stud rails, steel shear heads, HDB-Z, ...).</summary>

@@ -1475,7 +1475,7 @@ namespace HdbZ.Calculation.ETA
             // above. Example: u0 / d = 3 gives 0.12 * 0.9 = 0.108.
             if (
                 (GeoCase != 8 && GeoCase != 9) && (this.SlabType == EnumDictionary.SlabTyp.CastInSituSlab ||
-                 this.SlabType == EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil) &&
+                 this.SlabType == EnumDictionary.SlabTyp.PrefabricatedSlab) &&
                 (m_u0 / m_dm_crit < 4.0))
             {
                 m_CRdc_ucrit = Math.Max(0.18 / m_GAMMA_C * (0.1 * m_u0 / m_dm_crit + 0.6), 0.15 / m_GAMMA_C);
@@ -1500,7 +1500,7 @@ namespace HdbZ.Calculation.ETA
             r = m_vRd_ct_m_crit;
 
             if (DesignCode == "ETAD" && (this.SlabType == EnumDictionary.SlabTyp.CastInSituSlab ||
-                                         this.SlabType == EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil) &&
+                                         this.SlabType == EnumDictionary.SlabTyp.PrefabricatedSlab) &&
                 (GeoCase == 2 || GeoCase == 3 || GeoCase == 4 || GeoCase == 6 || GeoCase == 7))
             {
                 m_CRdc_ucrit = 0.18 / m_GAMMA_C;
@@ -1718,7 +1718,7 @@ namespace HdbZ.Calculation.ETA
             switch (SlabType)
             {
                 case EnumDictionary.SlabTyp.CastInSituSlab:
-                case EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil:
+                case EnumDictionary.SlabTyp.PrefabricatedSlab:
                     m_VRdMaxPreFactor = Math.Min(2.35, Math.Max(1.5, MathPlus.Interpolation(1000.0, 2.35, 1600.0, 1.5, d)));
                     if (this.DIN4149)
                     {
@@ -2010,7 +2010,7 @@ namespace HdbZ.Calculation.ETA
                 switch (SlabType)
                 {
                     case EnumDictionary.SlabTyp.CastInSituSlab:
-                    case EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil:
+                    case EnumDictionary.SlabTyp.PrefabricatedSlab:
                         PerimeterCalculation.SetUcritPerimeter(2.0 * d_crit);
                         break;
                     case EnumDictionary.SlabTyp.SingleFoundation:
@@ -2443,7 +2443,7 @@ namespace HdbZ.Calculation.ETA
             switch (this.SlabType)
             {
                 case EnumDictionary.SlabTyp.CastInSituSlab:
-                case EnumDictionary.SlabTyp.Stiff_raft_and_constructional_soil:
+                case EnumDictionary.SlabTyp.PrefabricatedSlab:
                     V_Ed_max = this.m_VRdMaxPreFactor * (m_vRd_ct_m_crit / this.m_CRdc_ucrit * this.m_CRdc_VRdMax * this.m_ucrit);
                     break;
                 case EnumDictionary.SlabTyp.SingleFoundation:

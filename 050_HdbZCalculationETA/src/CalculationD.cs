@@ -44,15 +44,15 @@ namespace HdbZ.Calculation.ETA
         /// </summary>
         protected void Calculation_Minimum_Bar_Length_TechnicalArticle()
         {
-            // Liner slabs keep whatever bar lengths were already set.
-            if (SlabType == EnumDictionary.SlabTyp.Liner)
+            // Single foundations keep whatever bar lengths were already set.
+            if (SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 return;
             }
 
             double NotUsed_l_directional_element = 0;
 
-            if (SlabType == EnumDictionary.SlabTyp.Liner_MP)
+            if (SlabType == EnumDictionary.SlabTyp.BottomPlate)
             {
                 if (m_Is_As_necessary)
                 {

@@ -154,16 +154,16 @@ namespace HdbZ.Calculation.ETA
         {
             get
             {
-                // Liner with automatic sigma0 is checked first because it is also matched by the
-                // later Liner test.
-                if (SlabType == EnumDictionary.SlabTyp.Liner && m_IsSigma0Auto)
+                // A single foundation with automatic sigma0 is checked first because it is also matched by the
+                // later single-foundation test.
+                if (SlabType == EnumDictionary.SlabTyp.SingleFoundation && m_IsSigma0Auto)
                 {
                     // Character 183 is the middle dot used as the multiplication sign in the
                     // report.
                     return string.Format("V</BOT/Rd,max,u0/> = {0:0.0} {1} </SYM/n/> {1} f</BOT/cd/> {1} u</BOT/0/> {1} d / (1 - A</BOT/St,u0/> / (l</BOT/x/> {1} l</BOT/y/>))", 0.4, System.Char.ConvertFromUtf32(183));
                 }
 
-                if (SlabType == EnumDictionary.SlabTyp.Liner_MP || SlabType == EnumDictionary.SlabTyp.Liner)
+                if (SlabType == EnumDictionary.SlabTyp.BottomPlate || SlabType == EnumDictionary.SlabTyp.SingleFoundation)
                 {
                     return string.Format("V</BOT/Rd,max,u0/> = {0:0.0} {1} </SYM/n/> {1} f</BOT/cd/> {1} u</BOT/0/> {1} d + A</BOT/St,u0/> {1} </SYM/s/></BOT/0/>", 0.4, System.Char.ConvertFromUtf32(183));
                 }
@@ -307,16 +307,16 @@ namespace HdbZ.Calculation.ETA
         {
             get
             {
-                // The sigma0 term is scaled by BetaFactor and, for Liner_MP, by the reduction
+                // The sigma0 term is scaled by BetaFactor and, for a ground slab, by the reduction
                 // factor; a slab type not listed returns 0.
                 switch (SlabType)
                 {
-                    case EnumDictionary.SlabTyp.frei:
-                    case EnumDictionary.SlabTyp.Liner_SP:
+                    case EnumDictionary.SlabTyp.CastInSituSlab:
+                    case EnumDictionary.SlabTyp.PrefabricatedSlab:
                         return VRdc + (m_Acrit * m_SIGMA_0 * BetaFactor);
-                    case EnumDictionary.SlabTyp.Liner:
+                    case EnumDictionary.SlabTyp.SingleFoundation:
                         return m_VRdc_1_1 + (m_Acrit * m_SIGMA_0 * BetaFactor);
-                    case EnumDictionary.SlabTyp.Liner_MP:
+                    case EnumDictionary.SlabTyp.BottomPlate:
                         return VRdc + (m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * BetaFactor);
                 }
                 return 0;
@@ -334,14 +334,14 @@ namespace HdbZ.Calculation.ETA
             {
                 switch (SlabType)
                 {
-                    case EnumDictionary.SlabTyp.frei:
-                    case EnumDictionary.SlabTyp.Liner_SP:
+                    case EnumDictionary.SlabTyp.CastInSituSlab:
+                    case EnumDictionary.SlabTyp.PrefabricatedSlab:
                         return VRdc_HDBZ + (m_Acrit * m_SIGMA_0 * BetaFactor);
-                    case EnumDictionary.SlabTyp.Liner:
-                        // Liner divides by the share of the area outside Acrit instead of adding a
+                    case EnumDictionary.SlabTyp.SingleFoundation:
+                        // A single foundation divides by the share of the area outside Acrit instead of adding a
                         // sigma0 term; Acrit equal to lx·ly divides by zero.
                         return (VRdc_HDBZ / (1 - (m_Acrit / (m_lx * m_ly))));
-                    case EnumDictionary.SlabTyp.Liner_MP:
+                    case EnumDictionary.SlabTyp.BottomPlate:
                         return VRdc_HDBZ + (m_SIGMA_0_RedFactor * m_Acrit * m_SIGMA_0 * BetaFactor);
                 }
                 return 0;
@@ -391,17 +391,17 @@ namespace HdbZ.Calculation.ETA
             {
                 switch (SlabType)
                 {
-                    case EnumDictionary.SlabTyp.frei:
-                    case EnumDictionary.SlabTyp.Liner_SP:
+                    case EnumDictionary.SlabTyp.CastInSituSlab:
+                    case EnumDictionary.SlabTyp.PrefabricatedSlab:
                         return m_VRdc_a;
-                    case EnumDictionary.SlabTyp.Liner:
+                    case EnumDictionary.SlabTyp.SingleFoundation:
                         if (IsSigma0Auto)
                         {
                             return m_VRdc_a / (1 - m_Acrit_lsw / (m_lx * m_ly));
                         }
 
                         return m_VRdc_a + (m_Acrit_lsw * m_SIGMA_0);
-                    case EnumDictionary.SlabTyp.Liner_MP:
+                    case EnumDictionary.SlabTyp.BottomPlate:
                         if (UseBottomPlateWithBETA_red)
                         {
                             return m_VRdc_a + (m_Acrit_lsw * m_SIGMA_0 * m_BETA_red);

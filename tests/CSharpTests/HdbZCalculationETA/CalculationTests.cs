@@ -15,7 +15,7 @@ namespace HdbZ.Calculation.ETA.Tests
             calculation.b = 400;
             calculation.h = 300;
             calculation.d = 250;
-            calculation.SlabType = SlabTyp.frei;
+            calculation.SlabType = SlabTyp.CastInSituSlab;
             calculation.roh = roh;
             calculation.Openings = new SOLRITO.Project.OpeningList();
             calculation.IsDataWritingBack = true;

@@ -56,6 +56,8 @@ Namespace HdbZCalculationETATests
             Assert.Equal(240, results.InnerPerimeter.u0, 6)
             Assert.Equal(u1 / 10, results.InnerPerimeter.u1, 6)
             Assert.Equal(2 * VRdc(0.12, u1) / 1000, results.InnerPerimeter.VRdc, 3)
+            ' No soil pressure: the ground slab's VRd,c + delta VEd is VRd,c itself.
+            Assert.Equal(results.InnerPerimeter.VRdc, results.InnerPerimeter.VRdcAddDeltaVEd, 3)
             Assert.Equal(0.4 * 0.6 * (1 - 30 / 250.0) * 20 * 2400 * 250 / 1000, results.VRdmax_u0, 3)
             ' h = 300 mm takes dA = 10 mm; the required length 0.8 d gives two rings, of 16 elements each.
             Assert.Equal(32, position.CAD.HdbZPositions.Count)
