@@ -537,7 +537,7 @@ Partial Public Class ETACalculation
             Dim options As Contracts.IOptionsRequest = GetReinforcementRationOptionsRequest("VEdGreaterVRdmax", m_erf_roh, m_erf_roh, m_erf_roh, max_roh)
             ' The HDBZ option is offered for foundations and bottom plates only, and outside
             ' Fall 4, 7, 8 and 9 unless PlusService is enabled.
-            If (PlusService.Enabled Or
+            If (PlusService IsNot Nothing AndAlso PlusService.Enabled Or
                 Not m_Fall = 4 And Not m_Fall = 7 And Not m_Fall = 8 And Not m_Fall = 9) AndAlso
                 (SlabTyp = EnumDictionary.eSlabTyp.BottomPlate Or SlabTyp = EnumDictionary.eSlabTyp.SingleFoundation) Then
                 options.Options.Add(New RequestOption("SwitchToHDBZ", True))
