@@ -78,13 +78,13 @@ Public Class SpecificPrintingETAD_HDBZ
 					  value, unit)
 		End If
 
-		' Soil pressure and punching area are printed only for flat and voided slabs; other
+		' Soil pressure and punching area are printed only for ground slabs and single foundations; other
 		' slab types skip both.
-		If Pos.Geometry.Slab.SlabType = SlabTyp.Flat Then
+		If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Then
 			printSigma0_Eta(g)
 
 			PrintPunchingArea(g)
-		ElseIf Pos.Geometry.Slab.SlabType = SlabTyp.Voided Then
+		ElseIf Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then
 			' With automatic sigma0, the value shown is VEd divided by the slab area rather
 			' than the entered sigma0.
 			If Pos.Loads.StaticLoad.IsSigma0Auto Then
@@ -108,9 +108,9 @@ Public Class SpecificPrintingETAD_HDBZ
 			PrintLine(g, $"{InputRessource.PiercingLoad} {InputRessource.Seismic}", locVarNameService.Items("StaticLoad.VEd").Name,
 					  $"{locVarNameService.Items("StaticLoad.VEd").Index}{_seismicAddon}", value, unit)
 
-			' And binds tighter than Or. Flat slabs therefore always print the seismic soil
-			' pressure, while voided slabs print it only when sigma0 is entered by hand.
-			If Pos.Geometry.Slab.SlabType.Equals(SlabTyp.Flat) Or Pos.Geometry.Slab.SlabType.Equals(SlabTyp.Voided) And Not Pos.Loads.StaticLoad.IsSigma0Auto Then
+			' And binds tighter than Or. Ground slabs therefore always print the seismic soil
+			' pressure, while single foundations print it only when sigma0 is entered by hand.
+			If Pos.Geometry.Slab.SlabType.Equals(SlabTyp.BottomPlate) Or Pos.Geometry.Slab.SlabType.Equals(SlabTyp.SingleFoundation) And Not Pos.Loads.StaticLoad.IsSigma0Auto Then
 				Dim sigma0Seismic As String = Pos.Loads.StaticLoad.Sigma0Earthquake(locAppMeasureUnit.DistributedloadUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
 				Dim bU As String = locAppMeasureUnit.DistributedloadUnit.Symbol
 				PrintLine(g, $"{InputRessource.SoilPressure} {InputRessource.Seismic}", locVarNameService.Items("StaticLoad.Sigma0").Name,
@@ -156,7 +156,7 @@ Public Class SpecificPrintingETAD_HDBZ
 				' perimeter u1 is printed, with the seismic suffix.
 				If seisResults.InnerPerimeter.ls_ACrit > 0.1 Then
 					Dim iterated As String = String.Empty
-					If Pos.Geometry.Slab.SlabType = SlabTyp.Flat Then
+					If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Then
 						If CType(Pos.Options.Current, ETAOption).IsSoilPressureIterative Then
 							iterated = $" ({InputRessource.Iterative})"
 						Else
@@ -180,15 +180,15 @@ Public Class SpecificPrintingETAD_HDBZ
 					compareChar = GetCompareChar(seisResults.InnerPerimeter.VRdmax, seisResults.VEd_x_BetaFactor)
 
 					Dim prefactor As Double = 1.96
-					If Pos.Geometry.Slab.SlabType = SlabTyp.Flat OrElse Pos.Geometry.Slab.SlabType = SlabTyp.Voided Then prefactor = 1.5
+					If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate OrElse Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then prefactor = 1.5
 					' Inside this branch IsLoadDin4149 always holds, so the cap always
 					' applies. Both 1.96 and 1.5 become 1.4 in the printed formula.
 					If Pos.Loads.StaticLoad.IsLoadDin4149 Then prefactor = System.Math.Min(prefactor, 1.4)
 
 					Select Case Pos.Geometry.Slab.SlabType
-						Case SlabTyp.Flat
+						Case SlabTyp.BottomPlate
 							If Pos.Common.DesignCode = "ETAD" Then
-								' Flat slabs in the ETAD report always show the fixed 0.12
+								' Ground slabs in the ETAD report always show the fixed 0.12
 								' prefactor for VRd,max,E.
 								PrintLine(g, String.Format(InputRessource.PrefactorForX0ToETA120454X1, "V</bot/Rd,max,E/>", "C</bot/Rd,c/>"), String.Empty, 0.12.ToString("0.00"), True)
 							End If
@@ -201,8 +201,8 @@ Public Class SpecificPrintingETAD_HDBZ
 							End If
 
 
-						Case SlabTyp.Voided
-							' For voided slabs, the 0.12 prefactor line appears only when the
+						Case SlabTyp.SingleFoundation
+							' For single foundations, the 0.12 prefactor line appears only when the
 							' shear slenderness exceeds 2.
 							If Pos.Common.DesignCode = "ETAD" And seisResults.ShearSlenderness > 2 Then
 								PrintLine(g, String.Format(InputRessource.PrefactorForX0ToETA120454X1, $"V</bot/Rd,max/>{_seismicAddon}", "C</bot/Rd,c/>"), String.Empty, 0.12.ToString("0.00"), True)
@@ -267,12 +267,12 @@ Public Class SpecificPrintingETAD_HDBZ
 		Dim r As String = String.Empty
 		Dim pointLoad As String = String.Empty
 		With PageFrame
-			' The default index "1" prints the control perimeter as u1. Flat and voided slabs
+			' The default index "1" prints the control perimeter as u1. Ground slabs and single foundations
 			' clear it so the perimeter prints as plain u.
 			UIndex = "1"
 			Dim VEd As Double = Pos.Loads.StaticLoad.VEd(locAppMeasureUnit.PointloadUnit) * results.BetaFactor
 
-			If Pos.Geometry.Slab.SlabType = SlabTyp.Flat Or Pos.Geometry.Slab.SlabType = SlabTyp.Voided Then
+			If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Or Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then
 				UIndex = String.Empty
 			End If
 
@@ -288,9 +288,9 @@ Public Class SpecificPrintingETAD_HDBZ
 				.OutTextRowf(g, GetFormatCalculatedAsPerimeterTypeString(results.InnerPerimeter.PerimeterType))
 			End If
 
-			' Relies on enum order: only slab types whose value is at most Normal print the
-			' u0/d ratio.
-			If Pos.Geometry.Slab.SlabType <= SlabTyp.Normal Then
+			' Relies on enum order: only slab types whose value is at most PrefabricatedSlab
+			' (cast-in-situ and prefabricated slabs) print the u0/d ratio.
+			If Pos.Geometry.Slab.SlabType <= SlabTyp.PrefabricatedSlab Then
 				Dim printValue = F(results.InnerPerimeter.u0 / results.d_crit, locAppMeasureUnit.MainLinearUnit, False)
 				Dim varName = locVarNameService.Items("Slab.dm")
 				Dim printFormula = New ASFrame.Formula.Operation With {.Operand1 = New ASFrame.Formula.VarnameOperand With {.Name = "u", .Index = "0"}, .Operator = "/", .Operand2 = New ASFrame.Formula.VarnameOperand With {.Name = varName.Name, .Index = varName.Index}}
@@ -304,7 +304,7 @@ Public Class SpecificPrintingETAD_HDBZ
 			' u1 is printed, without a_crit and A_crit.
 			If results.InnerPerimeter.ls_ACrit > 0.1 Then
 				Dim iterated As String = String.Empty
-				If Pos.Geometry.Slab.SlabType = SlabTyp.Flat Then
+				If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Then
 					If CType(Pos.Options.Current, ETAOption).IsSoilPressureIterative Then
 						iterated = $" ({InputRessource.Iterative})"
 					Else
@@ -342,7 +342,7 @@ Public Class SpecificPrintingETAD_HDBZ
 			End If
 
 			Select Case Pos.Geometry.Slab.SlabType
-				Case SlabTyp.Flat
+				Case SlabTyp.BottomPlate
 					PrintLine(g, V("v", "Rd,c,1"), $"C</bot/Rd,c/>{Dot}k{Dot}(100{Dot}</sym/#114/></bot/l/>)</top/1/3/>{Dot}k</bot/c/>{Dot}(f</bot/ck/>)</top/1/2/>{Dot}2d/a</bot/crit/>",
 							  V(results.vRdc_HDBZ_m2, locAppMeasureUnit.DistributedloadUnit), True)
 
@@ -362,7 +362,7 @@ Public Class SpecificPrintingETAD_HDBZ
 						PrintLine(g, $"{V("V", "Rd,c")}+ {S("b")}{Dot}</SYM/D/>V</BOT/Ed/> = </ITA/max/> {{{V("v", "Rd,c,1")}; {V("v", "Rd,c,2")}}} {Dot}{V("u", UIndex)}{Dot}d + {S("b")}{Dot}{0.5.ToString("0.0")}{Dot}{V("A", "crit")}{Dot}{V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index)} = {V(results.VRdc_HDBZ_AddDeltaVEd, locAppMeasureUnit.PointloadUnit)}", compareChar, pointLoad)
 					End If
 
-				Case SlabTyp.Voided
+				Case SlabTyp.SingleFoundation
 					PrintLine(g, V("v", "Rd,c,1"), $"C</bot/Rd,c/>{Dot}k{Dot}(100{Dot}</sym/#114/></bot/l/>{Dot}f</bot/ck/>)</top/1/3/>{Dot}2d/a</bot/crit/>",
 							  V(results.vRdc_HDBZ_m2, locAppMeasureUnit.DistributedloadUnit), True)
 					PrintLine(g, V("v", "Rd,c,2"), $"{V("v", "min")} = {results.InnerPerimeter.vmin_Factor:0.0000}/{V(S("g"), "C")}{Dot}k{T("3/2")}{Dot}{V("f", "ck")}{T("1/2")}{Dot}2d/a</bot/crit/>",
@@ -370,7 +370,7 @@ Public Class SpecificPrintingETAD_HDBZ
 
 					compareChar = GetCompareChar(results.VRdc_HDBZ_AddDeltaVEd, VEd)
 					If Pos.Loads.StaticLoad.IsSigma0Auto Then
-						' With automatic sigma0 on a voided slab, the soil pressure is not
+						' With automatic sigma0 on a single foundation, the soil pressure is not
 						' added as a term. Instead VRd,c is divided by (1 − A_crit/A).
 						r = $"{V("V", "Rd,c")}+ {S("b")}{Dot}</SYM/D/>V</BOT/Ed/> = </ITA/max/> {{{V("v", "Rd,c,1")}; {V("v", "Rd,c,2")}}} {Dot}{V("u", UIndex)}{Dot}d / (1 − A</BOT/crit/>/A) = {V(results.VRdc_HDBZ_AddDeltaVEd, locAppMeasureUnit.PointloadUnit)}"
 					Else
@@ -408,8 +408,8 @@ Public Class SpecificPrintingETAD_HDBZ
 				compareChar = GetCompareChar(results.InnerPerimeter.VRdmax, results.VEd_x_BetaFactor)
 
 				Select Case Pos.Geometry.Slab.SlabType
-					Case SlabTyp.Flat
-						' Flat and voided slabs compare VRd,max against the locally computed
+					Case SlabTyp.BottomPlate
+						' Ground slabs and single foundations compare VRd,max against the locally computed
 						' VEd·β, overriding the VEd_x_BetaFactor comparison above.
 						compareChar = GetCompareChar(results.InnerPerimeter.VRdmax, VEd)
 
@@ -419,7 +419,7 @@ Public Class SpecificPrintingETAD_HDBZ
 							r = $"V</bot/Rd,max/>+ {S("b")}{Dot}</SYM/D/>V</BOT/Ed/> = {Format(results.VRdMaxPreFactor, "0.0#")}{Dot}{V("V", "Rd,c")}+ {S("b")}{Dot}{0.5.ToString("0.0")}{Dot}{V("A", "crit")}{Dot}{V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index)} = {V(results.InnerPerimeter.VRdmax, locAppMeasureUnit.PointloadUnit)}"
 						End If
 
-					Case SlabTyp.Voided
+					Case SlabTyp.SingleFoundation
 						compareChar = GetCompareChar(results.InnerPerimeter.VRdmax, VEd)
 						If Pos.Loads.StaticLoad.IsSigma0Auto Then
 							r = $"V</bot/Rd,max/>+ {S("b")}{Dot}</SYM/D/>V</BOT/Ed/> = {Format(results.VRdMaxPreFactor, "0.0#")}{Dot}({V("V", "Rd,c")}/ (1 − A</BOT/crit/>/A)) = {V(results.InnerPerimeter.VRdmax, locAppMeasureUnit.PointloadUnit)}"
@@ -470,7 +470,7 @@ Public Class SpecificPrintingETAD_HDBZ
 				If results.Rho > results.MaxRho Then
 					.OutTextRow(g, InputRessource.FollowingApprovalZ151213AndBook525DAfStb1054)
 				End If
-				If Pos.Geometry.Slab.SlabType = SlabTyp.Normal Then
+				If Pos.Geometry.Slab.SlabType = SlabTyp.PrefabricatedSlab Then
 					.OutTextRow(g, InputRessource.BondVerification)
 				End If
 
@@ -529,7 +529,7 @@ Public Class SpecificPrintingETAD_HDBZ
 
 					Dim ONE_Dot As String = "</sym/b/>"
 					Select Case Pos.Geometry.Slab.SlabType
-						Case SlabTyp.Flat
+						Case SlabTyp.BottomPlate
 							compareChar = GetCompareChar(seisResults.OuterPerimeter.VRdc_aAddDeltaVEd, VEd_Seismic)
 							pointLoad = $"{V(VEd_Seismic, locAppMeasureUnit.PointloadUnit)} = {V("V", "Ed,E")}{Dot}{ONE_Dot}"
 
@@ -540,7 +540,7 @@ Public Class SpecificPrintingETAD_HDBZ
 							End If
 
 
-						Case SlabTyp.Voided
+						Case SlabTyp.SingleFoundation
 							compareChar = GetCompareChar(seisResults.OuterPerimeter.VRdc_aAddDeltaVEd, VEd_Seismic)
 							pointLoad = $"{V(VEd_Seismic, locAppMeasureUnit.PointloadUnit)} = {V("V", "Ed,E")}{Dot}{ONE_Dot}"
 
@@ -623,7 +623,7 @@ Public Class SpecificPrintingETAD_HDBZ
 					End If
 
 					Select Case Pos.Geometry.Slab.SlabType
-						Case SlabTyp.Flat
+						Case SlabTyp.BottomPlate
 							PrintLine(g, V("v", "Rd,c,out 1"), $"C</bot/Rd,c,out/>{Dot}k{Dot}(100{Dot}</sym/#114/></bot/l/>{Dot}f</bot/ck/>)</top/1/3/>",
 								  V(results.OuterPerimeter.vRdc_a_m2, locAppMeasureUnit.DistributedloadUnit), True)
 
@@ -642,7 +642,7 @@ Public Class SpecificPrintingETAD_HDBZ
 							End If
 
 
-						Case SlabTyp.Voided
+						Case SlabTyp.SingleFoundation
 							PrintLine(g, V("v", "Rd,c,out 1"), $"C</bot/Rd,c,out/>{Dot}k{Dot}(100{Dot}</sym/#114/></bot/l/>{Dot}f</bot/ck/>)</top/1/3/>",
 								  V(results.OuterPerimeter.vRdc_a_m2, locAppMeasureUnit.DistributedloadUnit), True)
 							PrintLine(g, V("v", "Rd,c,out 2"), $"{V("v", "min")} = {results.InnerPerimeter.vmin_Factor:0.0000}/{V(S("g"), "C")}{Dot}k{T("3/2")}{Dot}{V("f", "ck")}{T("1/2")}",

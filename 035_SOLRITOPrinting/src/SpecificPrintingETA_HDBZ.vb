@@ -23,7 +23,7 @@ Public Class SpecificPrintingETA_HDBZ
   ''' compares it against its own note index before adding the bar-extension or bar-length note.
   ''' If a row is added or removed there without adjusting the count here, that note drops out
   ''' silently. Example: UnitCase 1 with no angled edge and no booklet option gives 4 + 16 = 20
-  ''' rows. The same case for a wall gives 16.
+  ''' rows. The same case for a single foundation gives 16.
   ''' </summary>
   Public Overrides ReadOnly Property GraphicInfoTextRowCount As Integer
     Get
@@ -51,7 +51,7 @@ Public Class SpecificPrintingETA_HDBZ
       rowCount += 16
       ' This condition has to stay identical to the one that skips the bar-length block in
       ' PrintGraphicInfoText. The 4 rows taken off here are the rows that block would have used.
-      If Pos.Geometry.Slab.SlabType = SlabTyp.Wall Or Pos.Loads.StaticLoad.IsLoadDin4149 Then
+      If Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Or Pos.Loads.StaticLoad.IsLoadDin4149 Then
         rowCount -= 4
       End If
       Return rowCount
@@ -76,6 +76,7 @@ Public Class SpecificPrintingETA_HDBZ
       ' Every design code printed by this class needs a case here. Any other code throws, and
       ' the report stops at the header.
       Select Case Me.Pos.Common.DesignCode
+        Case "ETA"
         Case "ETAD" : headerText11 += My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_D
         Case "ETAA" : headerText11 += My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_A
         Case "ETAPL" : headerText11 += My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_PL
@@ -407,8 +408,8 @@ Public Class SpecificPrintingETA_HDBZ
       Me.UIndex = "1"
       Dim VEd As Double = Pos.Loads.StaticLoad.VEd(locAppMeasureUnit.PointloadUnit) * results.BetaFactor
 
-      ' Slabs and walls print a plain u. Other types print u1.
-      If Pos.Geometry.Slab.SlabType = SlabTyp.Slab Or Pos.Geometry.Slab.SlabType = SlabTyp.Wall Then Me.UIndex = String.Empty
+      ' Ground slabs and single foundations print a plain u. Other types print u1.
+      If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Or Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then Me.UIndex = String.Empty
 
       .OutTextRowf(g, Me.U(String.Format(My.Resources.InputRessource.ProofAtTheControlPerimeter, " u")))
       If results.PerimeterType <> results.InnerPerimeter.PerimeterType Then
@@ -418,7 +419,7 @@ Public Class SpecificPrintingETA_HDBZ
       ' u0/d_crit is Double division. A d_crit of zero yields Infinity or NaN here instead of an
       ' exception.
       Select Case Pos.Geometry.Slab.SlabType
-        Case SlabTyp.Grundkoerper, SlabTyp.Beam
+        Case SlabTyp.CastInSituSlab, SlabTyp.PrefabricatedSlab
           Dim formula = F(results.InnerPerimeter.u0 / results.d_crit, locAppMeasureUnit.MainLinearUnit)
           Dim u0ad = New ASFrame.Formula.Operation() With {
             .Operand1 = New ASFrame.Formula.VarnameOperand() With {.Name = "u", .Index = "0"},
@@ -437,7 +438,7 @@ Public Class SpecificPrintingETA_HDBZ
       ' at a_crit, with its area A_crit. Otherwise the standard u1 is printed.
       If results.InnerPerimeter.ls_ACrit > 0.1 Then
         Dim formular3 = String.Empty
-        If Pos.Geometry.Slab.SlabType = SlabTyp.Slab Then
+        If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Then
           If CType(Pos.Options.Current, ETAOption).IsSoilPressureIterative Then
             formular3 = String.Format(" ({0})", My.Resources.InputRessource.Iterative)
           Else
@@ -473,7 +474,7 @@ Public Class SpecificPrintingETA_HDBZ
       End If
 
       Select Case Pos.Geometry.Slab.SlabType
-        Case SlabTyp.Slab
+        Case SlabTyp.BottomPlate
           PrintLine(g, V("v", "Rd,c,1"), "C</bot/Rd,c/>" + Dot + "k" + Dot + "(100" + Dot + "</sym/#114/></bot/l/>)</top/1/3/>" + Dot + "k</bot/c/>" + Dot + "f</bot/ck/></top/1/2/>" + Dot + "2" + Dot + "d/a</bot/crit/>", V(results.vRdc_HDBZ_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
           PrintLine(g, V("v", "Rd,c,2"), V("v", "min") + String.Format(" = {0:0.0000}/", results.InnerPerimeter.vmin_Factor) + V(Me.S("g"), "C") + Dot + "k" + Me.T("3/2") + Dot + V("f", "ck") + Me.T("1/2") + Dot + "2d/a</bot/crit/>", V(results.InnerPerimeter.vmin_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
 
@@ -489,7 +490,7 @@ Public Class SpecificPrintingETA_HDBZ
             PrintLine(g, V("V", "Rd,c") + "+ " + Me.S("b") + Me.Dot + "</SYM/D/>V</BOT/Ed/> = </ITA/max/> {" + V("v", "Rd,c,1") + "; " + V("v", "Rd,c,2") + "} " + Dot + V("u", Me.UIndex) + Dot + "d + " + Me.S("b") + Dot + 0.5.ToString("0.0") + Dot + V("A", "crit") + Dot + V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index) + " = " + V(results.VRdc_HDBZ_AddDeltaVEd, locAppMeasureUnit.PointloadUnit, True), deltaErg, deltaFormular)
           End If
 
-        Case SlabTyp.Wall
+        Case SlabTyp.SingleFoundation
           PrintLine(g, V("v", "Rd,c,1"), "C</bot/Rd,c/>" + Dot + "k" + Dot + "(100" + Dot + "</sym/#114/></bot/l/>" + Dot + "f</bot/ck/>)</top/1/3/>" + Dot + "2d/a</bot/crit/>", V(results.vRdc_HDBZ_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
           PrintLine(g, V("v", "Rd,c,2"), V("v", "min") + String.Format(" = {0:0.0000}/", results.InnerPerimeter.vmin_Factor) + V(Me.S("g"), "C") + Dot + "k" + Me.T("3/2") + Dot + V("f", "ck") + Me.T("1/2") + Dot + "2d/a</bot/crit/>", V(results.InnerPerimeter.vmin_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
 
@@ -516,12 +517,12 @@ Public Class SpecificPrintingETA_HDBZ
       End Select
 
       If results.IsReinforcementRequired Then
-        ' The Slab and Wall cases below replace this sign with a comparison against the local
+        ' The BottomPlate and SingleFoundation cases below replace this sign with a comparison against the local
         ' VEd. Only Case Else keeps the comparison against results.VEd_x_BetaFactor.
         deltaErg = Me.GetCompareChar(results.InnerPerimeter.VRdmax, results.VEd_x_BetaFactor)
         Dim preFactor = results.VRdMaxPreFactor
         Select Case Pos.Geometry.Slab.SlabType
-          Case SlabTyp.Slab
+          Case SlabTyp.BottomPlate
             If Me.Pos.Common.DesignCode = "ETAD" Then
               PrintLine(g, String.Format("</SYM/a/></BOT/max/>", 0.12.ToString("0.00")), String.Empty, results.VRdMaxPreFactor.ToString("0.00#"), True)
             End If
@@ -534,7 +535,7 @@ Public Class SpecificPrintingETA_HDBZ
               deltaFormular = String.Format("V</bot/Rd,max/>" + "+ " + Me.S("b") + Me.Dot + "</SYM/D/>V</BOT/Ed/> = " + Format(results.VRdMaxPreFactor, "0.0#") + Me.Dot + Me.V("V", "Rd,c") + "+ " + Me.S("b") + Me.Dot + 0.5.ToString("0.0") + Me.Dot + Me.V("A", "crit") + Me.Dot + Me.V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index) + " = " + Me.V(results.InnerPerimeter.VRdmax, locAppMeasureUnit.PointloadUnit, True))
             End If
 
-          Case SlabTyp.Wall
+          Case SlabTyp.SingleFoundation
             If Me.Pos.Common.DesignCode = "ETAD" And (results.ShearSlenderness > 2) Then
 
               PrintLine(g, String.Format(String.Format(My.Resources.InputRessource.PrefactorForX0ToETA120454X1, "V</bot/Rd,max/>", "C</bot/Rd,c/>")), String.Empty, 0.12.ToString("0.00"), True)
@@ -595,7 +596,7 @@ Public Class SpecificPrintingETA_HDBZ
         ' This compares the unrounded Rho with MaxRho, unlike the two-decimal check at the start
         ' of PrintCalculation.
         If results.Rho > results.MaxRho Then .OutTextRow(g, My.Resources.InputRessource.FollowingApprovalZ151213AndBook525DAfStb1054)
-        If Pos.Geometry.Slab.SlabType = SlabTyp.Beam Then .OutTextRow(g, My.Resources.InputRessource.BondVerification)
+        If Pos.Geometry.Slab.SlabType = SlabTyp.PrefabricatedSlab Then .OutTextRow(g, My.Resources.InputRessource.BondVerification)
         Return False
       ElseIf VEd > results.InnerPerimeter.VRdmax Or Not results.ErrorID = 0 Then
         .OutTextRow(False)
@@ -661,7 +662,7 @@ Public Class SpecificPrintingETA_HDBZ
         End If
 
         Select Case Pos.Geometry.Slab.SlabType
-          Case SlabTyp.Slab
+          Case SlabTyp.BottomPlate
             PrintLine(g, V("v", "Rd,c,out 1"), "C</bot/Rd,c,out/>" + Dot + "k" + Dot + "(100" + Dot + "</sym/#114/></bot/l/>" + Dot + "f</bot/ck/>)</top/1/3/>", V(results.OuterPerimeter.vRdc_a_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
             PrintLine(g, V("v", "Rd,c,out 2"), V("v", "min") + String.Format(" = {0:0.0000}/", results.InnerPerimeter.vmin_Factor) + V(Me.S("g"), "C") + Dot + "k" + Me.T("3/2") + Dot + V("f", "ck") + Me.T("1/2"), V(results.OuterPerimeter.vmin_a_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
 
@@ -675,7 +676,7 @@ Public Class SpecificPrintingETA_HDBZ
             Else
               PrintLine(g, V("V", "Rd,c,out") + "+ </SYM/D/>V</BOT/Ed,out/> = </ITA/max/> {" + V("v", "Rd,c,out 1") + "; " + V("v", "Rd,c,out 2") + "} " + Dot + V("u", "out, prov") + Dot + "d + " + V("A", "lsw") + Dot + V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index) + " = " + V(results.OuterPerimeter.VRdc_aAddDeltaVEd, locAppMeasureUnit.PointloadUnit, True), deltaErg, deltaFormular)
             End If
-          Case SlabTyp.Wall
+          Case SlabTyp.SingleFoundation
             PrintLine(g, V("v", "Rd,c,out 1"), "C</bot/Rd,c,out/>" + Dot + "k" + Dot + "(100" + Dot + "</sym/#114/></bot/l/>" + Dot + "f</bot/ck/>)</top/1/3/>", V(results.OuterPerimeter.vRdc_a_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
             PrintLine(g, V("v", "Rd,c,out 2"), V("v", "min") + String.Format(" = {0:0.0000}/", results.InnerPerimeter.vmin_Factor) + V(Me.S("g"), "C") + Dot + "k" + Me.T("3/2") + Dot + V("f", "ck") + Me.T("1/2"), V(results.OuterPerimeter.vmin_a_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
             deltaErg = Me.GetCompareChar(results.OuterPerimeter.VRdc_aAddDeltaVEd, VEd)
@@ -727,7 +728,7 @@ Public Class SpecificPrintingETA_HDBZ
       Me.UIndex = "1"
       Dim VEd As Double = Pos.Loads.StaticLoad.VEd(locAppMeasureUnit.PointloadUnit) * results.BetaFactor
 
-      If Pos.Geometry.Slab.SlabType = SlabTyp.Slab Or Pos.Geometry.Slab.SlabType = SlabTyp.Wall Then Me.UIndex = String.Empty
+      If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Or Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then Me.UIndex = String.Empty
 
       .OutTextRowf(g, Me.U(My.Resources.InputRessource.AtTheControlPerimeter) + Me.V(" u", Me.UIndex))
       If results.PerimeterType <> results.InnerPerimeter.PerimeterType Then
@@ -735,7 +736,7 @@ Public Class SpecificPrintingETA_HDBZ
       End If
 
       Select Case Pos.Geometry.Slab.SlabType
-        Case SlabTyp.Grundkoerper, SlabTyp.Beam
+        Case SlabTyp.CastInSituSlab, SlabTyp.PrefabricatedSlab
           Dim formula = F(results.InnerPerimeter.u0 / results.d_crit, locAppMeasureUnit.MainLinearUnit)
           Dim u0ad = New ASFrame.Formula.Operation() With {
             .Operand1 = New ASFrame.Formula.VarnameOperand() With {.Name = "u", .Index = "0"},
@@ -750,7 +751,7 @@ Public Class SpecificPrintingETA_HDBZ
 
       If results.InnerPerimeter.ls_ACrit > 0.1 Then
         Dim formular3 = String.Empty
-        If Pos.Geometry.Slab.SlabType = SlabTyp.Slab Then
+        If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Then
           If CType(Pos.Options.Current, ETAOption).IsSoilPressureIterative Then
             formular3 = String.Format(" ({0})", My.Resources.InputRessource.Iterative)
           Else
@@ -782,7 +783,7 @@ Public Class SpecificPrintingETA_HDBZ
       End If
 
       Select Case Pos.Geometry.Slab.SlabType
-        Case SlabTyp.Slab
+        Case SlabTyp.BottomPlate
           PrintLine(g, V("v", "Rd,c,1"), "C</bot/Rd,c/>" + Dot + "k" + Dot + "(100" + Dot + "</sym/#114/></bot/l/>" + Dot + "f</bot/ck/>)</top/1/3/>" + Dot + "2d/a</bot/crit/>", V(results.InnerPerimeter.vRdc1_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
           PrintLine(g, V("v", "Rd,c,2"), V("v", "min") + String.Format(" = {0:0.0000}/", results.InnerPerimeter.vmin_Factor) + V(Me.S("g"), "C") + Dot + "k" + Me.T("3/2") + Dot + V("f", "ck") + Me.T("1/2") + Dot + "2d/a</bot/crit/>", V(results.InnerPerimeter.vmin_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
 
@@ -796,7 +797,7 @@ Public Class SpecificPrintingETA_HDBZ
             PrintLine(g, V("V", "Rd,c") + "+ " + Me.S("b") + Me.Dot + "</SYM/D/>V</BOT/Ed/> = </ITA/max/> {" + V("v", "Rd,c,1") + "; " + V("v", "Rd,c,2") + "} " + Dot + V("u", Me.UIndex) + Dot + "d + " + Me.S("b") + Dot + 0.5.ToString("0.0") + Dot + V("A", "crit") + Dot + V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index) + " = " + V(results.InnerPerimeter.VRdcAddDeltaVEd, locAppMeasureUnit.PointloadUnit, True), deltaErg, deltaFormular)
           End If
 
-        Case SlabTyp.Wall
+        Case SlabTyp.SingleFoundation
           PrintLine(g, V("v", "Rd,c,1"), "C</bot/Rd,c/>" + Dot + "k" + Dot + "(100" + Dot + "</sym/#114/></bot/l/>" + Dot + "f</bot/ck/>)</top/1/3/>" + Dot + "2d/a</bot/crit/>", V(results.InnerPerimeter.vRdc1_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
           PrintLine(g, V("v", "Rd,c,2"), V("v", "min") + String.Format(" = {0:0.0000}/", results.InnerPerimeter.vmin_Factor) + V(Me.S("g"), "C") + Dot + "k" + Me.T("3/2") + Dot + V("f", "ck") + Me.T("1/2") + Dot + "2d/a</bot/crit/>", V(results.InnerPerimeter.vmin_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
 
@@ -827,7 +828,7 @@ Public Class SpecificPrintingETA_HDBZ
         deltaErg = Me.GetCompareChar(results.InnerPerimeter.VRdmax, results.VEd_x_BetaFactor)
         Dim preFactor = results.VRdMaxPreFactor
         Select Case Pos.Geometry.Slab.SlabType
-          Case SlabTyp.Slab
+          Case SlabTyp.BottomPlate
             If Me.Pos.Common.DesignCode = "ETAD" Then
               PrintLine(g, String.Format(String.Format(My.Resources.InputRessource.PrefactorForX0ToETA120454X1, "V</bot/Rd,max/>", "C</bot/Rd,c/>")), String.Empty, 0.12.ToString("0.00"), True)
             End If
@@ -839,7 +840,7 @@ Public Class SpecificPrintingETA_HDBZ
             Else
               deltaFormular = String.Format("V</bot/Rd,max/>" + "+ " + Me.S("b") + Me.Dot + "</SYM/D/>V</BOT/Ed/> = " + Format(preFactor, "0.0#") + Me.Dot + Me.V("V", "Rd,c") + "+ " + Me.S("b") + Me.Dot + 0.5.ToString("0.0") + Me.Dot + Me.V("A", "crit") + Me.Dot + Me.V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index) + " = " + Me.V(results.InnerPerimeter.VRdmax, locAppMeasureUnit.PointloadUnit, True))
             End If
-          Case SlabTyp.Wall
+          Case SlabTyp.SingleFoundation
             If Me.Pos.Common.DesignCode = "ETAD" And (results.ShearSlenderness > 2) Then
 
               PrintLine(g, String.Format(String.Format(My.Resources.InputRessource.PrefactorForX0ToETA120454X1, "V</bot/Rd,max/>", "C</bot/Rd,c/>")), String.Empty, 0.12.ToString("0.00"), True)
@@ -894,7 +895,7 @@ Public Class SpecificPrintingETA_HDBZ
         .OutTextRow(g, My.Resources.InputRessource.NoShearReinforcementRequired)
         .LineRow(g)
         If results.Rho > results.MaxRho Then .OutTextRow(g, My.Resources.InputRessource.FollowingApprovalZ151213AndBook525DAfStb1054)
-        If Pos.Geometry.Slab.SlabType = SlabTyp.Beam Then .OutTextRow(g, My.Resources.InputRessource.BondVerification)
+        If Pos.Geometry.Slab.SlabType = SlabTyp.PrefabricatedSlab Then .OutTextRow(g, My.Resources.InputRessource.BondVerification)
         Return False
       ElseIf VEd > results.InnerPerimeter.VRdmax Or Not results.ErrorID = 0 Then
         .OutTextRow(False)
@@ -1085,7 +1086,7 @@ Public Class SpecificPrintingETA_HDBZ
 
   ''' <summary>
   ''' Prints the flexural reinforcement in the form it was entered, plus ρ compared with MaxRho,
-  ''' and the shear slenderness for walls.
+  ''' and the shear slenderness for single foundations.
   ''' </summary>
   Protected Overrides Sub PrintReinforcement(ByRef g As Graphics)
     Dim results = Me.GetStaticResults
@@ -1171,7 +1172,7 @@ Public Class SpecificPrintingETA_HDBZ
           _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</BOT/{5}/> ({8}{9} %)</TAB/{1}/>=</TAB/{2}/>{6} {7}", tabDescription, tabVarname, ar, My.Resources.InputRessource.ReinforcementRatio, locVarNameService.Items("rhoSimple.Rho").Name, locVarNameService.Items("rhoSimple.Rho").Index, FStab, FErg + " " + lsw, mySignFunction(Pos.Geometry.Slab.RhoProvider.GetRoh, results.MaxRho), results.MaxRho.ToString("0.0##")))
       End Select
 
-      If Pos.Geometry.Slab.SlabType = SlabTyp.Wall AndAlso Not results Is Nothing Then
+      If Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation AndAlso Not results Is Nothing Then
         PrintLine(g, My.Resources.InputRessource.ShearSlenderness, "a</BOT+SYM/l/>/d", String.Empty, results.ShearSlenderness.ToString("0.0#"), "")
 
       End If
@@ -1215,9 +1216,9 @@ Public Class SpecificPrintingETA_HDBZ
         .OutTextRow(False)
 
 
-        ' Same condition as the four-row reduction in GraphicInfoTextRowCount. Walls and DIN
-        ' 4149 loads get no minimum bar-length block.
-        If Not (Pos.Geometry.Slab.SlabType = SlabTyp.Wall Or Pos.Loads.StaticLoad.IsLoadDin4149) Then
+        ' Same condition as the four-row reduction in GraphicInfoTextRowCount. Single foundations and
+        ' DIN 4149 loads get no minimum bar-length block.
+        If Not (Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Or Pos.Loads.StaticLoad.IsLoadDin4149) Then
           .OutTextMultiRowf(g, String.Format(My.Resources.InputRessource.TheRequiredMinimumBarLengthOf, "l</BOT/x/> = " + results.l_bar_x_Formula, "l</BOT/y/> = " + results.l_bar_y_Formula))
 
           ' The index moves from 5 to 6 when the booklet line is printed. The check below

@@ -72,6 +72,7 @@ Public Class SpecificShortPrintingETA_HDBZ
 
             Dim strHeader As String = String.Format(My.Resources.HeaderRessource.DalnonoCalculationProgramHDBVersion0DesignBasesEurocode2AndTheSupplementaryRegulationsOfEOTATR079, strHDBversion) & " "
             Select Case Pos.Common.DesignCode
+                Case "ETA"
                 Case "ETAD"
                     strHeader &= My.Resources.HeaderRessource.GermanyGeneralConstructionTechniquePermit_D
                 Case "ETAA"
@@ -182,8 +183,8 @@ Public Class SpecificShortPrintingETA_HDBZ
 
                     strValue = res.InnerPerimeter.u1.ToString(locAppMeasureUnit.Format(locAppMeasureUnit.MainLinearUnit))
                     strUnit = locAppMeasureUnit.MainLinearUnit.Symbol
-                    ' Voided and foundation slabs label the perimeter without the index 1.
-                    If Pos.Geometry.Slab.SlabType = SlabTyp.SlabVoided Or Pos.Geometry.Slab.SlabType = SlabTyp.SlabFoundation Then
+                    ' Ground slabs and single foundations label the perimeter without the index 1.
+                    If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Or Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then
                         PrintLine(g, My.Resources.InputRessource.LengthOfPerimeter, "u", "", strValue, strUnit)
                     Else
                         PrintLine(g, My.Resources.InputRessource.LengthOfPerimeter, "u", "1", strValue, strUnit)
@@ -457,9 +458,9 @@ Public Class SpecificShortPrintingETA_HDBZ
         End Select
 
 
-        ' Shear slenderness is printed only for foundation slabs, and only when static results
+        ' Shear slenderness is printed only for single foundations, and only when static results
         ' exist.
-        If Pos.Geometry.Slab.SlabType = SlabTyp.SlabFoundation AndAlso res IsNot Nothing Then
+        If Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation AndAlso res IsNot Nothing Then
 
             PrintLine(g, My.Resources.InputRessource.ShearSlenderness, "a</BOT+SYM/l/>/d", String.Empty, res.ShearSlenderness.ToString("0.0#"), "")
 

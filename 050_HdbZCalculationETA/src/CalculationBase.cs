@@ -3319,8 +3319,8 @@ namespace HdbZ.Calculation.ETA
         /// <summary>
         /// Only soil slabs take part. The threshold is plusfactor (1.5, or 1.4 with DIN4149) times
         /// the larger of the scaled concrete value and the minimum, times ucrit and d, plus the
-        /// soil pressure in Acrit. The switch happens only when the user answers No to a request
-        /// whose default is Yes.
+        /// soil pressure in Acrit. The switch happens when the user answers Yes (the default) to the
+        /// request, which also sets the position's elements to HDB.
         /// </summary>
         protected bool SwitchToHDB()
         {
@@ -3359,7 +3359,7 @@ namespace HdbZ.Calculation.ETA
                 ParameterRequest<YesNoRequest> r = new ParameterRequest<YesNoRequest>("SwitchHDBZToHDB", YesNoRequest.Yes);
                 OnRequesting(r);
 
-                if (r.Answer == YesNoRequest.No)
+                if (r.Answer == YesNoRequest.Yes)
                 {
                     IsSwitchToHDB = true;
                     return true;

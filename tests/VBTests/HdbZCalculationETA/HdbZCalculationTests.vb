@@ -103,6 +103,27 @@ Namespace HdbZCalculationETATests
         End Sub
 
         <Fact>
+        Public Sub LoadThatHdbElementsCarryOffersHdbAndANoKeepsHdbZ()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("ETA", 300, 1600, position)
+            Dim asked = False
+            AddHandler calculation.Requesting, Sub(sender, e)
+                                                   If e.Request.ID <> "SwitchHDBZToHDB" Then Return
+                                                   asked = True
+                                                   DirectCast(e.Request, IParameterRequest(Of YesNoRequest)).Answer = YesNoRequest.No
+                                               End Sub
+
+            calculation.Start()
+
+            ' 1.1 * 1600 kN lies above VRd,c but below 1.5 VRd,c, where HDB elements are offered; the
+            ' user keeps HDB-Z, which is designed and arranged.
+            Assert.True(asked)
+            Assert.Equal(EnumDictionary.HDBArt.HDBZ, position.Arrangement.Art)
+            Assert.True(calculation.Status.OK)
+            Assert.NotEmpty(position.CAD.HdbZPositions)
+        End Sub
+
+        <Fact>
         Public Sub SlabBelowTheElementHeightsEndsInError40()
             Dim position As HDBPosition = Nothing
             Dim calculation = NewCalculation("ETA", 200, 1400, position)

@@ -87,8 +87,8 @@ Namespace SOLRITOPrintingTests
     ''' </summary>
     Public Class PrintingTests
 
-        Private Shared Function Print(longPrinting As Boolean, vEd As Double, Optional rho As Double = 1.0) As (Pages As Integer, Text As String, WaterMark As Boolean)
-            Dim domain = ProgramDomain.Run(AddressOf PrintInDomain, "long", longPrinting, "vEd", vEd, "rho", rho)
+        Private Shared Function Print(longPrinting As Boolean, vEd As Double, Optional rho As Double = 1.0, Optional groundSlabHdbZ As Boolean = False) As (Pages As Integer, Text As String, WaterMark As Boolean)
+            Dim domain = ProgramDomain.Run(AddressOf PrintInDomain, "long", longPrinting, "vEd", vEd, "rho", rho, "hdbz", groundSlabHdbZ)
             Try
                 Return (CInt(domain.GetData("pages")), CStr(domain.GetData("text")), CBool(domain.GetData("watermark")))
             Finally
@@ -118,6 +118,10 @@ Namespace SOLRITOPrintingTests
             position.Loads.StaticLoad.VEd(Pointload.kN) = CDbl(data.GetData("vEd"))
             position.Loads.StaticLoad.LoadIncreasePercent = 10
             position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+            If CBool(data.GetData("hdbz")) Then
+                position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
+                position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
+            End If
             DirectCast(services.GetService(GetType(IDesignCodeService)), SellaVia.Common.IDesignCodeService).SetCodeAsString("ETA")
             DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService).Start()
 
@@ -187,6 +191,19 @@ Namespace SOLRITOPrintingTests
             Assert.Contains("Proof of punching shear resistance not realised", report.Text)
             Assert.DoesNotContain("At the control perimeter", report.Text)
             Assert.True(report.WaterMark)
+        End Sub
+
+        <Fact>
+        Public Sub HdbZGroundSlabPrintsItsPerimeterAtACritWithoutIndexAndTheSoilPressureTerm()
+            ' 1500 kN * 1.1 lies above 1.5 VRd,c, below which HDB elements are offered instead. The ground slab's
+            ' control perimeter lies at a_crit = 1.0 d: u = 4 a + 2 pi d.
+            Dim uCrit = (4 * 500 + 2 * System.Math.PI * 210) / 10
+            Dim shortReport = Print(False, 1500, groundSlabHdbZ:=True)
+            Dim longReport = Print(True, 1500, groundSlabHdbZ:=True)
+
+            Assert.Contains($"Length of perimeter</TAB/80/>u</BOT//></TAB/105/>=</TAB/110/>{uCrit:0.0} cm", shortReport.Text)
+            Assert.Contains($"u (21.0 cm) </TAB/105/>=</TAB/110/>{uCrit:0.0} cm", longReport.Text)
+            Assert.Contains("· u · d + </SYM/b/> · 0.5 · A</BOT/crit/> · σ</BOT/0/> = ", longReport.Text)
         End Sub
 
         <Fact>
