@@ -327,11 +327,11 @@ Public Class Calculation
                 Exit Sub
             End If
 
-            ' Confirmation is asked only for compound or upstand slabs with openings, not for HDBS
-            ' and not while data is being written back. Any answer other than Ok stops the run
+            ' Confirmation is asked only for ground slabs and single foundations with openings, not
+            ' for HDBS and not while data is being written back. Any answer other than Ok stops the run
             ' before Started.
             If (hDBPosition IsNot Nothing And Not Me.ViewController.IsDataWritingBack) AndAlso Not hDBPosition.IsHDBS AndAlso
-               ((hDBPosition.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.Compound Or hDBPosition.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.upstand) And
+               ((hDBPosition.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.BottomPlate Or hDBPosition.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.SingleFoundation) And
                hDBPosition.Geometry.OpeningsList.Count > 0) Then
 
                 Dim okCancelParameterRequest As ParameterRequest(Of OkCancelRequest) = New ParameterRequest(Of OkCancelRequest)("OpeningAndSigma0", OkCancelRequest.Ok)

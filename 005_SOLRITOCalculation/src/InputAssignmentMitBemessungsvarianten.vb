@@ -234,7 +234,7 @@ Partial Public Class InputAssignment
         ' One Sigma0 input serves two purposes. For foundation slabs it is the soil pressure with
         ' no live load, and for all other slabs it becomes the live load with zero soil pressure.
         Select Case m_Position.Geometry.Slab.SlabType
-            Case SlabTyp.Fundamentplatte, SlabTyp.SingleFoundation
+            Case SlabTyp.BottomPlate, SlabTyp.SingleFoundation
                 SlabParameters.bodenpressung = m_Position.Loads.StaticLoad.Sigma0(Distributedload.N_mm2)
                 SlabParameters.LiveLoad = 0
             Case Else
@@ -338,11 +338,11 @@ Partial Public Class InputAssignment
                     ' load split from SetValues is not redone on this path.
                     Dim dCmeth As DesignCodeMethodBase = GetDesignCodeMethodBase()
                     Select Case (m_Position.Geometry.Slab.SlabType)
-                        Case Contracts.EnumDictionary.SlabTyp.BottomPlate
-                            dCmeth.SlabTyp = eSlabTyp.BottomPlate
-                        Case Contracts.EnumDictionary.SlabTyp.Hochbau
+                        Case Contracts.EnumDictionary.SlabTyp.CastInSituSlab
                             dCmeth.SlabTyp = eSlabTyp.CastInSituSlab
-                        Case Contracts.EnumDictionary.SlabTyp.Fundamentplatte
+                        Case Contracts.EnumDictionary.SlabTyp.PrefabricatedSlab
+                            dCmeth.SlabTyp = eSlabTyp.PrefabricatedSlab
+                        Case Contracts.EnumDictionary.SlabTyp.BottomPlate
                             dCmeth.SlabTyp = eSlabTyp.BottomPlate
                         Case Contracts.EnumDictionary.SlabTyp.SingleFoundation
                             dCmeth.SlabTyp = eSlabTyp.SingleFoundation
@@ -424,11 +424,11 @@ Partial Public Class InputAssignment
 
 
             Select Case m_Position.Geometry.Slab.SlabType
-                Case Contracts.EnumDictionary.SlabTyp.BottomPlate
-                    .SlabTyp = eSlabTyp.BottomPlate
-                Case Contracts.EnumDictionary.SlabTyp.Hochbau
+                Case Contracts.EnumDictionary.SlabTyp.CastInSituSlab
                     .SlabTyp = eSlabTyp.CastInSituSlab
-                Case Contracts.EnumDictionary.SlabTyp.Fundamentplatte
+                Case Contracts.EnumDictionary.SlabTyp.PrefabricatedSlab
+                    .SlabTyp = eSlabTyp.PrefabricatedSlab
+                Case Contracts.EnumDictionary.SlabTyp.BottomPlate
                     .SlabTyp = eSlabTyp.BottomPlate
                 Case Contracts.EnumDictionary.SlabTyp.SingleFoundation
                     .SlabTyp = eSlabTyp.SingleFoundation
@@ -531,9 +531,9 @@ Partial Public Class InputAssignment
                 .WithHDB = False
             End If
 
-            ' Dynamic loads only apply to slabs other than Hochbau. They are converted from kN to
-            ' N.
-            If m_Position.Geometry.Slab.SlabType <> Contracts.EnumDictionary.SlabTyp.Hochbau Then
+            ' Dynamic loads only apply to slabs other than prefabricated slabs. They are converted
+            ' from kN to N.
+            If m_Position.Geometry.Slab.SlabType <> Contracts.EnumDictionary.SlabTyp.PrefabricatedSlab Then
                 .VEddynMax = ColumnParameters.Qdyn * 1000
                 .VEddynMin = ColumnParameters.QdynMin * 1000
             Else
@@ -915,7 +915,7 @@ Partial Public Class InputAssignment
             _calc.hA_PenetrationDepth = m_Position.Geometry.Column.PenetrationDepth(Linear.mm)
         End If
 
-        If m_Position.Geometry.Slab.SlabType <> Contracts.EnumDictionary.SlabTyp.Hochbau Then
+        If m_Position.Geometry.Slab.SlabType <> Contracts.EnumDictionary.SlabTyp.PrefabricatedSlab Then
             _calc.VEddynMax = ColumnParameters.Qdyn * 1000
             _calc.VEddynMin = ColumnParameters.QdynMin * 1000
         Else
@@ -971,7 +971,7 @@ Partial Public Class InputAssignment
         ' foundation slab type. If no design code is available, both switches are false.
         If Not DesignCode Is Nothing AndAlso (DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.Art7) _
             And Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.Art9 _
-            And (m_Position.Geometry.Slab.SlabType = SlabTyp.Fundamentplatte _
+            And (m_Position.Geometry.Slab.SlabType = SlabTyp.BottomPlate _
                      Or m_Position.Geometry.Slab.SlabType = SlabTyp.SingleFoundation)) Then
 
             _calc.IsItPossibleToSwitchToHDBZ = True

@@ -68,10 +68,10 @@ Public Class ETADDesignCode
         Concrete.Add(New SOLRITO.Contracts.Concrete("C50/60", 38700))
 
         SlabTypes.Clear()
-        SlabTypes.Add(SlabTyp.Rib)
-        SlabTypes.Add(SlabTyp.DoubleRib)
-        SlabTypes.Add(SlabTyp.OneWaySlab)
-        SlabTypes.Add(SlabTyp.TwoWaySlab)
+        SlabTypes.Add(SlabTyp.CastInSituSlab)
+        SlabTypes.Add(SlabTyp.PrefabricatedSlab)
+        SlabTypes.Add(SlabTyp.BottomPlate)
+        SlabTypes.Add(SlabTyp.SingleFoundation)
 
         PlacingSituation.Clear()
         PlacingSituation.Add(EElementPlacing.UP)
@@ -207,10 +207,10 @@ Public Class ETANORDesignCode
         Concrete.Add(New SOLRITO.Contracts.Concrete("B45", 37500))
 
         SlabTypes.Clear()
-        SlabTypes.Add(SlabTyp.Rib)
-        SlabTypes.Add(SlabTyp.DoubleRib)
-        SlabTypes.Add(SlabTyp.OneWaySlab)
-        SlabTypes.Add(SlabTyp.TwoWaySlab)
+        SlabTypes.Add(SlabTyp.CastInSituSlab)
+        SlabTypes.Add(SlabTyp.PrefabricatedSlab)
+        SlabTypes.Add(SlabTyp.BottomPlate)
+        SlabTypes.Add(SlabTyp.SingleFoundation)
 
 
         PlacingSituation.Clear()
@@ -341,10 +341,10 @@ Public Class ETADesignCode
         Concrete.Add(New SOLRITO.Contracts.Concrete("C50/60", 38700))
 
         SlabTypes.Clear()
-        SlabTypes.Add(SlabTyp.Rib)
-        SlabTypes.Add(SlabTyp.DoubleRib)
-        SlabTypes.Add(SlabTyp.OneWaySlab)
-        SlabTypes.Add(SlabTyp.TwoWaySlab)
+        SlabTypes.Add(SlabTyp.CastInSituSlab)
+        SlabTypes.Add(SlabTyp.PrefabricatedSlab)
+        SlabTypes.Add(SlabTyp.BottomPlate)
+        SlabTypes.Add(SlabTyp.SingleFoundation)
 
 
         PlacingSituation.Clear()
@@ -472,10 +472,10 @@ Public Class ETAADesignCode
         Concrete.Add(New SOLRITO.Contracts.Concrete("C50/60", 38700))
 
         SlabTypes.Clear()
-        SlabTypes.Add(SlabTyp.Rib)
-        SlabTypes.Add(SlabTyp.DoubleRib)
-        SlabTypes.Add(SlabTyp.OneWaySlab)
-        SlabTypes.Add(SlabTyp.TwoWaySlab)
+        SlabTypes.Add(SlabTyp.CastInSituSlab)
+        SlabTypes.Add(SlabTyp.PrefabricatedSlab)
+        SlabTypes.Add(SlabTyp.BottomPlate)
+        SlabTypes.Add(SlabTyp.SingleFoundation)
 
 
         PlacingSituation.Clear()
@@ -604,10 +604,10 @@ Public Class ETASWEDesignCode
         Concrete.Add(New SOLRITO.Contracts.Concrete("C50/60", 38700))
 
         SlabTypes.Clear()
-        SlabTypes.Add(SlabTyp.Rib)
-        SlabTypes.Add(SlabTyp.DoubleRib)
-        SlabTypes.Add(SlabTyp.OneWaySlab)
-        SlabTypes.Add(SlabTyp.TwoWaySlab)
+        SlabTypes.Add(SlabTyp.CastInSituSlab)
+        SlabTypes.Add(SlabTyp.PrefabricatedSlab)
+        SlabTypes.Add(SlabTyp.BottomPlate)
+        SlabTypes.Add(SlabTyp.SingleFoundation)
 
         PlacingSituation.Clear()
         PlacingSituation.Add(EElementPlacing.UP)

@@ -80,10 +80,10 @@ Public Class ETAITDesignCode
         Me.Concrete.Add(New Concrete("C50/60", 38700.0))
 
         SlabTypes.Clear()
-        SlabTypes.Add(SlabTyp.BubbleDeck)
-        SlabTypes.Add(SlabTyp.BubbleDeck_Hybrid)
-        SlabTypes.Add(SlabTyp.BubbleDeck_Plus)
-        SlabTypes.Add(SlabTyp.UliTec)
+        SlabTypes.Add(SlabTyp.CastInSituSlab)
+        SlabTypes.Add(SlabTyp.PrefabricatedSlab)
+        SlabTypes.Add(SlabTyp.BottomPlate)
+        SlabTypes.Add(SlabTyp.SingleFoundation)
 
         ' Definiere die Liste der Einbausituationen, die im Designcode enthalten sind
         PlacingSituation.Clear()

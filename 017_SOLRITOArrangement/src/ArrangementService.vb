@@ -365,11 +365,11 @@ Public Class ArrangementService
 
 
                     ' Under an ETA design code the search result is replaced by the target
-                    ' itself. For hammerhead or beam slabs it is cut to 80 %, so a target of
+                    ' itself. For bottom plates and single foundations it is cut to 80 %, so a target of
                     ' 200 gives 160.
                     If _Position.Common.DesignCode.Contains("ETA") Then
                         Select Case _Position.Geometry.Slab.SlabType
-                            Case EnumDictionary.SlabTyp.withHammerhead, EnumDictionary.SlabTyp.withBeam
+                            Case EnumDictionary.SlabTyp.BottomPlate, EnumDictionary.SlabTyp.SingleFoundation
                                 _DistanceToDmAnchor = 0.8 * distanceToDMAnker
                             Case Else
                                 _DistanceToDmAnchor = distanceToDMAnker

@@ -432,13 +432,13 @@ namespace SOLRITO.Excel
             string type = table.Rows[3][3].ToString();
 
             if (type.Contains("Filigree"))
-                return SlabTyp.Filigree;
+                return SlabTyp.PrefabricatedSlab;
 
             if (type.Contains("Ground"))
-                return SlabTyp.Baseplates;
+                return SlabTyp.BottomPlate;
             if (type.Contains("Foot"))
-                return SlabTyp.Foot;
-            return SlabTyp.Solid;
+                return SlabTyp.SingleFoundation;
+            return SlabTyp.CastInSituSlab;
         }
 
         private HDBArt GetHDBArt(DataTable table)

@@ -197,10 +197,10 @@ namespace SOLRITO.Geometry
             // The head height is the single h value in mm; this builder sets no Height_HT.
             pssh3d.Height = steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm);
 
-            // In multilayer and hollow-block slabs the head is hung from the top: slab thickness
+            // In bottom plates and single foundations the head is hung from the top: slab thickness
             // minus head height minus cover. Example: 300 - 100 - 30 = 170. All other slab types
             // use the cover c directly as the offset.
-            if (solritoPos.Geometry.Slab.SlabType == SlabTyp.Mehrschichtplatte || solritoPos.Geometry.Slab.SlabType == SlabTyp.Hourdi)
+            if (solritoPos.Geometry.Slab.SlabType == SlabTyp.BottomPlate || solritoPos.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
             {
                 pssh3d.OffsetZ = solritoPos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm) - steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm) - solritoPos.StealShearHead[SellaVia.Measurement.Linear.mm];
             }
@@ -547,9 +547,9 @@ namespace SOLRITO.Geometry
             pssh3d.Height = steelShearhead.h_UNP.get_Value(SellaVia.Measurement.Linear.mm);
             pssh3d.Height_HT = steelShearhead.h_HT.get_Value(SellaVia.Measurement.Linear.mm);
             
-            // The same top-hung rule as the other builders: in multilayer and hollow-block slabs
+            // The same top-hung rule as the other builders: in bottom plates and single foundations
             // the offset is h_slab - h - c; otherwise it is c.
-            if (solritoPos.Geometry.Slab.SlabType == SlabTyp.Mehrschichtplatte || solritoPos.Geometry.Slab.SlabType == SlabTyp.Hourdi)
+            if (solritoPos.Geometry.Slab.SlabType == SlabTyp.BottomPlate || solritoPos.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
             {
                 pssh3d.OffsetZ = solritoPos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm) - steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm) - solritoPos.StealShearHead[SellaVia.Measurement.Linear.mm];
             }
@@ -1065,9 +1065,9 @@ namespace SOLRITO.Geometry
             pssh3d.Height = steelShearhead.h_UNP.get_Value(SellaVia.Measurement.Linear.mm);
             pssh3d.Height_HT = steelShearhead.h_HT.get_Value(SellaVia.Measurement.Linear.mm);
 
-            // Top-hung placement in multilayer and hollow-block slabs is h_slab - h - c. Other
+            // Top-hung placement in bottom plates and single foundations is h_slab - h - c. Other
             // slab types use c.
-            if (solritoPos.Geometry.Slab.SlabType == SlabTyp.Mehrschichtplatte || solritoPos.Geometry.Slab.SlabType == SlabTyp.Hourdi)
+            if (solritoPos.Geometry.Slab.SlabType == SlabTyp.BottomPlate || solritoPos.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
             {
                 pssh3d.OffsetZ = solritoPos.Geometry.Slab.h.get_Value(SellaVia.Measurement.Linear.mm) - steelShearhead.h.get_Value(SellaVia.Measurement.Linear.mm) - solritoPos.StealShearHead[SellaVia.Measurement.Linear.mm];
             }

@@ -71,7 +71,7 @@ namespace SOLRITO.Geometry
                     new Vector2D (xmax, ycoord)
                 };
             }
-            else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.Pad)
+            else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 // A pad ignores the edge distances and uses its own footprint, LX by LY, centred
                 // on the column.
@@ -124,7 +124,7 @@ namespace SOLRITO.Geometry
         {
             if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Positive)
                 return new List<Vector2D>();
-            else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.Pad)
+            else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 return new List<Vector2D>();
             }
@@ -175,7 +175,7 @@ namespace SOLRITO.Geometry
                     new Vector2D (xmin, ycoord)
                 };
             }
-            else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.Pad)
+            else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 ycoord = m_GeometryModel.SingleFoundationLY / 2;
                 return new List<Vector2D>
@@ -218,7 +218,7 @@ namespace SOLRITO.Geometry
         {
             if (m_GeometryModel.EdgeY != null && m_GeometryModel.EdgeY.Direction == EMathDirection.Negative)
                 return new List<Vector2D>();
-            else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.Pad)
+            else if (m_GeometryModel.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 return new List<Vector2D>();
             }

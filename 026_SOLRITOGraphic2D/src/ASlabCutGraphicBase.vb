@@ -62,10 +62,11 @@ Public MustInherit Class ASlabCutGraphicBase
     Protected ReadOnly Property SupportIsTop As Boolean
         <System.Diagnostics.DebuggerStepThrough()>
         Get
-            ' Support lies on top for the two top slab types, or for Fighter products with an
-            ' upward load (as in the 3D view). Every other combination means bottom support.
-            Return m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Vollplatte_oben OrElse
-                m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Balkenplatte_oben OrElse
+            ' Support lies on top for the two foundation slab types (bottom plate, single
+            ' foundation), or for Fighter products with an upward load (as in the 3D view). Every
+            ' other combination means bottom support.
+            Return m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate OrElse
+                m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation OrElse
                 (m_position.Common.Product = EProduct.Fighter And m_position.Pririra.DirectionOfLoad = EDirectionOfLoad.UpwardLoad)
         End Get
     End Property

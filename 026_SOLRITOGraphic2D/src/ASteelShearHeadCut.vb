@@ -29,7 +29,7 @@ Public MustInherit Class ASteelShearHeadCut
     ''' </summary>
     Protected m_positionNumber As Integer
     ''' <summary>
-    ''' Only the positioned overloads set this. Kellerdecke and Hollowcore set it to True.
+    ''' Only the positioned overloads set this. Bottom plates and single foundations set it to True.
     ''' </summary>
     Protected m_markingPlacedBottom As Boolean
     Protected m_positionMarkingNumberInsertPoint As vp_Point
@@ -401,7 +401,7 @@ Public MustInherit Class ASteelShearHeadCut
         End If
         Legend.Add(profile.Name)
 
-        ' Worked example: E = 60 and column a = 30 give width (60 + 30) / 2 = 45. The hollowcore
+        ' Worked example: E = 60 and column a = 30 give width (60 + 30) / 2 = 45. The single foundation
         ' branch replaces this with E.
         Dim width = (profile.E.Value(m_measurementUnit) + position.Geometry.Column.a(m_measurementUnit)) / 2
         Dim height = profile.H.Value(m_measurementUnit)
@@ -425,9 +425,9 @@ Public MustInherit Class ASteelShearHeadCut
             barrierPolygon.SetValueC(0, 0, barrierPolygonWidth, barrierPolygonHeight)
         End If
 
-        ' Hollowcore slabs draw the full symmetric section around half the single foundation
+        ' Single foundations draw the full symmetric section around half the single foundation
         ' length instead of one side from x = 0.
-        If position.Geometry.Slab.SlabType.Equals(Contracts.EnumDictionary.SlabTyp.Hollowcore) Then
+        If position.Geometry.Slab.SlabType.Equals(Contracts.EnumDictionary.SlabTyp.SingleFoundation) Then
             width = profile.E.Value(m_measurementUnit)
 
             rect.SetValueC(0, 0, width, height) 'InsertPoint in Centre
@@ -466,7 +466,7 @@ Public MustInherit Class ASteelShearHeadCut
             uPolygon.Drive(New vp_Point(position.Geometry.Slab.SingleFoundationLX(Linear.mm) / 2 / 10 - width / 2, offsetY + height / 2), 180)
 
         Else
-            ' Outside hollowcore slabs only one side is drawn: the rectangle starts at x = 0, and
+            ' Outside single foundations only one side is drawn: the rectangle starts at x = 0, and
             ' a single U profile is placed at its far end with no mirrored copy.
             rect.SetValueC(0, 0, width, height)
             If Not colorProvider Is Nothing Then
@@ -551,7 +551,7 @@ Public MustInherit Class ASteelShearHeadCut
             barrierPolygon.SetValueC(0, 0, barrierPolygonWidth, barrierPolygonHeight)
         End If
 
-        If position.Geometry.Slab.SlabType.Equals(Contracts.EnumDictionary.SlabTyp.Hollowcore) Then
+        If position.Geometry.Slab.SlabType.Equals(Contracts.EnumDictionary.SlabTyp.SingleFoundation) Then
             ' The outline starts at x = -width / 2, so after the move it is centred on the
             ' foundation midpoint.
             width = profile.E.Value(m_measurementUnit)
@@ -717,9 +717,9 @@ Public MustInherit Class ASteelShearHeadCut
     End Function
 
     ''' <summary>
-    ''' Only Kellerdecke and Hollowcore return True.
+    ''' Only bottom plates and single foundations return True.
     ''' </summary>
     Protected Function SlabIsBottom(slabType As Contracts.EnumDictionary.SlabTyp) As Boolean
-        Return slabType = Contracts.EnumDictionary.SlabTyp.Kellerdecke OrElse slabType = Contracts.EnumDictionary.SlabTyp.Hollowcore
+        Return slabType = Contracts.EnumDictionary.SlabTyp.BottomPlate OrElse slabType = Contracts.EnumDictionary.SlabTyp.SingleFoundation
     End Function
 End Class

@@ -333,8 +333,8 @@ Public Class GeoCut
                 Next
 
                 ' For SSD arrangements, an extra note about inclined bars is added, except for
-                ' the MittigeFundamentplatte and EinzelnFundamentplatte slab types.
-                If (Me.position.Arrangement.Art = EnumDictionary.HDBArt.SSD) And (Not (position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.MittigeFundamentplatte)) And (Not (position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.EinzelnFundamentplatte)) Then
+                ' bottom plates and single foundations.
+                If (Me.position.Arrangement.Art = EnumDictionary.HDBArt.SSD) And (Not (position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate)) And (Not (position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation)) Then
                     Dim pm As New PositionMarking
 
                     Me.Add(pm)
@@ -458,7 +458,7 @@ Public Class GeoCut
     End Sub
 
     Private Sub setSlab()
-        If Me.position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.EinzelnFundamentplatte Then
+        If Me.position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Then
             If Not (TypeOf (Me.Slab) Is SlabCutGraphicSingleFoundation) Then
                 Me.Slab = New SlabCutGraphicSingleFoundation(Me.Viewport, ServiceContainer, m_withEventHandling)
             End If

@@ -671,7 +671,7 @@ Public Class GeoPlan
             Dim result As New List(Of DimensionLinePart)
 
 
-            If position.Geometry.Slab.SlabType = SlabTyp.ZFoundation Then
+            If position.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then
                 result.Add(New DimensionLinePart(Slab.Bounds.Left, Slab.Bounds.Width, "Lx = ", True, "Lx"))
                 result.Add(New DimensionLinePart(Slab.Bounds.Bottom, Slab.Bounds.Height, "Ly = ", False, "Ly"))
             End If

@@ -78,7 +78,7 @@ Public Class HDBZCutCollection
 		Legend = New List(Of String)
 		Dim dic As New Dictionary(Of String, Integer)
 		' Single foundations start at half the column width, others at the full width.
-		Dim dist As Double = IIf(m_position.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.HailFoundation), m_position.Geometry.Column.a(measurementUnit) / 2, m_position.Geometry.Column.a(measurementUnit))
+		Dim dist As Double = IIf(m_position.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.SingleFoundation), m_position.Geometry.Column.a(measurementUnit) / 2, m_position.Geometry.Column.a(measurementUnit))
 
 		For i = 1 To rings
 			' Only the first element of each ring is drawn. A ring number with no element adds
@@ -108,7 +108,7 @@ Public Class HDBZCutCollection
 				Cut.Distance = dist
 				Me.Add(Cut)
 				m_hdbzList.Add(Cut)
-				If m_position.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.HailFoundation) Then
+				If m_position.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.SingleFoundation) Then
 					' Single foundations are also shifted by half of SingleFoundationLX.
 					Cut.Move(Cut.Distance + m_position.Geometry.Slab.SingleFoundationLX(measurementUnit) / 2, (-Cut.Bounds.Y - m_position.Geometry.Slab.h.Value(measurementUnit) / 2))
 				Else
@@ -121,7 +121,7 @@ Public Class HDBZCutCollection
 
 		' Single foundations repeat every ring on the negative side, so each name is counted
 		' twice in the legend.
-		If m_position.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.HailFoundation) Then
+		If m_position.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.SingleFoundation) Then
 			dist = -m_position.Geometry.Column.a(measurementUnit) / 2
 			For i = 1 To rings
 				Dim innerElement As IHDBZPosition = elementList.Where(Function(d) d.RingNumber = i).FirstOrDefault()

@@ -159,7 +159,7 @@ Public Class SlabCut
         ' support beyond one face. Example with the support on top, h = 30 and support = 50: P0.Y
         ' = 65, P2.Y = 15 (slab face), P4.Y = -15.
         If SupportIsTop Then
-            If slab.SlabType = EnumDictionary.SlabTyp.Foundation Then
+            If slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Then
                 polygon.SetPoint(0, 0, slab.h.Value(measurementUnit) / 2 + support.Value(measurementUnit))
                 polygon.SetPointDelta(1, column.a(measurementUnit), 0)
                 polygon.SetPointDelta(2, 0, -support.Value(measurementUnit))
@@ -217,8 +217,8 @@ Public Class SlabCut
         LineLeft.SetValue(polygon.Point(0), polygon.Point(5))
         LineRight.SetValue(polygon.Point(1), polygon.Point(2))
         LineBottom.SetValue(polygon.Point(2), polygon.Point(3))
-        ' Only foundations close the slab end. Other slabs stay open as a cut.
-        LineEnd.Visible = slab.SlabType = EnumDictionary.SlabTyp.Foundation
+        ' Only single foundations close the slab end. Other slabs stay open as a cut.
+        LineEnd.Visible = slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation
         If LineEnd.Visible Then
             LineEnd.SetValue(polygon.Point(3), polygon.Point(4))
         End If
@@ -234,8 +234,8 @@ Public Class SlabCut
         Else
             rectangle.SetValue(LineBottom.StartPoint.X, LineBottom.StartPoint.Y + Math.Max(4, 2.9 + m_position.Geometry.Slab.Cu.Value(Linear.cm)), LineBottom.EndPoint.X, LineBottom.EndPoint.Y)
         End If
-        ' The strip appears only for CriticalForSlabPunching slabs.
-        rectangle.Visible = slab.SlabType = EnumDictionary.SlabTyp.CriticalForSlabPunching
+        ' The strip appears only for prefabricated (element) slabs: it is the precast plate.
+        rectangle.Visible = slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab
     End Sub
 
     ''' <summary>

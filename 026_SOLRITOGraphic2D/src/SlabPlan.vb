@@ -99,7 +99,7 @@ Public Class SlabPlan
     ''' hidden for printing.
     ''' </summary>
     Public Overrides Sub InitPrinting(specification As String)
-        If slab.SlabType = EnumDictionary.SlabTyp.foundation Then Exit Sub
+        If slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Then Exit Sub
         m_rectangle.FillColor = Color.Transparent
         m_rectangle.LineColor = Color.Gray
         m_rectangle.Visible = False
@@ -144,7 +144,7 @@ Public Class SlabPlan
             u = perimeterService("uSlab").Gross
         End If
 
-        If slab.SlabType = EnumDictionary.SlabTyp.foundation OrElse
+        If slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation OrElse
           geoCase = 1 OrElse
           geoCase = 5 OrElse
           geoCase = 8 OrElse
@@ -190,7 +190,7 @@ Public Class SlabPlan
                 ' A foundation is drawn as a closed rectangle of the footing size,
                 ' SingleFoundationLX by SingleFoundationLY, with a visible black line. This
                 ' replaces the column-based a and b.
-                If slab.SlabType = EnumDictionary.SlabTyp.foundation Then
+                If slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Then
                     a = slab.SingleFoundationLX(measurementUnit)
                     b = slab.SingleFoundationLY(measurementUnit)
                     m_rectangle.NewPoint(-a / 2, b / 2)
@@ -265,7 +265,7 @@ Public Class SlabPlan
 
             Case 5
 
-                If slab.SlabType = EnumDictionary.SlabTyp.foundation Then
+                If slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Then
                     a = slab.SingleFoundationLX(measurementUnit)
                     b = slab.SingleFoundationLY(measurementUnit)
                     m_rectangle.NewPoint(-a / 2, b / 2)
@@ -338,7 +338,7 @@ Public Class SlabPlan
 
 
             Case 10
-                If slab.SlabType = EnumDictionary.SlabTyp.foundation Then
+                If slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Then
                     a = slab.SingleFoundationLX(measurementUnit)
                     b = slab.SingleFoundationLY(measurementUnit)
                     m_rectangle.NewPoint(-a / 2, b / 2)
@@ -471,7 +471,7 @@ Public Class SlabPlan
             u = perimeterService("uSlab").Gross
         End If
 
-        If slab.SlabType = EnumDictionary.SlabTyp.foundation OrElse
+        If slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation OrElse
           geoCase = 1 OrElse
           geoCase = 5 OrElse
           geoCase = 8 OrElse
@@ -820,10 +820,11 @@ Public Class SlabPlan
     ''' to the left and right.
     ''' </summary>
     Private Sub SetAxis(geoCase As Integer, orientation As LatticeGriderOrientation)
-        ' Comparison binds tighter than Not, so this reads as Not (SlabType = massive). Axis
-        ' lines are drawn only for massive slabs whose product is not Pririra. In every other
-        ' case all four lines are taken out of the collection, though they stay in the array.
-        If (Not slab.SlabType = EnumDictionary.SlabTyp.massive) Or m_position.Common.Product = EProduct.Pririra Then
+        ' Comparison binds tighter than Not, so this reads as Not (SlabType = PrefabricatedSlab).
+        ' Lattice girder axis lines are drawn only for prefabricated (element) slabs whose product
+        ' is not Pririra. In every other case all four lines are taken out of the collection,
+        ' though they stay in the array.
+        If (Not slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab) Or m_position.Common.Product = EProduct.Pririra Then
             MyBase.Remove(Axis(0))
             MyBase.Remove(Axis(1))
             MyBase.Remove(Axis(2))
@@ -1129,10 +1130,10 @@ Public Class SlabPlan
     ''' the joints running along x.
     ''' </summary>
     Private Sub SetPririraJoint(geoCase As Integer)
-        ' Joints are drawn only for massive slabs whose product is not Latus. This complements
-        ' SetAxis, so a massive slab shows either axis lines or joints depending on the
-        ' product.
-        If (Not slab.SlabType = EnumDictionary.SlabTyp.massive) Or m_position.Common.Product = EProduct.Latus Then
+        ' Element joints are drawn only for prefabricated (element) slabs whose product is not
+        ' Latus. This complements SetAxis, so an element slab shows either axis lines or joints
+        ' depending on the product.
+        If (Not slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab) Or m_position.Common.Product = EProduct.Latus Then
             MyBase.Remove(joint(0))
             MyBase.Remove(joint(1))
             MyBase.Remove(joint(2))

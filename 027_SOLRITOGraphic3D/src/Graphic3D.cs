@@ -653,12 +653,12 @@ namespace SOLRITO.Graphic3D
 
         #region private-method
         /// <summary>
-        /// Only the two top slab types place the shear head toward the upper face; every other type
-        /// uses the lower face.
+        /// Only bottom plates and single foundations place the shear head toward the upper face; every
+        /// other type uses the lower face.
         /// </summary>
         private bool SlabIsTop(SlabTyp slabType)
         {
-            return slabType == SlabTyp.TopRail || slabType == SlabTyp.TopTrapezoidal;
+            return slabType == SlabTyp.BottomPlate || slabType == SlabTyp.SingleFoundation;
         }
         #endregion
 

@@ -145,8 +145,8 @@ namespace SOLRITO.Graphic3D
         {
             get
             {
-                // Isolated slabs take the single-foundation length and ignore the unit case.
-                if (m_slab.SlabType == SlabTyp.hdbIsolatedSlab)
+                // Single foundations take their own length and ignore the unit case.
+                if (m_slab.SlabType == SlabTyp.SingleFoundation)
                 {
                     return m_slab.SingleFoundationLX.get_Value(LinearUnit);
                 }
@@ -206,7 +206,7 @@ namespace SOLRITO.Graphic3D
         {
             get
             {
-                if (m_slab.SlabType == SlabTyp.hdbIsolatedSlab)
+                if (m_slab.SlabType == SlabTyp.SingleFoundation)
                 {
                     return m_slab.SingleFoundationLY.get_Value(LinearUnit);
                 }
@@ -248,24 +248,24 @@ namespace SOLRITO.Graphic3D
             get { return false; }
         }
         /// <summary>
-        /// A side is open unless the slab is isolated or the column sits on that edge in a case
-        /// that allows it. Isolated slabs close every side.
+        /// A side is open unless the slab is a single foundation or the column sits on that edge in a
+        /// case that allows it. Single foundations close every side.
         /// </summary>
         public bool FrontOpen
         {
-            get { return m_slab.SlabType != SlabTyp.hdbIsolatedSlab && !(m_column.IsEdgeDown && EnableE); }
+            get { return m_slab.SlabType != SlabTyp.SingleFoundation && !(m_column.IsEdgeDown && EnableE); }
         }
         public bool LeftOpen
         {
-            get { return m_slab.SlabType != SlabTyp.hdbIsolatedSlab && !(m_column.IsEdgeLeft && EnableC); }
+            get { return m_slab.SlabType != SlabTyp.SingleFoundation && !(m_column.IsEdgeLeft && EnableC); }
         }
         public bool RearOpen
         {
-            get { return m_slab.SlabType != SlabTyp.hdbIsolatedSlab && !(m_column.IsEdgeUp && EnableE); }
+            get { return m_slab.SlabType != SlabTyp.SingleFoundation && !(m_column.IsEdgeUp && EnableE); }
         }
         public bool RightOpen
         {
-            get { return m_slab.SlabType != SlabTyp.hdbIsolatedSlab && !(m_column.IsEdgeRight && EnableC); }
+            get { return m_slab.SlabType != SlabTyp.SingleFoundation && !(m_column.IsEdgeRight && EnableC); }
         }
         public bool TopOpen
         {

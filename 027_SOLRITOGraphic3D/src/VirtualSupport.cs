@@ -253,13 +253,13 @@ namespace SOLRITO.Graphic3D
             return true;
         }
         /// <summary>
-        /// The support is on top for the upper slab types, or for BSFlex when the load points
+        /// The support is on top for bottom plates and single foundations, or for BSFlex when the load points
         /// upward. Everything else is drawn below the slab.
         /// </summary>
         public bool isTop()
         {
-            if (m_position.Geometry.Slab.SlabType == SlabTyp.UpperMedium ||
-                m_position.Geometry.Slab.SlabType == SlabTyp.UpperReinforcement ||
+            if (m_position.Geometry.Slab.SlabType == SlabTyp.BottomPlate ||
+                m_position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation ||
                 (m_position.Common.Product == EProduct.BSFlex && m_position.Pririra.DirectionOfLoad == EDirectionOfLoad.UpwardLoad))
                 return true;
             return false;

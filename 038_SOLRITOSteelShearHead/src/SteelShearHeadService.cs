@@ -1066,10 +1066,10 @@ namespace SOLRITO.SteelShearHead
                 var DiameterY = RhoProvider.get_DiameterY(Linear.mm);
                 var d_bu = this.d_bu(RhoProvider[Linear.mm]);
 
-                // The minimum depth is the cover plus 1.15·(Øx + Øy + 2·d_bu). Edge and corner
-                // slabs use the bottom cover Cu; all other slab types use the top cover Co.
+                // The minimum depth is the cover plus 1.15·(Øx + Øy + 2·d_bu). Bottom plates and
+                // single foundations use the bottom cover Cu; all other slab types use the top cover Co.
                 // Example: Co = 25, Øx = Øy = 12 and d_bu = 16 give 25 + 1.15·56 = 89.4 mm.
-                return (position.Geometry.Slab.SlabType == SlabTyp.Edge || position.Geometry.Slab.SlabType == SlabTyp.Corner ? position.Geometry.Slab.Cu[Linear.mm] :
+                return (position.Geometry.Slab.SlabType == SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation ? position.Geometry.Slab.Cu[Linear.mm] :
                     position.Geometry.Slab.Co[Linear.mm]) + 1.15 * (DiameterX + DiameterY + 2 * d_bu);
             }
             else if (position.Geometry.Slab.RhoProvider is BarDistanceAndDiameter)
@@ -1079,7 +1079,7 @@ namespace SOLRITO.SteelShearHead
                 var DiameterY = RhoProvider.get_DiameterY(Linear.mm);
                 var d_bu = this.d_bu(RhoProvider[Linear.mm]);
 
-                return (position.Geometry.Slab.SlabType == SlabTyp.Edge || position.Geometry.Slab.SlabType == SlabTyp.Corner ? position.Geometry.Slab.Cu[Linear.mm] :
+                return (position.Geometry.Slab.SlabType == SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation ? position.Geometry.Slab.Cu[Linear.mm] :
                     position.Geometry.Slab.Co[Linear.mm]) + 1.15 * (DiameterX + DiameterY + 2 * d_bu);
             }
 

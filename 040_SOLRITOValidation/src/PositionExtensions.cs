@@ -6,7 +6,7 @@ namespace SOLRITO.Validation
 {
     /// <summary>
     /// Values of a position as the kernels read them: the cover that matters is the upper one,
-    /// except for slabs built from below (alveolar and T-joist slabs), where it is the lower one.
+    /// except for ground slabs and single foundations (punched from below), where it is the lower one.
     /// </summary>
     internal static class PositionExtensions
     {

@@ -288,7 +288,7 @@ namespace SOLRITO.ViewModel
         {
             get
             {
-                // Roughness can be chosen only for hollow-core slabs under the listed Eurocode and
+                // Roughness can be chosen only for prefabricated slabs under the listed Eurocode and
                 // ETA codes; in every other case it is hidden.
                 string sDesignCode = this.Position.Common.DesignCode;
 
@@ -310,7 +310,7 @@ namespace SOLRITO.ViewModel
                     case "ETAPL":
                     case "ETAES":
                         {
-                            if (this.Position.Geometry.Slab.SlabType == SlabTyp.hollowCore)
+                            if (this.Position.Geometry.Slab.SlabType == SlabTyp.PrefabricatedSlab)
                             {
 
                                 return Visibility.Visible;

@@ -245,9 +245,9 @@ namespace SOLRITO.ViewModel
                 Visibility localVisibility = Visibility.Hidden;
                 if (Model.IsConstructiveReinforcement)
                 {
-                    // The soil pressure is shown only for the two Sparrenplatten slab types with
-                    // the earthquake option turned on.
-                    if (Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Sparrenplatten || Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Sparrenplatten2)
+                    // The soil pressure is shown only for ground slabs and single foundations
+                    // with the earthquake option turned on.
+                    if (Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.BottomPlate || Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
                     {
                         localVisibility = Visibility.Visible;
                     }
@@ -264,13 +264,13 @@ namespace SOLRITO.ViewModel
                 (Model as EarthquakeViewModelETAD).OnPropertyChanged("Sigma0_Visibility");
                 if (localVisibility == Visibility.Visible)
                 {
-                    // For Sparrenplatten2 the value can be edited only when it is not worked out
-                    // automatically; for Sparrenplatten it can always be edited.
-                    if (Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Sparrenplatten2)
+                    // For a single foundation the value can be edited only when it is not worked
+                    // out automatically; for a ground slab it can always be edited.
+                    if (Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
                     {
                         (Model as EarthquakeViewModelETAD).IsSigma0Input_Enabled = !Position.Loads.StaticLoad.IsSigma0Auto;
                     }
-                    if (Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Sparrenplatten)
+                    if (Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.BottomPlate)
                     {
                         (Model as EarthquakeViewModelETAD).IsSigma0Input_Enabled = true;
                     }

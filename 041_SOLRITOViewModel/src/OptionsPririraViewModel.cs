@@ -219,12 +219,12 @@ namespace SOLRITO.ViewModel
         {
             get
             {
-                // The horizontal joint alignment shows in only two cases: a weighted slab with
+                // The horizontal joint alignment shows in only two cases: a prefabricated slab with
                 // parallel girders and perpendicular joints, or perpendicular girders with
                 // parallel joints.
                 if
                 (
-                    ( Position.Geometry.Slab.SlabType != EnumDictionary.SlabTyp.WeightedSlab || Position.Pririra.DirectionOfFDB != ELatticeGirderDirection.Parallel || Position.Pririra.JointPerpendicularToFDB == false )
+                    ( Position.Geometry.Slab.SlabType != EnumDictionary.SlabTyp.PrefabricatedSlab || Position.Pririra.DirectionOfFDB != ELatticeGirderDirection.Parallel || Position.Pririra.JointPerpendicularToFDB == false )
                     &&
                     ( Position.Pririra.DirectionOfFDB != ELatticeGirderDirection.Perpendicular || Position.Pririra.JointParallelToFDB == false)
                 )
@@ -264,12 +264,12 @@ namespace SOLRITO.ViewModel
         {
             get
             {
-                // This mirrors the horizontal rule with the joint flags swapped: a weighted slab
+                // This mirrors the horizontal rule with the joint flags swapped: a prefabricated slab
                 // with parallel girders and parallel joints, or perpendicular girders with
                 // perpendicular joints.
                 if
                 (
-                    ( Position.Geometry.Slab.SlabType != EnumDictionary.SlabTyp.WeightedSlab || Position.Pririra.DirectionOfFDB != ELatticeGirderDirection.Parallel || Position.Pririra.JointParallelToFDB == false )
+                    ( Position.Geometry.Slab.SlabType != EnumDictionary.SlabTyp.PrefabricatedSlab || Position.Pririra.DirectionOfFDB != ELatticeGirderDirection.Parallel || Position.Pririra.JointParallelToFDB == false )
                     &&
                     ( Position.Pririra.DirectionOfFDB != ELatticeGirderDirection.Perpendicular || Position.Pririra.JointPerpendicularToFDB == false )
                 )
@@ -363,8 +363,8 @@ namespace SOLRITO.ViewModel
         {
             get
             {
-                // The interface shear check is only offered for weighted slabs.
-                if (Position.Geometry.Slab.SlabType != EnumDictionary.SlabTyp.WeightedSlab)
+                // The interface shear check is only offered for prefabricated slabs.
+                if (Position.Geometry.Slab.SlabType != EnumDictionary.SlabTyp.PrefabricatedSlab)
                 {
                     return Visibility.Collapsed;
                 }

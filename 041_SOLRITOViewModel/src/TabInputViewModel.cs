@@ -230,8 +230,8 @@ namespace SOLRITO.ViewModel
         private void SetDynamicTabItemVisibility()
         {
             // Dynamic loads need the BauteilAuswertung product, HDB rather than HDB-S, and a
-            // non-composite slab; otherwise the tab is hidden and selection falls back to static
-            // loads.
+            // slab other than a prefabricated slab; otherwise the tab is hidden and selection
+            // falls back to static loads.
             switch (Position.Common.DesignCode)
             {
                 #region DIN
@@ -244,9 +244,9 @@ namespace SOLRITO.ViewModel
                     // switch has no default.
                     switch (Position.Geometry.Slab.SlabType)
                     {
-                        case EnumDictionary.SlabTyp.Filigree:
-                        case EnumDictionary.SlabTyp.MonoBlock:
-                        case EnumDictionary.SlabTyp.Bisecure:
+                        case EnumDictionary.SlabTyp.BottomPlate:
+                        case EnumDictionary.SlabTyp.CastInSituSlab:
+                        case EnumDictionary.SlabTyp.SingleFoundation:
 
                             if (this.IsHDBS_Value == false && Position.Common.Product == EProduct.BauteilAuswertung)
                             {
@@ -269,7 +269,7 @@ namespace SOLRITO.ViewModel
                             }
                             break;
 
-                        case EnumDictionary.SlabTyp.Composit:
+                        case EnumDictionary.SlabTyp.PrefabricatedSlab:
                             #region no dynamic
                             this.DynamicTabItemVisibility = Visibility.Collapsed;
                             if (tabControlSelectedIndex == ETabControlPages.DynamicLoadsInput)
@@ -293,9 +293,9 @@ namespace SOLRITO.ViewModel
                 case "ETAA":
                     switch (Position.Geometry.Slab.SlabType)
                     {
-                        case EnumDictionary.SlabTyp.Filigree:
-                        case EnumDictionary.SlabTyp.MonoBlock:
-                        case EnumDictionary.SlabTyp.Bisecure:
+                        case EnumDictionary.SlabTyp.BottomPlate:
+                        case EnumDictionary.SlabTyp.CastInSituSlab:
+                        case EnumDictionary.SlabTyp.SingleFoundation:
 
                             if (this.IsHDBS_Value == false && Position.Common.Product == EProduct.BauteilAuswertung)
                             {
@@ -319,7 +319,7 @@ namespace SOLRITO.ViewModel
                             }
                             break;
 
-                        case EnumDictionary.SlabTyp.Composit:
+                        case EnumDictionary.SlabTyp.PrefabricatedSlab:
                             #region no dynamic
                             this.DynamicTabItemVisibility = Visibility.Collapsed;
                             if (tabControlSelectedIndex == ETabControlPages.DynamicLoadsInput)
@@ -362,8 +362,8 @@ namespace SOLRITO.ViewModel
                 case "ETANL":
                 case "ETAPL":
                 case "ETAES":
-                    // Bond proof applies only to composite slabs and only to HDB.
-                    if (Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Composit && this.IsHDBS_Value == false)
+                    // Bond proof applies only to prefabricated slabs and only to HDB.
+                    if (Position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.PrefabricatedSlab && this.IsHDBS_Value == false)
                         this.BondProofTabItemVisibility = Visibility.Visible;
                     else
                         this.BondProofTabItemVisibility = Visibility.Collapsed;

@@ -64,8 +64,8 @@ namespace SOLRITO.DependencyRules.NomCu
             var cu = PositionProvider.Position.Geometry.Slab.Cu.get_Value(SellaVia.Measurement.Linear.mm);
             switch (PositionProvider.Position.Geometry.Slab.SlabType)
             {
-              case SOLRITO.Contracts.EnumDictionary.SlabTyp.Grade3:
-              case SOLRITO.Contracts.EnumDictionary.SlabTyp.Grade5:
+              case SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate:
+              case SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation:
                 // Covers already at 35 mm or more are left alone and nothing is saved, so no
                 // restore follows.
                 if (cu < 35)

@@ -80,12 +80,12 @@ namespace SOLRITO.DependencyRules.SlabHeight
                             var h = PositionProvider.Position.Geometry.Slab.h.get_Value(HF.Linear.mm);
                             switch (PositionProvider.Position.Geometry.Slab.SlabType)
                             {
-                                case EnumDictionary.SlabTyp.Angled_Slab:
-                                case EnumDictionary.SlabTyp.IBregular_Slab:
+                                case EnumDictionary.SlabTyp.BottomPlate:
+                                case EnumDictionary.SlabTyp.SingleFoundation:
                                     // If the height is already 500 mm, nothing is remembered and
                                     // no warning appears.
                                     if (Math.Abs(h - 500) < double.Epsilon) break;
-                                    // Example: a slab at 320 mm turned angled stores 320, and 320
+                                    // Example: a slab at 320 mm made a ground slab stores 320, and 320
                                     // comes back when the type changes back.
                                     m_orginalH = h;
                                     PositionProvider.Position.Geometry.Slab.h.set_Value(HF.Linear.mm, 500);

@@ -41,7 +41,7 @@ namespace SOLRITO.DependencyRules.StaticHeight
 							var dm = PositionProvider.Position.Geometry.Slab.DmY.Value(Linear.mm);
 							switch (PositionProvider.Position.Geometry.Slab.SlabType)
 							{
-								case SlabTyp.hollowCore or SlabTyp.filler_joist_slab:
+								case SlabTyp.BottomPlate or SlabTyp.SingleFoundation:
 									if (dm != 435.0)
 									{
 										// Saves the height from before the switch for a later

@@ -197,8 +197,8 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
 
             switch (position.Geometry.Slab.SlabType)
             {
-                case SlabTyp.SlabBeforeLoft:
-                case SlabTyp.SlabInLoft:
+                case SlabTyp.CastInSituSlab:
+                case SlabTyp.PrefabricatedSlab:
                     // LineLoad
                     if (position.Loads.Left.LoadOption == ELoadOption.LineLoad)
                     {
@@ -226,9 +226,9 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                         calc.Right.PointB = position.Loads.Right.PointB.Value(Linear.mm);
                     }
                     break;
-                // Diaphragm slab types pass no line or point load; those fields stay 0.
-                case SlabTyp.OendiaphragmWithoutLoft:
-                case SlabTyp.OendiaphragmWithLoft:
+                // Bottom plates and single foundations pass no line or point load; those fields stay 0.
+                case SlabTyp.BottomPlate:
+                case SlabTyp.SingleFoundation:
                     break;
             }
 
@@ -399,8 +399,8 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
 
             switch (position.Geometry.Slab.SlabType)
             {
-                case SlabTyp.SlabBeforeLoft:
-                case SlabTyp.SlabInLoft:
+                case SlabTyp.CastInSituSlab:
+                case SlabTyp.PrefabricatedSlab:
                     // LineLoad
                     if (position.Loads.Left.LoadOption == ELoadOption.LineLoad)
                     {
@@ -428,8 +428,8 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                         calc.Right.PointB = position.Loads.Right.PointB.Value(Linear.mm);
                     }
                     break;
-                case SlabTyp.OendiaphragmWithoutLoft:
-                case SlabTyp.OendiaphragmWithLoft:
+                case SlabTyp.BottomPlate:
+                case SlabTyp.SingleFoundation:
                     break;
             }
 
@@ -546,16 +546,16 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                         // phi_sl takes the top (Co) or bottom (Cu) slab value by slab type. A
                         // continuous support swaps the choice below, so the order of these two
                         // assignments matters.
-                        double phi_sl = position.Geometry.Slab.SlabType == SlabTyp.SlabBeforeLoft
-                                        || position.Geometry.Slab.SlabType == SlabTyp.SlabInLoft
+                        double phi_sl = position.Geometry.Slab.SlabType == SlabTyp.CastInSituSlab
+                                        || position.Geometry.Slab.SlabType == SlabTyp.PrefabricatedSlab
                             ? position.Geometry.Slab.Co.Value(Linear.mm)
                             : position.Geometry.Slab.Cu.Value(Linear.mm);
 
                         // Baugrund unten
                         if (position.Common.SupportType == ESupportType.IntermediatesSupports)
                         {
-                            phi_sl = position.Geometry.Slab.SlabType == SlabTyp.SlabBeforeLoft ||
-                               position.Geometry.Slab.SlabType == SlabTyp.SlabInLoft
+                            phi_sl = position.Geometry.Slab.SlabType == SlabTyp.CastInSituSlab ||
+                               position.Geometry.Slab.SlabType == SlabTyp.PrefabricatedSlab
                         ? position.Geometry.Slab.Cu.Value(Linear.mm)
                         : position.Geometry.Slab.Co.Value(Linear.mm);
 
@@ -635,8 +635,8 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
 
             switch (position.Geometry.Slab.SlabType)
             {
-                case SlabTyp.SlabBeforeLoft:
-                case SlabTyp.SlabInLoft:
+                case SlabTyp.CastInSituSlab:
+                case SlabTyp.PrefabricatedSlab:
                     // LineLoad
                     if (position.Loads.Left.LoadOption == ELoadOption.LineLoad)
                     {
@@ -664,8 +664,8 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.InputAssignment
                         calc.Right.PointB = position.Loads.Right.PointB.Value(Linear.mm);
                     }
                     break;
-                case SlabTyp.OendiaphragmWithoutLoft:
-                case SlabTyp.OendiaphragmWithLoft:
+                case SlabTyp.BottomPlate:
+                case SlabTyp.SingleFoundation:
                     break;
             }
 

@@ -169,8 +169,8 @@ Public Class GeoCut
 
         Add(loads)
         loads.Init(position)
-        ' A full precast slab shows no loads.
-        loads.Visible = (position.Geometry.Slab).SlabType <> SlabTyp.FullPrecast
+        ' A bottom plate shows no loads.
+        loads.Visible = (position.Geometry.Slab).SlabType <> SlabTyp.BottomPlate
         loads.Reset()
 
         Add(Me.arrangement)
@@ -180,11 +180,11 @@ Public Class GeoCut
         shearForcePath.Init(position)
         shearForcePath.Reset()
 
-        ' Standard places the loads one slab height up; full precast moves the wall and loads up
-        ' by slab plus wall height.
-        If (position.Geometry.Slab).SlabType.Equals(SlabTyp.Standard) Then
+        ' A cast-in-situ slab places the loads one slab height up; a bottom plate moves the wall
+        ' (standing on it) and loads up by slab plus wall height.
+        If (position.Geometry.Slab).SlabType.Equals(SlabTyp.CastInSituSlab) Then
             loads.Move(0, structuralComponent.Bounds.Height)
-        ElseIf (position.Geometry.Slab).SlabType.Equals(SlabTyp.FullPrecast) Then
+        ElseIf (position.Geometry.Slab).SlabType.Equals(SlabTyp.BottomPlate) Then
             wall.Move(0, structuralComponent.Bounds.Height + wall.Bounds.Height)
             loads.Move(0, structuralComponent.Bounds.Height + wall.Bounds.Height)
         End If
@@ -197,9 +197,9 @@ Public Class GeoCut
         ' bounds.
         SetLines()
 
-        ' For full precast the arrangement dimension sits 10 below the wall dimension line,
+        ' For a bottom plate the arrangement dimension sits 10 below the wall dimension line,
         ' otherwise at the wall's Y.
-        arrangement.DimensionLineInsertPoint = New PointF(0, IIf((position.Geometry.Slab).SlabType.Equals(SlabTyp.FullPrecast), -(dimLinesWall.Bounds.Height) - 10, wall.Bounds.Y))
+        arrangement.DimensionLineInsertPoint = New PointF(0, IIf((position.Geometry.Slab).SlabType.Equals(SlabTyp.BottomPlate), -(dimLinesWall.Bounds.Height) - 10, wall.Bounds.Y))
         ' Places the curve below the wall and its dimension line with a gap of 15 plus
         ' shearForcePathDistance. With a dimension height of 10 and a wall height of 30, the
         ' offset is -10 - 30 - 15 - 100 = -155.
@@ -225,21 +225,21 @@ Public Class GeoCut
         structuralComponent.InitPrinting(specification)
         structuralComponent.Reset()
 
-        loads.Visible = (position.Geometry.Slab).SlabType <> SlabTyp.FullPrecast
+        loads.Visible = (position.Geometry.Slab).SlabType <> SlabTyp.BottomPlate
         loads.InitPrinting(specification)
 
         ' The slab-type offsets are applied again after the children's InitPrinting calls, with
         ' the same rules as Init.
-        If (position.Geometry.Slab).SlabType.Equals(SlabTyp.Standard) Then
+        If (position.Geometry.Slab).SlabType.Equals(SlabTyp.CastInSituSlab) Then
             loads.Move(0, structuralComponent.Bounds.Height)
-        ElseIf (position.Geometry.Slab).SlabType.Equals(SlabTyp.FullPrecast) Then
+        ElseIf (position.Geometry.Slab).SlabType.Equals(SlabTyp.BottomPlate) Then
             wall.Move(0, structuralComponent.Bounds.Height + wall.Bounds.Height)
             loads.Move(0, structuralComponent.Bounds.Height + wall.Bounds.Height)
         End If
 
         SetLines()
 
-        arrangement.DimensionLineInsertPoint = New PointF(0, IIf((position.Geometry.Slab).SlabType.Equals(SlabTyp.FullPrecast), -(dimLinesWall.Bounds.Height) - 10, wall.Bounds.Y))
+        arrangement.DimensionLineInsertPoint = New PointF(0, IIf((position.Geometry.Slab).SlabType.Equals(SlabTyp.BottomPlate), -(dimLinesWall.Bounds.Height) - 10, wall.Bounds.Y))
 
         Reset()
         isPrinting = False
@@ -254,22 +254,22 @@ Public Class GeoCut
         wall.Modify(changedProperty)
         wall.Reset()
         loads.Modify(changedProperty)
-        loads.Visible = (position.Geometry.Slab).SlabType <> SlabTyp.FullPrecast
+        loads.Visible = (position.Geometry.Slab).SlabType <> SlabTyp.BottomPlate
         loads.Reset()
         shearForcePath.Modify(changedProperty)
         shearForcePath.Reset()
 
         ' Offsets are applied after each child's Reset, following the same rules as Init.
-        If (position.Geometry.Slab).SlabType.Equals(SlabTyp.Standard) Then
+        If (position.Geometry.Slab).SlabType.Equals(SlabTyp.CastInSituSlab) Then
             loads.Move(0, structuralComponent.Bounds.Height)
-        ElseIf (position.Geometry.Slab).SlabType.Equals(SlabTyp.FullPrecast) Then
+        ElseIf (position.Geometry.Slab).SlabType.Equals(SlabTyp.BottomPlate) Then
             wall.Move(0, structuralComponent.Bounds.Height + wall.Bounds.Height)
             loads.Move(0, structuralComponent.Bounds.Height + wall.Bounds.Height)
         End If
 
         SetLines()
 
-        arrangement.DimensionLineInsertPoint = New PointF(0, IIf((position.Geometry.Slab).SlabType.Equals(SlabTyp.FullPrecast), -(dimLinesWall.Bounds.Height) - 10, wall.Bounds.Y))
+        arrangement.DimensionLineInsertPoint = New PointF(0, IIf((position.Geometry.Slab).SlabType.Equals(SlabTyp.BottomPlate), -(dimLinesWall.Bounds.Height) - 10, wall.Bounds.Y))
 
         shearForcePath.Move(0, -(dimLinesWall.Bounds.Height) - wall.Bounds.Height - 15 - shearForcePathDistance)
     End Sub
@@ -279,9 +279,9 @@ Public Class GeoCut
         ' further out, so the two do not overlap.
         dimLinesConcreteCover.setValues(structuralComponent.Bounds.Right, structuralComponent.Bounds.Top, ConcreteCoverLineParts, True, True)
         dimLinesStructuralComponent.setValues(structuralComponent.Bounds.Right + dimLinesStructuralComponent.ElementHeigth, structuralComponent.Bounds.Top, StructuralComponentLineParts, True, True)
-        ' For full precast the wall dimension starts at the slab top; otherwise it starts one
+        ' For a bottom plate the wall dimension starts at the slab top; otherwise it starts one
         ' element height below the wall top.
-        dimLinesWall.setValues(wall.Bounds.Left, IIf((position.Geometry.Slab).SlabType.Equals(SlabTyp.FullPrecast), structuralComponent.Bounds.Top, wall.Bounds.Top - dimLinesWall.ElementHeigth), WallLineParts, True, True)
+        dimLinesWall.setValues(wall.Bounds.Left, IIf((position.Geometry.Slab).SlabType.Equals(SlabTyp.BottomPlate), structuralComponent.Bounds.Top, wall.Bounds.Top - dimLinesWall.ElementHeigth), WallLineParts, True, True)
         dimLinesConcreteCover.Reset()
         dimLinesStructuralComponent.Reset()
         dimLinesWall.Reset()

@@ -176,7 +176,7 @@ init:
             wall.Reset()
             structuralComponent.InitPrinting(specification)
             structuralComponent.Reset()
-            loads.Visible = Not (pos.Geometry.Slab.SlabType = SlabTyp.QUAD_CONSOLE)
+            loads.Visible = Not (pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate)
             loads.InitPrinting(specification)
             loads.Reset()
             _coordinateSystem.MoveTo(0, 0)
@@ -190,7 +190,7 @@ init:
         End Sub
         Public Sub Modify(ByVal changedProperty As String) Implements IGraphicBase.Modify
 
-            ' A slab type change re-adds both parts because FULL_SLAB and QUAD_CONSOLE add them in
+            ' A slab type change re-adds both parts because CastInSituSlab and BottomPlate add them in
             ' opposite order.
             If changedProperty.Equals("Slab.SlabType") Then AddWallAndStructuralComponent()
 
@@ -203,8 +203,8 @@ init:
             wall.Reset()
 
             loads.Modify(changedProperty)
-            ' Loads are hidden for QUAD_CONSOLE; Init and InitPrinting apply the same rule.
-            loads.Visible = Not (position.Geometry.Slab.SlabType = SlabTyp.QUAD_CONSOLE)
+            ' Loads are hidden for a bottom plate; Init and InitPrinting apply the same rule.
+            loads.Visible = Not (position.Geometry.Slab.SlabType = SlabTyp.BottomPlate)
             loads.Reset()
 
             _coordinateSystem.MoveTo(0, 0)
@@ -234,7 +234,7 @@ init:
             Add(loads)
             loads.Init(position)
 
-            loads.Visible = Not (position.Geometry.Slab.SlabType = SlabTyp.QUAD_CONSOLE)
+            loads.Visible = Not (position.Geometry.Slab.SlabType = SlabTyp.BottomPlate)
             loads.Reset()
 
             Add(_coordinateSystem)
@@ -272,20 +272,20 @@ init:
         End Sub
 
         ''' <summary>
-        ''' Slab types other than FULL_SLAB and QUAD_CONSOLE add neither part. Later Bounds reads
+        ''' Slab types other than CastInSituSlab and BottomPlate add neither part. Later Bounds reads
         ''' then come from parts that are not in the view.
         ''' </summary>
         Private Sub AddWallAndStructuralComponent()
             If wall IsNot Nothing Then Remove(wall)
             If structuralComponent IsNot Nothing Then Remove(structuralComponent)
-            If position.Geometry.Slab.SlabType.Equals(SlabTyp.FullSlab) Then
+            If position.Geometry.Slab.SlabType.Equals(SlabTyp.CastInSituSlab) Then
                 Add(wall)
                 wall.Init(position)
                 wall.Reset()
                 Add(structuralComponent)
                 structuralComponent.Init(position)
                 structuralComponent.Reset()
-            ElseIf position.Geometry.Slab.SlabType.Equals(SlabTyp.QUAD_CONSOLE) Then
+            ElseIf position.Geometry.Slab.SlabType.Equals(SlabTyp.BottomPlate) Then
                 Add(structuralComponent)
                 structuralComponent.Init(position)
                 structuralComponent.Reset()

@@ -97,11 +97,11 @@ Namespace HDBS
             Dim PointValue As Double = 0
 
             Dim isSlab As Boolean
-            isSlab = _pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BL2
-            isSlab = isSlab Or _pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BL1
+            isSlab = _pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
+            isSlab = isSlab Or _pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation
 
             x = 0
-            ' Slab types BL1 and BL2 ignore line and point loads.
+            ' Bottom plates and single foundations ignore line and point loads.
             If Not isSlab Then
                 If m_loads.LoadOption = ELoadOption.LineLoad Then
                     If m_loads.LineGdQd.Value(Lineload.kN_m) <> 0 Then

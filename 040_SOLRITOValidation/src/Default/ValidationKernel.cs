@@ -1911,8 +1911,8 @@ namespace SOLRITO.Validation.Default
 
         protected internal static bool IsTop(SlabTyp slapType)
         {
-            // Top is false only for alveolar and TJoist slabs.
-            return slapType != SlabTyp.AlveolarSlab && !(slapType == SlabTyp.TJoist);
+            // Top is false only for ground slabs and single foundations.
+            return slapType != SlabTyp.BottomPlate && !(slapType == SlabTyp.SingleFoundation);
         }
 
         protected bool DmIsSplitted()

@@ -177,7 +177,7 @@ namespace SOLRITO.Validation.SIA262
             {
                 this.Position.Geometry.Slab.Cu.get_Value(Linear.mm);
                 string str = "Slab.cu";
-                if (this.Position.Geometry.Slab.SlabType == SlabTyp.e_Top || this.Position.Geometry.Slab.SlabType == SlabTyp.e_Bottom)
+                if (this.Position.Geometry.Slab.SlabType == SlabTyp.BottomPlate || this.Position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
                 {
                     this.Position.Geometry.Slab.Co.get_Value(Linear.mm);
                     str = "Slab.co";
@@ -198,7 +198,7 @@ namespace SOLRITO.Validation.SIA262
             if (this.Position.Arrangement.Art != HDBArt.e_IsRiss)
                 return false;
             double num1 = this.Position.Geometry.Slab.Cu.get_Value(Linear.mm);
-            if (this.Position.Geometry.Slab.SlabType == SlabTyp.e_Top || this.Position.Geometry.Slab.SlabType == SlabTyp.e_Bottom)
+            if (this.Position.Geometry.Slab.SlabType == SlabTyp.BottomPlate || this.Position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
                 num1 = this.Position.Geometry.Slab.Co.get_Value(Linear.mm);
             double mm = position.Geometry.Column.get_PenetrationDepth(Linear.mm);
             return num1 - mm < -0.0001;

@@ -40,9 +40,9 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Graphic
                 return;
             IBaseGeometry bg = (IBaseGeometry)position.Geometry;
             double offset = 0.0;
-            // Second and third floors stand the column on the slab top. Otherwise its base sits at
+            // Bottom plates and single foundations stand the column on the slab top. Otherwise its base sits at
             // minus its height, so it hangs below the slab.
-            if (bg.Slab.SlabType.Equals(Contracts.EnumDictionary.SlabTyp.SECONDFLOOR) || bg.Slab.SlabType.Equals(Contracts.EnumDictionary.SlabTyp.THIRDFLOOR))
+            if (bg.Slab.SlabType.Equals(Contracts.EnumDictionary.SlabTyp.BottomPlate) || bg.Slab.SlabType.Equals(Contracts.EnumDictionary.SlabTyp.SingleFoundation))
                 offset = geometry3D.SlabHeight;
             else
                 offset = -geometry3D.ColumnHeight;

@@ -80,6 +80,24 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.Tests
         }
 
         [Fact]
+        public void ACastInSituSlabEndsTheReinforcedLengthAtItsLineLoad()
+        {
+            position.Common.DesignCode = "EC2D";
+            IPositionHDBS hdbs = position;
+            hdbs.Geometry.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.CastInSituSlab;
+            hdbs.Loads.Right.LoadOption = ELoadOption.LineLoad;
+            hdbs.Loads.Right.LineGdQd[Lineload.kN_m] = 100;
+            hdbs.Loads.Right.LineA[Linear.mm] = 1000;
+            provider.Attach();
+
+            provider.StartCalculation();
+
+            var ec2 = Assert.IsAssignableFrom<IEC2ResultHDBS>(provider.CalculationStrategy);
+            // Vda = Ad − q · beff · (lA + t/2) − line load · beff = 200 000 − 0.01 · 1000 · 1150 − 100 000.
+            Assert.Equal(88500, ec2.Right.Vda, 3);
+        }
+
+        [Fact]
         public void AnEndSupportLeavesTheLeftSideUncalculated()
         {
             position.Common.SupportType = ESupportType.EndSupport;

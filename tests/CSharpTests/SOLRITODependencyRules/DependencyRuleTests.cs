@@ -26,21 +26,24 @@ namespace SOLRITO.DependencyRules.Tests
         }
 
         [Fact]
-        public void ASlabTypeChangeSetsTheSlabHeightThroughTheRuleTheServiceFound()
+        public void AGroundSlabSetsHeightStaticHeightAndLowerCoverThroughTheRulesTheServiceFound()
         {
             Assert.Equal(5, service.Rules.Cast<IDependencyRule>().Count());
             position.Geometry.Slab.h[Linear.mm] = 320;
 
-            position.Geometry.Slab.SlabType = SlabTyp.Angled_Slab;
+            position.Geometry.Slab.SlabType = SlabTyp.BottomPlate;
             Assert.Equal(500, position.Geometry.Slab.h[Linear.mm], 6);
-            var message = service.Single();
-            Assert.Equal(1002, message.ID);
+            Assert.Equal(455, position.Geometry.Slab.dm[Linear.mm], 6);
+            Assert.Equal(35, position.Geometry.Slab.Cu[Linear.mm], 6);
+            var message = service.Single(m => m.ID == 1002);
             Assert.Equal(EValidationType.Warning, message.Type);
             Assert.Equal("The slab height was set to 500 mm for this slab type.", message.Text);
+            Assert.Equal("The lower concrete cover was increased to 35 mm for this slab type.", service.Single(m => m.PropertyName == "Slab.cu").Text);
 
-            // Back to a plain slab: the remembered height returns and the warning goes.
+            // Back to a cast-in-situ slab: the remembered values return and the messages go.
             position.Geometry.Slab.SlabType = SlabTyp.CastInSituSlab;
             Assert.Equal(320, position.Geometry.Slab.h[Linear.mm], 6);
+            Assert.Equal(30, position.Geometry.Slab.Cu[Linear.mm], 6);
             Assert.Empty(service);
         }
 
@@ -70,7 +73,7 @@ namespace SOLRITO.DependencyRules.Tests
         {
             position.Common.DesignCode = "DIN 1045-1";
             position.Arrangement.Art = HDBArt.HS;
-            position.Geometry.Slab.SlabType = SlabTyp.Grade3;
+            position.Geometry.Slab.SlabType = SlabTyp.BottomPlate;
             Assert.Equal(30, position.Geometry.Slab.Co[Linear.mm], 6);
             Assert.Equal(30, position.Geometry.Slab.Cu[Linear.mm], 6);
             Assert.Empty(service);
@@ -79,10 +82,11 @@ namespace SOLRITO.DependencyRules.Tests
         [Fact]
         public void StaticHeightsFollowTheSlabTypeOnlyInXUnderEta()
         {
-            position.Geometry.Slab.SlabType = SlabTyp.hollowCore;
+            position.Geometry.Slab.SlabType = SlabTyp.SingleFoundation;
             Assert.Equal(455, position.Geometry.Slab.dm[Linear.mm], 6);
             Assert.Equal(250, position.Geometry.Slab.DmY[Linear.mm], 6);
-            Assert.Equal(new[] { 1003 }, service.Select(m => m.ID));
+            Assert.Contains(1003, service.Select(m => m.ID));
+            Assert.DoesNotContain(service, m => m.PropertyName == "Slab.DmY");
         }
     }
 }

@@ -37,6 +37,7 @@ namespace SOLRITO.Excel.Tests
             Assert.Equal(new[] { "P1", "P2" }, new[] { p1.Text, p2.Text });
             Assert.Equal(2, p1.Common.Count);
             Assert.Equal("ETAFR", p1.Common.DesignCode);
+            Assert.Equal(SlabTyp.PrefabricatedSlab, p1.Geometry.Slab.SlabType);
             Assert.Equal(HDBArt.HDBcomplete, p2.Arrangement.Art);
             Assert.Equal(EElementPlacing.DOWN, p2.Arrangement.Combinations.Site);
             Assert.Equal(400, p1.Geometry.Column.get_a(Linear.mm), 6);

@@ -121,5 +121,16 @@ namespace SOLRITO.Geometry.Tests
             var points = service.Geometry3D.SlabContour.Points;
             Assert.Equal(400, points.Max(p => p.Y), 6);
         }
+
+        [Fact]
+        public void SingleFoundationSlabIsItsLxByLyRectangle()
+        {
+            position.Geometry.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation;
+            position.Geometry.Slab.SingleFoundationLX[Linear.mm] = 2000;
+            position.Geometry.Slab.SingleFoundationLY[Linear.mm] = 1600;
+
+            Assert.Equal(new[] { new[] { -1000.0, -800 }, new[] { 1000.0, -800 }, new[] { 1000.0, 800 }, new[] { -1000.0, 800 } },
+                Points(service.Geometry3D.SlabContour));
+        }
     }
 }

@@ -72,6 +72,24 @@ namespace SOLRITO.SteelShearHead.Tests
         }
 
         [Fact]
+        public void DuraHeightLimitTakesTheBottomCoverOfAFoundation()
+        {
+            var rho = new BarCountAndDiameter();
+            rho[Linear.mm] = 200;
+            rho.set_DiameterX(Linear.mm, 10);
+            rho.set_DiameterY(Linear.mm, 10);
+            position.Geometry.Slab.RhoProvider = rho;
+            position.Geometry.Slab.h[Linear.mm] = 300;
+            position.Geometry.Slab.Co[Linear.mm] = 30;
+            position.Geometry.Slab.Cu[Linear.mm] = 60;
+            // d_bu = 16 (0.08 · 200): heads up to 300 - 30 - (cover + 1.15 · (10 + 10 + 32)) = 180.2
+            // with Co in a slab, 150.2 with Cu in a foundation.
+            Assert.Equal(new[] { "DURA 120", "DURA 160" }, Select(HDBArt.Durapilz, 400));
+            position.Geometry.Slab.SlabType = SlabTyp.BottomPlate;
+            Assert.Equal(new[] { "DURA 120" }, Select(HDBArt.Durapilz, 400));
+        }
+
+        [Fact]
         public void AnotherUnitCaseSelectsNothing()
         {
             position.Common.UnitCase = 2;

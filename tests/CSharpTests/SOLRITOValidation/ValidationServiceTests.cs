@@ -82,7 +82,7 @@ namespace SOLRITO.Validation.Tests
         public void TheMessagesOfTheDependencyRulesJoinTheList()
         {
             position.Geometry.Slab.h[Linear.mm] = 320;
-            position.Geometry.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.Angled_Slab;
+            position.Geometry.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate;
             Assert.Equal(new[] { "The slab height was set to 500 mm for this slab type." }, Texts("Slab.h"));
             Assert.True(service.HasWarnings);
             Assert.True(service.IsSuccess);

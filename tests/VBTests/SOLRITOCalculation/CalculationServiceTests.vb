@@ -82,6 +82,24 @@ Namespace SOLRITOCalculationTests
         End Sub
 
         <Fact>
+        Public Sub GroundSlabTakesSigma0AsSoilPressure()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("EC2FRA", 400, position)
+            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
+            position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = 200
+            calculation.Start()
+
+            ' Under a ground slab sigma0 is soil pressure and is deducted over the critical area
+            ' for the stud design; under a cast-in-situ slab it is live load and nothing is.
+            Dim groundSlab = Assert.IsType(Of SOLRITO.Results.EC2CalculationResult)(position.Results).VEd_BetaFak_VRdsy
+            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab
+            calculation.Start()
+            Dim results = Assert.IsType(Of SOLRITO.Results.EC2CalculationResult)(position.Results)
+            Assert.Equal(results.VEdBetaFactorA0, results.VEd_BetaFak_VRdsy, 9)
+            Assert.True(groundSlab < results.VEd_BetaFak_VRdsy - 0.0001)
+        End Sub
+
+        <Fact>
         Public Sub ClearRemovesTheResults()
             Dim position As HDBPosition = Nothing
             Dim calculation = NewCalculation("EC2FRA", 400, position)

@@ -172,11 +172,27 @@ Namespace SOLRITOGraphic2DTests
         End Sub
 
         <Fact>
+        Public Sub SingleFoundationPlanShowsTheFootingWithItsSides()
+            m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation
+            m_position.Geometry.Slab.SingleFoundationLX.Value(Linear.mm) = 1200
+            m_position.Geometry.Slab.SingleFoundationLY.Value(Linear.mm) = 1000
+            Show(False)
+
+            ' The footing LX x LY, in cm about the column, takes the place of the slab around it,
+            ' and its two sides get the dimension lines Lx and Ly.
+            Assert.Equal(New SizeF(120, 100), Plan().Slab.Bounds.Size)
+            Dim texts = Parts(Of vp_Dimensional_Line)(Plan()).Where(Function(l) l.ID = "Lx" OrElse l.ID = "Ly") _
+                .ToDictionary(Function(l) l.ID, Function(l) l.Collection.OfType(Of vp_Text).First().Text)
+            Assert.Equal("Lx = 120.0", texts("Lx"))
+            Assert.Equal("Ly = 100.0", texts("Ly"))
+        End Sub
+
+        <Fact>
         Public Sub HdbsPositionShowsItsWallWithTheSlabBesideIt()
             ' An HDB-S position (unit case 101) on a wall T = 250 mm under a slab H = 250 mm, 1000 mm
             ' wide: without rails the slab reaches 6 H = 150 cm beyond the wall face.
             m_position.Common.UnitCase = 101
-            m_position.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.FullSlab
+            m_position.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab
             Show(False)
             Render()
 

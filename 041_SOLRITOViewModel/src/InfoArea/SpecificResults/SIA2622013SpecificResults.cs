@@ -183,8 +183,8 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
                 fd.WriteFLine(stringbuilder.ToString());
             }
 
-            // The rotation warning applies only to one-way and two-way slabs.
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.TwoWaySlab || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.OneWaySlab)
+            // The rotation warning applies only to ground slabs and single foundations.
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.SingleFoundation || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.BottomPlate)
             {
                 // The larger of the two rotations decides. For example, ψx = 0.006 and ψy = 0.009
                 // gives a maximum of 0.009, so no warning is shown, while 0.007 and 0.008 would
