@@ -479,10 +479,10 @@ Public MustInherit Class SpecificPrintingBase
         _PageFrame.OutTextRowf(g, s, False)
         ' Slab types not listed only end the row started above.
         Select Case Pos.Geometry.Slab.SlabType
-            Case SlabTyp.InSitu : _PageFrame.OutTextRowf(g, _PageFrame.Current.X, _PageFrame.Row, $"  (</BOLD/{InputRessource.CastInSituSlab}/>)")
-            Case SlabTyp.Precast : _PageFrame.OutTextRowf(g, _PageFrame.Current.X, _PageFrame.Row, $"  (</BOLD/{InputRessource.PrefabricatedSlab}/>)")
-            Case SlabTyp.FlatSlab : _PageFrame.OutTextRowf(g, _PageFrame.Current.X, _PageFrame.Row, $"  (</BOLD/{InputRessource.FloorSlab}/>)")
-            Case SlabTyp.Foundation : _PageFrame.OutTextRowf(g, _PageFrame.Current.X, _PageFrame.Row, $"  (</BOLD/{InputRessource.Foundation}/>)")
+            Case SlabTyp.CastInSituSlab : _PageFrame.OutTextRowf(g, _PageFrame.Current.X, _PageFrame.Row, $"  (</BOLD/{InputRessource.CastInSituSlab}/>)")
+            Case SlabTyp.PrefabricatedSlab : _PageFrame.OutTextRowf(g, _PageFrame.Current.X, _PageFrame.Row, $"  (</BOLD/{InputRessource.PrefabricatedSlab}/>)")
+            Case SlabTyp.BottomPlate : _PageFrame.OutTextRowf(g, _PageFrame.Current.X, _PageFrame.Row, $"  (</BOLD/{InputRessource.FloorSlab}/>)")
+            Case SlabTyp.SingleFoundation : _PageFrame.OutTextRowf(g, _PageFrame.Current.X, _PageFrame.Row, $"  (</BOLD/{InputRessource.Foundation}/>)")
             Case Else
                 _PageFrame.OutTextRow()
         End Select
@@ -695,9 +695,9 @@ Public MustInherit Class SpecificPrintingBase
         s2 = String.Empty
         PrintLine(g, InputRessource.LoadIncrease, locVarNameService.Items("StaticLoad.LoadIncreasePercent").Name, locVarNameService.Items("StaticLoad.LoadIncreasePercent").Index, s1, s2)
 
-        ' Soil pressure and the punching area are printed only for SlabTyp.FlatSlab with σ0 above
+        ' Soil pressure and the punching area are printed only for ground slabs (SlabTyp.BottomPlate) with σ0 above
         ' zero.
-        If Pos.Geometry.Slab.SlabType = SlabTyp.FlatSlab AndAlso Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit) > 0 Then
+        If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate AndAlso Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit) > 0 Then
             s1 = Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
             s2 = CType(locAppMeasureUnit.DistributedloadUnit, MeasurementUnit).Symbol
             PrintLine(g, InputRessource.SoilPressure, "</sym/s/>", "0", s1, s2)
@@ -1311,9 +1311,9 @@ Public MustInherit Class SpecificPrintingBase
     ''' Print place mentioned on equation 6-13 for 12 degree sheet steel  
     ''' </summary>
     Protected Sub PrintComment133212(ByRef g As Graphics)
-        ' The note is printed only for slabs other than SlabTyp.FlatSlab and for unit cases 7, 8
+        ' The note is printed only for slabs other than ground slabs and for unit cases 7, 8
         ' and 9.
-        If Pos.Geometry.Slab.SlabType = SlabTyp.FlatSlab Then Return
+        If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Then Return
 
         Select Case Pos.Common.UnitCase
             Case 1, 2, 3, 4, 5, 6

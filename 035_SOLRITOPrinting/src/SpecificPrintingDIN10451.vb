@@ -135,9 +135,9 @@ Public Class SpecificPrintingDIN10451
       'Lochrand
       PrintComment133212(g)
 
-      ' The edge proof is printed only for slabs of type Platte, and it goes to the following
+      ' The bond proof is printed only for prefabricated slabs, and it goes to the following
       ' page.
-      If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Platte Then
+      If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab Then
         PrintBoundProof(g, Page + 1, Results.BoundProofList)
       End If
 

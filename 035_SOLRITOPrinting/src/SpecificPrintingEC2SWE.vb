@@ -44,9 +44,9 @@ Public Class SpecificPrintingEC2SWE
         stUnit = String.Empty
         PrintLine(g, My.Resources.InputRessource.LoadIncrease, LocVarNameService.Items("StaticLoad.LoadIncreasePercent").Name, LocVarNameService.Items("StaticLoad.LoadIncreasePercent").Index, stValue, stUnit)
 
-        ' Soil pressure and the punching area are printed only for Flächentragwerk slabs with
+        ' Soil pressure and the punching area are printed only for ground slabs with
         ' a positive Sigma0. A zero or negative value prints neither.
-        If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Flächentragwerk Then
+        If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate Then
             If Pos.Loads.StaticLoad.Sigma0(LocAppMeasureUnit.DistributedloadUnit) > 0 Then
 
                 stValue = Pos.Loads.StaticLoad.Sigma0(LocAppMeasureUnit.DistributedloadUnit).ToString(LocAppMeasureUnit.Format((LocAppMeasureUnit.DistributedloadUnit)))
@@ -192,9 +192,9 @@ Public Class SpecificPrintingEC2SWE
 
                     PrintLine(g, "</sym/k/>", "</ITA/min/> { 1 + </sqr/2/>200/d[mm] </sqr/E/> ; 2 }", EC.Kappa.ToString("0.00"), True)
 
-                    ' Slabs that are not Flächentragwerk print the resistance stress and
-                    ' force. Flächentragwerk slabs instead compare VRdC11 with VEd·β.
-                    If Pos.Geometry.Slab.SlabType <> EnumDictionary.SlabTyp.Flächentragwerk Then
+                    ' Slabs other than ground slabs print the resistance stress and
+                    ' force. Ground slabs instead compare VRdC11 with VEd·β.
+                    If Pos.Geometry.Slab.SlabType <> EnumDictionary.SlabTyp.BottomPlate Then
                         PrintLine(g, "v</bot/Rd,c,crit/>", "[ C</bot/Rd,c/>" & Dot & "</sym/k/>" & Dot & "(100" & Dot & "</sym/#114/></bot/1,crit/>" & Dot & "f</bot/ck/>)</top/1/3/>]", V(EC.InnerPerimeter.VRdCtM, CType(LocAppMeasureUnit.DistributedloadUnit, SellaVia.Measurement.MeasurementUnit)), True)
                         PrintLine(g, "V</bot/Rd,c,crit/>", "v</bot/Rd,c,crit/>" & Dot & "u</bot/crit/>" & Dot & "d", V(EC.VRdCt, CType(LocAppMeasureUnit.PointloadUnit, SellaVia.Measurement.MeasurementUnit)), True)
                     Else
@@ -258,7 +258,7 @@ Public Class SpecificPrintingEC2SWE
                         .OutTextRow(False)
                         .OutTextRow(False)
 
-                        If Pos.Geometry.Slab.SlabType <> EnumDictionary.SlabTyp.Flächentragwerk Then
+                        If Pos.Geometry.Slab.SlabType <> EnumDictionary.SlabTyp.BottomPlate Then
                             ' Here the sign is only "<" or "="; ">" is never printed.
                             If EC.VEdBetaFactor < EC.VRdCt Then
                                 stSign = "<"c
@@ -295,9 +295,9 @@ Public Class SpecificPrintingEC2SWE
                             .OutTextRow(g, My.Resources.InputRessource.FollowingApprovalZ151213AndBook525DAfStb1054)
                         End If
 
-                        ' The bond note is printed only for the Stütze slab type, matching the
+                        ' The bond note is printed only for prefabricated slabs, matching the
                         ' bond proof at the end of the report.
-                        If Pos.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.Stütze Then
+                        If Pos.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.PrefabricatedSlab Then
                             .OutTextRow(g, My.Resources.InputRessource.BondVerification)
                         End If
 
@@ -336,7 +336,7 @@ Public Class SpecificPrintingEC2SWE
                         Exit Sub
                     End If
 
-                    If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Flächentragwerk Then
+                    If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate Then
                         PrintLine(g, "v</bot/Rd,c/>", "[ C</bot/Rd,c/>" & Dot & "</sym/k/>" & Dot & "(100" & Dot & "</sym/#114/></bot/1/>" & Dot & "f</bot/ck/>)</top/1/3/>]", V(EC.OuterPerimeter.VRdCtM, CType(LocAppMeasureUnit.DistributedloadUnit, SellaVia.Measurement.MeasurementUnit)), True)
                     End If
 
@@ -430,9 +430,9 @@ Public Class SpecificPrintingEC2SWE
 
                     PrintElementMargin(g, EC)
 
-                    ' The bond proof is printed for the Stütze slab type only, with page
+                    ' The bond proof is printed for prefabricated slabs only, with page
                     ' number Page + 1.
-                    If Pos.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.Stütze Then
+                    If Pos.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.PrefabricatedSlab Then
                         PrintBoundProof(g, Page + 1, EC.BoundProofList)
                     End If
 

@@ -136,9 +136,9 @@ Public Class SpecificPrintingEC2_HDBS
                     PrintValueLine(g, InputRessource.AreaLength, _varNameService.Items("HDBS.Loads.AreaLength").Name, _varNameService.Items("HDBS.Loads.AreaLength").Index,
                     hdbsPosition.Loads.Right.AreaLength.Value(locAppMeasureUnit.MainLinearUnit), hdbsPosition.Loads.Left.AreaLength.Value(locAppMeasureUnit.MainLinearUnit), locAppMeasureUnit.MainLinearUnit.Symbol)
                 Else
-                    ' Massivdecke prints area loads with optional line and point loads. Every
+                    ' Cast-in-situ slabs print area loads with optional line and point loads. Every
                     ' other slab type prints soil pressure instead.
-                    If Pos.GeometryS.Slab.SlabType = SlabTyp.Massivdecke Then
+                    If Pos.GeometryS.Slab.SlabType = SlabTyp.CastInSituSlab Then
                         PrintValueLine(g, InputRessource.AreaLoad, _varNameService.Items("HDBS.Loads.DistributedGd").Name, _varNameService.Items("HDBS.Loads.DistributedGd").Index,
                            Pos.LoadsS.Right.DistributedGdQd.Value(Distributedload.kN_m2), Pos.LoadsS.Left.DistributedGdQd.Value(Distributedload.kN_m2), Distributedload.kN_m2.Symbol, _varNameService.Items("HDBS.Loads.DistributedQd").Name, _varNameService.Items("HDBS.Loads.DistributedQd").Index)
 
@@ -298,16 +298,16 @@ Public Class SpecificPrintingEC2_HDBS
                     Select Case hdbsPosition.Common.SupportType
                         Case ESupportType.EndSupport
                             Select Case hdbsPosition.Geometry.Slab.SlabType
-                                Case SlabTyp.Massivdecke, SlabTyp.LeichtbetonDeckeFertigteile
+                                Case SlabTyp.CastInSituSlab, SlabTyp.PrefabricatedSlab
                                     invLeverArm += $"min ({0.9.ToString("0.0")}d; d–2 c_nom,o; d–c_nom,o–30 mm)"
-                                Case SlabTyp.Pririradecke, SlabTyp.Plattenbalken
+                                Case SlabTyp.BottomPlate, SlabTyp.SingleFoundation
                                     invLeverArm += $"min ({0.9.ToString("0.0")}d; d–2 c_nom,u; d–c_nom,u–30 mm)"
                             End Select
                         Case ESupportType.IntermediatesSupports
                             Select Case hdbsPosition.Geometry.Slab.SlabType
-                                Case SlabTyp.Massivdecke, SlabTyp.LeichtbetonDeckeFertigteile
+                                Case SlabTyp.CastInSituSlab, SlabTyp.PrefabricatedSlab
                                     invLeverArm += $"min ({0.9.ToString("0.0")}d; d–2 c_nom,u; d–c_nom,u–30 mm)"
-                                Case SlabTyp.Pririradecke, SlabTyp.Plattenbalken
+                                Case SlabTyp.BottomPlate, SlabTyp.SingleFoundation
                                     invLeverArm += $"min ({0.9.ToString("0.0")}d; d–2 c_nom,o; d–c_nom,o–30 mm)"
                             End Select
                     End Select

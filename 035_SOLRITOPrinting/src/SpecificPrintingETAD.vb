@@ -25,7 +25,7 @@ Public Class SpecificPrintingETAD
 
         Dim PrintSoilPressureETAD = Sub(ByRef graphic As Graphics)
                                         ' Printed only when the results are an
-                                        ' ETADCalculationResult; otherwise the Flatslab branch
+                                        ' ETADCalculationResult; otherwise the single-foundation branch
                                         ' with automatic σ0 prints no soil-pressure line at all.
                                         ' The label shows the mean pressure VEd/(LX·LY), e.g. 500
                                         ' kN over 5 m × 4 m gives 25 kN/m².
@@ -61,12 +61,12 @@ Public Class SpecificPrintingETAD
             PrintLine(g, My.Resources.InputRessource.LoadIncrease, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Name, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Index, locValue, locUnit)
         End If
         ' Soil pressure and punching area are printed only for the two slab-on-ground types; other
-        ' slab types get neither line. For Flatslab with automatic σ0, the derived value replaces
+        ' slab types get neither line. For a single foundation with automatic σ0, the derived value replaces
         ' the input value.
-        If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp) Then
+        If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate) Then
             PrintSoilPressure(g)
             PrintPunchingArea(g)
-        ElseIf (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Flatslab) Then
+        ElseIf (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation) Then
             If Pos.Loads.StaticLoad.IsSigma0Auto Then
                 PrintSoilPressureETAD(g)
             Else
@@ -80,9 +80,9 @@ Public Class SpecificPrintingETAD
             locValue = Pos.Loads.StaticLoad.PunchingShearforceEarthquake.Value(locAppMeasureUnit.PointloadUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.PointloadUnit))
             locUnit = locAppMeasureUnit.PointloadUnit.Symbol
             PrintLine(g, $"{My.Resources.InputRessource.PiercingLoad} {My.Resources.InputRessource.Seismic}", locVarNameService.Items("StaticLoad.VEd").Name, locVarNameService.Items("StaticLoad.VEd").Index & _seismicAddon, locValue, locUnit)
-            ' Seismic soil pressure follows the static rule: TwoWayProp always, Flatslab only when
+            ' Seismic soil pressure follows the static rule: ground slabs always, single foundations only when
             ' σ0 is not automatic.
-            If Pos.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.TwoWayProp) Or (Pos.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.Flatslab) And Not Pos.Loads.StaticLoad.IsSigma0Auto) Then
+            If Pos.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.BottomPlate) Or (Pos.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.SingleFoundation) And Not Pos.Loads.StaticLoad.IsSigma0Auto) Then
                 locValue = Pos.Loads.StaticLoad.Sigma0Earthquake(locAppMeasureUnit.DistributedloadUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
                 locUnit = locAppMeasureUnit.DistributedloadUnit.Symbol
                 PrintLine(g, $"{My.Resources.InputRessource.SoilPressure} {My.Resources.InputRessource.Seismic}", locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index & _seismicAddon, locValue, locUnit)
@@ -124,7 +124,7 @@ Public Class SpecificPrintingETAD
                     ' only u1 is printed instead of distance, area and perimeter.
                     If locEtaResult.InnerPerimeter.ls_ACrit > 0.1 Then
                         Dim iterativeText As String = String.Empty
-                        If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp Then
+                        If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate Then
                             If CType(Pos.Options.Current, ETAOption).IsSoilPressureIterative Then
                                 iterativeText = $" ({My.Resources.InputRessource.Iterative})"
                             Else
@@ -146,7 +146,7 @@ Public Class SpecificPrintingETAD
                         ' VEdBetaFactor.
                         locComparer = GetCompareChar(locEtaResult.VRdMaxHDB, locEtaResult.VEdBetaFactor)
                         Dim isReact As Double = 1.96
-                        If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp OrElse Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Flatslab) Then
+                        If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate OrElse Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation) Then
                             isReact = 1.5
                         End If
                         ' This block only runs when IsLoadDin4149 is set, so the cap always
@@ -156,7 +156,7 @@ Public Class SpecificPrintingETAD
                         If Pos.Loads.StaticLoad.IsLoadDin4149 Then isReact = Math.Min(isReact, 1.4)
 
                         Select Case Pos.Geometry.Slab.SlabType
-                            Case EnumDictionary.SlabTyp.TwoWayProp
+                            Case EnumDictionary.SlabTyp.BottomPlate
                                 ' The prefactor line is printed for ETAD only and shows the fixed
                                 ' text 0.12. VRdMaxHDB itself comes from the result, not from this
                                 ' literal.
@@ -171,8 +171,8 @@ Public Class SpecificPrintingETAD
                                 Else
                                     locNominator = String.Format($"V</bot/Rd,max,E/>+ {S("b")}{Dot}</SYM/D/>V</BOT/Ed/> = {Format$(isReact, "0.0")}{Dot}{V("V", "Rd,c")}+ {S("b")}{Dot}{0.5.ToString("0.0")}{Dot}{V("A", "crit")}{Dot}{V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index)} = {V(locEtaResult.VRdMaxHDB, locAppMeasureUnit.PointloadUnit, True)}")
                                 End If
-                            Case EnumDictionary.SlabTyp.Flatslab
-                                ' For Flatslab the prefactor line is added only when the shear
+                            Case EnumDictionary.SlabTyp.SingleFoundation
+                                ' For a single foundation the prefactor line is added only when the shear
                                 ' slenderness exceeds 2.
                                 If Pos.Common.DesignCode = "ETAD" And locEtaResult.ShearSlenderness > 2 Then
                                     PrintLine(g, String.Format(My.Resources.InputRessource.PrefactorForX0ToETA120454X1, "V</bot/Rd,max/>" & _seismicAddon, "C</bot/Rd,c/>"), String.Empty, 0.12.ToString("0.00"), True)
@@ -248,12 +248,12 @@ Public Class SpecificPrintingETAD
         With PageFrame
             ' UIndex is a shared field, not a local. The seismic block in
             ' printInnerPerimeterCalculation prints u with it, so this static pass must run first.
-            ' It is "1" (u1) for suspended slabs and empty for TwoWayProp and Flatslab.
+            ' It is "1" (u1) for suspended slabs and empty for ground slabs and single foundations.
             UIndex = "1"
             ' Static design load is V_Ed times β. For example, 500 kN × 1.15 = 575 kN. Every inner
             ' comparison uses it as the right-hand side.
             Dim locCurrentLoad = Pos.Loads.StaticLoad.VEd(locAppMeasureUnit.PointloadUnit) * results.BetaFactor
-            If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp) Or (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Flatslab) Then
+            If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate) Or (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation) Then
                 UIndex = String.Empty
             End If
             If Pos.Loads.StaticLoad.IsLoadDin4149 Then
@@ -272,9 +272,9 @@ Public Class SpecificPrintingETAD
                 PrintU0d(g, results.InnerPerimeter, results.d_crit)
             Else
                 Select Case Pos.Geometry.Slab.SlabType
-                    ' Without a steel shear head, u0/d is listed only for Slab and Plattenbalken;
+                    ' Without a steel shear head, u0/d is listed only for cast-in-situ and prefabricated slabs;
                     ' slab-on-ground types print nothing here.
-                    Case EnumDictionary.SlabTyp.Slab, EnumDictionary.SlabTyp.Plattenbalken
+                    Case EnumDictionary.SlabTyp.CastInSituSlab, EnumDictionary.SlabTyp.PrefabricatedSlab
                         PrintLine(g, My.Resources.InputRessource.AppliedColumnPerimeter, New ASFrame.Formula.Operation With {
                                   .Operand1 = New ASFrame.Formula.VarnameOperand With {.Name = "u", .Index = "0"},
                                   .[Operator] = "/",
@@ -283,10 +283,10 @@ Public Class SpecificPrintingETAD
                 End Select
             End If
             ' Same 0.1 threshold as the seismic check. Below it only u1 is printed, plus the steel
-            ' head distance for a Slab.
+            ' head distance for a cast-in-situ slab.
             If results.InnerPerimeter.ls_ACrit > 0.1 Then
                 Dim iterativeText As String = String.Empty
-                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp Then
+                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate Then
                     If CType(Pos.Options.Current, ETAOption).IsSoilPressureIterative Then
                         iterativeText = $" ({My.Resources.InputRessource.Iterative})"
                     ElseIf results.WithSteelShearHead Then
@@ -307,9 +307,9 @@ Public Class SpecificPrintingETAD
                 End If
                 PrintLine(g, String.Format(V("u", UIndex) & " ({0})", V(results.InnerPerimeter.ls_ACrit, locAppMeasureUnit.MainLinearUnit, True)), String.Empty, V(results.InnerPerimeter.ucrit_ls_ACrit, locAppMeasureUnit.MainLinearUnit, True), True)
             Else
-                ' For a steel shear head in a Slab without a critical distance, the distance from
+                ' For a steel shear head in a cast-in-situ slab without a critical distance, the distance from
                 ' the head to the inner perimeter is printed before u.
-                If results.WithSteelShearHead And Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Slab Then _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</TAB/{1}/>=</TAB/{2}/>{5}", 99, tabVarname, ar, My.Resources.InputRessource.DistanceSteelHeadInnerPerimeter, V("a", "crit"), V(results.a_crit_Distance_Column_u1, locAppMeasureUnit.MainLinearUnit, True)))
+                If results.WithSteelShearHead And Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab Then _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</TAB/{1}/>=</TAB/{2}/>{5}", 99, tabVarname, ar, My.Resources.InputRessource.DistanceSteelHeadInnerPerimeter, V("a", "crit"), V(results.a_crit_Distance_Column_u1, locAppMeasureUnit.MainLinearUnit, True)))
                 PrintLine(g, V("u", UIndex), String.Empty, V(results.InnerPerimeter.u1, locAppMeasureUnit.MainLinearUnit, True), True)
             End If
             ' k is taken from the result; the label shows its rule. For example, d = 250 mm gives
@@ -320,9 +320,9 @@ Public Class SpecificPrintingETAD
             ' index.
             Dim locusec As String = IIf(results.WithSteelShearHead, ",u1", "")
             If Pos.Common.DesignCode = "ETAD" Then
-                If results.WithSteelShearHead And (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Slab Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Plattenbalken) Then
+                If results.WithSteelShearHead And (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab) Then
                     _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</BOT/{5}/></TAB/{1}/>=</TAB/{2}/>{6}", 99, tabVarname, ar, String.Format(My.Resources.InputRessource.PrefactorOfDINEN199211NA201304, V("v", $"Rd,c{locusec},1")), "C", "Rd,c", results.InnerPerimeter.CRdc.ToString("0.00#")))
-                ElseIf results.WithSteelShearHead And Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp Then
+                ElseIf results.WithSteelShearHead And Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate Then
                     PrintLine(g, String.Format(My.Resources.InputRessource.PrefactorOfDINEN199211NA201304, V("v", "Rd,c,1")), "C", "Rd,c", results.InnerPerimeter.CRdc.ToString("0.00#"), String.Empty)
                 Else
                     PrintLine(g, String.Format(My.Resources.InputRessource.PrefactorOfDINEN199211NA201304, V("v", $"Rd,c{locusec},1")), "C", "Rd,c", results.InnerPerimeter.CRdc.ToString("0.00#"), String.Empty)
@@ -333,7 +333,7 @@ Public Class SpecificPrintingETAD
 
             Select Case Pos.Geometry.Slab.SlabType
 
-                Case EnumDictionary.SlabTyp.TwoWayProp
+                Case EnumDictionary.SlabTyp.BottomPlate
                     ' The slab-on-ground formulas include the factor 2d/a_crit; the Case Else
                     ' formulas for suspended slabs omit it.
                     PrintLine(g, V("v", $"Rd,c{locusec},1"), $"C</bot/Rd,c/>{Dot}k{Dot}(100{Dot}</sym/#114/></bot/l/>{Dot}f</bot/ck/>)</top/1/3/>{Dot}2d/a</bot/crit/>", V(results.InnerPerimeter.vRdc1_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
@@ -351,7 +351,7 @@ Public Class SpecificPrintingETAD
                     End If
                     PrintLine(g, locNominator, locComparer, locDenominator)
 
-                Case EnumDictionary.SlabTyp.Flatslab
+                Case EnumDictionary.SlabTyp.SingleFoundation
                     PrintLine(g, V("v", $"Rd,c{locusec},1"), $"C</bot/Rd,c/>{Dot}k{Dot}(100{Dot}</sym/#114/></bot/l/>{Dot}f</bot/ck/>)</top/1/3/>{Dot}2d/a</bot/crit/>", V(results.InnerPerimeter.vRdc1_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
                     Dim locu_mindruck = $"{V("v", "min")} = {results.InnerPerimeter.vmin_Factor:0.0000}/{V(S("g"), "C")}{Dot}k{T("3/2")}{Dot}{V("f", "ck")}{T("1/2")}{Dot}2d/a</bot/crit/>"
                     PrintLine(g, V("v", $"Rd,c{locusec},2"), locu_mindruck, V(results.InnerPerimeter.vmin_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
@@ -380,20 +380,20 @@ Public Class SpecificPrintingETAD
                 If results.WithSteelShearHead Then
                     ' The symbol is k_pu,fo for the slab-on-ground types and k_pu,sl for the
                     ' others; the value printed is kpu_sl in both cases.
-                    _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</TAB/{1}/>=</TAB/{2}/>{5}", 99, tabVarname, ar, My.Resources.InputRessource.IncreasingFactorForPunchingShearResistanceFor0, CStr(IIf(Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Flatslab, V("k", "pu,fo"), V("k", "pu,sl"))), results.kpu_sl.ToString("0.00#")))
+                    _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</TAB/{1}/>=</TAB/{2}/>{5}", 99, tabVarname, ar, My.Resources.InputRessource.IncreasingFactorForPunchingShearResistanceFor0, CStr(IIf(Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation, V("k", "pu,fo"), V("k", "pu,sl"))), results.kpu_sl.ToString("0.00#")))
                 End If
 
-                ' As in the seismic check, TwoWayProp and Flatslab overwrite this with a
+                ' As in the seismic check, ground slabs and single foundations overwrite this with a
                 ' comparison against locCurrentLoad; only Case Else keeps VEdBetaFactor.
                 locComparer = GetCompareChar(results.VRdMaxHDB, results.VEdBetaFactor)
                 ' This is a printed multiplier only: 1.96 for suspended slabs and 1.5 for
-                ' TwoWayProp and Flatslab. Unlike the seismic path, no 1.4 cap applies here.
+                ' ground slabs and single foundations. Unlike the seismic path, no 1.4 cap applies here.
                 isReact = 1.96
-                If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp OrElse Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Flatslab) Then
+                If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate OrElse Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation) Then
                     isReact = 1.5
                 End If
                 Select Case Pos.Geometry.Slab.SlabType
-                    Case EnumDictionary.SlabTyp.TwoWayProp
+                    Case EnumDictionary.SlabTyp.BottomPlate
                         ' Replace only changes the text if the resource string contains the
                         ' searched substring exactly. The seismic check prints the same resource
                         ' unchanged.
@@ -414,7 +414,7 @@ Public Class SpecificPrintingETAD
                                 locNominator = String.Format($"V</bot/Rd,max/>+ {S("b")}{Dot}</SYM/D/>V</BOT/Ed/> = {Format$(isReact, "0.0")}{Dot}{V("V", "Rd,c")}+ {S("b")}{Dot}{0.5.ToString("0.0")}{Dot}{V("A", "crit")}{Dot}{V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index)} = {V(results.VRdMaxHDB, locAppMeasureUnit.PointloadUnit, True)}")
                             End If
                         End If
-                    Case EnumDictionary.SlabTyp.Flatslab
+                    Case EnumDictionary.SlabTyp.SingleFoundation
                         If Pos.Common.DesignCode = "ETAD" And results.ShearSlenderness > 2 Then PrintLine(g, String.Format(My.Resources.InputRessource.PrefactorForX0ToETA120454X1.Replace("ETA 12/0454", "TR 060"), "V</bot/Rd,max/>", "C</bot/Rd,c/>"), String.Empty, 0.12.ToString("0.00"), True)
                         locComparer = GetCompareChar(results.VRdMaxHDB, locCurrentLoad)
                         If Pos.Loads.StaticLoad.IsSigma0Auto Then
@@ -437,7 +437,7 @@ Public Class SpecificPrintingETAD
                             locNominator = String.Format($"V</bot/Rd,max/> = {Format$(isReact, "0.0#")}{Dot}{V("V", "Rd,c,ETA")} = {Format$(isReact, "0.0#")}{Dot}{V(results.InnerPerimeter.VRdc / results.InnerPerimeter.CRdc * results.InnerPerimeter.CRdc_VRdMax, locAppMeasureUnit.PointloadUnit, True)} = {V(results.VRdMaxHDB, locAppMeasureUnit.PointloadUnit, True)}")
                         Else
                             If results.WithSteelShearHead Then
-                                locNominator = String.Format($"V</bot/Rd,max/> = {IIf(Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Flatslab, V("k", "pu,fo"), V("k", "pu,sl"))}{Dot}{V("V", "Rd,c,u1")} = {V(results.VRdMaxHDB, locAppMeasureUnit.PointloadUnit, True)}")
+                                locNominator = String.Format($"V</bot/Rd,max/> = {IIf(Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation, V("k", "pu,fo"), V("k", "pu,sl"))}{Dot}{V("V", "Rd,c,u1")} = {V(results.VRdMaxHDB, locAppMeasureUnit.PointloadUnit, True)}")
                             Else
                                 locNominator = String.Format($"V</bot/Rd,max/> = {Format$(isReact, "0.0#")}{Dot}{V("V", "Rd,c")} = {V(results.VRdMaxHDB, locAppMeasureUnit.PointloadUnit, True)}")
                             End If
@@ -463,15 +463,15 @@ Public Class SpecificPrintingETAD
                 .OutTextRow(False)
                 .LineRow(g)
                 ' With a steel shear head under ETAD, the chosen head replaces the "no shear
-                ' reinforcement" text. Bent-up bars and failure reinforcement apply only to Slab
-                ' and Plattenbalken.
+                ' reinforcement" text. Bent-up bars and failure reinforcement apply only to cast-in-situ
+                ' and prefabricated slabs.
                 If results.WithSteelShearHead And Pos.Common.DesignCode = "ETAD" Then
                     .OutTextRow(g, $"{My.Resources.InputRessource.TypeChosen}:", False)
                     .OutTextRowf(g, $"</tab/{TabStop - 10}/>{My.Resources.InputRessource.DalnonoDuraSteelShearHead} {results.SteelShearHead.Name}")
-                    If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Slab Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Plattenbalken Then .OutTextRowf(g, $"</tab/{TabStop - 10}/>{My.Resources.InputRessource.BentUpBars} {V("A", "sw,bu-bars,req")} {results.Asw_bu_bars_req:0.0} cm², α={results.Alpha_BentUpBars}°")
+                    If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab Then .OutTextRowf(g, $"</tab/{TabStop - 10}/>{My.Resources.InputRessource.BentUpBars} {V("A", "sw,bu-bars,req")} {results.Asw_bu_bars_req:0.0} cm², α={results.Alpha_BentUpBars}°")
                     .LineRow(g)
                     PrintVRdHDS(g, results)
-                    If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Slab Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Plattenbalken Then PrintFailureReinforcement(g)
+                    If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab Then PrintFailureReinforcement(g)
                     If Pos.Common.DesignCode = "ETAD" And results.WithSteelShearHead Then
                         PrintSupportingSteelShearHead(g, results)
                     End If
@@ -483,7 +483,7 @@ Public Class SpecificPrintingETAD
                 If results.Rho > results.MaxRho Then
                     .OutTextRow(g, My.Resources.InputRessource.FollowingApprovalZ151213AndBook525DAfStb1054)
                 End If
-                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Plattenbalken Then
+                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab Then
                     .OutTextRow(g, My.Resources.InputRessource.BondVerification)
                 End If
                 ' When no reinforcement is required, this returns True only if a seismic case
@@ -534,7 +534,7 @@ Public Class SpecificPrintingETAD
                     PrintBetaRed(g, locETAResult)
                     Dim locBetaRed = "</sym/b/></bot/red/>"
                     Select Case Pos.Geometry.Slab.SlabType
-                        Case EnumDictionary.SlabTyp.TwoWayProp
+                        Case EnumDictionary.SlabTyp.BottomPlate
                             locComparer = GetCompareChar(locETAResult.OuterPerimeter.VRdc_aAddDeltaVEd, locCurrentLoad)
                             locDenominator = String.Format($"{V(locCurrentLoad, locAppMeasureUnit.PointloadUnit, True)} = {V("V", "Ed,E")}{Dot}{locBetaRed}")
                             ' With the bottom plate option, β_red multiplies both the ΔV_Ed,out
@@ -545,7 +545,7 @@ Public Class SpecificPrintingETAD
                                 PrintLine(g, $"{V("V", "Rd,c,out")}+ </SYM/D/>V</BOT/Ed,out/> = </ITA/max/> {{{V("v", "Rd,c,out 1")}; {V("v", "Rd,c,out 2")}}} {Dot}{V("u", "out, prov")}{Dot}d + {V("A", "lsw")}{Dot}{V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index)} = {V(locETAResult.OuterPerimeter.VRdc_aAddDeltaVEd, locAppMeasureUnit.PointloadUnit, True)}", locComparer, locDenominator)
                             End If
 
-                        Case EnumDictionary.SlabTyp.Flatslab
+                        Case EnumDictionary.SlabTyp.SingleFoundation
                             locComparer = GetCompareChar(locETAResult.OuterPerimeter.VRdc_aAddDeltaVEd, locCurrentLoad)
                             locDenominator = String.Format($"{V(locCurrentLoad, locAppMeasureUnit.PointloadUnit, True)} = {V("V", "Ed,E")}{Dot}{locBetaRed}")
                             If Pos.Loads.StaticLoad.IsSigma0Auto Then
@@ -621,7 +621,7 @@ Public Class SpecificPrintingETAD
                     PrintLine(g, String.Format(My.Resources.InputRessource.PrefactorFor_Format, V("v", "Rd,c,out,1")), "C", "Rd,c,out", results.OuterPerimeter.CRdc_a.ToString("0.00#"), String.Empty)
                 End If
                 Select Case Pos.Geometry.Slab.SlabType
-                    Case EnumDictionary.SlabTyp.TwoWayProp
+                    Case EnumDictionary.SlabTyp.BottomPlate
                         PrintLine(g, V("v", "Rd,c,out 1"), $"C</bot/Rd,c,out/>{Dot}k{Dot}(100{Dot}</sym/#114/></bot/l/>{Dot}f</bot/ck/>)</top/1/3/>", V(results.OuterPerimeter.vRdc_a_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
                         ' The v_min prefactor is taken from the inner perimeter for all outer
                         ' formulas.
@@ -636,7 +636,7 @@ Public Class SpecificPrintingETAD
                             PrintLine(g, $"{V("V", "Rd,c,out")}+ </SYM/D/>V</BOT/Ed,out/> = </ITA/max/> {{{V("v", "Rd,c,out 1")}; {V("v", "Rd,c,out 2")}}} {Dot}{V("u", "out, prov")}{Dot}d + {V("A", "lsw")}{Dot}{V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index)} = {V(results.OuterPerimeter.VRdc_aAddDeltaVEd, locAppMeasureUnit.PointloadUnit, True)}", locComparer, locDenominator)
                         End If
 
-                    Case EnumDictionary.SlabTyp.Flatslab
+                    Case EnumDictionary.SlabTyp.SingleFoundation
                         PrintLine(g, V("v", "Rd,c,out 1"), $"C</bot/Rd,c,out/>{Dot}k{Dot}(100{Dot}</sym/#114/></bot/l/>{Dot}f</bot/ck/>)</top/1/3/>", V(results.OuterPerimeter.vRdc_a_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
                         Dim locu_mindruck = $"{V("v", "min")} = {results.InnerPerimeter.vmin_Factor:0.0000}/{V(S("g"), "C")}{Dot}k{T("3/2")}{Dot}{V("f", "ck")}{T("1/2")}"
                         PrintLine(g, V("v", "Rd,c,out 2"), locu_mindruck, V(results.OuterPerimeter.vmin_a_m2, locAppMeasureUnit.DistributedloadUnit, True), True)
@@ -758,7 +758,7 @@ Public Class SpecificPrintingETAD
             Dim locPEPST = Pos.Loads.StaticLoad.PunchingShearforceEarthquake.Value(locAppMeasureUnit.PointloadUnit) * locETAResult.BetaFactor
             Dim locComparer As Char = " "
             Select Case Pos.Geometry.Slab.SlabType
-                Case EnumDictionary.SlabTyp.TwoWayProp
+                Case EnumDictionary.SlabTyp.BottomPlate
                     ' Both sides are rounded to one decimal before comparing, so values that
                     ' differ only after the first decimal show "=". For example, 250.04 and 250.01
                     ' both become 250.0.
@@ -772,7 +772,7 @@ Public Class SpecificPrintingETAD
 
                     Dim locDenominator As String = $"{V(locPEPST, locAppMeasureUnit.PointloadUnit, True)} = V</bot/Ed,E/>{Dot}{S("b")}"
                     PrintLine(g, locNominator, locComparer, locDenominator)
-                Case EnumDictionary.SlabTyp.Flatslab
+                Case EnumDictionary.SlabTyp.SingleFoundation
                     locComparer = GetCompareChar(Math.Round(locETAResult.VRdSyAddDeltaVEd, 1), Math.Round(locPEPST, 1))
                     ' results must be an ETACalculationResult here or CType throws. With a steel
                     ' shear head the hand-entered soil term is shown as β·0.5·A_crit·σ0.
@@ -819,9 +819,9 @@ Public Class SpecificPrintingETAD
                 Dim locB = locResults.SteelShearHead.B.Value(locAppMeasureUnit.MainLinearUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.MainLinearUnit))
                 Dim locH = locResults.SteelShearHead.h.Value(locAppMeasureUnit.MainLinearUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.MainLinearUnit))
                 Dim c_steel = locResults.c_DURA.ToString(locAppMeasureUnit.Format(locAppMeasureUnit.MainLinearUnit))
-                ' The cover variable is the ".co" entry for TwoWayProp and Flatslab and the ".cu"
+                ' The cover variable is the ".co" entry for ground slabs and single foundations and the ".cu"
                 ' entry for all other slab types.
-                Dim indexCover As String = IIf(Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Flatslab Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.TwoWayProp, "DURASteelShearHead.co", "DURASteelShearHead.cu").ToString
+                Dim indexCover As String = IIf(Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate, "DURASteelShearHead.co", "DURASteelShearHead.cu").ToString
                 Dim locUnit = locAppMeasureUnit.MainLinearUnit.Symbol
 
                 _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</BOT/{5}/> / {8}</BOT/{9}/> / {11}</BOT/{12}/></TAB/{1}/>=</TAB/{2}/>{6} {7} / {10} {7} / {13} {7}",
@@ -830,9 +830,9 @@ Public Class SpecificPrintingETAD
                                                         locVarNameService.Items("DURASteelShearHead.b").Name, locVarNameService.Items("DURASteelShearHead.b").Index, locB,
                                                         locVarNameService.Items("DURASteelShearHead.h").Name, locVarNameService.Items("DURASteelShearHead.h").Index, locH))
                 PrintLine(g, My.Resources.InputRessource.DuraSteelShearHeadConcreteCover, locVarNameService.Items(indexCover).Name, locVarNameService.Items(indexCover).Index, c_steel, locUnit)
-                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Slab Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Plattenbalken Then
-                    ' The bent-up bar angle is printed in whole degrees, and only for Slab and
-                    ' Plattenbalken.
+                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab Then
+                    ' The bent-up bar angle is printed in whole degrees, and only for cast-in-situ and
+                    ' prefabricated slabs.
                     Dim startd = locResults.Alpha_BentUpBars.ToString("0")
                     PrintLine(g, My.Resources.InputRessource.DuraBentUpBars, "α", Nothing, $"{startd}°", String.Empty)
                 End If

@@ -48,7 +48,7 @@ Public Class SpecificPrintingETAD_FDBII
 			PrintLine(g, InputRessource.LoadIncrease, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Name, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Index, val, adds)
 		End If
 
-		If (Pos.Geometry.Slab.SlabType = SlabTyp.SlabOnEdge) Then
+		If (Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate) Then
 			printCommon(g)
 
 			PrintPunchingArea(g)
@@ -63,9 +63,9 @@ Public Class SpecificPrintingETAD_FDBII
 			adds = locAppMeasureUnit.PointloadUnit.Symbol
 			PrintLine(g, $"{InputRessource.PiercingLoad} {InputRessource.Seismic}", locVarNameService.Items("StaticLoad.VEd").Name, locVarNameService.Items("StaticLoad.VEd").Index + _seismicAddon, val, adds)
 
-			' Seismic soil pressure is shown for slabs on edge, and for free edges only when
+			' Seismic soil pressure is shown for ground slabs, and for single foundations only when
 			' sigma0 is entered rather than automatic.
-			If Pos.Geometry.Slab.SlabType.Equals(SlabTyp.SlabOnEdge) Or (Pos.Geometry.Slab.SlabType.Equals(SlabTyp.FreeEdge) And Not Pos.Loads.StaticLoad.IsSigma0Auto) Then
+			If Pos.Geometry.Slab.SlabType.Equals(SlabTyp.BottomPlate) Or (Pos.Geometry.Slab.SlabType.Equals(SlabTyp.SingleFoundation) And Not Pos.Loads.StaticLoad.IsSigma0Auto) Then
 				val = Pos.Loads.StaticLoad.Sigma0Earthquake(locAppMeasureUnit.DistributedloadUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
 				adds = locAppMeasureUnit.DistributedloadUnit.Symbol
 				PrintLine(g, $"{InputRessource.SoilPressure} {InputRessource.Seismic}", locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index + _seismicAddon, val, adds)
@@ -115,19 +115,19 @@ Public Class SpecificPrintingETAD_FDBII
 				If sr.IsReinforcementRequired Then
 					compareChar = GetCompareChar(sr.VRdc_max, sr.VEd_x_BetaFactor)
 					' Within this DIN 4149 branch the minimum always brings the factor to 1.4,
-					' whether it starts at 1.96 or 1.5 for edge slabs.
+					' whether it starts at 1.96 or 1.5 for ground slabs and single foundations.
 					Dim compareFactor As Double = 1.96
-					If Pos.Geometry.Slab.SlabType = SlabTyp.SlabOnEdge OrElse Pos.Geometry.Slab.SlabType = SlabTyp.FreeEdge Then compareFactor = 1.5
+					If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate OrElse Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then compareFactor = 1.5
 					If Pos.Loads.StaticLoad.IsLoadDin4149 Then compareFactor = System.Math.Min(compareFactor, 1.4)
 
 					Select Case Pos.Geometry.Slab.SlabType
-						Case SlabTyp.SlabOnEdge
+						Case SlabTyp.BottomPlate
 
 							If Pos.Common.DesignCode = "ETAD" Then
 								PrintLine(g, String.Format(InputRessource.PrefactorForX0ToETA120454X1, "V</bot/Rd,max,E/>", "C</bot/Rd,c/>"), String.Empty, 0.12.ToString("0.00"), True)
 							End If
 
-							' For slabs on edge, the comparison is redone against VEd,E times
+							' For ground slabs, the comparison is redone against VEd,E times
 							' beta. Other slab types keep the comparison from above, against
 							' sr.VEd_x_BetaFactor.
 							compareChar = GetCompareChar(sr.VRdc_max, _VEdLoadIncreased)
@@ -140,7 +140,7 @@ Public Class SpecificPrintingETAD_FDBII
 								outputLoad = $"V</bot/Rd,max,E/>+ {S("b")}{Dot}</SYM/D/>V</BOT/Ed/> = {Format(compareFactor, "0.0")}{Dot}{V("V", "Rd,c")}+ {S("b")}{Dot}{0.5.ToString("0.0")}{Dot}{V("A", "crit")}{Dot}{V(locVarNameService.Items("StaticLoad.Sigma0").Name, locVarNameService.Items("StaticLoad.Sigma0").Index)} = {V(sr.VRdc_max, locAppMeasureUnit.PointloadUnit, True)}"
 							End If
 
-						Case SlabTyp.FreeEdge
+						Case SlabTyp.SingleFoundation
 
 						Case Else
 							If Pos.Common.DesignCode = "ETAD" AndAlso System.Math.Abs(sr.InnerPerimeter.CRdc - sr.InnerPerimeter.CRdc_VRdMax) > 0.0001 Then

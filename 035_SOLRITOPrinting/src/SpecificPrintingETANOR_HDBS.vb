@@ -142,7 +142,7 @@ Public Class SpecificPrintingETANOR_HDBS
 				Else
 					PrintValueLine(g, My.Resources.InputRessource.ShearForce, _varNameService.Items("HDBS.Loads.VEd").Name, _varNameService.Items("HDBS.Loads.VEd").Index,
 								   Pos.LoadsS.Right.VEd.Value(Lineload.kN_m), Pos.LoadsS.Left.VEd.Value(Lineload.kN_m), Lineload.kN_m.Symbol, "", "", "0.#")
-					If (Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.Area) Then
+					If (Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab) Then
 						PrintValueLine(g, My.Resources.InputRessource.AreaLoad, _varNameService.Items("HDBS.Loads.DistributedGd").Name, _varNameService.Items("HDBS.Loads.DistributedGd").Index,
 									   Pos.LoadsS.Right.DistributedGdQd.Value(Distributedload.kN_m2), Pos.LoadsS.Left.DistributedGdQd.Value(Distributedload.kN_m2), Distributedload.kN_m2.Symbol, _varNameService.Items("HDBS.Loads.DistributedQd").Name, _varNameService.Items("HDBS.Loads.DistributedQd").Index, "0.#")
 						' The line-load rows appear if either side has a user-defined line

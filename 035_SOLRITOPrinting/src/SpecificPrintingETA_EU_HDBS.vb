@@ -163,9 +163,9 @@ Public Class SpecificPrintingETA_EU_HDBS
                     PrintValueLine(g, InputRessource.ShearForce, _varNameService.Items("HDBS.Loads.VEd").Name, _varNameService.Items("HDBS.Loads.VEd").Index,
                     Pos.LoadsS.Right.VEd.Value(Lineload.kN_m), Pos.LoadsS.Left.VEd.Value(Lineload.kN_m), Lineload.kN_m.Symbol)
 
-                    ' Slabs print area and line loads. Any other slab type prints soil
+                    ' Cast-in-situ slabs print area and line loads. Any other slab type prints soil
                     ' pressure, read from the same DistributedGdQd field.
-                    If Pos.GeometryS.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.Slab Then
+                    If Pos.GeometryS.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.CastInSituSlab Then
                         PrintValueLine(g, InputRessource.AreaLoad, _varNameService.Items("HDBS.Loads.DistributedGd").Name, _varNameService.Items("HDBS.Loads.DistributedGd").Index,
                         Pos.LoadsS.Right.DistributedGdQd.Value(Distributedload.kN_m2), Pos.LoadsS.Left.DistributedGdQd.Value(Distributedload.kN_m2), Distributedload.kN_m2.Symbol, varName2:=_varNameService.Items("HDBS.Loads.DistributedQd").Name, varIndex2:=_varNameService.Items("HDBS.Loads.DistributedQd").Index)
 

@@ -265,9 +265,9 @@ Public Class SpecificPrintingETA_HDBS
                                                      Lineload.kN_m.Symbol, "", "", "0.#")
 
 
-                    ' Only TwoWay slabs show a design area load with a line load. All other
+                    ' Only cast-in-situ slabs show a design area load with a line load. All other
                     ' slab types print soil pressure from the same DistributedGdQd field.
-                    If Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWaySlab Then
+                    If Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab Then
                         'dann wie bis jetzt die Flächenlast darstellen
                         Call PrintValueLine(g, RessInput.AreaLoad, _varNameService.Items("HDBS.Loads.DistributedGd").Name,
                                             _varNameService.Items("HDBS.Loads.DistributedGd").Index,
@@ -700,12 +700,12 @@ Public Class SpecificPrintingETA_HDBS
             Return String.Empty
         Else
 
-            ' OneWay and TwoWay slabs use the upper cover for one-sided support and the lower
+            ' Cast-in-situ and prefabricated slabs use the upper cover for one-sided support and the lower
             ' cover for two-sided support. Every other slab type takes the opposite cover.
-            Dim [ctype] As String = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.OneWaySlab Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWaySlab, "HDBS.Slab.Co", "HDBS.Slab.Cu").ToString
+            Dim [ctype] As String = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab, "HDBS.Slab.Co", "HDBS.Slab.Cu").ToString
 
             If Pos.Common.SupportType = ESupportType.IntermediatesSupports Then
-                [ctype] = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.OneWaySlab Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.TwoWaySlab, "HDBS.Slab.Cu", "HDBS.Slab.Co").ToString()
+                [ctype] = IIf(Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab Or Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab, "HDBS.Slab.Cu", "HDBS.Slab.Co").ToString()
             End If
 
             ' The numbers are formatted with the current culture, so 0.9 can appear with a

@@ -44,9 +44,9 @@ Public Class SpecificPrintingHDBDIN10451
             PrintLine(g, My.Resources.InputRessource.LoadIncrease, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Name,
                       locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Index, s, unit)
 
-            ' Soil pressure and the punching area print only for hollow slabs with a positive
+            ' Soil pressure and the punching area print only for single foundations with a positive
             ' sigma0.
-            If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Hollow Then
+            If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Then
                 If Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit) > 0 Then
                     s = Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
                     unit = locAppMeasureUnit.DistributedloadUnit.Symbol
@@ -264,7 +264,7 @@ Public Class SpecificPrintingHDBDIN10451
                         .OutTextRow(g, My.Resources.InputRessource.FollowingApprovalZ151213AndBook525DAfStb1054)
                     End If
 
-                    If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Rib Then
+                    If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab Then
                         .OutTextRow(g, My.Resources.InputRessource.BondVerification)
                     End If
 
@@ -298,7 +298,7 @@ Public Class SpecificPrintingHDBDIN10451
 
                 .OutTextRow(False)
                 'Hier Dynamisches V berechnen
-                If Pos.Geometry.Slab.SlabType <> EnumDictionary.SlabTyp.Rib AndAlso Pos.Loads.DynamicLoad.VEdMax(Pointload.N) > 0.001 Then
+                If Pos.Geometry.Slab.SlabType <> EnumDictionary.SlabTyp.PrefabricatedSlab AndAlso Pos.Loads.DynamicLoad.VEdMax(Pointload.N) > 0.001 Then
                     PrintDynLoadUCrit(g, r)
                     .OutTextRow(False)
 
@@ -406,15 +406,15 @@ Public Class SpecificPrintingHDBDIN10451
 
                 End If
 
-                If Pos.Geometry.Slab.SlabType <> EnumDictionary.SlabTyp.Rib AndAlso Pos.Loads.DynamicLoad.VEdMax(Pointload.N) > 0.001 Then
+                If Pos.Geometry.Slab.SlabType <> EnumDictionary.SlabTyp.PrefabricatedSlab AndAlso Pos.Loads.DynamicLoad.VEdMax(Pointload.N) > 0.001 Then
                     .OutTextRow(False)
                     PrintDynLoadUA(g, r)
 
                 End If
 
 
-                ' A failed bond proof on a rib slab stops the printout before the anchor table.
-                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Rib And Not r.BoundProofIsSuccess Then
+                ' A failed bond proof on a prefabricated slab stops the printout before the anchor table.
+                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab And Not r.BoundProofIsSuccess Then
                     .LineRow(g)
                     .OutTextRowf(g, My.Resources.BondVerification.TheBondCanNotBeGuaranteed)
                     .LineRow(g)
@@ -525,8 +525,8 @@ Public Class SpecificPrintingHDBDIN10451
 
                 PrintQualityMarks(g, Page, r)
 
-                'Bondverification for Ribs
-                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Rib Then
+                'Bondverification for prefabricated slabs
+                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab Then
                     ' The bond proof is printed with the next page number.
                     PrintBoundProof(g, Page + 1, r.BoundProofList)
                 End If

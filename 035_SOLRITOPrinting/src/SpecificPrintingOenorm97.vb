@@ -71,7 +71,7 @@ Public Class SpecificPrintingOenorm97
         locvalue = (1 + Pos.Loads.DynamicLoad.dynLoadIncreasePercent / 100.0).ToString("0.00")
         PrintLine(g, My.Resources.InputRessource.LoadIncrease, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Name, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Index, locvalue, locSym)
 
-        If Pos.Geometry.Slab.SlabType = SlabTyp.Foundation Then
+        If Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then
             If Not IsNothing(Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit)) Then
                 ' A zero, negative or Nothing soil pressure prints no line at all.
                 If Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit) > 0 Then

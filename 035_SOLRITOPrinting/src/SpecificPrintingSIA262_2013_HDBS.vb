@@ -128,9 +128,9 @@ Public Class SpecificPrintingSIA262_2013_HDBS
                     ElseIf DesignShearReinforcement Then
                         PrintValueLine(g, InputRessource.AreaLength, _varNameService.Items("HDBS.Loads.AreaLength").Name, _varNameService.Items("HDBS.Loads.AreaLength").Index, .LoadsS.Right.AreaLength.Value(Linear.mm), .LoadsS.Left.AreaLength.Value(Linear.mm), Linear.mm.Symbol)
                     Else
-                        ' Slabs print area, line and point loads. Any other slab type prints only
+                        ' Cast-in-situ slabs print area, line and point loads. Any other slab type prints only
                         ' the soil pressure.
-                        If (DirectCast(.GeometryS.Slab, Contracts.IBaseSlab).SlabType = EnumDictionary.SlabTyp.Slab) Then
+                        If (DirectCast(.GeometryS.Slab, Contracts.IBaseSlab).SlabType = EnumDictionary.SlabTyp.CastInSituSlab) Then
 
                             PrintValueLine(g, InputRessource.AreaLoad, _varNameService.Items("HDBS.Loads.DistributedGd").Name, _varNameService.Items("HDBS.Loads.DistributedGd").Index, .LoadsS.Right.DistributedGdQd.Value(Distributedload.kN_m2), .LoadsS.Left.DistributedGdQd.Value(Distributedload.kN_m2), Distributedload.kN_m2.Symbol, _varNameService.Items("HDBS.Loads.DistributedQd").Name, _varNameService.Items("HDBS.Loads.DistributedQd").Index)
 

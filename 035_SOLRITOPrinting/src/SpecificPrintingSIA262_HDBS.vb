@@ -123,7 +123,7 @@ Public Class SpecificPrintingSIA262_HDBS
                     PrintValueLine(g, My.Resources.InputRessource.AreaLength, _varNameService("HDBS.Loads.AreaLength").Name, _varNameService("HDBS.Loads.AreaLength").Index, position.LoadsS.Right.AreaLength.Value(Linear.mm), position.LoadsS.Left.AreaLength.Value(Linear.mm), CType(Linear.mm, MeasurementUnit).Symbol)
                 ElseIf defineShearreinforcement Then
                     PrintValueLine(g, My.Resources.InputRessource.AreaLength, _varNameService("HDBS.Loads.AreaLength").Name, _varNameService("HDBS.Loads.AreaLength").Index, position.LoadsS.Right.AreaLength.Value(Linear.mm), position.LoadsS.Left.AreaLength.Value(Linear.mm), CType(Linear.mm, MeasurementUnit).Symbol)
-                ElseIf (DirectCast(Pos.GeometryS.Slab, IBaseSlab).SlabType = SlabTyp.Semi) Then
+                ElseIf (DirectCast(Pos.GeometryS.Slab, IBaseSlab).SlabType = SlabTyp.CastInSituSlab) Then
                     PrintValueLine(g, My.Resources.InputRessource.AreaLoad, _varNameService("HDBS.Loads.DistributedGd").Name, _varNameService("HDBS.Loads.DistributedGd").Index, Pos.LoadsS.Right.DistributedGdQd.Value(Distributedload.kN_m2), Pos.LoadsS.Left.DistributedGdQd.Value(Distributedload.kN_m2), CType(Distributedload.kN_m2, MeasurementUnit).Symbol, _varNameService("HDBS.Loads.DistributedQd").Name, _varNameService("HDBS.Loads.DistributedQd").Index, "0.##")
 
                     ' VB And/Or do not short-circuit, and And binds tighter than Or. The test is

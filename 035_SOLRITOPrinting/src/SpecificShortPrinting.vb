@@ -326,8 +326,8 @@ Public Class SpecificShortPrintingOenorm97
 		valueText = (1 + (Pos.Loads.DynamicLoad.dynLoadIncreasePercent / 100)).ToString("0.00")
 		PrintLine(g, My.Resources.InputRessource.LoadIncrease, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Name, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Index, valueText, unitText)
 
-		' Soil pressure is printed only for ring footings with a positive Sigma0.
-		If Pos.Geometry.Slab.SlabType = SlabTyp.RingFooting AndAlso Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit) > 0 Then
+		' Soil pressure is printed only for single foundations with a positive Sigma0.
+		If Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation AndAlso Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit) > 0 Then
 			valueText = Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
 			unitText = CType(locAppMeasureUnit.DistributedloadUnit, MeasurementUnit).Symbol
 			PrintLine(g, My.Resources.InputRessource.SoilPressure, "</sym/s/>", "0", valueText, unitText)

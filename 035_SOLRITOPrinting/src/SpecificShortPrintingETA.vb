@@ -241,9 +241,9 @@ Public Class SpecificShortPrintingETA
             PrintLine(g, My.Resources.InputRessource.LoadIncrease, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Name, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Index, sWert, sName)
         End If
 
-        ' Only internal columns and single foundations print soil pressure and the punching area.
+        ' Only ground slabs and single foundations print soil pressure and the punching area.
         ' Other slab types end after the load increase rows.
-        If Pos.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.InternalColumn Then
+        If Pos.Geometry.Slab.SlabType = Contracts.EnumDictionary.SlabTyp.BottomPlate Then
             PrintFixedLoad10824(g)
             PrintPunchingArea(g)
             Exit Sub
@@ -338,9 +338,9 @@ Public Class SpecificShortPrintingETA
                 sWert = staticRessults.InnerPerimeter.u1.
                     ToString(locAppMeasureUnit.Format(locAppMeasureUnit.MainLinearUnit))
                 sName = locAppMeasureUnit.MainLinearUnit.Symbol
-                ' Internal columns and single foundations label the perimeter "u" with no index.
+                ' Ground slabs and single foundations label the perimeter "u" with no index.
                 ' All other slab types use "u1".
-                If Pos.Geometry.Slab.SlabType = SlabTyp.InternalColumn Or Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then
+                If Pos.Geometry.Slab.SlabType = SlabTyp.BottomPlate Or Pos.Geometry.Slab.SlabType = SlabTyp.SingleFoundation Then
                     PrintLine(g, My.Resources.InputRessource.LengthOfPerimeter, "u", "", sWert, sName)
                 Else
                     PrintLine(g, My.Resources.InputRessource.LengthOfPerimeter, "u", "1", sWert, sName)

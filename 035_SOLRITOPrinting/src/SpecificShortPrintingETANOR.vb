@@ -197,7 +197,7 @@ Public Class SpecificShortPrintingETANOR_HDBS
                     Me.PrintValueLine(g, InputRessource.AreaLength, _varNameService.Items("HDBS.Loads.AreaLength").Name, _varNameService.Items("HDBS.Loads.AreaLength").Index, Pos.LoadsS.Right.AreaLength.Value(locAppMeasureUnit.MainLinearUnit), Pos.LoadsS.Left.AreaLength.Value(locAppMeasureUnit.MainLinearUnit), locAppMeasureUnit.MainLinearUnit.Symbol, "", "", "0.#")
                 Else
                     Me.PrintValueLine(g, InputRessource.ShearForce, _varNameService.Items("HDBS.Loads.VEd").Name, _varNameService.Items("HDBS.Loads.VEd").Index, Pos.LoadsS.Right.VEd.Value(Measurement.Lineload.kN_m), Pos.LoadsS.Left.VEd.Value(Measurement.Lineload.kN_m), Measurement.Lineload.kN_m.Symbol, "", "", "0.#")
-                    If Me.Pos.GeometryS.Slab.SlabType = SlabTyp.AreaSdl Then
+                    If Me.Pos.GeometryS.Slab.SlabType = SlabTyp.CastInSituSlab Then
                         Me.PrintValueLine(g, InputRessource.AreaLoad, _varNameService.Items("HDBS.Loads.DistributedGd").Name, _varNameService.Items("HDBS.Loads.DistributedGd").Index, Pos.LoadsS.Right.DistributedGdQd.Value(Measurement.Distributedload.kN_m2), Pos.LoadsS.Left.DistributedGdQd.Value(Measurement.Distributedload.kN_m2), Measurement.Distributedload.kN_m2.Symbol, _varNameService.Items("HDBS.Loads.DistributedQd").Name, _varNameService.Items("HDBS.Loads.DistributedQd").Index, "0.#")
                         ' Line load rows appear when at least one side uses Vorwerte with
                         ' |LineGdQd| > 0.001 kN/m. The left side counts only with two supports.

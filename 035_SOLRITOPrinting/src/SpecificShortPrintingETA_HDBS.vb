@@ -71,9 +71,9 @@ Public Class SpecificShortPrintingETA_HDBS
                    Else
                        PrintValueLine(g, InputRessource.ShearForce, _varNameService.Items("HDBS.Loads.VEd").Name, _varNameService.Items("HDBS.Loads.VEd").Index, Pos.LoadsS.Right.VEd.Value(Lineload.kN_m), Pos.LoadsS.Left.VEd.Value(Lineload.kN_m), Lineload.kN_m.Symbol,,, "0.#")
 
-                       ' Floor slabs show area and line loads. Every other slab type shows the
+                       ' Cast-in-situ slabs show area and line loads. Every other slab type shows the
                        ' same DistributedGdQd value as soil pressure.
-                       If Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.Floor Then
+                       If Pos.GeometryS.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab Then
                            PrintValueLine(g, InputRessource.AreaLoad, _varNameService.Items("HDBS.Loads.DistributedGd").Name, _varNameService.Items("HDBS.Loads.DistributedGd").Index, Pos.LoadsS.Right.DistributedGdQd.Value(Distributedload.kN_m2), Pos.LoadsS.Left.DistributedGdQd.Value(Distributedload.kN_m2), Distributedload.kN_m2.Symbol, _varNameService.Items("HDBS.Loads.DistributedQd").Name, _varNameService.Items("HDBS.Loads.DistributedQd").Index, "0.#")
                            ' Line-load rows appear only if some side has a line load above 0.001
                            ' kN/m. The left side counts only with two supports. And/Or do not

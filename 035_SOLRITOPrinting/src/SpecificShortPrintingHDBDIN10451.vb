@@ -36,8 +36,8 @@ Public Class SpecificShortPrintingHDBDIN10451
         s = (1.0 + Pos.Loads.DynamicLoad.dynLoadIncreasePercent / 100.0).ToString("0.00")
         PrintLine(g, InputRessource.LoadIncrease, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Name, locVarNameService.Items("DynamicLoads.dynLoadIncreasePercent").Index, s, unit)
 
-        ' Soil pressure is printed only for PAD slabs with a positive Sigma0.
-        If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PAD AndAlso Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit) > 0 Then
+        ' Soil pressure is printed only for single foundations with a positive Sigma0.
+        If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation AndAlso Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit) > 0 Then
             s = Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
             unit = locAppMeasureUnit.DistributedloadUnit.Symbol
             PrintLine(g, InputRessource.SoilPressure, "</sym/s/>", "0", s, unit)
@@ -187,9 +187,9 @@ Public Class SpecificShortPrintingHDBDIN10451
                 PrintLine(g, InputRessource.ResistanceWithPunchingShearReinforcement, "v", "Rd,sy", s, unit)
 
                 .OutTextRow(False)
-                ' The bond failure notice replaces the chosen type only for base plates. For
+                ' The bond failure notice replaces the chosen type only for prefabricated slabs. For
                 ' other slab types the type is printed even if BoundProofIsSuccess is False.
-                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BASEPLATE And Not results.BoundProofIsSuccess Then
+                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PrefabricatedSlab And Not results.BoundProofIsSuccess Then
                     .LineRow(g)
                     .OutTextRowf(g, My.Resources.BondVerification.TheBondCanNotBeGuaranteed)
                     .LineRow(g)

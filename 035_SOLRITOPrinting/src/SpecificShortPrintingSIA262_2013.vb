@@ -79,10 +79,10 @@ Public Class SpecificShortPrintingSIA262_2013 : Inherits SpecificPrintingSIA262_
         ' NaN.
         If Not Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) > 0.001 Then Return
 
-        ' Foundations and pile-supported slabs label the distributed load as soil pressure.
+        ' Single foundations and ground slabs label the distributed load as soil pressure.
         ' All other slab types label it as the live load q_d.
-        If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Foundation Or
-        Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PilesSupport Then
+        If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Or
+        Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate Then
 
             val = Pos.Loads.StaticLoad.Sigma0(locAppMeasureUnit.DistributedloadUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.DistributedloadUnit))
             unit = locAppMeasureUnit.DistributedloadUnit.Symbol()
@@ -341,9 +341,9 @@ Public Class SpecificShortPrintingSIA262_2013 : Inherits SpecificPrintingSIA262_
         ' required, otherwise ψ(VRd,c).
         _PageFrame.OutTextRowf(g, $"{ My.Resources.InputRessource.SlabRotation } {IIf(result.IsReinforcementRequired, "ψ (V</BOT/d/>)", "ψ (V</BOT/Rd,c/>)")}</TAB/{tabDescription}/>{ "ψ" }</BOT/{ "x" }/> / {"ψ"}</BOT/{"y"}/></TAB/{tabVarname}/>=</TAB/{ar}/>{ val } {"rad"} / {val1} {"rad"}")
 
-        ' This note only applies to foundations and pile-supported slabs, when the larger of
+        ' This note only applies to single foundations and ground slabs, when the larger of
         ' the two rotations is at most 0.008 rad.
-        If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Foundation Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PilesSupport) AndAlso Math.Max(result.Psi_x, result.Psi_y) <= 0.008 Then
+        If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate) AndAlso Math.Max(result.Psi_x, result.Psi_y) <= 0.008 Then
 
             _PageFrame.OutTextMultiRowf(g, String.Format(My.Resources.InputRessource.TheSlabRotationAtFailureX1IsSmallerThanX00, 0.008, "ψ"), "</ITA/{0}/>")
 
@@ -351,7 +351,7 @@ Public Class SpecificShortPrintingSIA262_2013 : Inherits SpecificPrintingSIA262_
 
         ' This note also needs that no reinforcement is required. When the rotation is at most
         ' 0.008 rad, both notes can print one after the other.
-        If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Foundation Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PilesSupport) AndAlso
+        If (Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate) AndAlso
             Math.Max(result.Psi_x, result.Psi_y) < 0.02 And
             Not result.IsReinforcementRequired Then
 
@@ -420,7 +420,7 @@ Public Class SpecificShortPrintingSIA262_2013 : Inherits SpecificPrintingSIA262_
             ' Otherwise the method prints a note that no outer proof is needed.
             If result.IsUaRequired Then
 
-                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.Foundation Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.PilesSupport Then
+                If Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation Or Pos.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate Then
                     val = MeasurementBase(Of Pointload, MeasurementUnit(Of Pointload)).Convert(result.deltaVEdSlab_a, Pointload.kN, locAppMeasureUnit.PointloadUnit).ToString(MeasureUnitFormat(locAppMeasureUnit.PointloadUnit))
                     val = MeasurementBase(Of Pointload, MeasurementUnit(Of Pointload)).Convert(result.deltaVEdSigma0_qD_a, Pointload.kN, locAppMeasureUnit.PointloadUnit).ToString(MeasureUnitFormat(locAppMeasureUnit.PointloadUnit))
 

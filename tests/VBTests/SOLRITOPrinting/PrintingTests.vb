@@ -87,8 +87,8 @@ Namespace SOLRITOPrintingTests
     ''' </summary>
     Public Class PrintingTests
 
-        Private Shared Function Print(longPrinting As Boolean, vEd As Double, Optional rho As Double = 1.0, Optional groundSlabHdbZ As Boolean = False) As (Pages As Integer, Text As String, WaterMark As Boolean)
-            Dim domain = ProgramDomain.Run(AddressOf PrintInDomain, "long", longPrinting, "vEd", vEd, "rho", rho, "hdbz", groundSlabHdbZ)
+        Private Shared Function Print(longPrinting As Boolean, vEd As Double, Optional rho As Double = 1.0, Optional groundSlabHdbZ As Boolean = False, Optional groundSlab As Boolean = False) As (Pages As Integer, Text As String, WaterMark As Boolean)
+            Dim domain = ProgramDomain.Run(AddressOf PrintInDomain, "long", longPrinting, "vEd", vEd, "rho", rho, "hdbz", groundSlabHdbZ, "ground", groundSlab)
             Try
                 Return (CInt(domain.GetData("pages")), CStr(domain.GetData("text")), CBool(domain.GetData("watermark")))
             Finally
@@ -118,6 +118,10 @@ Namespace SOLRITOPrintingTests
             position.Loads.StaticLoad.VEd(Pointload.kN) = CDbl(data.GetData("vEd"))
             position.Loads.StaticLoad.LoadIncreasePercent = 10
             position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+            If CBool(data.GetData("ground")) Then
+                position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
+                position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = 150
+            End If
             If CBool(data.GetData("hdbz")) Then
                 position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
                 position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
@@ -204,6 +208,16 @@ Namespace SOLRITOPrintingTests
             Assert.Contains($"Length of perimeter</TAB/80/>u</BOT//></TAB/105/>=</TAB/110/>{uCrit:0.0} cm", shortReport.Text)
             Assert.Contains($"u (21.0 cm) </TAB/105/>=</TAB/110/>{uCrit:0.0} cm", longReport.Text)
             Assert.Contains("· u · d + </SYM/b/> · 0.5 · A</BOT/crit/> · σ</BOT/0/> = ", longReport.Text)
+        End Sub
+
+        <Fact>
+        Public Sub GroundSlabReportsNameTheSlabTypeAndPrintTheSoilPressure()
+            Dim longReport = Print(True, 900, groundSlab:=True)
+            Dim shortReport = Print(False, 900, groundSlab:=True)
+
+            Assert.Contains("  (</BOLD/Floor slab/>)", longReport.Text)
+            Assert.Contains("Soil pressure</TAB/80/></sym/s/></BOT/0/></TAB/105/>=</TAB/110/>150 kN/m²", longReport.Text)
+            Assert.Contains("Soil pressure</TAB/80/>σ</BOT/0/></TAB/105/>=</TAB/110/>150 kN/m²", shortReport.Text)
         End Sub
 
         <Fact>
