@@ -103,7 +103,7 @@ Public Class RequestManagerBase
         Select Case request.Answer
             Case YesNoRequest.Yes
                 ' This sets the same arrangement as SwitchHDBZToHDB.
-                Position.Arrangement.Art = HDBArt.Herkommlich
+                Position.Arrangement.Art = HDBArt.HDBcomplete
         End Select
     End Sub
 
@@ -230,7 +230,7 @@ Public Class RequestManagerBase
     Private Sub SwitchHDBZToHDB(ByVal request As IParameterRequest(Of YesNoRequest))
         Select Case request.Answer
             Case YesNoRequest.Yes
-                Position.Arrangement.Art = HDBArt.Herkommlich
+                Position.Arrangement.Art = HDBArt.HDBcomplete
         End Select
     End Sub
 

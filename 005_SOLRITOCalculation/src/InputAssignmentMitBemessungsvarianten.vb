@@ -969,7 +969,7 @@ Partial Public Class InputAssignment
 
         ' A switch to HDBZ needs Art07 in the design code, an element other than Art09 and a
         ' foundation slab type. If no design code is available, both switches are false.
-        If Not DesignCode Is Nothing AndAlso (DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.Art7) _
+        If Not DesignCode Is Nothing AndAlso (DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.HDBZ) _
             And Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.Art9 _
             And (m_Position.Geometry.Slab.SlabType = SlabTyp.BottomPlate _
                      Or m_Position.Geometry.Slab.SlabType = SlabTyp.SingleFoundation)) Then

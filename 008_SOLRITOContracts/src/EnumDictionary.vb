@@ -253,10 +253,8 @@ Namespace EnumDictionary
         BSE
         BHF3
         STABG
-        HS
         DIN
         Special
-        Herkommlich
         StahlKopfbolzen
         HalfPost
         Durapilz

@@ -3,7 +3,6 @@ Public Enum EProduct
     HDB
     FDB
     Pririra
-    HdbZ
     HDBV
     None
     Standard

@@ -45,9 +45,9 @@ namespace SOLRITO.DependencyRules.NomCoHDBZ {
             switch(parameter.PropertyName) {
                 case "Arrangement.Art" :
                     double co = PositionProvider.Position.Geometry.Slab.Co.get_Value(Linear.mm);
-                    if(PositionProvider.Position.Arrangement.Art == SOLRITO.Contracts.EnumDictionary.HDBArt.HS) {
+                    if(PositionProvider.Position.Arrangement.Art == SOLRITO.Contracts.EnumDictionary.HDBArt.HDBZ) {
                         if(co < 35)                    {
-                            // Save before overwriting so a later switch away from HS can restore
+                            // Save before overwriting so a later switch away from HDB-Z can restore
                             // it. Example: 30 mm is saved, then the cover becomes 35 mm.
                             m_orginalCo = PositionProvider.Position.Geometry.Slab.Co.get_Value(Linear.mm);
                             PositionProvider.Position.Geometry.Slab.Co.set_Value(Linear.mm, 35);

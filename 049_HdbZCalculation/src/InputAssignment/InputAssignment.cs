@@ -282,7 +282,7 @@ namespace HdbZ.Calculation.InputAssignment
 
         /// <summary>
         /// Ignored until Assignment has set position, for unit cases above 100 and for products
-        /// other than HdbZ.
+        /// other than HDB (HDB-Z elements are an element type of HDB).
         /// </summary>
         public void ModelPropertyChanged(object sender, PropertyChangedEventArgs e)
         {
@@ -292,7 +292,7 @@ namespace HdbZ.Calculation.InputAssignment
             if (position.Common.UnitCase > 100)
                 return;
 
-            if (position.Common.Product != EProduct.HdbZ)
+            if (position.Common.Product != EProduct.HDB)
                 return;
 
             switch (e.PropertyName)

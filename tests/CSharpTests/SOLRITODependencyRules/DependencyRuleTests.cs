@@ -53,7 +53,7 @@ namespace SOLRITO.DependencyRules.Tests
             var changes = 0;
             service.Changed += (s, e) => changes++;
 
-            position.Arrangement.Art = HDBArt.HS;
+            position.Arrangement.Art = HDBArt.HDBZ;
             Assert.Equal(35, position.Geometry.Slab.Co[Linear.mm], 6);
             var message = service.Single();
             Assert.Equal(1001, message.ID);
@@ -61,7 +61,7 @@ namespace SOLRITO.DependencyRules.Tests
             Assert.Equal("The upper concrete cover was increased to 35 mm for the HDB-Z arrangement.", message.Text);
             Assert.Equal(1, changes);
 
-            // A cover typed by hand is kept: the notice goes and leaving HS restores nothing.
+            // A cover typed by hand is kept: the notice goes and leaving HDB-Z restores nothing.
             position.Geometry.Slab.Co[Linear.mm] = 40;
             Assert.Empty(service);
             position.Arrangement.Art = HDBArt.HDB;
@@ -72,7 +72,7 @@ namespace SOLRITO.DependencyRules.Tests
         public void RulesLeaveThePositionAloneUnderOtherDesignCodes()
         {
             position.Common.DesignCode = "DIN 1045-1";
-            position.Arrangement.Art = HDBArt.HS;
+            position.Arrangement.Art = HDBArt.HDBZ;
             position.Geometry.Slab.SlabType = SlabTyp.BottomPlate;
             Assert.Equal(30, position.Geometry.Slab.Co[Linear.mm], 6);
             Assert.Equal(30, position.Geometry.Slab.Cu[Linear.mm], 6);

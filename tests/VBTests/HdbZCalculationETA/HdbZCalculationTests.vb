@@ -18,7 +18,6 @@ Namespace HdbZCalculationETATests
             services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                                    GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
             position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
-            position.Common.Product = EProduct.HdbZ
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 600
             position.Geometry.Column.b(Linear.mm) = 600

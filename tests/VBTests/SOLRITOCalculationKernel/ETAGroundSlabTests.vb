@@ -18,7 +18,6 @@ Namespace SOLRITOCalculationKernelTests
             app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                               GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
             Dim position = DirectCast(DirectCast(app.GetService(GetType(IViewController)), IViewController).Model, HDBPosition)
-            position.Common.Product = EProduct.HdbZ
             position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 400 : position.Geometry.Column.b(Linear.mm) = 400
@@ -29,7 +28,6 @@ Namespace SOLRITOCalculationKernelTests
             DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.0
             position.Loads.StaticLoad.VEd(Pointload.kN) = 1400
             position.Common.DesignCode = "ETA"
-            position.Common.Product = EProduct.HDB
             position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
             position.Loads.StaticLoad.LoadIncreasePercent = 10
             Dim calculation = DirectCast(app.GetService(GetType(ICalculationService)), ICalculationService)

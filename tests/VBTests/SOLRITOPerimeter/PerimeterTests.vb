@@ -104,7 +104,6 @@ Namespace SOLRITOPerimeterTests
         Public Sub HdbZPerimeterIsBuiltByTheStrategiesOfItsModel()
             ' An HDB-Z calculation offers only its perimeter model, with the opening of the position.
             Dim app = Services()
-            Position(app).Common.Product = EProduct.HdbZ
             Position(app).Geometry.OpeningsList.Add(Opening())
             Calculate(app, "ETA", 1, 400, 300, SOLRITO.Contracts.EnumDictionary.HDBArt.HDBZ)
             Dim service = DirectCast(app.GetService(GetType(IPerimeterService)), IPerimeterService)

@@ -49,7 +49,6 @@ Namespace SOLRITOProjectUpdateTests
         ''' </summary>
         Private Shared Function Position(name As String, version As String, vEd As Double, elements As Integer) As HDBPosition
             Dim result As New HDBPosition With {.Text = name, .User = New SellaVia.UserInfo.User With {.VersionPositionSaved = version}}
-            result.Common.Product = EProduct.HdbZ
             result.Common.UnitCase = 1
             result.Geometry.Column.a(Linear.mm) = 600
             result.Geometry.Column.b(Linear.mm) = 600

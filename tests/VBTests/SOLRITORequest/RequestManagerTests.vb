@@ -20,15 +20,19 @@ Namespace SOLRITORequestTests
         <Fact>
         Public Sub AnsweredYesNoRequestSwitchesTheArrangement()
             Dim position As New HDBPosition
-            position.Arrangement.Art = HDBArt.Herkommlich
+            position.Arrangement.Art = HDBArt.HDB2er3er
             Dim request As New ParameterRequest(Of YesNoRequest)("VEdGreaterVRdmaxSwitchToHDBZ", YesNoRequest.No)
 
             NewManager(position).RequestHandling(request)
-            Assert.Equal(HDBArt.Herkommlich, position.Arrangement.Art)
+            Assert.Equal(HDBArt.HDB2er3er, position.Arrangement.Art)
 
             request.Answer = YesNoRequest.Yes
             NewManager(position).RequestHandling(request)
             Assert.Equal(HDBArt.HDBZ, position.Arrangement.Art)
+
+            ' Back from HDB-Z the dialog offers HDB complete elements.
+            NewManager(position).RequestHandling(New ParameterRequest(Of YesNoRequest)("SwitchHDBZToHDB", YesNoRequest.Yes))
+            Assert.Equal(HDBArt.HDBcomplete, position.Arrangement.Art)
         End Sub
 
         <Fact>
