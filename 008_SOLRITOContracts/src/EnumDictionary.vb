@@ -89,66 +89,15 @@ Namespace EnumDictionary
         PrefabricatedSlab
         BottomPlate
         SingleFoundation
-        Hochbau
-        Fundamentplatte
-        Compound
-        upstand
-        Slab
         Flat
         Flatslab
         FullSlab
         Solid
         SolidSlab
-        massive
-        Massivdecke
-        Vollplatte_oben
-        Platte
-        Floor
-        Area
-        AreaSdl
-        Flächentragwerk
-        Normal
-        Standard
         Rib
-        DoubleRib
-        OneWaySlab
-        TwoWaySlab
-        TwoWayProp
-        Plattenbalken
-        Balkenplatte_oben
-        Beam
-        Wall
-        Stütze
-        InternalColumn
-        Voided
-        SlabVoided
         Hollow
-        hollowCore
         HolnlochNoPlank
-        AlveolarSlab
-        filler_joist_slab
-        TJoist
-        Hourdi
-        Mehrschichtplatte
-        BubbleDeck
-        BubbleDeck_Hybrid
-        BubbleDeck_Plus
-        UliTec
-        Filigree
-        Precast
-        FullPrecast
-        LeichtbetonDeckeFertigteile
-        Composit
-        Semi
-        InSitu
-        WeightedSlab
-        MonoBlock
-        Bisecure
-        Sparrenplatten
-        Sparrenplatten2
         Pririra
-        Pririradecke
-        hdbIsolatedSlab
         Insulation
         Logged
         Jetstream
@@ -156,49 +105,9 @@ Namespace EnumDictionary
         Railway
         Augmented
         AugmentedSymmetrical
-        Kellerdecke
-        SECONDFLOOR
-        THIRDFLOOR
-        SlabInLoft
-        SlabBeforeLoft
-        OendiaphragmWithLoft
-        OendiaphragmWithoutLoft
-        SlabOnEdge
-        FreeEdge
-        Edge
-        Corner
         ContinuesLeft
         ContinuesRight
-        CriticalForSlabPunching
-        QUAD_CONSOLE
-        withBeam
-        withHammerhead
-        e_Top
-        e_Bottom
-        TopRail
-        TopTrapezoidal
-        UpperMedium
-        UpperReinforcement
-        BL1
-        BL2
-        Angled_Slab
-        IBregular_Slab
-        Grade3
-        Grade5
-        CSD
         Foundation
-        SlabFoundation
-        Grundkoerper
-        Foot
-        Pad
-        BASEPLATE
-        Baseplates
-        RingFooting
-        ZFoundation
-        HailFoundation
-        EinzelnFundamentplatte
-        MittigeFundamentplatte
-        PilesSupport
     End Enum
 
     ''' <summary>Element type of an arrangement (stud rails, steel shear heads, HDB-Z, ...).</summary>

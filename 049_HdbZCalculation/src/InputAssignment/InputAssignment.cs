@@ -139,9 +139,9 @@ namespace HdbZ.Calculation.InputAssignment
                 eta.IsSoilPressureIterative = options.IsSoilPressureIterative;
             }
 
-            // CSD slabs get zero dynamic loads, so dynamic input left in the model does not reach
+            // Prefabricated slabs get zero dynamic loads, so dynamic input left in the model does not reach
             // the calculation.
-            if (position.Geometry.Slab.SlabType != SlabTyp.CSD)
+            if (position.Geometry.Slab.SlabType != SlabTyp.PrefabricatedSlab)
             {
                 eta.VEddynMax = position.Loads.DynamicLoad.get_VEdMax(Pointload.N);
                 eta.VEddynMin = position.Loads.DynamicLoad.get_VEdMin(Pointload.N);
