@@ -5,10 +5,11 @@
 Namespace EnumDictionary
 
     ''' <summary>
-    ''' The low values are bit flags tested with And by the perimeter calculations: bit 1 one
-    ''' side or configuration, bit 2 the long side (SIA) or right/left (DIN), bit 4 the c-side
-    ''' extension; kernels also store raw flag values (8, 16, 32). Names of one value are the
-    ''' design codes' words for the same case; the named shapes start at 1000.
+    ''' The low values are bit flags tested with And by the perimeter calculations: 0 the full
+    ''' perimeter, 1 an edge (u-shape, any side), 3 the edge parallel to a (with e), 5 the edge
+    ''' parallel to b (with c), 8 the corner, 16 a blade column, 32 tension; SIA 262 numbers its
+    ''' own types (2 the long side). Names of one value are the design codes' words for the same
+    ''' case; the named shapes start at 1000.
     ''' </summary>
     Public Enum PerimeterType
         None = 0
@@ -19,35 +20,35 @@ Namespace EnumDictionary
         SingleConfiguration = 1
         SingleSide_Top_Bottom = 1
         DirectionPerimeter = 1
+        DoubleSideAllSides_Left = 1
         LongSide = 2
-        SingleSide_Right_Left = 2
-        Tucked_in_diagonal = 2
         Type_3 = 3
-        DoubleSideAllSides_Left = 3
         Type_4 = 4
         Type_5 = 5
+        SingleSide_Right_Left = 5
+        Tucked_in_diagonal = 5
         Inner = 1000
         Outer
         Corner
         CornerInner
-        InnenDirekt
-        EdgeInTermsOfDepth
-        EdgeInTermsOfSpan
-        Rectangular
-        InternRound
-        InternRectangle
-        InnerColumn
-        OuterColumn
-        OuterColumnC
-        OuterColumnE
-        OuterCornerColumn
-        OuterRecess
-        BladeColumn
-        CircleSpiral3x
+        InnenDirekt = 0
+        EdgeInTermsOfDepth = 5
+        EdgeInTermsOfSpan = 3
+        Rectangular = 1007
+        InternRound = 0
+        InternRectangle = 1009
+        InnerColumn = 0
+        OuterColumn = 1
+        OuterColumnC = 5
+        OuterColumnE = 3
+        OuterCornerColumn = 8
+        OuterRecess = 1015
+        BladeColumn = 16
+        CircleSpiral3x = 1017
         edge_updown
-        edge_updown_Inner
-        edge_updown_Outer
-        edge_updown_edge
+        edge_updown_Inner = 1
+        edge_updown_Outer = 5
+        edge_updown_edge = 1021
         uiminRand
         uiminRandFlügel
         uiminRand3Flügel
@@ -62,8 +63,8 @@ Namespace EnumDictionary
         U3
         WandSt
         EckSt
-        Tension
-        Points
+        Tension = 32
+        Points = 1037
         group1
         group2
         group4

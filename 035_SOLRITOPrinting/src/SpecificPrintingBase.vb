@@ -347,7 +347,7 @@ Public MustInherit Class SpecificPrintingBase
     Protected Function GetFormatCalculatedAsPerimeterTypeString(perimeterType As PerimeterType) As String
         ' Perimeter types not listed return an empty string.
         Select Case perimeterType
-            Case EnumDictionary.PerimeterType.Inner
+            Case EnumDictionary.PerimeterType.OuterColumn
                 Return $"{InputRessource.PerimeterAsEdgeColumn}"
             Case EnumDictionary.PerimeterType.EdgeInTermsOfSpan
                 Return $"{InputRessource.PerimeterAsEdgeColumn}, {InputRessource.EdgeParallelTo} {V("Column.a")}"

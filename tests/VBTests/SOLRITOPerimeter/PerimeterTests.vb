@@ -82,6 +82,19 @@ Namespace SOLRITOPerimeterTests
         End Sub
 
         <Fact>
+        Public Sub Ec2CornerColumnAtItsNearEdgeGetsTheEdgeShape()
+            ' Corner column (case 4) with c = 0 and e = 2000 mm: the edge perimeter b + 2 (a + c) + pi ls
+            ' (ls = 2 d = 420) is the shortest, so the kernel takes the edge with c and the drawn ucrit
+            ' is that three-sided shape, not the corner one.
+            Dim app = Services()
+            Position(app).Geometry.Column.c(Linear.mm) = 0 : Position(app).Geometry.Column.e(Linear.mm) = 2000
+            Dim c = Kernel(Calculate(app, "EC2D", 4, 400, 300))
+
+            Assert.Equal(SOLRITO.Contracts.EnumDictionary.PerimeterType.OuterColumnC, c.GetInnerPerimeterType())
+            Assert.Equal(300 + 2 * 400 + Math.PI * 420, Ucrit(app).Net.length(Linear.mm), 6)
+        End Sub
+
+        <Fact>
         Public Sub Sia262CornerPerimeterTakesA0InsteadOfTheSide()
             ' Default corner shape (case 8): quarter arc of radius ls and two legs of the full side a.
             Dim din = Services()
