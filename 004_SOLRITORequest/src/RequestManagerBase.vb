@@ -237,7 +237,7 @@ Public Class RequestManagerBase
     Private Sub SwitchHDBToSteelShearHead(ByVal request As IParameterRequest(Of YesNoRequest))
         Select Case request.Answer
             Case YesNoRequest.Yes
-                Position.Arrangement.Art = HDBArt.StahlKopfbolzen
+                Position.Arrangement.Art = HDBArt.DURASteelShearHead
         End Select
     End Sub
 

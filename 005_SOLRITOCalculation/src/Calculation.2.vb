@@ -191,11 +191,11 @@ Public Class CalculationStrategyProvider
       _Position = ViewController.Model  'neu gesetzt
     End If
 
-    ' ETA arrangements, and any strategy currently wrapped in ETAVariantsCalculation, skip the
+    ' DURASteelShearHead arrangements, and any strategy currently wrapped in ETAVariantsCalculation, skip the
     ' same-code shortcut. The code string does not change when only Arrangement.Art changes, so
-    ' without this the ETAD wrapper would survive a switch away from ETA.
-    If _Position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.ETA Or TypeOf _DesignCodeCalculation Is Kernel.ETAVariantsCalculation Then
-      'ETA has always ChangeDesignCode!!
+    ' without this the ETAD wrapper would survive a switch away from DURASteelShearHead.
+    If _Position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.DURASteelShearHead Or TypeOf _DesignCodeCalculation Is Kernel.ETAVariantsCalculation Then
+      'DURASteelShearHead has always ChangeDesignCode!!
       SetDesignCodeCalculation(False)
     Else
       SetDesignCodeCalculation(True)
@@ -251,8 +251,8 @@ Public Class CalculationStrategyProvider
       Case "ETANOR"
         _DesignCodeCalculation = New Kernel.ETANORCalculation(ServiceContainer, CalculationKernelService)
       Case "ETAD"
-        If _Position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.ETA Then
-          ' The ETA arrangement wraps the kernel ETAD calculation in variants, while other
+        If _Position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.DURASteelShearHead Then
+          ' The DURASteelShearHead arrangement wraps the kernel ETAD calculation in variants, while other
           ' arrangements use the class from the ETA namespace.
           _DesignCodeCalculation = New Kernel.ETAVariantsCalculation(
           ServiceContainer,

@@ -954,11 +954,11 @@ Partial Public Class InputAssignment
             _calc.UseBottomPlateWithBETA_red = False
         End If
 
-        ' A switch to a steel shear head is only offered when the element is not already Art09,
-        ' the unit case is 1, 5 or 10, and the design code lists Art09.
-        If Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.Art9 And (m_Position.Common.UnitCase = 1 Or m_Position.Common.UnitCase = 5 Or m_Position.Common.UnitCase = 10) Then
+        ' A switch to a steel shear head is only offered when the element is not already a DURASteelShearHead,
+        ' the unit case is 1, 5 or 10, and the design code lists DURASteelShearHead.
+        If Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.DURASteelShearHead And (m_Position.Common.UnitCase = 1 Or m_Position.Common.UnitCase = 5 Or m_Position.Common.UnitCase = 10) Then
 
-            If Not DesignCode Is Nothing AndAlso DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.Art9) Then
+            If Not DesignCode Is Nothing AndAlso DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.DURASteelShearHead) Then
                 _calc.IsItPossibleToSwitchToSteelShearHead = True
             Else
                 _calc.IsItPossibleToSwitchToSteelShearHead = False
@@ -967,10 +967,10 @@ Partial Public Class InputAssignment
             _calc.IsItPossibleToSwitchToSteelShearHead = False
         End If
 
-        ' A switch to HDBZ needs Art07 in the design code, an element other than Art09 and a
+        ' A switch to HDBZ needs HDBZ in the design code, an element other than DURASteelShearHead and a
         ' foundation slab type. If no design code is available, both switches are false.
         If Not DesignCode Is Nothing AndAlso (DesignCode.ElementTypes.Contains(Contracts.EnumDictionary.HDBArt.HDBZ) _
-            And Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.Art9 _
+            And Not m_Position.Arrangement.Art = Contracts.EnumDictionary.HDBArt.DURASteelShearHead _
             And (m_Position.Geometry.Slab.SlabType = SlabTyp.BottomPlate _
                      Or m_Position.Geometry.Slab.SlabType = SlabTyp.SingleFoundation)) Then
 

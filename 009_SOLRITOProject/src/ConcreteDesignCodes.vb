@@ -99,13 +99,13 @@ Public Class ETADDesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
-        ' CommunityWall and CompleteElement are both offered here. ETAA adds only
-        ' CommunityWall, and the other variants offer neither.
-        ElementTypes.Add(EnumDictionary.HDBArt.CommunityWall)
-        ElementTypes.Add(EnumDictionary.HDBArt.CompleteElement)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB2er3er)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDBcomplete)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB_F)
+        ' HDBZ and DURASteelShearHead are both offered here. ETAA adds only
+        ' HDBZ, and the other variants offer neither.
+        ElementTypes.Add(EnumDictionary.HDBArt.HDBZ)
+        ElementTypes.Add(EnumDictionary.HDBArt.DURASteelShearHead)
 
         ' Main dimensions are handled in cm, slab dimensions in mm.
         m_MainLinearUnit = Measurement.Linear.cm
@@ -236,9 +236,9 @@ Public Class ETANORDesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB2er3er)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDBcomplete)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB_F)
 
         m_MainLinearUnit = Measurement.Linear.cm
         m_SlabLinearUnit = Measurement.Linear.mm
@@ -373,9 +373,9 @@ Public Class ETADesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB2er3er)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDBcomplete)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB_F)
 
         m_MainLinearUnit = Measurement.Linear.cm
         m_SlabLinearUnit = Measurement.Linear.mm
@@ -411,7 +411,7 @@ End Class
 
 ''' <summary>
 ''' Variant with ID "ETAA": the same nine grades as ETA, but a different diameter list, and
-''' CommunityWall among the element types.
+''' HDBZ among the element types.
 ''' </summary>
 <SOLRITODesignCode(True, 2, True)> _
 Public Class ETAADesignCode
@@ -501,12 +501,12 @@ Public Class ETAADesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
-        ' CommunityWall is the only element type added beyond the three shared by all
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB2er3er)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDBcomplete)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB_F)
+        ' HDBZ is the only element type added beyond the three shared by all
         ' variants.
-        ElementTypes.Add(EnumDictionary.HDBArt.CommunityWall)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDBZ)
 
         m_MainLinearUnit = Measurement.Linear.cm
         m_SlabLinearUnit = Measurement.Linear.mm
@@ -630,9 +630,9 @@ Public Class ETASWEDesignCode
         m_SlabLiveLoadDefaultValues.Add(4)
 
         ElementTypes.Clear()
-        ElementTypes.Add(EnumDictionary.HDBArt.MonoSlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.OneWaySlab)
-        ElementTypes.Add(EnumDictionary.HDBArt.RibSlab)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB2er3er)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDBcomplete)
+        ElementTypes.Add(EnumDictionary.HDBArt.HDB_F)
 
         m_MainLinearUnit = Measurement.Linear.cm
         m_SlabLinearUnit = Measurement.Linear.mm

@@ -117,10 +117,10 @@ Public Class ETAPLDesignCode
         m_SlabLiveLoadDefaultValues.Add(4.0)
 
         ElementTypes.Clear()
-        ElementTypes.Add(HDBArt.ETA)
-        ElementTypes.Add(HDBArt.ZEB)
-        ElementTypes.Add(HDBArt.ZEBV)
-        ElementTypes.Add(HDBArt.Pririra)
+        ElementTypes.Add(HDBArt.HDB2er3er)
+        ElementTypes.Add(HDBArt.HDBcomplete)
+        ElementTypes.Add(HDBArt.HDB_F)
+        ElementTypes.Add(HDBArt.HDBZ)
 
         ' Standardmaßeinheit  für den Designcode
         m_MainLinearUnit = Linear.cm

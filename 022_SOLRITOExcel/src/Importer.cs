@@ -446,7 +446,7 @@ namespace SOLRITO.Excel
             string type = table.Rows[4][3].ToString();
 
             if (type.Contains("2-/3-"))
-                return HDBArt.HDB2_3Diaphragm;
+                return HDBArt.HDB2er3er;
 
             if (type.Contains("complete"))
                 return HDBArt.HDBcomplete;
@@ -455,10 +455,10 @@ namespace SOLRITO.Excel
                 return HDBArt.HDBZ;
 
             if (type.Contains("Halfenpilz"))
-                return HDBArt.HalfPost;
+                return HDBArt.Halfenpilz;
 
             // Text that matches no keyword falls back to the same type as the "2-/3-" case.
-            return HDBArt.HDB2_3Diaphragm;
+            return HDBArt.HDB2er3er;
 
         }
 

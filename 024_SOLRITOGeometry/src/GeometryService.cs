@@ -118,9 +118,9 @@ namespace SOLRITO.Geometry
         /// </summary>
         private void CalculationService_Cleared(object sender, EventArgs e)
         {
-            // This requires the model to be an HDBPosition. Tension band positions take the HDBZ
+            // This requires the model to be an HDBPosition. HDB-Z element positions take the HDBZ
             // arrangement path.
-            if (((HDBPosition)(m_viewController?.Model as IPosition)).Arrangement.Art.Equals(EnumDictionary.HDBArt.HDB_ZUGBAND))
+            if (((HDBPosition)(m_viewController?.Model as IPosition)).Arrangement.Art.Equals(EnumDictionary.HDBArt.HDBZ))
             {
                 Create3DArrangementHDBZ();
             }
@@ -138,7 +138,7 @@ namespace SOLRITO.Geometry
             CreatePlan();
             Create3D();
 
-            if (((HDBPosition)(m_viewController?.Model as IPosition)).Arrangement.Art.Equals(EnumDictionary.HDBArt.HDB_ZUGBAND))
+            if (((HDBPosition)(m_viewController?.Model as IPosition)).Arrangement.Art.Equals(EnumDictionary.HDBArt.HDBZ))
             {
                 Create3DArrangementHDBZ();
             }

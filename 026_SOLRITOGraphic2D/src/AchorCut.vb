@@ -114,7 +114,7 @@ Public Class AnchorCut : Inherits vp_PartPicture
     End Sub
 
     Private Function isRISS(ByVal art As HDBArt) As Boolean
-        Return art = HDBArt.RISS
+        Return art = HDBArt.LANLADEX_RISS_31
     End Function
 
     Private Function ConvertLinear(ByVal arg As Double) As Linear
@@ -385,7 +385,7 @@ Public Class BarCut : Inherits AbstractBindingPartPicture
     Public Property FromLeftToRight As Boolean = True
 
     Private Function isRISS(ByVal art As HDBArt) As Boolean
-        Return art = HDBArt.RISS
+        Return art = HDBArt.LANLADEX_RISS_31
     End Function
 
     Public ReadOnly Property Height As Double

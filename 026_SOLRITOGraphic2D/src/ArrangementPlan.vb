@@ -212,7 +212,7 @@ Public Class ArrangementPlan
 
     ''' <summary>
     ''' Rebuilds the whole plan from scratch. FG positions, and any position without a Pririra
-    ''' strategy, are drawn from HDBZ results (single column) or from the arrangement service's
+    ''' strategy, are drawn from HDBZ results (HDB-Z element type) or from the arrangement service's
     ''' rail list. All others go through PlanFactory. An early return leaves the plan empty,
     ''' does not re-add the dimension child and does not raise Changed.
     ''' </summary>
@@ -221,7 +221,7 @@ Public Class ArrangementPlan
 
         If _position.Common.Product = EProduct.FG Or calculationService.PririraCalculationStrategy Is Nothing Then
 
-            If _position.Arrangement.Art = EnumDictionary.HDBArt.singleColumn Then
+            If _position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ Then
 
                 ' Or evaluates both operands. Nothing is drawn unless results exist and the
                 ' calculation status is OK.

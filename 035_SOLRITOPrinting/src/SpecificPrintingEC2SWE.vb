@@ -407,11 +407,11 @@ Public Class SpecificPrintingEC2SWE
                     .OutTextRow(False)
                     .LineRow(g)
 
-                    ' Konsolen prints both the inside and outside types. Decken, Fundamente
+                    ' HDB2er3er prints both the inside and outside types. Decken, Fundamente
                     ' and Bodenplatten print only TypeIn. Any other Art prints no type line.
                     Select Case Pos.Arrangement.Art
 
-                        Case EnumDictionary.HDBArt.FürKonsolen
+                        Case EnumDictionary.HDBArt.HDB2er3er
 
                             .OutTextRow(g, My.Resources.InputRessource.TypeChosen & ":", False)
                             .OutTextRowf(g, String.Format("</tab/{0}/>{1} : </tab/{2}/>{3}", TabStop - 30, My.Resources.InputRessource.Inside, TabStop - 10, EC.TypeIn))

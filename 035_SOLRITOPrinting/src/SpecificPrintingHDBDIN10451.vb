@@ -461,10 +461,10 @@ Public Class SpecificPrintingHDBDIN10451
 
                 .OutTextRow(False)
                 .LineRow(g)
-                ' Stegschiene prints inner and outer types, and the other three listed kinds print
+                ' HDB2er3er prints inner and outer types, and the other three listed kinds print
                 ' TypeIn only. Any other arrangement prints no type line.
                 Select Case Pos.Arrangement.Art
-                    Case EnumDictionary.HDBArt.Stegschiene
+                    Case EnumDictionary.HDBArt.HDB2er3er
                         .OutTextRow(g, My.Resources.InputRessource.TypeChosen & ":", False)
                         .OutTextRowf(g, String.Format("</tab/{0}/>{1} : </tab/{2}/>{3}",
                             TabStop - 30, My.Resources.InputRessource.Inside, TabStop - 10, r.TypeIn))
@@ -472,7 +472,7 @@ Public Class SpecificPrintingHDBDIN10451
                         .OutTextRowf(g, String.Format("</tab/{0}/>{1} : </tab/{2}/>{3}",
                             TabStop - 30, My.Resources.InputRessource.Outside, TabStop - 10, r.TypeOut))
 
-                    Case EnumDictionary.HDBArt.Längsschiene, EnumDictionary.HDBArt.Dübelschiene, EnumDictionary.HDBArt.Einzeldübel
+                    Case EnumDictionary.HDBArt.Längsschiene, EnumDictionary.HDBArt.HDB_F, EnumDictionary.HDBArt.Einzeldübel
                         .OutTextRowf(g, String.Format("{0} : </tab/{1}/>{2}",
                             My.Resources.InputRessource.TypeChosen & ":", TabStop - 10, r.TypeIn))
 
@@ -590,14 +590,14 @@ Public Class SpecificPrintingHDBDIN10451
     End Sub
 
     ''' <summary>
-    ''' The note applies only to Dübelschiene arrangements and reads the rails from the arrangement
+    ''' The note applies only to HDB_F arrangements and reads the rails from the arrangement
     ''' service, not from Pos.
     ''' </summary>
     Protected Sub PrintRemHDBF(ByRef g As Graphics, ByRef results As HDBDIN10451CalculationResult)
         ' nicht in Program.si verwendet , deshalb wird die Bemarkung nur noch in der Statik gedruckt
         '-----------------------------------------
 
-        If Pos.Arrangement.Art = EnumDictionary.HDBArt.Dübelschiene Then
+        If Pos.Arrangement.Art = EnumDictionary.HDBArt.HDB_F Then
 
             Dim arrangement As IArrangementService = ServiceContainer.GetService(Of IArrangementService)()
 

@@ -158,10 +158,10 @@ namespace SOLRITO.SteelShearHead
                             (position.Geometry.Slab.dm[Linear.mm] + position.Geometry.Slab.DmY[Linear.mm]) / 2d, position.StealShearHead[Linear.mm], position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
                             position.StealShearHead.IsOpeningBottom, position.StealShearHead.Type);
                     }
-                case HDBArt.Durapilz:
+                case HDBArt.DURASteelShearHead:
                     {
-                        // Durapilz raises the load by the percentage. Example: VEd = 500 kN at 10
-                        // % gives 550 kN.
+                        // The DURA steel shear head raises the load by the percentage. Example: VEd = 500 kN
+                        // at 10 % gives 550 kN.
                         return Selection_Durapilz(position, position.Loads.StaticLoad.get_VEd(Pointload.kN) * (1 + position.Loads.StaticLoad.LoadIncreasePercent / 100), Col_a, Col_b, position.Geometry.Slab.h[Linear.mm],
                             (position.Geometry.Slab.dm[Linear.mm] + position.Geometry.Slab.DmY[Linear.mm]) / 2d, position.StealShearHead[Linear.mm], position.StealShearHead.IsOpeningLeft, position.StealShearHead.IsOpeningRight, position.StealShearHead.IsOpeningTop,
                             position.StealShearHead.IsOpeningBottom, position.StealShearHead.Type);

@@ -183,16 +183,13 @@ namespace SOLRITO.ViewModel
             {
                 case HDBArt.HDB2er3er:
                     return GeneralRessource.SOLRITO2er3er;
-                case HDBArt.SOLRITOCompl2er3er:
+                case HDBArt.HDBcomplete:
                     return GeneralRessource.HDBcomplete;
-                // RissDL and RissDLP share one display text and one image, so both look the same
-                // in the combo box.
-                case HDBArt.RISSDL:
-                case HDBArt.RissDLP:
+                case HDBArt.LANLADEX_RISS_31:
                     return "RISS-DL";
                 case HDBArt.SchubkopfAussen:
                     return GeneralRessource.SOLRITOSteelShearHead;
-                case HDBArt.SOLRITOFirst:
+                case HDBArt.HDB_F:
                     return "SOLRITO-F";
                 case HDBArt.HDBZ:
                     return "SOLRITO-Z";
@@ -211,12 +208,11 @@ namespace SOLRITO.ViewModel
             {
                 case HDBArt.HDB2er3er:
                     return @"/HDB.Windows;component/Images/ElementTypes/HDB2er3er.ico";
-                case HDBArt.SOLRITOCompl2er3er:
+                case HDBArt.HDBcomplete:
                     return @"/HDB.Windows;component/Images/ElementTypes/HDBComplete.ico";
-                case HDBArt.SOLRITOFirst:
+                case HDBArt.HDB_F:
                     return @"/HDB.Windows;component/Images/ElementTypes/HDB-F.ico";
-                case HDBArt.RISSDL:
-                case HDBArt.RissDLP:
+                case HDBArt.LANLADEX_RISS_31:
                     return @"/HDB.Windows;component/Images/ElementTypes/RISS-DL.png";
                 case HDBArt.SchubkopfAussen:
                     return @"/HDB.Windows;component/Images/ElementTypes/RISS-Stern.png";

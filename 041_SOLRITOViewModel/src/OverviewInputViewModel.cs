@@ -105,7 +105,7 @@ namespace SOLRITO.ViewModel
 
         /// <summary>
         /// The steel shear head input shows only for the SIA 262 codes with a shear head type, or
-        /// for ETAD with SOLRITO_C.
+        /// for ETAD with the DURA steel shear head.
         /// </summary>
         private void SetSteelShearHeadVisibility()
         {
@@ -126,7 +126,7 @@ namespace SOLRITO.ViewModel
                     }
                     break;
                 case "ETAD":
-                    if (Position.Arrangement.Art == HDBArt.SOLRITO_C)
+                    if (Position.Arrangement.Art == HDBArt.DURASteelShearHead)
                     {
                         SteelShearHeadVisibility = System.Windows.Visibility.Visible;
                     }
@@ -143,7 +143,7 @@ namespace SOLRITO.ViewModel
 
         /// <summary>
         /// The dynamic tab shows only for the listed codes on non-element slabs, without HDBS and
-        /// with the SOLRITO product; shear heads under "SIA 262:2013 03" and SOLRITO_C under ETAD
+        /// with the SOLRITO product; shear heads under "SIA 262:2013 03" and the DURA steel shear head under ETAD
         /// hide it.
         /// </summary>
         private void SetDynamicTabItemVisibility()
@@ -185,9 +185,9 @@ namespace SOLRITO.ViewModel
                                         || (Position.Arrangement.Art.Equals(HDBArt.SchubkopfInnen)))
                                         ? System.Windows.Visibility.Collapsed : System.Windows.Visibility.Visible;
                                     }
-                                    else if ((Position.Common.DesignCode.Equals("ETAD")) && (Position.Arrangement.Art.Equals(HDBArt.SOLRITO_C)))
+                                    else if ((Position.Common.DesignCode.Equals("ETAD")) && (Position.Arrangement.Art.Equals(HDBArt.DURASteelShearHead)))
                                     {
-                                        DynamicTabItemVisibility =(Position.Arrangement.Art.Equals(HDBArt.SOLRITO_C)) ? System.Windows.Visibility.Collapsed: System.Windows.Visibility.Visible;
+                                        DynamicTabItemVisibility =(Position.Arrangement.Art.Equals(HDBArt.DURASteelShearHead)) ? System.Windows.Visibility.Collapsed: System.Windows.Visibility.Visible;
                                     }
                                     else
                                     {

@@ -41,9 +41,9 @@ namespace SOLRITO.ViewModel
             // Both spacings are read in mm; the tolerance below 120 lets a stored 119.9995 mm
             // count as 120 and raise no warning.
             bool isBarDistanceTooSmall = Math.Min(barDistance.get_BarDistanceX(Linear.mm), barDistance.get_BarDistanceY(Linear.mm)) < 119.999;
-            // Warning applies only to slabs; for any other arrangement it is false even if the
+            // Warning applies only to HDB-Z elements; for any other arrangement it is false even if the
             // base check or spacing would warn.
-            return Position.Arrangement.Art == EnumDictionary.HDBArt.Slab && (base.IsWarningNecessary() || isBarDistanceTooSmall);
+            return Position.Arrangement.Art == EnumDictionary.HDBArt.HDBZ && (base.IsWarningNecessary() || isBarDistanceTooSmall);
         }
     }
 }

@@ -209,8 +209,8 @@ namespace SOLRITO.ViewModel
                     return;
 
                 case "ETAD":
-                    // Under ETAD only the Art_HBV arrangement shows the steel shear head tab.
-                    if (Position.Arrangement.Art == EnumDictionary.HDBArt.Art_HBV)
+                    // Under ETAD only the DURA steel shear head arrangement shows the steel shear head tab.
+                    if (Position.Arrangement.Art == EnumDictionary.HDBArt.DURASteelShearHead)
                     {
                         this.SteelShearHeadVisibility = Visibility.Visible;
                     }
@@ -252,9 +252,9 @@ namespace SOLRITO.ViewModel
                             {
                                 if (Position.Common.DesignCode.Equals("ETAD"))
                                 {
-                                    // Under ETAD the Art_HBV arrangement has a steel shear head
+                                    // Under ETAD the DURA steel shear head arrangement has a steel shear head
                                     // tab instead of a dynamic loads tab.
-                                    this.DynamicTabItemVisibility = Position.Arrangement.Art.Equals(EnumDictionary.HDBArt.Art_HBV) ? Visibility.Collapsed : Visibility.Visible;
+                                    this.DynamicTabItemVisibility = Position.Arrangement.Art.Equals(EnumDictionary.HDBArt.DURASteelShearHead) ? Visibility.Collapsed : Visibility.Visible;
                                 }
                                 else
                                 {

@@ -249,7 +249,7 @@ namespace SOLRITO.Windows
                 case HDBArt.RISSDS:
                 case HDBArt.RISSQUSA:
                     return HdbSteelShearHeadImageSource;
-                case HDBArt.Z:
+                case HDBArt.HDBZ:
                     return HdbZImageSource;
                 default:
                     return Hdb2er3erImageSource;

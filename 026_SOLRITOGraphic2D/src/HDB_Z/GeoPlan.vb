@@ -199,7 +199,7 @@ Public Class GeoPlan
         ' Reset first, so a failed or non-matching calculation leaves the plan hidden.
         m_IsCalculated = False
         If (Me.m_position.Common.Product = EProduct.None Or m_calculationService.PririraCalculationStrategy Is Nothing) AndAlso _
-            Me.m_position.Arrangement.Art = EnumDictionary.HDBArt.Massivdiele_VS Then
+            Me.m_position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ Then
 
             If Me.m_position.Results Is Nothing Or Not Me.m_calculationService.Status.OK Then Return
             Dim arrangement As HdbZ.Contracts.IHDBZArrangement = Nothing

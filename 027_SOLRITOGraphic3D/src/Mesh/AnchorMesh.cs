@@ -454,13 +454,13 @@ namespace SOLRITO.Graphic3D.Mesh
         }
 
         /// <summary>
-        /// Only the Riss type leaves out the head and its slant.
+        /// Only the RISS-DL type leaves out the head and its slant.
         /// </summary>
         bool isRiss(HDBArt value)
         {
             switch (value)
             {
-                case HDBArt.RISS:
+                case HDBArt.LANLADEX_RISS_31:
                     return true;
             }
 

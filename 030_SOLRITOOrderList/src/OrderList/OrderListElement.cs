@@ -251,7 +251,7 @@ namespace SOLRITO.OrderList.OrderList
                             _accessories.Add(new Accessories.AccessorySpacer(s, ss));
                         }
                         break;
-                    case HDBArt.DIN:
+                    case HDBArt.LANLADEX_RISS_31:
                         {
                             byte cu = (byte)System.Math.Round(_hdbPos.Geometry.Slab.Cu.Value(Linear.mm));
 

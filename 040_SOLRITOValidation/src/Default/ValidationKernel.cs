@@ -357,13 +357,13 @@ namespace SOLRITO.Validation.Default
 
         protected virtual bool checkCompleteElements(HDBPosition position)
         {
-            // The advice is given only when the design code offers the SOLRITO element type, the
-            // slab is solid or ribbed, and the HDBK unit is chosen.
-            if (DesignCodeService != null && (DesignCodeService.Code as DesignCode).ElementTypes.Contains(HDBArt.HDB))
+            // The advice is given only when the design code offers the HDB2er3er element type, the
+            // slab is solid or ribbed, and the HDBcomplete unit is chosen.
+            if (DesignCodeService != null && (DesignCodeService.Code as DesignCode).ElementTypes.Contains(HDBArt.HDB2er3er))
             {
                 if (position.Geometry.Slab.SlabType == SlabTyp.SolidSlab || position.Geometry.Slab.SlabType == SlabTyp.Rib)
                 {
-                    return position.Arrangement.Art == HDBArt.HDBK;
+                    return position.Arrangement.Art == HDBArt.HDBcomplete;
                 }
             }
 

@@ -171,10 +171,10 @@ namespace SOLRITO.Validation.ETA
 
 		private void setRiskOfCollisionBetweenReinforcement()
 		{
-			// The warning is cleared first, so it never survives a later change to a non-inside
+			// The warning is cleared first, so it never survives a later change to a non-HDBZ
 			// arrangement.
 			Remove(EValidationMessageID.WAR_RiskOfCollisionBetweenReinforcement);
-			if (Position.Arrangement.Art != Contracts.EnumDictionary.HDBArt.Inside)
+			if (Position.Arrangement.Art != Contracts.EnumDictionary.HDBArt.HDBZ)
 			{
 				return;
 			}
@@ -198,14 +198,14 @@ namespace SOLRITO.Validation.ETA
 				var rhoProvider = Position.Geometry.Slab.RhoProvider as BarDistanceAndDiameter;
 				// The 119.999 tolerance keeps a spacing of exactly 120 mm from being flagged.
 				var flag = Math.Min(rhoProvider.get_BarDistanceX(Linear.mm), rhoProvider.get_BarDistanceY(Linear.mm)) < 119.999;
-				return Position.Arrangement.Art == Contracts.EnumDictionary.HDBArt.Inside && flag;
+				return Position.Arrangement.Art == Contracts.EnumDictionary.HDBArt.HDBZ && flag;
 			}
 			case EInputOptionsReinforcement.BarCountAndDiameter:
 			{
 				var rhoProvider = Position.Geometry.Slab.RhoProvider as BarCountAndDiameter;
 				// 1000 divided by the bar count gives spacing per metre, e.g. 8 bars give 125 mm.
 				var flag = Math.Min(MathPlus.RoundDownCommonFactor(1000.0 / rhoProvider.BarCountX, 1), MathPlus.RoundDownCommonFactor(1000.0 / rhoProvider.BarcountY, 1)) < 119.999;
-				return Position.Arrangement.Art == Contracts.EnumDictionary.HDBArt.Inside && flag;
+				return Position.Arrangement.Art == Contracts.EnumDictionary.HDBArt.HDBZ && flag;
 			}
 			default:
 				return false;
@@ -317,7 +317,7 @@ namespace SOLRITO.Validation.ETA
 
 		protected virtual bool checkIsOpeningInsideDuraSteelShearHead(HDBPosition position)
 		{
-			return Position.Arrangement.Art == Contracts.EnumDictionary.HDBArt.Outside && Position.StealShearHead.IsOpeningInside;
+			return Position.Arrangement.Art == Contracts.EnumDictionary.HDBArt.DURASteelShearHead && Position.StealShearHead.IsOpeningInside;
 		}
 	}
 }

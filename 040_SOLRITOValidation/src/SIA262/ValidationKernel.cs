@@ -195,7 +195,7 @@ namespace SOLRITO.Validation.SIA262
             string s = this.Position.Common.DesignCode;
             if (!(s == "SIA 262" || s == "SIA 262 03" || (s == "SIA 262:2013" || s == "SIA 262:2013 03")))
                 return false;
-            if (this.Position.Arrangement.Art != HDBArt.e_IsRiss)
+            if (this.Position.Arrangement.Art != HDBArt.LANLADEX_RISS_31)
                 return false;
             double num1 = this.Position.Geometry.Slab.Cu.get_Value(Linear.mm);
             if (this.Position.Geometry.Slab.SlabType == SlabTyp.BottomPlate || this.Position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)

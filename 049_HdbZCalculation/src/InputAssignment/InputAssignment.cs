@@ -211,15 +211,15 @@ namespace HdbZ.Calculation.InputAssignment
             eta.CalculationMinimumBarlengthsAccordingBooklet600 = position.Common.DesignCode == "ETAD" ? optionsService.OptionsCalculation.CalculationMinimumBarlengthsAccordingBooklet600.Value : false;
 			#endregion
 
-            //  Sonderbemessung für Art = Stahlkopfbolzen wird nicht unterstützt.
+            //  Sonderbemessung für Art = DURASteelShearHead wird nicht unterstützt.
             //  Unter diesen Bedingungen soll die automatische Suche abgeschaltet werden.
 
-            if (position.Arrangement.Art != HDBArt.STABG)
+            if (position.Arrangement.Art != HDBArt.DURASteelShearHead)
             {
                 // Switching to a steel shear head is offered only in unit cases 1, 5 and 10, and
-                // only when the code lists STABG; in other cases the flag keeps its earlier value.
+                // only when the code lists DURASteelShearHead; in other cases the flag keeps its earlier value.
                 if (position.Common.UnitCase == 1 || position.Common.UnitCase == 5 || position.Common.UnitCase == 10)
-                    eta.IsItPossibleToSwitchToSteelShearHead = DesignCode?.ElementTypes.Contains(HDBArt.STABG) == true;
+                    eta.IsItPossibleToSwitchToSteelShearHead = DesignCode?.ElementTypes.Contains(HDBArt.DURASteelShearHead) == true;
             }
             else
             {

@@ -52,6 +52,15 @@ namespace SOLRITO.Excel.Tests
             Assert.Equal(EInputOptionsReinforcement.Area, p2.Geometry.Slab.ReinforcementInputOptionIndex);
             // as 2000 and 1000 mm²/m at d = 250 mm: 0.8 % and 0.4 %, mean sqrt(0.32).
             Assert.Equal(0.566, p2.Geometry.Slab.RhoProvider.GetRoh(), 6);
+
+            // The other element-type keywords.
+            foreach (var (type, art) in new[] { ("HDB 2-/3- elements", HDBArt.HDB2er3er), ("Halfenpilz", HDBArt.Halfenpilz) })
+            {
+                var other = Settings(type);
+                other[13] = sheet[13];
+                Assert.True(new Importer().Load(WriteXlsx(("Level 1", other))));
+                Assert.Equal(art, ((HDBPosition)((StructureComponent)Root.RootComponent.List[0]).List[0]).Arrangement.Art);
+            }
         }
 
         [Fact]
@@ -68,10 +77,10 @@ namespace SOLRITO.Excel.Tests
             Assert.Empty(Root.RootComponent.List);
         }
 
-        private static object[][] Settings()
+        private static object[][] Settings(string type = "HDB complete")
         {
             var rows = new object[15][];
-            string[] settings = { "ETAFR", "Filigree slab", "HDB complete", "Bottom", "Standard", "Anchor", "5" };
+            string[] settings = { "ETAFR", "Filigree slab", type, "Bottom", "Standard", "Anchor", "5" };
             for (int i = 0; i < settings.Length; i++)
                 rows[2 + i] = new object[] { null, null, null, settings[i] };
             return rows;

@@ -84,9 +84,9 @@ namespace SOLRITO.SteelShearHead.Tests
             position.Geometry.Slab.Cu[Linear.mm] = 60;
             // d_bu = 16 (0.08 · 200): heads up to 300 - 30 - (cover + 1.15 · (10 + 10 + 32)) = 180.2
             // with Co in a slab, 150.2 with Cu in a foundation.
-            Assert.Equal(new[] { "DURA 120", "DURA 160" }, Select(HDBArt.Durapilz, 400));
+            Assert.Equal(new[] { "DURA 120", "DURA 160" }, Select(HDBArt.DURASteelShearHead, 400));
             position.Geometry.Slab.SlabType = SlabTyp.BottomPlate;
-            Assert.Equal(new[] { "DURA 120" }, Select(HDBArt.Durapilz, 400));
+            Assert.Equal(new[] { "DURA 120" }, Select(HDBArt.DURASteelShearHead, 400));
         }
 
         [Fact]

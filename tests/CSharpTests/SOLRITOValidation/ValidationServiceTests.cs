@@ -79,6 +79,17 @@ namespace SOLRITO.Validation.Tests
         }
 
         [Fact]
+        public void AnOpeningInsideADuraSteelShearHeadIsAnError()
+        {
+            position.StealShearHead.IsOpeningInside = true;
+            Assert.True(service.IsSuccess);
+
+            position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.DURASteelShearHead;
+            Assert.Equal(new[] { "Special construction: opening in the steel shear head. A special construction is necessary; please contact the technical office staff of Meldator (info)." }, Texts(""));
+            Assert.False(service.IsSuccess);
+        }
+
+        [Fact]
         public void TheMessagesOfTheDependencyRulesJoinTheList()
         {
             position.Geometry.Slab.h[Linear.mm] = 320;

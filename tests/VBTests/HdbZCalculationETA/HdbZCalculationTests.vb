@@ -123,6 +123,23 @@ Namespace HdbZCalculationETATests
         End Sub
 
         <Fact>
+        Public Sub LoadAboveVRdmaxUnderEtadOffersTheSteelShearHead()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("ETAD", 400, 4500, position)
+            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.5
+            Dim asked As New List(Of String)
+            AddHandler calculation.Requesting, Sub(sender, e) asked.Add(e.Request.ID)
+
+            calculation.Start()
+
+            ' ETAD lists the DURA steel shear head; 4500 kN lies above VRd,max and no ratio up to max rho
+            ' cures it, so the switch is offered instead of the error.
+            Assert.Contains("VEdGreaterVRdmaxSwitchToSteelShearHead", asked)
+            Assert.DoesNotContain("VEdGreaterVRdmaxError", asked)
+        End Sub
+
+        <Fact>
         Public Sub SlabBelowTheElementHeightsEndsInError40()
             Dim position As HDBPosition = Nothing
             Dim calculation = NewCalculation("ETA", 200, 1400, position)

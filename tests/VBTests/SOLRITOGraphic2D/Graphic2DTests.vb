@@ -172,6 +172,30 @@ Namespace SOLRITOGraphic2DTests
         End Sub
 
         <Fact>
+        Public Sub HdbZPositionPlanDrawsTheElementsOfItsResults()
+            ' A 600 x 600 mm column in a ground slab h = 300 mm, d = 250 mm, VEd = 2300 kN + 10 %,
+            ' of element type HDB-Z under ETA: the calculation arranges two rings of 16 elements.
+            m_position.Geometry.Column.a(Linear.mm) = 600
+            m_position.Geometry.Column.b(Linear.mm) = 600
+            m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
+            m_position.Geometry.Slab.h(Linear.mm) = 300
+            m_position.Geometry.Slab.dm(Linear.mm) = 250
+            m_position.Loads.StaticLoad.VEd(Pointload.kN) = 2300
+            m_position.Loads.StaticLoad.LoadIncreasePercent = 10
+            m_position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
+            m_position.Common.DesignCode = "ETA"
+            Show()
+
+            ' Each element of the results' arrangement is drawn once, and no stud rail.
+            Assert.True(m_calculation.Status.OK)
+            Dim elements = DirectCast(m_position.Results, HdbZ.Results.ETAResults).Arrangement.Elements
+            Dim drawn = Parts(Of HdbZ.Graphic2D.PlanGraphic)(Plan()).Select(Function(g) g.Position).ToList()
+            Assert.Equal(32, drawn.Count)
+            Assert.True(elements.All(Function(e) drawn.Contains(e)))
+            Assert.Empty(Parts(Of StudRailPlan)(Plan()))
+        End Sub
+
+        <Fact>
         Public Sub SingleFoundationPlanShowsTheFootingWithItsSides()
             m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation
             m_position.Geometry.Slab.SingleFoundationLX.Value(Linear.mm) = 1200

@@ -33,6 +33,10 @@ Namespace SOLRITORequestTests
             ' Back from HDB-Z the dialog offers HDB complete elements.
             NewManager(position).RequestHandling(New ParameterRequest(Of YesNoRequest)("SwitchHDBZToHDB", YesNoRequest.Yes))
             Assert.Equal(HDBArt.HDBcomplete, position.Arrangement.Art)
+
+            ' Above VRd,max the kernel may offer the DURA steel shear head.
+            NewManager(position).RequestHandling(New ParameterRequest(Of YesNoRequest)("VEdGreaterVRdmaxSwitchToSteelShearHead", YesNoRequest.Yes))
+            Assert.Equal(HDBArt.DURASteelShearHead, position.Arrangement.Art)
         End Sub
 
         <Fact>

@@ -204,9 +204,9 @@ namespace SOLRITO.ViewModel.InfoArea.SpecificResults
         {
             get
             {
-                // Round arrangements get a fixed type name; every other arrangement takes its text
+                // Europilz arrangements get a fixed type name; every other arrangement takes its text
                 // from the resources.
-                if (position.Arrangement.Art == HDBArt.Round) return "Europilz type";
+                if (position.Arrangement.Art == HDBArt.Europilz) return "Europilz type";
                 else return Ressource.SteelShearHeadRessource.DALNONOSteelshearheadType;
             }
         }
