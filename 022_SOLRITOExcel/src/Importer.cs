@@ -124,7 +124,7 @@ namespace SOLRITO.Excel
                 
             }
 
-            data.AddElement(component);
+            data.AddElement(component, false);
 
         }
 

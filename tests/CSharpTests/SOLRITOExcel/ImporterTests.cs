@@ -26,12 +26,14 @@ namespace SOLRITO.Excel.Tests
             sheet[14] = new object[] { null, "P2", 1, 8, 35, null, null, null, null, 30, 25, 3, 3, "C35/45", null, 20, 10, null, null, null, null, null, null, null, null, 700, 15 };
             var hidden = Settings();
             hidden[13] = sheet[13];
-            string file = WriteXlsx(("Level 1", sheet), ("Internal", hidden));
+            string file = WriteXlsx(("Level 1", sheet), ("Internal", hidden), ("Level 2", hidden));
 
             Assert.True(new Importer().Load(file));
 
-            var component = Assert.IsType<StructureComponent>(Assert.Single(Root.RootComponent.List));
-            Assert.Equal("Level 1", component.Text);
+            // Each sheet is a component at the top level, not inside the one before.
+            Assert.Equal(new[] { "Level 1", "Level 2" }, Root.RootComponent.List.Select(e => e.Text));
+            Assert.Equal("P1", Assert.Single(((StructureComponent)Root.RootComponent.List[1]).List).Text);
+            var component = (StructureComponent)Root.RootComponent.List[0];
             var p1 = (HDBPosition)component.List[0];
             var p2 = (HDBPosition)component.List[1];
             Assert.Equal(new[] { "P1", "P2" }, new[] { p1.Text, p2.Text });
