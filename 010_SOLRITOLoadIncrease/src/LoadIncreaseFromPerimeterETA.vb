@@ -130,7 +130,9 @@ Imports SOLRITO.Project
                     ' reads both. Other property changes reuse the cached method.
                     _designCodeCalculation = GetDesignCodeCalculation()
                     Calculation()
-                Case "Common.DesignCode"
+                Case "Common.DesignCode", "Arrangement.Art"
+                    ' The calculation service swaps its strategy on the element type too (HDB-Z has
+                    ' no kernel method, so its load increase is left as it is).
                     _designCodeCalculation = GetDesignCodeCalculation()
                     Calculation()
                 Case "StaticLoad.Mx", "StaticLoad.My", "StaticLoad.VEd", "Column.a", "Column.b", "Column.c", _

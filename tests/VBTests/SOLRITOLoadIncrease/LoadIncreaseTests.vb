@@ -89,6 +89,27 @@ Namespace SOLRITOLoadIncreaseTests
             Assert.Null(Provider(Services("HDB + DIN 1045-1", New HDBDIN1045_1CalcOption, 1, 400, 210, 40, 30)))
         End Sub
 
+        <Fact>
+        Public Sub EtaAfterSwitchBackFromHdbZ()
+            ' Made HDB-Z before the design code is set: the HDB-Z calculation has no kernel method
+            ' to derive beta from, so the load increase stays 0. Back to HDB elements (as a Yes to
+            ' "SwitchHDBZToHDB" sets), the kernel's inner column with centric load gives the minimum 1.1.
+            Dim app As New ApplicationServices(ApplicationRuntime.Production)
+            app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(LoadIncreaseService).Assembly, GetType(SOLRITO.Perimeter.PerimeterService).Assembly,
+                              GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
+            Dim p = Position(app)
+            p.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
+            p.Common.UnitCase = 1
+            p.Geometry.Column.a(Linear.mm) = 400 : p.Geometry.Column.b(Linear.mm) = 400
+            p.Geometry.Slab.dm(Linear.mm) = 200 : p.Geometry.Slab.Concrete = "C30/37"
+            p.Loads.StaticLoad.VEd(Pointload.kN) = 400
+            p.Common.DesignCode = "ETA"
+            Assert.Equal(0, p.Loads.StaticLoad.LoadIncreasePercent, 9)
+
+            p.Arrangement.Art = EnumDictionary.HDBArt.HDBcomplete
+            Assert.Equal(10, p.Loads.StaticLoad.LoadIncreasePercent, 9)
+        End Sub
+
     End Class
 
 End Namespace
