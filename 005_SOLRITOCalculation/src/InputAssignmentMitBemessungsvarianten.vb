@@ -211,7 +211,7 @@ Partial Public Class InputAssignment
         ColumnParameters.Qdyn = m_Position.Loads.DynamicLoad.VEdMax(Pointload.kN)
         ColumnParameters.QdynMin = m_Position.Loads.DynamicLoad.VEdMin(Pointload.kN)
         ColumnParameters.BetaDyn = m_Position.Loads.DynamicLoad.dynLoadIncreasePercent
-        QdynData.basis = Contracts.EnumDictionary.QdynBasis.PER_perimeter 'Basis
+        QdynData.basis = Contracts.EnumDictionary.QdynBasis.ZUL 'Basis
         ColumnParameters.LEF = m_Position.Loads.StaticLoad.LoadIncreasePercent
 
         With SupportVariant

@@ -1064,7 +1064,7 @@ Public Class DIN1045_1Calculation
 
         ' A basis not listed leaves m_Beta_dynRed at its previous value.
         Select Case m_Basis_dyn
-            Case QdynBasis.LEF_DIN1045_1
+            Case QdynBasis.ZUL
                 Select Case m_Fall
                     Case 4, 7
                         ' Example: m_Beta_dynFak = 1.1, ls = 2d and Fall 2 give 1.17·1.1/1.3 =
@@ -1076,7 +1076,7 @@ Public Class DIN1045_1Calculation
                 End Select
             Case QdynBasis.LEF_DIN1992_1_1
                 m_Beta_dynRed = Math.Max(m_Beta_dynFak / (1 + 0.1 * m_ls / m_d), 1.1)
-            Case QdynBasis.LEF_Without
+            Case QdynBasis.DIN_1045_1
                 m_Beta_dynRed = m_Beta_dynFak
         End Select
         m_VRd_ct_a_Dyn = m_Ka *

@@ -693,7 +693,7 @@ Partial Public Class ETACalculation
 
         ' A basis outside these three leaves m_Beta_dynRed at its previous value.
         Select Case m_Basis_dyn
-            Case Contracts.EnumDictionary.QdynBasis.Red 'ALPHA_VERS_STRANG für ls <= 0,15*d
+            Case Contracts.EnumDictionary.QdynBasis.ZUL 'ALPHA_VERS_STRANG für ls <= 0,15*d
                 Select Case m_Fall
                     Case 4, 7
                         ' Beta shrinks as ls grows but never drops below 1. For example,
@@ -705,7 +705,7 @@ Partial Public Class ETACalculation
                 End Select
             Case Contracts.EnumDictionary.QdynBasis.Value10 'Kommt derzeit nicht vor.
                 m_Beta_dynRed = System.Math.Max(m_Beta_dynFak / (1 + 0.1 * m_ls / m_d), 1.1)
-            Case Contracts.EnumDictionary.QdynBasis.Value11
+            Case Contracts.EnumDictionary.QdynBasis.DIN_1045_1
                 m_Beta_dynRed = m_Beta_dynFak
         End Select
 

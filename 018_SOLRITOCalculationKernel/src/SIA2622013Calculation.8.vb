@@ -429,7 +429,7 @@ Partial Public Class SIA2622013Calculation
 
         Select Case m_Basis_dyn
 
-            Case SOLRITO.Contracts.EnumDictionary.QdynBasis.Based_on_EC2
+            Case SOLRITO.Contracts.EnumDictionary.QdynBasis.ZUL
                 If (m_Fall = 4 Or m_Fall = 7) Then
 
                     ' The reduction factor is at most 1 here. In the next case it is at most
@@ -444,7 +444,7 @@ Partial Public Class SIA2622013Calculation
 
             Case SOLRITO.Contracts.EnumDictionary.QdynBasis.Based_on_EC2_ConsiderConcreteStrength
                 m_Beta_dynRed = 1 / Math.Max(1.0 / m_ke_dyn / (1 + 0.1 * m_ls / m_d), 1.1)
-            Case SOLRITO.Contracts.EnumDictionary.QdynBasis.No_beta_dyn_reduction
+            Case SOLRITO.Contracts.EnumDictionary.QdynBasis.DIN_1045_1
                 m_Beta_dynRed = 1 / m_ke_dyn
         End Select
 

@@ -211,7 +211,7 @@ Public Class ArrangementPlan
 #Region "Create Arrangement"
 
     ''' <summary>
-    ''' Rebuilds the whole plan from scratch. FG positions, and any position without a Pririra
+    ''' Rebuilds the whole plan from scratch. HDB positions, and any position without a Pririra
     ''' strategy, are drawn from HDBZ results (HDB-Z element type) or from the arrangement service's
     ''' rail list. All others go through PlanFactory. An early return leaves the plan empty,
     ''' does not re-add the dimension child and does not raise Changed.
@@ -219,7 +219,7 @@ Public Class ArrangementPlan
     Public Sub CreateArrangement()
         Me.Clear()
 
-        If _position.Common.Product = EProduct.FG Or calculationService.PririraCalculationStrategy Is Nothing Then
+        If _position.Common.Product = EProduct.HDB Or calculationService.PririraCalculationStrategy Is Nothing Then
 
             If _position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ Then
 

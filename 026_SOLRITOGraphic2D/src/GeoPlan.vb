@@ -1074,9 +1074,9 @@ Public Class GeoPlan
     Private m_TitleText As vp_Text
     Private Sub RefershText()
 
-        ' The title is drawn only without a product or Pririra strategy, for T_TS arrangements,
+        ' The title is drawn only for HDB positions or without a Pririra strategy, for T_TS arrangements,
         ' with results and an OK status. It is added once and placed 20 units below the slab.
-        If position.Common.Product = EProduct.none Or calculationService.PririraCalculationStrategy Is Nothing Then
+        If position.Common.Product = EProduct.HDB Or calculationService.PririraCalculationStrategy Is Nothing Then
             If position.Arrangement.Art = EnumDictionary.HDBArt.T_TS Then
 
                 If position.Results Is Nothing Or Not calculationService.Status.OK Then

@@ -794,7 +794,7 @@ Public Class SpecificPrintingHDBDIN10451
     Protected Sub PrintBetaDynRed(ByRef g As Graphics, ByRef results As HDBDIN10451CalculationResult)
         Select Case results.BaseDyn
 
-            Case EnumDictionary.QdynBasis.HDB_Zulassung
+            Case EnumDictionary.QdynBasis.ZUL
 
                 ' This uses the same factor split for UnitCases 4 and 7 as PrintBetaRed.
                 If Pos.Common.UnitCase = 4 OrElse Pos.Common.UnitCase = 7 Then
@@ -812,7 +812,7 @@ Public Class SpecificPrintingHDBDIN10451
                 PrintLine(g, "</sym/b/></bot/dyn, red/>", "</ITA/max/> { " & Format(results.BetaFactor, "0.00") &
                           "/(1+" & Format(0.1, "0.00") & Dot & "l</bot/s/>/d</bot/m/>) ; " & Format(1.1, "0.0") & " }",
                           results.BetaDynRed.ToString("0.00") & " (Heft 525)", True)
-            Case EnumDictionary.QdynBasis.DIN1045
+            Case EnumDictionary.QdynBasis.DIN_1045_1
                 PrintLine(g, "</sym/b/></bot/dyn, red/>", "</sym/b/></bot/dyn/>", results.BetaFactor.ToString("0.00"), True)
 
         End Select

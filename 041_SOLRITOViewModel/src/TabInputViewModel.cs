@@ -248,7 +248,7 @@ namespace SOLRITO.ViewModel
                         case EnumDictionary.SlabTyp.CastInSituSlab:
                         case EnumDictionary.SlabTyp.SingleFoundation:
 
-                            if (this.IsHDBS_Value == false && Position.Common.Product == EProduct.BauteilAuswertung)
+                            if (this.IsHDBS_Value == false && Position.Common.Product == EProduct.HDB)
                             {
                                 if (Position.Common.DesignCode.Equals("ETAD"))
                                 {
@@ -297,7 +297,7 @@ namespace SOLRITO.ViewModel
                         case EnumDictionary.SlabTyp.CastInSituSlab:
                         case EnumDictionary.SlabTyp.SingleFoundation:
 
-                            if (this.IsHDBS_Value == false && Position.Common.Product == EProduct.BauteilAuswertung)
+                            if (this.IsHDBS_Value == false && Position.Common.Product == EProduct.HDB)
                             {
                                 if (Position.Common.DesignCode.Equals("SIA 262:2013 03"))
                                 {

@@ -1209,9 +1209,9 @@ namespace SOLRITO.ViewModel
         {
             get
             {
-                // Shown only in CAD mode, where the tool was started from a CAD program and can
+                // Shown only in allplan mode, where the tool was started from a CAD program and can
                 // return to it.
-                if (this.hdbdata.ProgramMode == SOLRITO.Contracts.EnumDictionary.ProgramMode.CAD)
+                if (this.hdbdata.ProgramMode == SOLRITO.Contracts.EnumDictionary.ProgramMode.allplan)
                 {
                     return Visibility.Visible;
                 }
@@ -1229,9 +1229,9 @@ namespace SOLRITO.ViewModel
         {
             get
             {
-                // The Allplan save is offered only in standard mode, which is the opposite
+                // The Allplan save is offered only in the stand-alone mode (Steel), which is the opposite
                 // condition to the back-to-CAD button.
-                if (this.hdbdata.ProgramMode == SOLRITO.Contracts.EnumDictionary.ProgramMode.Standard)
+                if (this.hdbdata.ProgramMode == SOLRITO.Contracts.EnumDictionary.ProgramMode.Steel)
                 {
                     return Visibility.Visible;
                 }

@@ -71,7 +71,7 @@ Public Class ArrangementPlan
         ' Clearing first keeps repeated calculations from stacking old rows. Every early return
         ' below leaves the plan empty.
         Me.Clear()
-        If (_position.Common.Product = EProduct.None Or calculationService.PririraCalculationStrategy Is Nothing) AndAlso _position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ Then
+        If (_position.Common.Product = EProduct.HDB Or calculationService.PririraCalculationStrategy Is Nothing) AndAlso _position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ Then
 
 
             If _position.Results Is Nothing Or Not calculationService.Status.OK Then Return

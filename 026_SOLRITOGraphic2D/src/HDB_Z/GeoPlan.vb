@@ -198,7 +198,7 @@ Public Class GeoPlan
     Private Sub calculationService_Calculated(sender As Object, e As System.EventArgs)
         ' Reset first, so a failed or non-matching calculation leaves the plan hidden.
         m_IsCalculated = False
-        If (Me.m_position.Common.Product = EProduct.None Or m_calculationService.PririraCalculationStrategy Is Nothing) AndAlso _
+        If (Me.m_position.Common.Product = EProduct.HDB Or m_calculationService.PririraCalculationStrategy Is Nothing) AndAlso _
             Me.m_position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ Then
 
             If Me.m_position.Results Is Nothing Or Not Me.m_calculationService.Status.OK Then Return

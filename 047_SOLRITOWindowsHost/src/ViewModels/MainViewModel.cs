@@ -61,11 +61,11 @@ namespace SOLRITO.Windows.Host.ViewModels
             loadSaveService.Filter = "HDB (*.hdb)|*.hdb|XML Files (*.xml)|*.xml|Excel (*.xlsx)|*.xlsx";
             loadSaveService.SaveFileDialogFilter = "HDB (*.hdb)|*.hdb|XML Files (*.xml)|*.xml;";
             // New, Open and Save As are enabled only when both the current and the start program
-            // mode are Normal. Save and Close carry no CanExecute and are always enabled.
-            this.CommandBindings.Add(new CommandBinding(ApplicationCommands.New, ApplicationCommandsNew_Executed, (s, e) => { e.CanExecute = AppData != null && (AppData as HdbData).ProgramMode == EnumDictionary.ProgramMode.Normal && HdbData.StartProgramMode == EnumDictionary.ProgramMode.Normal; }));
-            this.CommandBindings.Add(new CommandBinding(ApplicationCommands.Open, ApplicationCommandsOpen_Executed, (s, e) => { e.CanExecute = AppData != null && (AppData as HdbData).ProgramMode == EnumDictionary.ProgramMode.Normal && HdbData.StartProgramMode == EnumDictionary.ProgramMode.Normal; }));
+            // mode are the stand-alone mode (Steel). Save and Close carry no CanExecute and are always enabled.
+            this.CommandBindings.Add(new CommandBinding(ApplicationCommands.New, ApplicationCommandsNew_Executed, (s, e) => { e.CanExecute = AppData != null && (AppData as HdbData).ProgramMode == EnumDictionary.ProgramMode.Steel && HdbData.StartProgramMode == EnumDictionary.ProgramMode.Steel; }));
+            this.CommandBindings.Add(new CommandBinding(ApplicationCommands.Open, ApplicationCommandsOpen_Executed, (s, e) => { e.CanExecute = AppData != null && (AppData as HdbData).ProgramMode == EnumDictionary.ProgramMode.Steel && HdbData.StartProgramMode == EnumDictionary.ProgramMode.Steel; }));
             this.CommandBindings.Add(new CommandBinding(ApplicationCommands.Save, ApplicationCommandsSave_Executed));
-            this.CommandBindings.Add(new CommandBinding(ApplicationCommands.SaveAs, ApplicationCommandsSaveAs_Executed, (s, e) => { e.CanExecute = AppData != null && (AppData as HdbData).ProgramMode == EnumDictionary.ProgramMode.Normal && HdbData.StartProgramMode == EnumDictionary.ProgramMode.Normal; }));
+            this.CommandBindings.Add(new CommandBinding(ApplicationCommands.SaveAs, ApplicationCommandsSaveAs_Executed, (s, e) => { e.CanExecute = AppData != null && (AppData as HdbData).ProgramMode == EnumDictionary.ProgramMode.Steel && HdbData.StartProgramMode == EnumDictionary.ProgramMode.Steel; }));
             this.CommandBindings.Add(new CommandBinding(ApplicationCommands.Close, ApplicationCommandsClose_Executed));
             this.CommandBindings.Add(new CommandBinding(ApplicationCommands.Print, ApplicationCommandsPrint_Executed, ApplicationCommandsPrint_CanExecute));
             this.CommandBindings.Add(new CommandBinding(ApplicationCommands.PrintPreview, ApplicationCommandsPreview_Executed));
@@ -187,10 +187,10 @@ namespace SOLRITO.Windows.Host.ViewModels
             Application.Current.MainWindow.Cursor = Cursors.Wait;
             try
             {
-                // In Combination mode, saving is delegated to the host service and no local file
+                // In allplan mode, saving is delegated to the host service and no local file
                 // is written.
                 if (ApplicationServices.GetInstance().GetService<IDataElementService>().Root is HdbData hdbData
-                    && hdbData.ProgramMode == EnumDictionary.ProgramMode.Combination
+                    && hdbData.ProgramMode == EnumDictionary.ProgramMode.allplan
                     && ApplicationServices.GetInstance().GetService(typeof(IAllPlanService)) is IAllPlanService allPlanService)
                 {
                     allPlanService.Save.Execute(null);
@@ -862,7 +862,7 @@ namespace SOLRITO.Windows.Host.ViewModels
         private void SaveSettings()
         {
             // Host integration modes never persist window placement.
-            if (SOLRITO.Project.HdbData.StartProgramMode != EnumDictionary.ProgramMode.Normal)
+            if (SOLRITO.Project.HdbData.StartProgramMode != EnumDictionary.ProgramMode.Steel)
                 return;
 
             Window window = Application.Current.MainWindow;

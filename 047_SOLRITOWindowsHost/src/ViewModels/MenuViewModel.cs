@@ -875,14 +875,14 @@ namespace SOLRITO.Windows.Host.ViewModels
 
 		public Visibility AllplanSave_Visibility
 		{
-			get { return hdbdata.ProgramMode == ProgramMode.standalone ? Visibility.Visible : Visibility.Collapsed; }
+			get { return hdbdata.ProgramMode == ProgramMode.Steel ? Visibility.Visible : Visibility.Collapsed; }
 		}
 
 		public bool RecentControlEnabled
 		{
 			// Recent files need both the current mode and the mode the program started in to be
 			// standalone, so a session started from the CAD system never enables them.
-			get { return hdbdata != null && hdbdata.ProgramMode == ProgramMode.standalone && HdbData.StartProgramMode == ProgramMode.standalone; }
+			get { return hdbdata != null && hdbdata.ProgramMode == ProgramMode.Steel && HdbData.StartProgramMode == ProgramMode.Steel; }
 		}
 
 		public Visibility PrintExport_Visibility

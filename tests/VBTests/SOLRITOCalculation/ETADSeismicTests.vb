@@ -90,6 +90,20 @@ Namespace SOLRITOCalculationTests
             Assert.Equal(EDecisiveCalculation.None, DirectCast(results.StaticResults, ETACalculationResult).DecisiveReinforcement)
         End Sub
 
+        <Fact>
+        Public Sub DynamicLoadAtAnInnerColumnTakesTheUnreducedFactor()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = Calculate(False, 0, position)
+            position.Loads.DynamicLoad.VEdMax(Pointload.kN) = 10
+            position.Loads.DynamicLoad.VEdMin(Pointload.kN) = 5
+            position.Loads.DynamicLoad.dynLoadIncreasePercent = 20
+            calculation.Start()
+
+            ' Unit case 1 (fall1) takes the basis DIN 1045-1: beta_dyn,red = beta_dyn = 1 + 20 / 100.
+            Dim results = DirectCast(DirectCast(position.Results, ETADCalculationResult).StaticResults, ETACalculationResult)
+            Assert.Equal(1.2, results.BetaDynRed, 6)
+        End Sub
+
     End Class
 
 End Namespace
