@@ -119,35 +119,21 @@ Namespace EnumDictionary
         LANLADEX_RISS_31
         HDB
         HDB2auf1
-        HDB2_3Diaphragm
         HDBSHeadedBoltRailConstructed
-        HDB_ZUGBAND
         Europilz = 9
         DURASteelShearHead = 10
         HDBZ
-        HDBK
         HDBplus
-        SOLRITO_C
-        SOLRITOFirst
-        SOLRITOCompl2er3er
         SOLRITOLight
         SOLRITOStarr
         Plain
-        Round
-        ETA
-        ZEB
-        ZEBV
         ZD
         ZDB
-        Z
-        Pririra
         Art7
         Art7_off
         Art9
         ArtL_off
-        Art_HBV
         RISS
-        RissDLP
         RISSDL
         RISSDS
         RISSQUSA
@@ -162,43 +148,23 @@ Namespace EnumDictionary
         CNL
         BSE
         BHF3
-        STABG
-        DIN
         Special
-        StahlKopfbolzen
-        HalfPost
-        Durapilz
         Halfenpilz
         SchubkopfInnen
         SchubkopfAussen
         Durchstanzkelche
-        Inside
-        Outside
         e_IsSteelShearHead
-        e_IsRiss
         e_IsTopsy
-        Dübelschiene
         Einzeldübel
         Längsschiene
-        Stegschiene
-        Zugbalken
         FürDecken
         FürBodenplatten
         FürFundamente
-        FürKonsolen
         Balken
         RandBuegel
-        Massivdiele_VS
         T_TS
         m_110
         m_130
-        singleColumn
-        Slab
-        MonoSlab
-        OneWaySlab
-        RibSlab
-        CommunityWall
-        CompleteElement
         three
         four
         five
@@ -209,25 +175,16 @@ Namespace EnumDictionary
         None
         Heft525
         H525
-        HDB_Zulassung
         ZUL
-        DIN1045
         DIN_1045_1
         Z_15_1_213
-        LEF_Without
-        LEF_DIN1045_1
         LEF_DIN1992_1_1
-        Based_on_EC2
         Based_on_EC2_ConsiderConcreteStrength
-        No_beta_dyn_reduction
         KombiBetaDynTime
         MaxvalueTime
         MaxQdynValueTime
         Nqu
-        PER_perimeter
-        Red
         Value10
-        Value11
         base_1
     End Enum
 
@@ -255,16 +212,11 @@ Namespace EnumDictionary
 
     ''' <summary>How the program runs: alone or for a partner tool.</summary>
     Public Enum ProgramMode
-        Normal
-        standalone
-        Standard
         Auto
         Interacitve
-        Combination
         allplan
         EClipse
         RIB
-        CAD
         CSM
         MB
         MBenf

@@ -4,7 +4,6 @@ Public Enum EProduct
     FDB
     Pririra
     HDBV
-    None
     Standard
     Slab
     DKM
@@ -14,10 +13,8 @@ Public Enum EProduct
     BSFlex
     Fighter
     FZ
-    FG
     GarageLift
     Doppelkopf
-    BauteilAuswertung
     eXtraMurEta
 End Enum
 
