@@ -84,29 +84,31 @@ Public Enum ELatticeGriderType
     Type3
     Type115
     Type116
-    F
-    M
-    Z
-    ZT
+    ' The against-shear input's names of the first two types.
+    F = 0
+    M = 1
+    Z = 6
+    ZT = 7
 End Enum
 
 Public Enum ESlabWidthOption
     None
-    Exactly
-    KommaFestlegen
-    EstimatedByApplicationService
-    RestrictedAt1m
+    ' The 1 m strip with no edge distance, under the name each HDB-S kernel gives it.
+    Exactly = 0
+    KommaFestlegen = 0
+    RestrictedAt1m = 0
+    b1000 = 0
+    ENDLESS = 0
+    EstimatedByApplicationService = 3
     ActualWidth
     SlabWidth
     PositiveConstantValue
     RefAtBoxOuterEdge
     b600
-    b1000
     Verteilt
     EckverankerungMitundOhneHandausdaten
     Trapez
     LConsole
-    ENDLESS
 End Enum
 
 Public Enum EValidationType
@@ -147,22 +149,21 @@ Public Enum EHdbZArrangement
     经济对角线
     ArrangementTangential
     ExternalDistribution
-    FixedAxis_HdbZOnAxis
-    Smooth_borderline_section
-    TWTIC_Combined
+    ' The position's layout (elements on the column axes) and the one the required length is sought
+    ' with (a smooth border) are 048's simple and full layouts.
+    FixedAxis_HdbZOnAxis = 2
+    Smooth_borderline_section = 4
+    TWTIC_Combined = 10
     TWTIC_Staggered
     TWTIC_NotStaggered
 End Enum
 
+''' <summary>Lever-arm input of an HDB-S slab, bit flags that the input toggles.</summary>
 Public Enum ESlabInputOption
-    Input
-    InputZ
-    InputByConcreteCover
-    Z
-    zl
-    d
-    DMinus10
-    Blanket
+    DMinus10 = 1
+    Blanket = 1
+    Z = 2
+    Input = 2
 End Enum
 
 ''' <summary>Grade of the reinforcing steel: fsd is 435 N/mm² for B500 and 609 N/mm² for B700.</summary>

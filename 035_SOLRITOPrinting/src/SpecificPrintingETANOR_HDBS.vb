@@ -193,10 +193,10 @@ Public Class SpecificPrintingETANOR_HDBS
 	End Sub
 
 	Protected Overrides Function getZFormula() As String
-		' Only cover-based input gets the suffix " = 0.9 d". String.Format uses the current
+		' Only the blanket lever arm (DMinus10) gets the suffix " = 0.9 d". String.Format uses the current
 		' culture, so the factor can print as "0,9". Other input options leave the label
 		' without a formula.
-		If Pos.GeometryS.Slab.InputOptions = ESlabInputOption.InputByConcreteCover Then Return String.Format(" = {0} {1}", 0.9, V(Me._varNameService.Items("HDBS.Slab.D").Name, Me._varNameService.Items("HDBS.Slab.D").Index))
+		If Pos.GeometryS.Slab.InputOptions = ESlabInputOption.DMinus10 Then Return String.Format(" = {0} {1}", 0.9, V(Me._varNameService.Items("HDBS.Slab.D").Name, Me._varNameService.Items("HDBS.Slab.D").Index))
 		Return String.Empty
 	End Function
 

@@ -411,11 +411,11 @@ Public Class SpecificPrintingETA_EU_HDBS
     End Sub
 
     ''' <summary>
-    ''' Appends " = 0.9 d" to the lever-arm label only when the slab input option is zl.
+    ''' Appends " = 0.9 d" to the lever-arm label only for the blanket lever arm (DMinus10).
     ''' Otherwise the label stays plain text.
     ''' </summary>
     Protected Overridable Function getZFormula() As String
-        If Not Pos.GeometryS.Slab.InputOptions = SOLRITO.Contracts.ESlabInputOption.zl Then
+        If Not Pos.GeometryS.Slab.InputOptions = SOLRITO.Contracts.ESlabInputOption.DMinus10 Then
             Return String.Empty
         Else
             Return $" = {0.9} {V(_varNameService.Items("HDBS.Slab.D").Name,

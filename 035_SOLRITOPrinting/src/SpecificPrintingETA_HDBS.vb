@@ -690,13 +690,13 @@ Public Class SpecificPrintingETA_HDBS
 
 
     ''' <summary>
-    ''' Returns the lever-arm formula only when z is entered directly; otherwise it returns an
+    ''' Returns the lever-arm formula only for the blanket lever arm (DMinus10); otherwise it returns an
     ''' empty string and the label stands alone. Example: d = 200 and c = 30 gives min(180;
     ''' max(140; 140)) = 140.
     ''' </summary>
     Private Function getZFormula() As String
 
-        If Not Pos.GeometryS.Slab.InputOptions.Equals(ESlabInputOption.InputZ) Then
+        If Not Pos.GeometryS.Slab.InputOptions.Equals(ESlabInputOption.DMinus10) Then
             Return String.Empty
         Else
 

@@ -243,11 +243,11 @@ Public Class SpecificShortPrintingETANOR_HDBS
     End Sub
 
     ''' <summary>
-    ''' Returns an empty string unless z was entered directly. In that case it returns " = 0.9 d".
+    ''' Returns an empty string unless z is the blanket 0.9 d (DMinus10). In that case it returns " = 0.9 d".
     ''' The 0.9 is formatted with the current culture, so a Norwegian culture prints "0,9".
     ''' </summary>
     Private Function getZFormula() As String
-        If Not Me.Pos.GeometryS.Slab.InputOptions.Equals(ESlabInputOption.Z) Then
+        If Not Me.Pos.GeometryS.Slab.InputOptions.Equals(ESlabInputOption.DMinus10) Then
             Return String.Empty
         Else
             Return $" = {0.9} {V(_varNameService.Items("HDBS.Slab.D").Name, _varNameService.Items("HDBS.Slab.D").Index)}"

@@ -124,12 +124,12 @@ Public Class SpecificShortPrintingETA_HDBS
 
        End Sub
        ''' <summary>
-       ''' The lever-arm label gets the "= 0.9 d" suffix only when the slab is entered by effective
-       ''' height. Otherwise the label has no formula. The interpolated 0.9 uses the current
+       ''' The lever-arm label gets the "= 0.9 d" suffix only for the blanket lever arm (DMinus10).
+       ''' Otherwise the label has no formula. The interpolated 0.9 uses the current
        ''' culture, so it may print as "0,9".
        ''' </summary>
        Private Function getZFormula() As String
-           If Pos.GeometryS.Slab.InputOptions = ESlabInputOption.d Then Return $" = {0.9} {V(_varNameService.Items("HDBS.Slab.D").Name, _varNameService.Items("HDBS.Slab.D").Index)}" Else Return String.Empty
+           If Pos.GeometryS.Slab.InputOptions = ESlabInputOption.DMinus10 Then Return $" = {0.9} {V(_varNameService.Items("HDBS.Slab.D").Name, _varNameService.Items("HDBS.Slab.D").Index)}" Else Return String.Empty
 	End Function
 
 

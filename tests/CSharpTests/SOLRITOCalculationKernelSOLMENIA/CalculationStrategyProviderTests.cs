@@ -98,6 +98,20 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.Tests
         }
 
         [Fact]
+        public void ThePanelStripTakesAOneMetreStripWhateverBeffIsEntered()
+        {
+            position.Common.DesignCode = "EC2D";
+            ((IPositionHDBS)position).Geometry.Slab.Beff[Linear.mm] = 2500;
+            provider.Attach();
+
+            provider.StartCalculation();
+
+            var ec2 = Assert.IsAssignableFrom<IEC2ResultHDBS>(provider.CalculationStrategy);
+            // The default slab width option None (panel strip) calculates with beff = 1000 mm.
+            Assert.Equal(0.1 * 2 * Math.Pow(1.0 * 30, 1.0 / 3.0) * 200 * 1000, ec2.Left.VRdc, 3);
+        }
+
+        [Fact]
         public void AnEndSupportLeavesTheLeftSideUncalculated()
         {
             position.Common.SupportType = ESupportType.EndSupport;

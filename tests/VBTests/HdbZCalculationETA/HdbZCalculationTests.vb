@@ -58,9 +58,12 @@ Namespace HdbZCalculationETATests
             ' No soil pressure: the ground slab's VRd,c + delta VEd is VRd,c itself.
             Assert.Equal(results.InnerPerimeter.VRdc, results.InnerPerimeter.VRdcAddDeltaVEd, 3)
             Assert.Equal(0.4 * 0.6 * (1 - 30 / 250.0) * 20 * 2400 * 250 / 1000, results.VRdmax_u0, 3)
-            ' h = 300 mm takes dA = 10 mm; the required length 0.8 d gives two rings, of 16 elements each.
-            Assert.Equal(32, position.CAD.HdbZPositions.Count)
-            Assert.Equal(16, position.CAD.HdbZPositions.Where(Function(p) p.RingNumber = 2).Count())
+            ' h = 300 mm takes dA = 10 mm. Rings are added 0.5 d apart until the perimeter 1.5 d beyond
+            ' the required length carries VEd (no load increase entered): ls = (0.3 + 0.5 * 9) d, 10 rings.
+            Dim strategy = DirectCast(calculation.CalculationStrategy, HdbZ.Calculation.ETA.CalculationEU)
+            Assert.Equal(4.8 * 250, strategy.LsReq, 6)
+            Assert.True(results.OuterPerimeter.VRdc_a >= 2300)
+            Assert.Equal(10, position.CAD.HdbZPositions.Max(Function(p) p.RingNumber))
             Assert.Equal("HDB-Z 10/300/30/30", position.CAD.HdbZPositions(0).ElementName)
         End Sub
 

@@ -190,7 +190,7 @@ Namespace SOLRITOGraphic2DTests
             Assert.True(m_calculation.Status.OK)
             Dim elements = DirectCast(m_position.Results, HdbZ.Results.ETAResults).Arrangement.Elements
             Dim drawn = Parts(Of HdbZ.Graphic2D.PlanGraphic)(Plan()).Select(Function(g) g.Position).ToList()
-            Assert.Equal(32, drawn.Count)
+            Assert.Equal(elements.Count(), drawn.Count)
             Assert.True(elements.All(Function(e) drawn.Contains(e)))
             Assert.Empty(Parts(Of StudRailPlan)(Plan()))
         End Sub

@@ -87,12 +87,12 @@ Namespace SOLRITOProjectUpdateTests
             process.Start(data)
 
             Assert.Equal({"P1", "P2"}, views.Overview.Select(Function(p) p.Original.Text))
-            ' P1's new calculation places 2 rings of 16 elements; P2 still needs none.
+            ' P1's new calculation places 10 rings, 188 elements; P2 still needs none.
             Dim summary = Assert.Single(views.Summary)
             Assert.Same(changed, summary.Original)
             Dim products = New ProductSummaryFactory().Create(DirectCast(summary.Updated, HDBPosition))
             Assert.Equal({"HDB-Z 10/300/30/30"}, products.Products)
-            Assert.Equal(32, products("HDB-Z 10/300/30/30"))
+            Assert.Equal(188, products("HDB-Z 10/300/30/30"))
             ' Both recalculated positions take the slots of the old ones; P3 stays.
             Assert.Same(summary.Updated, data.RootComponent.List(0))
             Assert.NotSame(unchanged, data.RootComponent.List(1))
