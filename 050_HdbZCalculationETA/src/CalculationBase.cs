@@ -2675,6 +2675,7 @@ namespace HdbZ.Calculation.ETA
             // eigentlich muss beta_red berechnet werden (siehe DIN1045-1 büchlein 525 S.166)
             m_BETA_red = BetaFactor;
             m_VRdc_a = m_vRd_ct_m_a * m_ua;
+            m_VEd_out = m_VEdInput;
 
             if (this.SlabType == EnumDictionary.SlabTyp.BottomPlate)
             {

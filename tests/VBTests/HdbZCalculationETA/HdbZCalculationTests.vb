@@ -105,6 +105,19 @@ Namespace HdbZCalculationETATests
         End Sub
 
         <Fact>
+        Public Sub SlabElementsReachAnOuterPerimeterThatCarriesVEd()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("ETA", 300, 1500, position)
+            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab
+
+            calculation.Start()
+
+            ' No soil pressure relieves a slab: rings are added until the outer perimeter carries VEd.
+            Assert.True(calculation.Status.OK)
+            Assert.True(DirectCast(position.Results, HdbZ.Results.ETAResults).OuterPerimeter.VRdc_a >= 1500)
+        End Sub
+
+        <Fact>
         Public Sub LoadThatHdbElementsCarryOffersHdbAndANoKeepsHdbZ()
             Dim position As HDBPosition = Nothing
             Dim calculation = NewCalculation("ETA", 300, 1600, position)
