@@ -753,7 +753,7 @@ Public Class SIA2622013CalculationResult
             ' shown in cm gives a value like "125 cm". A Nothing template throws
             ' ArgumentNullException, and stray braces in the template throw FormatException. A
             ' template without {0} is returned unchanged.
-            Return String.Format(m_l_bar_x_Formula, l_bar_x.ToString(Format(MainLinearUnit)) + " " + MainLinearUnit.Symbol)
+            Return String.Format(m_l_bar_x_Formula, l_bar_x.ToString(MeasurementService.Format(MainLinearUnit)) + " " + MainLinearUnit.Symbol)
 
         End Get
     End Property
@@ -767,7 +767,7 @@ Public Class SIA2622013CalculationResult
     Public ReadOnly Property l_bar_y_Formula As String Implements ISIA2622013Result(Of PerimeterType).l_bar_y_Formula
         Get
             ' Same filling rule as l_bar_x_Formula, using l_bar_y in MainLinearUnit.
-            Return String.Format(m_l_bar_y_Formula, l_bar_y.ToString(Format(MainLinearUnit)) + " " + MainLinearUnit.Symbol)
+            Return String.Format(m_l_bar_y_Formula, l_bar_y.ToString(MeasurementService.Format(MainLinearUnit)) + " " + MainLinearUnit.Symbol)
 
         End Get
     End Property
@@ -789,14 +789,14 @@ Public Class SIA2622013CalculationResult
             ' Same filling rule, using the slab-length value in MainLinearUnit. The number
             ' shown is the converted value read at that moment, so it changes when the display
             ' unit changes.
-            Return String.Format(m_l_bar_x_Slablength_Formula, l_bar_x_Slablength.ToString(Format(MainLinearUnit)) + " " + MainLinearUnit.Symbol)
+            Return String.Format(m_l_bar_x_Slablength_Formula, l_bar_x_Slablength.ToString(MeasurementService.Format(MainLinearUnit)) + " " + MainLinearUnit.Symbol)
         End Get
     End Property
 
     Public ReadOnly Property l_bar_y_Slablength_Formula As String Implements ISIA2622013Result(Of PerimeterType).l_bar_y_Slablength_Formula
         Get
             ' Same filling rule as l_bar_x_Slablength_Formula, using the y slab length.
-            Return String.Format(m_l_bar_y_Slablength_Formula, l_bar_y_Slablength.ToString(Format(MainLinearUnit)) + " " + MainLinearUnit.Symbol)
+            Return String.Format(m_l_bar_y_Slablength_Formula, l_bar_y_Slablength.ToString(MeasurementService.Format(MainLinearUnit)) + " " + MainLinearUnit.Symbol)
         End Get
     End Property
 

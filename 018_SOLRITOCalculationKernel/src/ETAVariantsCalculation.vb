@@ -13,7 +13,7 @@ Imports SOLRITO.Project
 ''' read from the selected variant, and its Requesting and PropertyChanged events are forwarded.
 ''' </summary>
 Public Class ETAVariantsCalculation
-    Implements INotifyPropertyChanged, IRequesting, IDesignCodeVariantsCalculation, IAnchorDistanceZoneC
+    Implements INotifyPropertyChanged, IRequesting, IDesignCodeVariantsCalculation, IAnchorDistanceZoneC, IRefresh
 
 
     ''' <summary>
@@ -522,7 +522,7 @@ Public Class ETAVariantsCalculation
     ''' Selection returns to the first variant, and only that variant is refreshed. The clones
     ''' are left as they are.
     ''' </summary>
-    Public Sub Refresh() Implements IDesignCodeCalculation.Refresh
+    Public Sub Refresh() Implements IDesignCodeCalculation.Refresh, IRefresh.Refresh
         If Not ReferenceEquals(m_SelectedVariant, m_Variants(0)) Then
             If m_SelectedVariant IsNot Nothing Then
                 RemoveHandler m_SelectedVariant.Requesting, AddressOf DesignCodeCalculation_Requesting

@@ -18,7 +18,7 @@ Namespace SOLRITOCalculationTests
             Dim services As New ApplicationServices(ApplicationRuntime.Production)
             services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                                    GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly,
-                                   GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
+                                   GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation"), Reflection.Assembly.Load("SOLRITOSteelShearHead")})
             position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 400
@@ -102,6 +102,23 @@ Namespace SOLRITOCalculationTests
             ' Unit case 1 (fall1) takes the basis DIN 1045-1: beta_dyn,red = beta_dyn = 1 + 20 / 100.
             Dim results = DirectCast(DirectCast(position.Results, ETADCalculationResult).StaticResults, ETACalculationResult)
             Assert.Equal(1.2, results.BetaDynRed, 6)
+        End Sub
+
+        <Fact>
+        Public Sub DuraShearHeadRunsInTheVariantsCalculation()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = Calculate(False, 0, position)
+            ' A DURA steel shear head wraps the ETAD kernel calculation in variants, which the
+            ' provider refreshes like every other strategy.
+            position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.DURASteelShearHead
+            calculation.Start()
+
+            ' vRd,c = 0.18/1.5 k (rho fck)^(1/3) d with k = 1 + sqrt(200/d); u1 = 4 a + 2 pi 2 d.
+            Dim vRdc = 0.12 * (1 + Math.Sqrt(200 / 210.0)) * (1.0 * 30) ^ (1 / 3) * 210
+            Dim u1 = 4 * 400 + 2 * Math.PI * 2 * 210
+            Assert.IsType(Of ETAVariantsCalculation)(calculation.CalculationStrategy)
+            Assert.True(calculation.Status.OK)
+            Assert.Equal(vRdc * u1 / 1000, Assert.IsType(Of ETACalculationResult)(position.Results).VRdCt, 3)
         End Sub
 
     End Class

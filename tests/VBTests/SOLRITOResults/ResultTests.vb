@@ -55,6 +55,16 @@ Namespace SOLRITOResultsTests
         End Sub
 
         <Fact>
+        Public Sub SIA2622013FormulaIsFilledWithTheLengthInDisplayUnits()
+            Dim kernel = KernelResult.Create(Of ISIA2622013Result(Of PerimeterType))(Values("l_bar_x", 1250.0, "l_bar_x_Formula", "{0} + 2 * l"))
+
+            Dim result As New SIA2622013CalculationResult(NewServices(), kernel)
+
+            ' 1250 mm shown in cm with one decimal.
+            Assert.Equal(125.0.ToString("0.0") & " cm + 2 * l", result.l_bar_x_Formula)
+        End Sub
+
+        <Fact>
         Public Sub ETADReportsTheStaticErrorBeforeTheSeismicOne()
             Dim seismic = KernelResult.Create(Of IETAResult(Of PerimeterType, QdynBasis))(Values("ErrorID", 7))
             Dim staticFailed = KernelResult.Create(Of IETAResult(Of PerimeterType, QdynBasis))(Values("ErrorID", 5, "VEd", 600000.0))
