@@ -348,15 +348,16 @@ Public Class Calculation
             'startcalculation, in case plus lösung is deactivated or no lizenz is instered
             If hDBPosition.Common.Product = EProduct.HDB Or Me.PririraCalculationStrategyProvider Is Nothing Then
 
-                ' If StartCalculation replaced the provider, the run is repeated on the new one so
+                ' While StartCalculation replaces the provider, the run is repeated on the new one so
                 ' that the results come from the current provider.
                 Dim propProv As ICalculationStrategyProvider = Me.CalculationStrategyProvider
 
                 Me.CalculationStrategyProvider.StartCalculation()
 
-                If Me.CalculationStrategyProvider IsNot propProv Then
+                Do While Me.CalculationStrategyProvider IsNot propProv
+                    propProv = Me.CalculationStrategyProvider
                     Me.CalculationStrategyProvider.StartCalculation()
-                End If
+                Loop
 
             End If
 

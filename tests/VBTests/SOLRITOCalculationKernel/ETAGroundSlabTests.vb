@@ -54,6 +54,39 @@ Namespace SOLRITOCalculationKernelTests
             Assert.Equal(vRdmax * 1.75 ^ (1 / 3) / 1000, results.InnerPerimeter.VRdmax, 3)
         End Sub
 
+        <Fact>
+        Public Sub HdbZSwitchedOnToTheSteelShearHeadIsCalculatedAsHdbAgain()
+            Dim app As New ApplicationServices(ApplicationRuntime.Production)
+            app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
+                              GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
+            Dim position = DirectCast(DirectCast(app.GetService(GetType(IViewController)), IViewController).Model, HDBPosition)
+            position.Common.DesignCode = "ETANOR"
+            position.Common.UnitCase = 1
+            position.Geometry.Column.a(Linear.mm) = 400 : position.Geometry.Column.b(Linear.mm) = 400
+            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
+            position.Geometry.Slab.h(Linear.mm) = 250 : position.Geometry.Slab.dm(Linear.mm) = 200
+            position.Geometry.Slab.Concrete = "B30"
+            position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.0
+            position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = 50
+            position.Loads.StaticLoad.VEd(Pointload.kN) = 2500
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+            Dim calculation = DirectCast(app.GetService(GetType(ICalculationService)), ICalculationService)
+            Dim asked As New List(Of String)
+            AddHandler calculation.Requesting, Sub(sender, e)
+                                                   asked.Add(e.Request.ID)
+                                                   If TypeOf e.Request Is IParameterRequest(Of YesNoRequest) Then DirectCast(e.Request, IParameterRequest(Of YesNoRequest)).Answer = YesNoRequest.Yes
+                                               End Sub
+
+            calculation.Start()
+
+            ' Far above VRd,max the HDB run offers HDB-Z, the HDB-Z run the steel shear head; the
+            ' provider is switched back to HDB, whose new run ends in the error and gives the results.
+            Assert.Equal({"VEdGreaterVRdmaxSwitchToHDBZ", "VEdGreaterVRdmaxSwitchToSteelShearHead", "VEdGreaterVRdmaxError"}, asked)
+            Assert.Equal(EnumDictionary.HDBArt.DURASteelShearHead, position.Arrangement.Art)
+            Assert.IsType(Of SOLRITO.Results.ETACalculationResult)(position.Results)
+        End Sub
+
     End Class
 
 End Namespace
