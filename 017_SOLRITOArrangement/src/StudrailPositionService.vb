@@ -35,7 +35,11 @@ Public Class StudrailPositionService
     End Sub
 #End Region
 
-    Public Property MaxDiagonalsCount As Integer Implements IStudrailPositionService.MaxDiagonalsCount
+    ''' <summary>
+    ''' Diagonal rails per column corner of the default arrangements: 2, as the kernels set it
+    ''' before Create, also for those that set none (SIA 262, SIA 262:2013).
+    ''' </summary>
+    Public Property MaxDiagonalsCount As Integer = 2 Implements IStudrailPositionService.MaxDiagonalsCount
 
     ''' <summary>
     ''' The position's arrangement was changed by hand (moved, inserted or removed rails): the
@@ -102,6 +106,7 @@ Public Class StudrailPositionService
     Public Sub Init() Implements IStudrailPositionService.Init
         m_listOfStudrailPositions.Clear()
         m_motionCorridors.CorridorList.Clear()
+        m_listOfBreakpointPosition.Clear()
     End Sub
 
 #Region "Create"
@@ -161,6 +166,20 @@ Public Class StudrailPositionService
         Else
             strategy.CreatePositions(m_listOfStudrailPositions, steelShearHead)
         End If
+        Call New DefaultCreateMotionCorridorsStrategy(m_serviceContainer).CreateCorridors(steelShearHead)
+        CreateBreakpoints()
+    End Sub
+
+    ''' <summary>
+    ''' Each corridor end that no corridor continues is a breakpoint: the rails on either side of
+    ''' it are no neighbours, e.g. across the free slab edge of an edge or corner column.
+    ''' </summary>
+    Private Sub CreateBreakpoints()
+        m_listOfBreakpointPosition.Clear()
+        For Each corridor As ICorridor In m_motionCorridors.CorridorList
+            If Not m_motionCorridors.CorridorList.Any(Function(n) (n.EndVec - corridor.StartVec).Abs < 0.001) Then m_listOfBreakpointPosition.Add(New BreakpointPosition(New Vector2D(corridor.StartVec)))
+            If Not m_motionCorridors.CorridorList.Any(Function(n) (n.StartVec - corridor.EndVec).Abs < 0.001) Then m_listOfBreakpointPosition.Add(New BreakpointPosition(New Vector2D(corridor.EndVec)))
+        Next
     End Sub
 
     ''' <summary> The HDB-S rows of the support on the right side; Add puts the left side's to them. </summary>

@@ -2,13 +2,13 @@ Imports SOLRITO.Contracts
 Imports SellaVia.Math
 
 Public Class TranslateCorridor
-  Implements ITranslateCorridor
+  Implements ITranslateCorridor, ICorridor
 
 #Region "Properties"
 
 
   Private _StartVec As Vector2D
-  Public Property StartVec As Vector2D Implements ITranslateCorridor.StartVec
+  Public Property StartVec As Vector2D Implements ITranslateCorridor.StartVec, ICorridor.StartVec
     Get
       Return _StartVec
     End Get
@@ -18,7 +18,7 @@ Public Class TranslateCorridor
   End Property
 
   Private _EndVec As Vector2D
-  Public Property EndVec As Vector2D Implements ITranslateCorridor.EndVec
+  Public Property EndVec As Vector2D Implements ITranslateCorridor.EndVec, ICorridor.EndVec
     Get
       Return _EndVec
     End Get
@@ -51,7 +51,7 @@ Public Class TranslateCorridor
   ''' Returns the plumb point of p on the start–end section. When there is none, the direction is
   ''' also set to Nothing, so callers can test either. The direction does not depend on p.
   ''' </summary>
-  Public Function GetPlumbPointOnSection(p As Vector2D, ByRef studRailDirectionPlumbPointToP As Vector2D) As Vector2D Implements ITranslateCorridor.GetPlumbPointOnSection
+  Public Function GetPlumbPointOnSection(p As Vector2D, ByRef studRailDirectionPlumbPointToP As Vector2D) As Vector2D Implements ITranslateCorridor.GetPlumbPointOnSection, ICorridor.GetPlumbPointOnSection
     Dim plumbPoint As Vector2D = VectorGeo.GetPlumbPointOnSection(StartVec, EndVec, p)
 
     If plumbPoint IsNot Nothing Then
