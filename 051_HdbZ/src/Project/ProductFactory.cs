@@ -57,7 +57,18 @@ namespace HdbZ.Project
             hdbz.Bar.Anchor.Diameter = Linear.Create(anchorDiameter, Linear.mm);
             hdbz.Bar.ConstructionPoints["StartPointPlan"] = new Vector2D(-(c + halfPlanB), 0);
             hdbz.Bar.ConstructionPoints["EndPointPlan"] = new Vector2D(a + halfPlanB, 0);
-            hdbz.Bar.ConstructionPoints["T"] = new Vector2D();
+
+            // The section points, in the frame 052's section outline of the bar ends in: middle leg
+            // rising at 80 degrees, legs c and a falling at 40 degrees, the centre of the second bend
+            // (radius 1.5 dA) at (-dA, 0). "6" is the start of leg c, "5" its end at the first bend,
+            // and T the centre of the T-piece's cross bar lying on leg c above point 5, on the bar's
+            // upper face (half dA over cos 40 degrees above its axis).
+            double radius = 1.5 * dA;
+            Vector2D firstBend = new Vector2D(-dA, 0) - Direction(170) * (2 * radius) - Direction(80) * (b - 4 * dA);
+            Vector2D point5 = firstBend - Direction(130) * radius;
+            hdbz.Bar.ConstructionPoints["5"] = point5;
+            hdbz.Bar.ConstructionPoints["6"] = point5 + Direction(40) * (c - 2 * dA);
+            hdbz.Bar.ConstructionPoints["T"] = point5 + new Vector2D(0, dA / 2.0 / System.Math.Cos(40 * System.Math.PI / 180.0));
 
             double width = barDistance + anchorDiameter;
             hdbz.Bounds = new RectangleF((float)-(c + halfPlanB), (float)(-width / 2), (float)(a + c + 2 * halfPlanB), (float)width);
@@ -76,6 +87,12 @@ namespace HdbZ.Project
                 }
                 return products;
             }
+        }
+
+        private static Vector2D Direction(double degrees)
+        {
+            double rad = degrees * System.Math.PI / 180.0;
+            return new Vector2D(System.Math.Cos(rad), System.Math.Sin(rad));
         }
 
         private static double Read(XElement row, string attribute)

@@ -174,7 +174,7 @@ Namespace SOLRITOGraphic2DTests
         <Fact>
         Public Sub HdbZPositionPlanDrawsTheElementsOfItsResults()
             ' A 600 x 600 mm column in a ground slab h = 300 mm, d = 250 mm, VEd = 2300 kN + 10 %,
-            ' of element type HDB-Z under ETA: the calculation arranges two rings of 16 elements.
+            ' of element type HDB-Z under ETA: the calculation arranges its rings of elements.
             m_position.Geometry.Column.a(Linear.mm) = 600
             m_position.Geometry.Column.b(Linear.mm) = 600
             m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
@@ -193,6 +193,11 @@ Namespace SOLRITOGraphic2DTests
             Assert.Equal(elements.Count(), drawn.Count)
             Assert.True(elements.All(Function(e) drawn.Contains(e)))
             Assert.Empty(Parts(Of StudRailPlan)(Plan()))
+            ' The section draws one element per ring, from the column side a = 60 cm out by 0.3 dm,
+            ' then by 0.5 dm each: bar, clamping plate and T-piece (circle, outline, two top lines).
+            Dim cuts = Parts(Of HDBZCut)(m_graphic.Picture.Collection.OfType(Of GeoCut).Single()).ToList()
+            Assert.Equal(Enumerable.Range(0, elements.Max(Function(e) e.RingNumber)).Select(Function(i) 67.5 + 12.5 * i), cuts.Select(Function(c) c.Distance))
+            Assert.All(cuts, Sub(c) Assert.Equal(6, c.Collection.Count))
         End Sub
 
         <Fact>
