@@ -55,6 +55,8 @@ Public Class RequestManagerBase
                 SwitchHDBToSteelShearHead(TryCast(request, IParameterRequest(Of YesNoRequest)))
             Case "VEdGreaterVRdmaxSwitchToHDBZ"
                 SwitchHDBToHDBZ(TryCast(request, IParameterRequest(Of YesNoRequest)))
+            Case "CalculationOptionsDIN1045_1"
+                CalculationOptionsDIN1045_1(TryCast(request, IOptionsRequest))
             ' These warnings are acknowledged without changing the position. Removing an ID
             ' from this list sends it to Case Else, which throws.
             Case "VEdGreaterVRdmaxError", "MoreCombinations", "AnchorHeightsCouldNotBeFabricated", "AnchorHeightTooSmallSpecialConstruction",
@@ -63,7 +65,7 @@ Public Class RequestManagerBase
                  "BondProofLatticeGriderVEdGreaterVRdmax", "BondProofFailed", "LsAcritGreaterASingleFoundation",
                  "Sigma0LessThenVEd_Div_AFund", "Sigma0MoreThenVEd_Div_AFund140", "NotIsVEd_AA_OK", "DynamicStructuralReinforcement",
                  "maxSlabHeightisExceeded", "CurrentPerimeterShapeDoesNotMatchCurrentGeocase", "HDBZUaHasCollisions", "HDBZDistanceTooLarge",
-                 "CalculationOptionsDIN1045_1", "MinimumThicknessDIN1045_1", "HeightOfCompressionArea", "RissShearRail", "SelectionOfAnEuropilzIsNotPossible",
+                 "MinimumThicknessDIN1045_1", "HeightOfCompressionArea", "RissShearRail", "SelectionOfAnEuropilzIsNotPossible",
                  "VEdGreaterVRdmaxUseHDBShearrail", "SecuringAgainstTotalCollapse_VdresGreaterMaxVRdres", "SecuringAgainstTotalCollapse_kbetaIsNull"
             ' Any ID not listed above throws. Each new warning ID needs its own case, either
             ' with a handler or in the no-action list above.
@@ -222,6 +224,22 @@ Public Class RequestManagerBase
                 dxdy.DiameterY(Linear.mm) = dsy
             Case "SwitchToHDBZ"
                 Position.Arrangement.Art = HDBArt.HDBZ
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' The DIN 1045-1 options: the ratio options raise rho to the required ratio, the stud rail
+    ''' option takes the position to HDB + DIN 1045-1. The kernel repeats the run after either.
+    ''' </summary>
+    Private Sub CalculationOptionsDIN1045_1(ByVal request As IOptionsRequest)
+        Select Case request.Answer.ID
+            Case "max_rohDIN", "max_rohH525"
+                Position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+                Dim rhoXY As rhoSimple = TryCast(Position.Geometry.Slab.RhoProvider, rhoSimple)
+                rhoXY.Rho = request.Answer.Params("erf_roh")
+                rhoXY.RhoY = request.Answer.Params("erf_roh")
+            Case "HDBShearrail"
+                Position.Common.DesignCode = "HDB + DIN 1045-1"
         End Select
     End Sub
 

@@ -32,7 +32,7 @@ namespace SOLRITO.Windows
                 case "MinimumThicknessDIN1045_1":
                     MinimumThicknessDIN1045_1();
                     return;
-                case "VEdGreaterVRdmaxUseSOLRITOShearrail":
+                case "VEdGreaterVRdmaxUseHDBShearrail":
                     VEdGreaterVRdmaxUseSOLRITOShearrail(request as IParameterRequest<YesNoRequest>);
                     return;
                 case "CalculationOptionsDIN1045_1":

@@ -32,7 +32,7 @@ namespace SOLRITO.Windows
                 case "VEdGreaterVRdmaxIncreaseRoh":
                     VEdGreaterVRdmaxIncreaseRoh(request as IParameterRequest<YesNoRequest>);
                     return;
-                case "VEdGreaterVRdmaxUseSOLRITOShearrail":
+                case "VEdGreaterVRdmaxUseHDBShearrail":
                     VEdGreaterVRdmaxUseSOLRITOShearrail(request as IParameterRequest<YesNoRequest>);
                     return;
                 case "RohGreaterMaxRoh":
