@@ -94,6 +94,8 @@ Namespace HdbZCalculationETATests
             Dim vRdmax = 2.35 * VRdc(0.12, 4 * 600 + 2 * Math.PI * 375)
             Assert.True(calculation.Status.OK)
             Assert.Equal(vRdmax / 1000, DirectCast(position.Results, HdbZ.Results.ETAResults).InnerPerimeter.VRdmax, 3)
+            ' No soil pressure relieves a slab: rings are added until the outer perimeter carries VEd.
+            Assert.True(DirectCast(position.Results, HdbZ.Results.ETAResults).OuterPerimeter.VRdc_a >= 1500)
 
             ' Above it the ratio that suffices, rho (VEd / VRd,max)^3 = 1.04 %, rounded up, is offered;
             ' the request's first option (its default) takes it and the run is repeated.
@@ -102,19 +104,6 @@ Namespace HdbZCalculationETATests
 
             Assert.True(calculation.Status.OK)
             Assert.Equal(1.05, position.Geometry.Slab.RhoProvider.GetRoh(), 6)
-        End Sub
-
-        <Fact>
-        Public Sub SlabElementsReachAnOuterPerimeterThatCarriesVEd()
-            Dim position As HDBPosition = Nothing
-            Dim calculation = NewCalculation("ETA", 300, 1500, position)
-            position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.CastInSituSlab
-
-            calculation.Start()
-
-            ' No soil pressure relieves a slab: rings are added until the outer perimeter carries VEd.
-            Assert.True(calculation.Status.OK)
-            Assert.True(DirectCast(position.Results, HdbZ.Results.ETAResults).OuterPerimeter.VRdc_a >= 1500)
         End Sub
 
         <Fact>
