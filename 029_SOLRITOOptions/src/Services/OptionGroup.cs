@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
+using SellaVia;
 using SOLRITO.Contracts;
 using SOLRITO.Extended;
 
@@ -10,11 +11,18 @@ namespace SOLRITO.Options.Services
     /// A node of options: a change inside one of its options is passed on as
     /// "&lt;option name&gt;.&lt;inner name&gt;", e.g. "LimitZoneC1_0d.Value"; SetDefault resets every option.
     /// The options are kept by name, so a node whose values are WPF types (the 3D colours) is
-    /// only loaded when it is made.
+    /// only loaded when it is made. Each option is kept in the program's settings under the node's
+    /// section and its name: it starts with the kept value, and a change is kept there.
     /// </summary>
     public abstract class OptionGroup : IOption
     {
         private readonly Dictionary<string, IOption> m_options = new Dictionary<string, IOption>();
+        private readonly string m_section;
+
+        protected OptionGroup(string section)
+        {
+            m_section = section;
+        }
 
         public event PropertyChangedEventHandler PropertyChanged;
 
@@ -30,7 +38,11 @@ namespace SOLRITO.Options.Services
 
         protected void Create<T>(string name, T defaultValue)
         {
-            m_options[name] = Attach(name, new Option<T> { DefaultValue = defaultValue, Value = defaultValue });
+            TypeConverter converter = TypeDescriptor.GetConverter(typeof(T));
+            string kept = Setting.GetValue<string>(m_section, name, null);
+            var option = new Option<T> { DefaultValue = defaultValue, Value = kept == null ? defaultValue : (T)converter.ConvertFromInvariantString(kept) };
+            option.PropertyChanged += (sender, e) => Setting.SetValue(m_section, name, converter.ConvertToInvariantString(option.Value));
+            m_options[name] = Attach(name, option);
         }
 
         protected IOption<T> Get<T>(string name)

@@ -11,16 +11,16 @@ namespace SOLRITO.Options.Services
 {
     /// <summary>
     /// The program's options with their defaults. Callers read them; a change goes through SetValue
-    /// (the project file's options, the options dialog) and is announced as
-    /// "&lt;option path&gt;.Value". The 3D colours and the progress bar margin are WPF values, so their
-    /// nodes are made on first use.
+    /// (the project file's options, the options dialog), is announced as "&lt;option path&gt;.Value"
+    /// and kept in the program's settings for the next session. The 3D colours and the progress bar
+    /// margin are WPF values, so their nodes are made on first use.
     /// </summary>
     public class OptionsService : OptionGroup, IOptionsService
     {
         private IOptions3D m_options3D;
         private IOptionsUtilizationProgressBar m_optionsUtilizationProgressBar;
 
-        public OptionsService()
+        public OptionsService() : base("Options")
         {
             Create(nameof(IsSearchForProgramUpdates), true);
             Create(nameof(AllowDependencySettings), true);
@@ -91,7 +91,7 @@ namespace SOLRITO.Options.Services
 
         private class OptionCalculationGroup : OptionGroup, IOptionCalculation
         {
-            public OptionCalculationGroup()
+            public OptionCalculationGroup() : base("OptionsCalculation")
             {
                 // Files older than 11.41.0.0 and newer files without program options are read with
                 // the limit, so it is the default.
@@ -108,7 +108,7 @@ namespace SOLRITO.Options.Services
         /// </summary>
         private class OptionsPririraGroup : OptionGroup, IOptionsPririra
         {
-            public OptionsPririraGroup()
+            public OptionsPririraGroup() : base("OptionsPririra")
             {
                 Create(nameof(DistanceBesideColumn), 0.0);
                 Create(nameof(DistanceToFaceOfColumn), 0.0);
@@ -128,7 +128,7 @@ namespace SOLRITO.Options.Services
 
         private class Options2DGroup : OptionGroup, IOptions2D
         {
-            public Options2DGroup()
+            public Options2DGroup() : base("Options2D")
             {
                 Create(nameof(SlabColorOption), Color.LightGray);
                 Create(nameof(ColumnColorOption), Color.Gray);
@@ -155,7 +155,7 @@ namespace SOLRITO.Options.Services
         /// </summary>
         private class Options3DGroup : OptionGroup, IOptions3D
         {
-            public Options3DGroup()
+            public Options3DGroup() : base("Options3D")
             {
                 Create(nameof(SlabColorOption), System.Windows.Media.Colors.LightGray);
                 Create(nameof(ColumnColorOption), System.Windows.Media.Colors.Gray);
@@ -181,7 +181,7 @@ namespace SOLRITO.Options.Services
 
         private class OptionsUtilizationProgressBarGroup : OptionGroup, IOptionsUtilizationProgressBar
         {
-            public OptionsUtilizationProgressBarGroup()
+            public OptionsUtilizationProgressBarGroup() : base("OptionsUtilizationProgressBar")
             {
                 Create(nameof(WidthOption), 100f);
                 Create(nameof(HeightOption), 16f);

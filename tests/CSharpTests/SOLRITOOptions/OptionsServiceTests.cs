@@ -1,9 +1,12 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Drawing;
 using System.IO;
 using System.Xml;
+using SellaVia;
 using SOLRITO.Contracts;
+using SOLRITO.Contracts.EnumDictionary;
 using SOLRITO.Project;
 using Xunit;
 
@@ -30,6 +33,27 @@ namespace SOLRITO.Options.Tests
 
             Assert.Equal(new[] { "OptionsCalculation.CalculationMinimumBarlengthsAccordingBooklet600.Value" }, events);
             Assert.Contains("<CalculationMinimumBarlengthsAccordingBooklet600 value=\"True\"/>", xml);
+        }
+
+        [Fact]
+        public void OptionsSetThroughTheServiceAreReadBackByTheServiceOfTheNextSession()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".cfg");
+            Setting.Load(file, "Default");
+            Options.SetValue(Options.ProgramStartType, ProgramStartType.LASTSETTINGS);
+            Options.SetValue(Options.Options2D.ColumnColorOption, Color.FromArgb(10, 20, 30));
+            Setting.Save();
+
+            Setting.Load(file, "Default");
+            using (var next = ApplicationServices.GetInstance().CreateNewRuntime())
+            {
+                var options = (IOptionsService)next.GetService(typeof(IOptionsService));
+                Options.SetValue(Options.ProgramStartType, ProgramStartType.STANDARD);
+                Options.SetValue(Options.Options2D.ColumnColorOption, Color.Gray);
+
+                Assert.Equal(ProgramStartType.LASTSETTINGS, options.ProgramStartType.Value);
+                Assert.Equal(Color.FromArgb(10, 20, 30), options.Options2D.ColumnColorOption.Value);
+            }
         }
 
         [Fact]
