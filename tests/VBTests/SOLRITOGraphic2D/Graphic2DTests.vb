@@ -159,6 +159,8 @@ Namespace SOLRITOGraphic2DTests
             Render()
 
             Assert.Equal(Color.Blue.ToArgb(), ColorAt(ColumnCentre() + New Vector2D(-12, -8)))
+            ' Options are kept in the program's settings: the next test's services start with the default again.
+            options.SetValue(options.Options2D.ColumnColorOption, Color.Gray)
         End Sub
 
         <Fact>
