@@ -8,6 +8,7 @@ using SOLRITO.Project;
 using SOLRITO.Project.HDBS;
 using Pririra.Calculation.ETA;
 using Pririra.Calculation.Contracts;
+using IDesignCodeMultipleCalculation = Pririra.Calculation.Contracts.IDesignCodeMultipleCalculation;
 using Pririra.Contracts;
 using ASFrame.Extensions;
 using SellaVia.Measurement;
