@@ -100,9 +100,9 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine("Calculation.Start()");
             sb.AppendLine();
 
-            // The headed-bolt-rail arrangement of the HDB product uses a different calculation
+            // The HDB-Z arrangement of the HDB product uses a different calculation
             // type, so it is excluded here and handled by HdbZResults below.
-            if (position.Common.Product.Equals(EProduct.HDB) && position.Arrangement.Art != SOLRITO.Contracts.EnumDictionary.HDBArt.HDBSHeadedBoltRailConstructed)
+            if (position.Common.Product.Equals(EProduct.HDB) && position.Arrangement.Art != SOLRITO.Contracts.EnumDictionary.HDBArt.HDBZ)
                 HdbResults();
             if (position.Common.Product.Equals(EProduct.Pririra))
             {
@@ -275,9 +275,9 @@ namespace SOLRITO.TestWriter.Strategies
                     sb.AppendLine("");
                 }
             }
-            // This is the counterpart to the exclusion above: headed-bolt-rail HDB results go
+            // This is the counterpart to the exclusion above: HDB-Z results go
             // through the HdbZ calculation.
-            if (position.Common.Product.Equals(EProduct.HDB) && position.Arrangement.Art == SOLRITO.Contracts.EnumDictionary.HDBArt.HDBSHeadedBoltRailConstructed)
+            if (position.Common.Product.Equals(EProduct.HDB) && position.Arrangement.Art == SOLRITO.Contracts.EnumDictionary.HDBArt.HDBZ)
                 HdbZResults();
             // Flat-slab bond results follow the same condition as the bond input above.
             if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Flatslab)
