@@ -207,8 +207,10 @@ namespace SOLRITO.Validation
                 case "IsHDBS":
                 {
                     // HDBS positions look only for the "<code>HDBS" kernel; other positions use
-                    // the kernel keyed by the bare design code. If the key is missing, the current
-                    // kernel is kept.
+                    // the kernel keyed by the bare design code. If an HDBS key is missing, the
+                    // current kernel is kept.
+                    if (Position != null)
+                        addKernels(Position.Common.DesignCode);
                     if (Position != null && Position.IsHDBS)
                     {
                         if (Kernels != null && Position != null &&
@@ -422,39 +424,14 @@ namespace SOLRITO.Validation
                             Kernels = new Dictionary<string, AValidationKernelBase>();
                         }
                         var newService = (IDesignCodeService)args.NewValue;
-                        // Dictionary.Add throws on a repeated ID; a duplicate code ends the
-                        // rebuild and is logged by the catch below.
                         foreach (var id in newService.AvailableCodes)
                         {
-                            // Each available code gets a plain kernel under its own ID; codes
-                            // listed in createKernel get a specific engine, any other code gets
-                            // the default one.
-                            Kernels.Add(id.ID, createKernel(id.ID));
-                            // HDBS kernels are keyed as ID + "HDBS", e.g. "SIA 262" gives "SIA
-                            // 262HDBS"; ModelPropertyChanged and the Position branch look them up
-                            // with the same suffix.
-                            if (id.ID.Equals("SIA 262") || id.ID.Equals("SIA 262:2013"))
-                            {
-                                Kernels.Add(id.ID + "HDBS", new SIA262HDBS.ValidationKernel(ServiceContainer));
-                            }
-                            else if (id.ID.Contains("EC2"))
-                            {
-                                Kernels.Add(id.ID + "HDBS", new EC2HDBS.ValidationKernel(ServiceContainer));
-                            }
-                            else if (id.ID.Equals("ETAA"))
-                            {
-                                Kernels.Add(id.ID + "HDBS", new ETAAHDBS.ValidationKernel(ServiceContainer));
-                            }
-                            else if (id.ID.Contains("ETA"))
-                            {
-                                Kernels.Add(id.ID + "HDBS", new EC2HDBS.ValidationKernel(ServiceContainer));
-                            }
+                            addKernels(id.ID);
                         }
 
                         if (Position != null)
                         {
-                            // Indexed without ContainsKey, so a position whose code is not among
-                            // the available codes throws here and lands in the catch below.
+                            addKernels(Position.Common.DesignCode);
                             ActiveKernel = Kernels[Position.Common.DesignCode];
                         }
                     }
@@ -471,6 +448,7 @@ namespace SOLRITO.Validation
                     if (args.NewValue != null)
                     {
                         var newPosition = (HDBPosition)args.NewValue;
+                        addKernels(newPosition.Common.DesignCode);
                         if (newPosition.IsHDBS)
                         {
                             // An HDBS position only ever gets a kernel keyed "<code>HDBS"; if none
@@ -613,6 +591,38 @@ namespace SOLRITO.Validation
 
         private IList<IValidationMessage> m_externalMessageList = new List<IValidationMessage>();
 
+
+        /// <summary>
+        /// The available codes get their kernels when the design code service is set; a code the
+        /// service does not offer (SWE, SIA 262, EC2, DIN 1045-1 of a position opened, imported or
+        /// handed over) gets them when a position first carries it.
+        /// </summary>
+        private void addKernels(string id)
+        {
+            if (Kernels == null || id == null || Kernels.ContainsKey(id))
+                return;
+            // Each code gets a plain kernel under its own ID; codes listed in createKernel get a
+            // specific engine, any other code gets the default one.
+            Kernels.Add(id, createKernel(id));
+            // HDBS kernels are keyed as ID + "HDBS", e.g. "SIA 262" gives "SIA 262HDBS";
+            // ModelPropertyChanged and the Position branch look them up with the same suffix.
+            if (id.Equals("SIA 262") || id.Equals("SIA 262:2013"))
+            {
+                Kernels.Add(id + "HDBS", new SIA262HDBS.ValidationKernel(ServiceContainer));
+            }
+            else if (id.Contains("EC2"))
+            {
+                Kernels.Add(id + "HDBS", new EC2HDBS.ValidationKernel(ServiceContainer));
+            }
+            else if (id.Equals("ETAA"))
+            {
+                Kernels.Add(id + "HDBS", new ETAAHDBS.ValidationKernel(ServiceContainer));
+            }
+            else if (id.Contains("ETA"))
+            {
+                Kernels.Add(id + "HDBS", new EC2HDBS.ValidationKernel(ServiceContainer));
+            }
+        }
 
         /// <summary>
         /// Both the plain and the " 03" spelling of each SIA code map to the same engine; unlisted

@@ -90,6 +90,31 @@ namespace SOLRITO.Validation.Tests
         }
 
         [Fact]
+        public void AnSwePositionAfterAnEtaOneIsCheckedBySwesOwnKernel()
+        {
+            // The opening in a DURA steel shear head is a check of the ETA kernel only.
+            position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.DURASteelShearHead;
+            position.StealShearHead.IsOpeningInside = true;
+            Assert.False(service.IsSuccess);
+
+            // SWE is not among the codes the design code service offers: a position opened under
+            // it gets the default kernel, and so does one whose code is changed to it.
+            var swe = new HDBPosition();
+            swe.Common.DesignCode = "SWE";
+            swe.Common.UnitCase = 1;
+            swe.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.DURASteelShearHead;
+            swe.StealShearHead.IsOpeningInside = true;
+            controller.Model = swe;
+            Assert.Empty(Texts(""));
+            Assert.True(service.IsSuccess);
+
+            controller.Model = position;
+            Assert.False(service.IsSuccess);
+            position.Common.DesignCode = "SWE";
+            Assert.True(service.IsSuccess);
+        }
+
+        [Fact]
         public void TheMessagesOfTheDependencyRulesJoinTheList()
         {
             position.Geometry.Slab.h[Linear.mm] = 320;
