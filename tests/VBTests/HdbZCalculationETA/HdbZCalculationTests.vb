@@ -157,6 +157,30 @@ Namespace HdbZCalculationETATests
             Assert.Null(position.CAD.HdbZPositions)
         End Sub
 
+        <Fact>
+        Public Sub HdbZOnANewPositionIsCalculatedWithTheConcreteOfItsDesignCode()
+            Dim services As New ApplicationServices(ApplicationRuntime.Production)
+            services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
+                                   GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
+            ' The new position has the default concrete of the first code offered (ETAD); ETA is chosen.
+            Dim position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
+            position.Common.DesignCode = "ETA"
+            position.Geometry.Column.a(Linear.mm) = 400
+            position.Geometry.Column.b(Linear.mm) = 400
+            position.Loads.StaticLoad.VEd(Pointload.kN) = 800
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
+            Dim calculation = DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService)
+
+            calculation.Start()
+
+            ' The slab of a new position: h = 300 mm, d = 250 mm, rho = 1.0 %, cast in situ (u1 at 1.5 d).
+            Assert.Equal("C25/30", position.Geometry.Slab.Concrete)
+            Assert.True(calculation.Status.OK)
+            Dim results = Assert.IsType(Of HdbZ.Results.ETAResults)(position.Results)
+            Assert.Equal(0.12 * (1 + Math.Sqrt(200 / 250.0)) * 25 ^ (1 / 3) * 250 * (4 * 400 + 2 * Math.PI * 375) / 1000, results.InnerPerimeter.VRdc, 3)
+            Assert.Equal("HDB-Z 10/300/30/30", position.CAD.HdbZPositions(0).ElementName)
+        End Sub
+
     End Class
 
 End Namespace
