@@ -228,9 +228,10 @@ namespace SOLRITO.ViewModel
 
         public void ExecuteInsert(object parameter)
         {
-            // With no opening passed in, a new view model at index 0 is used for the position.
+            // With no opening passed in, a new view model at index 0 is used for the position: the
+            // new opening goes before the selected one, or first.
             OpeningViewModel opening = (parameter as OpeningViewModel) ?? new OpeningViewModel(new Opening(), 0);
-            Position.Geometry.OpeningsList.Insert(opening.Index - 1, new Opening());
+            Position.Geometry.OpeningsList.Insert(opening.Index, new Opening());
         }
 
         public void ExecuteClear(object parameter)
