@@ -1,0 +1,72 @@
+Imports SellaVia.Measurement
+Imports SOLRITO.Contracts
+Imports SOLRITO.Project
+Imports SOLRITO.ViewModel
+Imports Xunit
+
+Namespace SOLRITOCalculationTests
+
+    ''' <summary>
+    ''' A position entered as 043's input pages enter it, through the view models their controls
+    ''' are bound to (041), in the units the pages show (slab mm, loads kN), then calculated by the
+    ''' program's calculation service. The view models find the services in the program's
+    ''' container; in the C# test project that container holds no calculation service, whose hooks
+    ''' the tests there do not expect: this test runs here.
+    ''' </summary>
+    Public Class InputPagesCalculationTests
+
+        <Fact>
+        Public Sub APositionEnteredThroughTheInputPagesIsCalculatedWithItsValues()
+            Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+            Dim position As New HDBPosition()
+            position.Common.UnitCase = 1
+            position.Common.DesignCode = "EC2FRA"
+            position.Geometry.Column.a(Linear.mm) = 400
+            position.Geometry.Column.b(Linear.mm) = 400
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+            ApplicationServices.getSingletonService(Of IViewController)().Model = position
+            DirectCast(ApplicationServices.getSingletonService(Of IDesignCodeService)(), SellaVia.Common.IDesignCodeService).SetCodeAsString("EC2FRA")
+            Dim general As New GeneralInputViewModel()
+            Dim slab As New GeometrySlabViewModel()
+            Dim material As New MaterialViewModel()
+            Dim loads As New StaticLoadsViewModel()
+
+            ' The anchor diameter box offers "auto" and the stud diameters of a cast-in-situ slab
+            ' outside the dBase3 mode.
+            Assert.Equal({"auto", "12", "14", "16", "20", "25"}, general.AnchorDiameter_List)
+            position.Arrangement.AnchorChoice = general.AnchorDiameter_List(2)
+            slab.h_Value = "250"
+            slab.dm_Value = "210"
+            slab.co_Value = "30"
+            slab.cu_Value = "30"
+            slab.Concrete_Value = "C30/37"
+            material.SteelGrade_Value = ESteelGrad.B500
+            material.InputOption_Value = EInputOptionsReinforcement.Ratio
+            slab.Rho_Value = "0.8"
+            loads.VEd_Value = "700"
+            loads.LoadIncreasePercent_Value = "5"
+            Dim calculation = ApplicationServices.getSingletonService(Of ICalculationService)()
+            calculation.Start()
+            For Each viewModel As ViewModelBase In {general, slab, material, loads}
+                viewModel.detach()
+            Next
+
+            Assert.Equal(210, position.Geometry.Slab.dm(Linear.mm), 6)
+            Assert.Equal("C30/37", position.Geometry.Slab.Concrete)
+            Assert.Equal(700, position.Loads.StaticLoad.VEd(Pointload.kN), 6)
+            Assert.Equal("14", position.Arrangement.AnchorChoice)
+            Assert.Equal("0.80", slab.Rho_Value)
+            ' vRd,c = 0.18/1.5 k (rho fck)^(1/3) d with k = 1 + sqrt(200/d); u1 = 4 a + 2 pi 2 d.
+            Dim vRdc = 0.12 * (1 + Math.Sqrt(200 / 210.0)) * (0.8 * 30) ^ (1 / 3) * 210
+            Dim u1 = 4 * 400 + 2 * Math.PI * 2 * 210
+            Dim results = Assert.IsType(Of SOLRITO.Results.EC2CalculationResult)(position.Results)
+            Assert.True(calculation.Status.OK)
+            Assert.Equal(vRdc * u1 / 1000, results.VRdCt, 3)
+            ' 1.05 x 700 kN lies above VRd,c: studs are needed.
+            Assert.True(results.IsReinforcementRequired)
+            Assert.True(results.AnchorCount14 > 0)
+        End Sub
+
+    End Class
+
+End Namespace
