@@ -217,11 +217,11 @@ Partial Public Class ETACalculation
                 End If
             End If
 
-            ' Elementteilung 1 counts one bar section per element. Otherwise there are three,
-            ' since 3/4·π·dA² = 3·π·dA²/4. Example: dA = 10 gives 78.54 or 235.6 per element.
+            ' Elementteilung 1 counts two bar sections per element, as Get_Stud_select chose dA for;
+            ' otherwise three (3/4·π·dA²). Example: dA = 10 gives 157.1 or 235.6 per element.
             If Elementteilung = 1 Then
-                m_VRd_sy = Math.PI * (m_dA ^ 2) / 4 * m_fyd * m_Elementanzahl / m_nue
-                m_vorhAsC = Math.PI * (m_dA ^ 2) / 4 * m_Elementanzahl
+                m_VRd_sy = Math.PI * (m_dA ^ 2) / 2 * m_fyd * m_Elementanzahl / m_nue
+                m_vorhAsC = Math.PI * (m_dA ^ 2) / 2 * m_Elementanzahl
             Else
                 m_VRd_sy = 3 / 4 * Math.PI * (m_dA ^ 2) * m_fyd * m_Elementanzahl / m_nue
                 m_vorhAsC = 3 / 4 * Math.PI * (m_dA ^ 2) * m_Elementanzahl
