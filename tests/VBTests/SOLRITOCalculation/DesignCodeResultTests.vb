@@ -50,6 +50,25 @@ Namespace SOLRITOCalculationTests
             Assert.True(results.VRdSy >= results.VEdBetaFactor)
         End Sub
 
+        <Fact>
+        Public Sub Sia2622013OkRunGivesItsRotationAndResistanceAsNumbers()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = Calculate("SIA 262:2013", 500, position)
+            ' Approximation level 2 takes rs = 0.22 l from the spans; ke = 0.9.
+            position.Geometry.Slab.LX(Linear.mm) = 6000
+            position.Geometry.Slab.LY(Linear.mm) = 6000
+            position.Loads.StaticLoad.LoadIncreasePercent = 0.9
+            calculation.Start()
+
+            ' kr = 1 / (0.45 + 0.18 psi d kg), kg = 48 / (16 + 16); VRd,c = kr tau_cd dv u ke.
+            Assert.True(calculation.Status.OK)
+            Dim results = Assert.IsType(Of SIA2622013CalculationResult)(position.Results)
+            Dim kernel = DirectCast(DirectCast(calculation.CalculationStrategy, IDesignCodeVariantsCalculation).SelectedVariant, SIA2622013Calculation)
+            Assert.False(Double.IsNaN(results.kr_VRdc) OrElse Double.IsNaN(results.Psi_x))
+            Assert.Equal(1 / (0.45 + 0.18 * results.Psi_x * 235 * 1.5), results.kr_VRdc, 9)
+            Assert.Equal(results.kr_VRdc * results.TauCd * kernel.Dv * kernel.UCrit * 0.9 / 1000, results.VRdc(0), 3)
+        End Sub
+
     End Class
 
 End Namespace
