@@ -6,8 +6,8 @@ namespace SOLRITO.ViewModel
 {
     /// <summary>
     /// The view model of the slab geometry input page (GeometrySlabInputPage): thickness, static
-    /// height and covers in the slab's length unit, the concrete, and the reinforcement ratio in
-    /// percent.
+    /// height and covers in the slab's length unit, the concrete, the reinforcement ratio in
+    /// percent, and the spans in the main length unit (SIA 262:2013 takes rs = 0.22 l from them).
     /// </summary>
     public class GeometrySlabViewModel : ViewModelBase
     {
@@ -29,6 +29,8 @@ namespace SOLRITO.ViewModel
                     OnPropertyChanged(nameof(Rho_Value));
                     break;
                 case "rhoSimple.Rho": OnPropertyChanged(nameof(Rho_Value)); break;
+                case "Slab.LX": OnPropertyChanged(nameof(LX_Value)); break;
+                case "Slab.LY": OnPropertyChanged(nameof(LY_Value)); break;
             }
         }
 
@@ -88,6 +90,28 @@ namespace SOLRITO.ViewModel
         public bool Rho_Enabled
         {
             get { return Position.Geometry.Slab.RhoProvider is rhoSimple; }
+        }
+
+        /// <summary>Gets or sets the span in x.</summary>
+        public string LX_Value
+        {
+            get { return GiveRelevantDecimalPlaces(Position.Geometry.Slab.get_LX(MeasurementService.MainLinearUnit)); }
+            set
+            {
+                double tmp;
+                if (double.TryParse(value, out tmp)) Position.Geometry.Slab.set_LX(MeasurementService.MainLinearUnit, tmp);
+            }
+        }
+
+        /// <summary>Gets or sets the span in y.</summary>
+        public string LY_Value
+        {
+            get { return GiveRelevantDecimalPlaces(Position.Geometry.Slab.get_LY(MeasurementService.MainLinearUnit)); }
+            set
+            {
+                double tmp;
+                if (double.TryParse(value, out tmp)) Position.Geometry.Slab.set_LY(MeasurementService.MainLinearUnit, tmp);
+            }
         }
 
         private void setLength(IMeasurementProperty<SellaVia.Measurement.Linear> length, string value)

@@ -54,9 +54,12 @@ Namespace SOLRITOCalculationTests
         Public Sub Sia2622013OkRunGivesItsRotationAndResistanceAsNumbers()
             Dim position As HDBPosition = Nothing
             Dim calculation = Calculate("SIA 262:2013", 500, position)
-            ' Approximation level 2 takes rs = 0.22 l from the spans; ke = 0.9.
-            position.Geometry.Slab.LX(Linear.mm) = 6000
-            position.Geometry.Slab.LY(Linear.mm) = 6000
+            ' Approximation level 2 takes rs = 0.22 l from the spans, entered on the slab page in
+            ' the main length unit (cm); ke = 0.9.
+            ApplicationServices.getSingletonService(Of IViewController)().Model = position
+            Dim slab As New SOLRITO.ViewModel.GeometrySlabViewModel()
+            slab.LX_Value = "600"
+            slab.LY_Value = "600"
             position.Loads.StaticLoad.LoadIncreasePercent = 0.9
             calculation.Start()
 
@@ -65,6 +68,7 @@ Namespace SOLRITOCalculationTests
             Dim results = Assert.IsType(Of SIA2622013CalculationResult)(position.Results)
             Dim kernel = DirectCast(DirectCast(calculation.CalculationStrategy, IDesignCodeVariantsCalculation).SelectedVariant, SIA2622013Calculation)
             Assert.False(Double.IsNaN(results.kr_VRdc) OrElse Double.IsNaN(results.Psi_x))
+            Assert.Equal(0.22 * 6000, kernel.rs_x, 9)
             Assert.Equal(1 / (0.45 + 0.18 * results.Psi_x * 235 * 1.5), results.kr_VRdc, 9)
             Assert.Equal(results.kr_VRdc * results.TauCd * kernel.Dv * kernel.UCrit * 0.9 / 1000, results.VRdc(0), 3)
         End Sub
