@@ -55,8 +55,15 @@ Public Class HDBPosition
     ''' <summary>The slab's flexural reinforcement that the grid service lays; the dialog of the grid service sets it.</summary>
     Public Property ReinforcementGridOptions As Contracts.IReinforcementGridOptions = New ReinforcementGridOptions() With {.NomCx = 30, .NomCy = 30}
 
-    ''' <summary>The rails the arrangement placed; Nothing until it ran.</summary>
+    ''' <summary>The rails the arrangement placed, kept in the CAD part that the position saves; Nothing until it ran.</summary>
     Public Property RailList As Contracts.IRailList Implements Contracts.IBasePosition.RailList
+        Get
+            Return CAD.StudRailList
+        End Get
+        Set(value As Contracts.IRailList)
+            CAD.StudRailList = value
+        End Set
+    End Property
 
     ''' <summary>The results of the last calculation; Nothing when it is not calculated.</summary>
     Public Property Results As Object
