@@ -12,7 +12,7 @@ Namespace SOLRITOArrangementTests
     ''' </summary>
     Public Class StudrailPositionCalculationTests
 
-        Private Shared Function Calculate(designCode As String, unitCase As Integer, vEd As Double, ByRef positions As IStudrailPositionService) As ICalculationService
+        Private Shared Function Calculate(designCode As String, unitCase As Integer, vEd As Double, ByRef positions As IStudrailPositionService, Optional ByRef arrangement As IArrangementService = Nothing) As ICalculationService
             Dim services As New ApplicationServices(ApplicationRuntime.Production)
             services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                                    GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly,
@@ -32,6 +32,7 @@ Namespace SOLRITOArrangementTests
             position.Common.DesignCode = designCode
             DirectCast(services.GetService(GetType(IDesignCodeService)), SellaVia.Common.IDesignCodeService).SetCodeAsString(designCode)
             positions = DirectCast(services.GetService(GetType(IStudrailPositionService)), IStudrailPositionService)
+            arrangement = DirectCast(services.GetService(GetType(IArrangementService)), IArrangementService)
             Dim calculation = DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService)
             calculation.Start()
             Return calculation
@@ -64,6 +65,25 @@ Namespace SOLRITOArrangementTests
             Dim chosen = DirectCast(calculation.CalculationStrategy, ICalculationResultsHDB).StudrailPositions
             Assert.Equal("A8", chosen.Name)
             Assert.Equal(8, chosen.PositionList.Count)
+        End Sub
+
+        <Fact>
+        Public Sub RailMovedByHandIsKeptByTheNextCalculation()
+            Dim positions As IStudrailPositionService = Nothing
+            Dim arrangement As IArrangementService = Nothing
+            Dim calculation = Calculate("EC2D", 1, 600, positions, arrangement)
+            ' A12: the rail at (200, 100) is dragged along the right column side to (200, 60).
+            Dim rail = arrangement.StudRailList.Single(Function(n) n.InsertPoint.X = 200 AndAlso n.InsertPoint.Y = 100)
+            Assert.True(arrangement.MoveStudRail(rail, 0, 0, New SellaVia.Math.Vector2D(230, 60)))
+            arrangement.DragDropStudRail()
+            calculation.Start()
+
+            ' The kernel takes the user's arrangement from the position's rails and arranges them again.
+            Assert.True(calculation.Status.OK)
+            Assert.Equal("UserArrangement", DirectCast(calculation.CalculationStrategy, ICalculationResultsHDB).StudrailPositions.Name)
+            Assert.Equal(12, arrangement.StudRailList.Count)
+            Assert.Single(arrangement.StudRailList, Function(n) Math.Abs(n.InsertPoint.X - 200) < 0.001 AndAlso Math.Abs(n.InsertPoint.Y - 60) < 0.001)
+            Assert.DoesNotContain(arrangement.StudRailList, Function(n) Math.Abs(n.InsertPoint.X - 200) < 0.001 AndAlso Math.Abs(n.InsertPoint.Y - 100) < 0.001)
         End Sub
 
     End Class
