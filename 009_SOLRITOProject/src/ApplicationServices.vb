@@ -147,12 +147,16 @@ Public Class ApplicationServices
     End Function
 
     ''' <summary>
-    ''' The assemblies of the program folder that build on SellaVia.Common.
+    ''' The assemblies of the program folder that build on SellaVia.Common, by file name as Windows
+    ''' lists a folder: their services are told in this order that the loading is finished, and so
+    ''' join the view controller in it. The calculation service (SOLRITOCalculation) switches the
+    ''' kernel calculation on a change of the model before the load increase and the validation
+    ''' read it; Mono lists a folder in the order of its directory entries.
     ''' </summary>
     Private Shared Function ProgramAssemblies() As IEnumerable(Of Assembly)
         Dim commonName As String = GetType(IService).Assembly.GetName().Name
         Dim result As New List(Of Assembly)
-        Dim files = Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll").Concat(Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.exe"))
+        Dim files = Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll").OrderBy(Function(f) f, StringComparer.OrdinalIgnoreCase).Concat(Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.exe").OrderBy(Function(f) f, StringComparer.OrdinalIgnoreCase))
         For Each file As String In files
             Try
                 Dim assembly As Assembly = Assembly.LoadFrom(file)

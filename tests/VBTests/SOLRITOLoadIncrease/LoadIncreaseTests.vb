@@ -42,6 +42,52 @@ Namespace SOLRITOLoadIncreaseTests
             Return app
         End Function
 
+        ''' <summary>
+        ''' The services as the program finds them in its folder, on the position of the issue: a
+        ''' column 350 x 450 mm, d = 235 mm, VEd = 600 kN, Mx = 60 kNm.
+        ''' </summary>
+        Private Shared Function ProgramServices(ByRef p As HDBPosition) As ApplicationServices
+            Dim app = DirectCast(ApplicationServices.GetInstance().CreateNewRuntime(), ApplicationServices)
+            p = If(p, Position(app))
+            p.Geometry.Column.a(Linear.mm) = 350 : p.Geometry.Column.b(Linear.mm) = 450
+            p.Geometry.Slab.dm(Linear.mm) = 235
+            p.Loads.StaticLoad.VEd(Pointload.kN) = 600
+            p.Loads.StaticLoad.IsMoment = True
+            p.Loads.StaticLoad.Mx(PointMoment.kNm) = 60
+            Return app
+        End Function
+
+        ''' <summary>
+        ''' The inner column of ProgramServices: h = 2 d = 470, u1 = 2 (a + b) + 2 pi h,
+        ''' W1 = b^2 / 2 + 2 a h + a b + pi h b + 4 h^2, k = 0.6 + (b / a - 1) 0.1.
+        ''' </summary>
+        Private Shared ReadOnly IssueBeta As Double = 1 + (1600 + 2 * Math.PI * 470) * (0.6 + (450 / 350 - 1) * 0.1) * 60000 / 600 /
+                                                      (450 * 225 + 2 * 350 * 470 + 350 * 450 + Math.PI * 470 * 450 + 4 * 470 ^ 2)
+
+        <Fact>
+        Public Sub NewEc2PositionWithAMomentGetsItsBeta()
+            ' The position has its design code and moment when it is added to the project.
+            Dim p As New HDBPosition With {.Text = "2"}
+            p.Common.DesignCode = "EC2D"
+            Dim app = ProgramServices(p)
+            DirectCast(app.GetService(GetType(IDataElementService)), IDataElementService).Add(p)
+
+            Assert.Equal((IssueBeta - 1) * 100, Position(app).Loads.StaticLoad.LoadIncreasePercent, 9)
+        End Sub
+
+        <Fact>
+        Public Sub Ec2FraToEtaWithAMomentGivesTheEtaLoadIncrease()
+            Dim p As HDBPosition = Nothing
+            Dim app = ProgramServices(p)
+            p.Common.DesignCode = "EC2FRA"
+            p.Common.DesignCode = "ETA"
+
+            ' The perimeter that 034 builds from the ETA kernel at 2 d about the inner column has
+            ' EC2's u1 and W1.
+            Assert.IsType(Of LoadIncreaseFromPerimeterETA)(Provider(app))
+            Assert.Equal(IssueBeta, Provider(app).LoadIncrease, 9)
+        End Sub
+
         <Fact>
         Public Sub Ec2InnerColumn()
             ' Centric load: beta = 1 is raised to the minimum 1.1.

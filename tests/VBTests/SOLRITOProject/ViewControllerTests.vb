@@ -32,6 +32,32 @@ Namespace SOLRITOProjectTests
             Assert.Equal({"Slab.dm"}, view.Names)
         End Sub
 
+        <Fact>
+        Public Sub NewAfterACalculatedPositionLeavesAnEmptyProject()
+            ' The services as the program finds them in its folder; an EC2FRA position calculated,
+            ' then an EC2D one selected.
+            Dim app = DirectCast(ApplicationServices.GetInstance().CreateNewRuntime(), ApplicationServices)
+            Dim controller = DirectCast(app.GetService(GetType(SOLRITO.Contracts.IViewController)), ViewController)
+            Dim calculated = DirectCast(controller.Model, HDBPosition)
+            calculated.Geometry.Column.a(Linear.mm) = 350 : calculated.Geometry.Column.b(Linear.mm) = 450
+            calculated.Geometry.Slab.h(Linear.mm) = 280 : calculated.Geometry.Slab.dm(Linear.mm) = 235
+            calculated.Loads.StaticLoad.VEd(Pointload.kN) = 600
+            calculated.Common.DesignCode = "EC2FRA"
+            DirectCast(app.GetService(GetType(SOLRITO.Contracts.ICalculationService)), SOLRITO.Contracts.ICalculationService).Start()
+            Assert.NotNull(calculated.Results)
+            Dim selected As New HDBPosition With {.Text = "2"}
+            selected.Common.DesignCode = "EC2D"
+            controller.Add(selected)
+
+            ' 043's New: the data emptied, then a new position under the design code service's code.
+            controller.Root.Clear()
+            controller.Clear()
+
+            Assert.Empty(controller.Root.RootComponent.List)
+            Dim model = DirectCast(controller.Model, HDBPosition)
+            Assert.Equal({"1", "ETAD"}, {model.Text, model.Common.DesignCode})
+        End Sub
+
     End Class
 
 End Namespace
