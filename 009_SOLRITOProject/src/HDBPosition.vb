@@ -163,10 +163,16 @@ Public Class HDBPosition
         CAD.SetXMLValues(xmlNode)
     End Sub
 
+    ''' <summary>
+    ''' The option of a new design code is told after the code: the calculation takes up the code
+    ''' first, and the kernel calculation that the validation reads then fits it.
+    ''' </summary>
     Private Sub OnPartChanged(sender As Object, e As PropertyChangedEventArgs)
+        Dim current As PositionPart = Options.Current
         If e.PropertyName = "Common.DesignCode" OrElse e.PropertyName = "Common.UnitCase" Then FillComponentList()
         If e.PropertyName = "Common.UnitCase" Then IsHDBS = (Common.UnitCase = Contracts.EUnitCase.VectorBased)
         OnPropertyChanged(e.PropertyName)
+        If Options.Current IsNot current Then OnPropertyChanged("Options.Current")
     End Sub
 
 #Region "Contracts"

@@ -5,8 +5,8 @@ Imports SellaVia.Measurement
 ''' <summary>
 ''' The calculation options of a position that belong to its design code: Current is the option
 ''' class of the current design code (ETAOption for the ETA codes, SIA262_2013Option for SIA
-''' 262:2013), Nothing for a code without one. A new Current is raised as "Options.Current", its
-''' changes as "Options.Current.Name".
+''' 262:2013), Nothing for a code without one. A new Current is raised by the position as
+''' "Options.Current" after the design code change, its changes as "Options.Current.Name".
 ''' </summary>
 <Serializable>
 Public Class PositionOptions
@@ -42,7 +42,6 @@ Public Class PositionOptions
         If m_current IsNot Nothing Then RemoveHandler m_current.PropertyChanged, AddressOf OnCurrentChanged
         m_current = If(optionType Is Nothing, Nothing, DirectCast(Activator.CreateInstance(optionType), PositionPart))
         If m_current IsNot Nothing Then AddHandler m_current.PropertyChanged, AddressOf OnCurrentChanged
-        OnPropertyChanged("Current")
     End Sub
 
     Private Sub OnCurrentChanged(sender As Object, e As PropertyChangedEventArgs)

@@ -63,6 +63,26 @@ Namespace SOLRITOPerimeterTests
         End Function
 
         <Fact>
+        Public Sub ValidationAfterAChangeToEtaReadsTheEtaKernelsPerimeter()
+            ' The services as the program finds them in its folder; an ETAD position opened into
+            ' the project, not calculated, set to EC2D.
+            Dim app = DirectCast(ApplicationServices.GetInstance().CreateNewRuntime(), ApplicationServices)
+            Dim opened As New HDBPosition With {.Text = "1"}
+            opened.Common.DesignCode = "ETAD"
+            opened.Geometry.Column.a(Linear.mm) = 350 : opened.Geometry.Column.b(Linear.mm) = 450
+            DirectCast(app.GetService(GetType(IDataElementService)), IDataElementService).Add(opened)
+            Dim p = Position(app)
+            p.Common.DesignCode = "EC2D"
+            p.Common.DesignCode = "ETA"
+            p.Geometry.Slab.Concrete = "C35/45"
+
+            ' The ETA kernel limits neither side (a1 = a, b1 = min(2 a, 6 d - a1, b) = b).
+            Assert.IsType(Of ETACalculation)(DirectCast(app.GetService(GetType(ICalculationService)), ICalculationService).CalculationStrategy)
+            Assert.False(DirectCast(app.GetService(GetType(IPerimeterService)), IPerimeterService).PerimeterCalculation.bIsBladeColumn)
+            Assert.True(DirectCast(app.GetService(GetType(IValidationService)), IValidationService).IsSuccess)
+        End Sub
+
+        <Fact>
         Public Sub UcritOfARectangularColumnWithAndWithoutAnOpening()
             Dim app = Services()
             Dim c = Kernel(Calculate(app, "DIN 1045-1", 1, 400, 300))

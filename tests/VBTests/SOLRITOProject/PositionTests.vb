@@ -61,7 +61,7 @@ Namespace SOLRITOProjectTests
             position.Loads.StaticLoad.M_Y(PointMoment.kNm) = 3
             position.Geometry.OpeningsList.Add(New Opening())
 
-            Assert.Equal({"Options.Current", "Common.DesignCode", "Column.a", "Slab.dm", "Slab.co", "StaticLoad.My", "OpeningList.Add"}, names)
+            Assert.Equal({"Common.DesignCode", "Options.Current", "Column.a", "Slab.dm", "Slab.co", "StaticLoad.My", "OpeningList.Add"}, names)
         End Sub
 
         <Fact>
