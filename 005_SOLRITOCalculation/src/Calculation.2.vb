@@ -227,8 +227,8 @@ Public Class CalculationStrategyProvider
     End If
     _DesignCodeCalculation = Nothing
 
-    ' A code not listed here leaves no strategy. Status is then not OK and Attach has nothing to
-    ' dereference, while IsDataWritingBack and StartCalculation simply do nothing.
+    ' A code not listed here (or none yet) leaves no strategy. Status is then not OK, while
+    ' IsDataWritingBack, the refresh in Attach and StartCalculation simply do nothing.
     Select Case _Position.Common.DesignCode
       Case "HDB + DIN 1045-1", "DIN 1045-1"
         _DesignCodeCalculation = New Kernel.DIN1045_1Calculation(ServiceContainer, CalculationKernelService)
@@ -348,9 +348,11 @@ Public Class CalculationStrategyProvider
 
       AddHandler m_notifyPropertyChangedController.PropertyChanged, AddressOf Me.ModelPropertyChanged
       AddHandler m_notifyPropertyChangedController.PropertyChanged, AddressOf CType(_InputAssignment, SellaVia.Common.IView).ModelPropertyChanged
-      CType(_InputAssignment, SOLRITO.Contracts.IRefresh).Refresh()
-      _DesignCodeCalculation.IsDataWritingBack = ViewController.IsDataWritingBack
-      CType(_DesignCodeCalculation, SOLRITO.Contracts.IRefresh).Refresh()
+      If Not _DesignCodeCalculation Is Nothing Then
+        CType(_InputAssignment, SOLRITO.Contracts.IRefresh).Refresh()
+        _DesignCodeCalculation.IsDataWritingBack = ViewController.IsDataWritingBack
+        CType(_DesignCodeCalculation, SOLRITO.Contracts.IRefresh).Refresh()
+      End If
     End If
 
   End Sub

@@ -175,6 +175,23 @@ Namespace SOLRITOCalculationTests
             Assert.Equal(vRdc, results.Right.VRdc, 3)
         End Sub
 
+        <Fact>
+        Public Sub NewPositionSwitchedToHdbZAndBackBeforeADesignCodeIsCalculatedOnceOneIsChosen()
+            Dim position As HDBPosition = Nothing
+            ' The first position of the program has no design code until one is chosen.
+            Dim calculation = NewCalculation("", 400, position)
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+
+            ' Back on HDB there is no kernel calculation yet; the code chosen then gets one.
+            Assert.Null(calculation.CalculationStrategy)
+            position.Common.DesignCode = "EC2FRA"
+            calculation.Start()
+
+            Assert.True(calculation.Status.OK)
+            Assert.IsType(Of SOLRITO.Results.EC2CalculationResult)(position.Results)
+        End Sub
+
     End Class
 
 End Namespace
