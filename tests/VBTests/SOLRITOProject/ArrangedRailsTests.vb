@@ -56,7 +56,9 @@ Namespace SOLRITOProjectTests
         <Fact>
         Public Sub TheAllplanWriteBackOfACalculatedPositionHoldsItsRails()
             ' An Allplan model: a slab 6 x 4 m of 250 mm on a 400 mm column at (3000, 2000) carrying
-            ' 900 kN, DIN 1045-1, C30/37; the agent point lies on the column, 3000 mm up.
+            ' 900 kN, DIN 1045-1, C30/37, its tensile reinforcement 30 mm from the top and 25 mm from
+            ' the bottom, so d = 250 - (25 + 15) = 210 mm (without reinforcement d = h - 30 mm, which
+            ' the validation refuses against the cover of 30 mm); the agent point lies on the column, 3000 mm up.
             Dim square = Function(x As Double, y As Double, a As Double, b As Double) "<noi:GEO_POINT_LIST_2D>" & String.Concat({(-1, -1), (1, -1), (1, 1), (-1, 1), (-1, -1)}.Select(Function(p) $"<noi:POINT x=""{x + p.Item1 * a / 2}"" y=""{y + p.Item2 * b / 2}""/>")) & "</noi:GEO_POINT_LIST_2D>"
             Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".xml")
             IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""ISO-8859-1""?><noi:DOCUMENT xmlns:noi=""NOISchema.xsd"" xmlns=""NOISchema.xsd"" version=""V17.1""><noi:MODEL_SECTION>" &
@@ -64,7 +66,7 @@ Namespace SOLRITOProjectTests
                 $"<noi:ARCH_SLAB><noi:GEO_GROUNDPLAN>{square(3000, 2000, 6000, 4000)}</noi:GEO_GROUNDPLAN><noi:HEIGHTDEFINITION_STYLE>" &
                 "<noi:HEIGHTDEFINITION_TOP_LEVEL><noi:RELATION_TO_PLANE offsetValue=""250""/></noi:HEIGHTDEFINITION_TOP_LEVEL><noi:HEIGHTDEFINITION_BOTTOM_LEVEL><noi:RELATION_TO_PLANE offsetValue=""0""/></noi:HEIGHTDEFINITION_BOTTOM_LEVEL></noi:HEIGHTDEFINITION_STYLE></noi:ARCH_SLAB>" &
                 $"<noi:ARCH_COLUMN><noi:GEO_GROUNDPLAN>{square(3000, 2000, 400, 400)}</noi:GEO_GROUNDPLAN><noi:GEOMETRY><noi:GEO_RECTANGLE2D width=""400"" height=""400"" rotationAngle=""0""><noi:POINT x=""3000"" y=""2000""/></noi:GEO_RECTANGLE2D></noi:GEOMETRY></noi:ARCH_COLUMN>" &
-                "<noi:FEM_MESH><noi:FEM_MESH_STYLE norm=""eNORM_DIN_1045_1""><noi:FEM_MATERIAL_SETTINGS materialNr=""1"" name=""C30/37""/></noi:FEM_MESH_STYLE><noi:OWNED_FEM_SUPPORTS><noi:FEM_POINT_SUPPORT><noi:INSERT_POINT x=""3000"" y=""2000""/>" &
+                "<noi:FEM_MESH><noi:FEM_MESH_STYLE norm=""eNORM_DIN_1045_1""><noi:FEM_MATERIAL_SETTINGS materialNr=""1"" name=""C30/37""/><noi:FEM_REINFORCEMENT_SETTINGS reinfRegionNr=""1"" distTensileReinfXsiT=""30"" distTensileReinfEtaT=""30"" distTensileReinfXsiB=""25"" distTensileReinfEtaB=""25""/></noi:FEM_MESH_STYLE><noi:OWNED_FEM_SUPPORTS><noi:FEM_POINT_SUPPORT><noi:INSERT_POINT x=""3000"" y=""2000""/>" &
                 "<noi:FEM_SPRING><noi:FEM_SPRING_STYLE springType=""e_TRANSLATION_SPRING""><noi:FEM_REACTION value=""900""><noi:LOADCASE loadCaseNr=""1"" type=""e_MAXMAX""/></noi:FEM_REACTION></noi:FEM_SPRING_STYLE></noi:FEM_SPRING>" &
                 "</noi:FEM_POINT_SUPPORT></noi:OWNED_FEM_SUPPORTS></noi:FEM_MESH></noi:MODEL_SECTION></noi:DOCUMENT>")
             Dim services = ApplicationServices.GetInstance()
