@@ -18,7 +18,9 @@ Namespace SOLRITOProjectTests
         Public Sub ACalculatedPositionAppliedToTheProjectIsCountedInThePartsList()
             Dim services = ApplicationServices.GetInstance()
             Dim controller = DirectCast(services.GetService(GetType(IViewController)), ViewController)
+            ' 043's New: the data emptied, then a new position (not the one a test before left).
             controller.Root.Clear()
+            controller.Clear()
             ' Two pieces of an inner column 400 x 400 mm, h = 250 mm, d = 200 mm, C30/37, rho = 1.0 %,
             ' VEd = 600 kN, load increase 10 %, EC2 with the German annex.
             Dim position = DirectCast(controller.Model, HDBPosition)
