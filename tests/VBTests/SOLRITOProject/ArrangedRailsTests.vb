@@ -55,22 +55,30 @@ Namespace SOLRITOProjectTests
             Assert.Equal(24, Assert.Single(service.PartsListy.PartsListSumOfPositionsList).CombinationsSumTotal)
         End Sub
 
-        <Fact>
-        Public Sub TheAllplanWriteBackOfACalculatedPositionHoldsItsRails()
-            ' An Allplan model: a slab 6 x 4 m of 250 mm on a 400 mm column at (3000, 2000) carrying
-            ' 900 kN, DIN 1045-1, C30/37, its tensile reinforcement 30 mm from the top and 25 mm from
-            ' the bottom, so d = 250 - (25 + 15) = 210 mm (without reinforcement d = h - 30 mm, which
-            ' the validation refuses against the cover of 30 mm); the agent point lies on the column, 3000 mm up.
+        ''' <summary>
+        ''' An Allplan model: a slab 6 x 4 m of height h on a square column at (3000, 2000) carrying the
+        ''' load in kN, DIN 1045-1, C30/37, with the given reinforcement settings; the agent point lies on
+        ''' the column, 3000 mm up.
+        ''' </summary>
+        Private Shared Function AllplanModel(h As Integer, column As Integer, load As Integer, reinforcement As String) As String
             Dim square = Function(x As Double, y As Double, a As Double, b As Double) "<noi:GEO_POINT_LIST_2D>" & String.Concat({(-1, -1), (1, -1), (1, 1), (-1, 1), (-1, -1)}.Select(Function(p) $"<noi:POINT x=""{x + p.Item1 * a / 2}"" y=""{y + p.Item2 * b / 2}""/>")) & "</noi:GEO_POINT_LIST_2D>"
             Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".xml")
             IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""ISO-8859-1""?><noi:DOCUMENT xmlns:noi=""NOISchema.xsd"" xmlns=""NOISchema.xsd"" version=""V17.1""><noi:MODEL_SECTION>" &
                 "<noi:ENGINEER_DALNONO_AGENT_POINT><noi:ENGINEER_DALNONO_AGENT_POINT_STYLE><noi:INSERT_POINT x=""3000"" y=""2000"" z=""3000""/></noi:ENGINEER_DALNONO_AGENT_POINT_STYLE></noi:ENGINEER_DALNONO_AGENT_POINT>" &
                 $"<noi:ARCH_SLAB><noi:GEO_GROUNDPLAN>{square(3000, 2000, 6000, 4000)}</noi:GEO_GROUNDPLAN><noi:HEIGHTDEFINITION_STYLE>" &
-                "<noi:HEIGHTDEFINITION_TOP_LEVEL><noi:RELATION_TO_PLANE offsetValue=""250""/></noi:HEIGHTDEFINITION_TOP_LEVEL><noi:HEIGHTDEFINITION_BOTTOM_LEVEL><noi:RELATION_TO_PLANE offsetValue=""0""/></noi:HEIGHTDEFINITION_BOTTOM_LEVEL></noi:HEIGHTDEFINITION_STYLE></noi:ARCH_SLAB>" &
-                $"<noi:ARCH_COLUMN><noi:GEO_GROUNDPLAN>{square(3000, 2000, 400, 400)}</noi:GEO_GROUNDPLAN><noi:GEOMETRY><noi:GEO_RECTANGLE2D width=""400"" height=""400"" rotationAngle=""0""><noi:POINT x=""3000"" y=""2000""/></noi:GEO_RECTANGLE2D></noi:GEOMETRY></noi:ARCH_COLUMN>" &
-                "<noi:FEM_MESH><noi:FEM_MESH_STYLE norm=""eNORM_DIN_1045_1""><noi:FEM_MATERIAL_SETTINGS materialNr=""1"" name=""C30/37""/><noi:FEM_REINFORCEMENT_SETTINGS reinfRegionNr=""1"" distTensileReinfXsiT=""30"" distTensileReinfEtaT=""30"" distTensileReinfXsiB=""25"" distTensileReinfEtaB=""25""/></noi:FEM_MESH_STYLE><noi:OWNED_FEM_SUPPORTS><noi:FEM_POINT_SUPPORT><noi:INSERT_POINT x=""3000"" y=""2000""/>" &
-                "<noi:FEM_SPRING><noi:FEM_SPRING_STYLE springType=""e_TRANSLATION_SPRING""><noi:FEM_REACTION value=""900""><noi:LOADCASE loadCaseNr=""1"" type=""e_MAXMAX""/></noi:FEM_REACTION></noi:FEM_SPRING_STYLE></noi:FEM_SPRING>" &
+                $"<noi:HEIGHTDEFINITION_TOP_LEVEL><noi:RELATION_TO_PLANE offsetValue=""{h}""/></noi:HEIGHTDEFINITION_TOP_LEVEL><noi:HEIGHTDEFINITION_BOTTOM_LEVEL><noi:RELATION_TO_PLANE offsetValue=""0""/></noi:HEIGHTDEFINITION_BOTTOM_LEVEL></noi:HEIGHTDEFINITION_STYLE></noi:ARCH_SLAB>" &
+                $"<noi:ARCH_COLUMN><noi:GEO_GROUNDPLAN>{square(3000, 2000, column, column)}</noi:GEO_GROUNDPLAN><noi:GEOMETRY><noi:GEO_RECTANGLE2D width=""{column}"" height=""{column}"" rotationAngle=""0""><noi:POINT x=""3000"" y=""2000""/></noi:GEO_RECTANGLE2D></noi:GEOMETRY></noi:ARCH_COLUMN>" &
+                $"<noi:FEM_MESH><noi:FEM_MESH_STYLE norm=""eNORM_DIN_1045_1""><noi:FEM_MATERIAL_SETTINGS materialNr=""1"" name=""C30/37""/>{reinforcement}</noi:FEM_MESH_STYLE><noi:OWNED_FEM_SUPPORTS><noi:FEM_POINT_SUPPORT><noi:INSERT_POINT x=""3000"" y=""2000""/>" &
+                $"<noi:FEM_SPRING><noi:FEM_SPRING_STYLE springType=""e_TRANSLATION_SPRING""><noi:FEM_REACTION value=""{load}""><noi:LOADCASE loadCaseNr=""1"" type=""e_MAXMAX""/></noi:FEM_REACTION></noi:FEM_SPRING_STYLE></noi:FEM_SPRING>" &
                 "</noi:FEM_POINT_SUPPORT></noi:OWNED_FEM_SUPPORTS></noi:FEM_MESH></noi:MODEL_SECTION></noi:DOCUMENT>")
+            Return file
+        End Function
+
+        <Fact>
+        Public Sub TheAllplanWriteBackOfACalculatedPositionHoldsItsRails()
+            ' A slab of 250 mm on a 400 mm column carrying 900 kN, its tensile reinforcement 30 mm from
+            ' the top and 25 mm from the bottom, so d = 250 - (25 + 15) = 210 mm.
+            Dim file = AllplanModel(250, 400, 900, "<noi:FEM_REINFORCEMENT_SETTINGS reinfRegionNr=""1"" distTensileReinfXsiT=""30"" distTensileReinfEtaT=""30"" distTensileReinfXsiB=""25"" distTensileReinfEtaB=""25""/>")
             Dim services = ApplicationServices.GetInstance()
             ' Opened, its position is selected and calculated.
             DirectCast(services.GetService(GetType(IViewController)), ViewController).Root.Load(file)
@@ -93,6 +101,23 @@ Namespace SOLRITOProjectTests
                          rails.Select(Function(n) n("noi:GEO_MATRIX_4X4").Attributes("m14").Value & "," & n("noi:GEO_MATRIX_4X4").Attributes("m24").Value))
             Assert.All(rails, Sub(n) Assert.Equal("2775", n("noi:GEO_MATRIX_4X4").Attributes("m34").Value))
             Assert.All(rails, Sub(n) Assert.Equal("3", n.SelectSingleNode("noi:PARAMETERS/noi:PARAMETER[@name='Anker pro Element']/@value", ns).Value))
+        End Sub
+
+        <Fact>
+        Public Sub AnAllplanModelWithoutReinforcementIsRefusedByTheValidationWithItsMessage()
+            ' A slab of 280 mm on a 450 mm column carrying 910 kN, without reinforcement settings:
+            ' d = h - max(cu + 15, 30) = 250 mm, and the position keeps its cover co = 30 mm.
+            Dim services = ApplicationServices.GetInstance()
+            Dim controller = DirectCast(services.GetService(GetType(IViewController)), ViewController)
+            controller.Root.Load(AllplanModel(280, 450, 910, String.Empty))
+
+            ' dm reaches h - co, which the validation refuses with its message on dm against h and
+            ' against co: the calculation does not run, and the position has no results.
+            Dim position = DirectCast(controller.Model, HDBPosition)
+            Assert.Equal({280.0, 250.0, 30.0}, {position.Geometry.Slab.h(Linear.mm), position.Geometry.Slab.dm(Linear.mm), position.Geometry.Slab.Co(Linear.mm)})
+            Dim validation = DirectCast(services.GetService(GetType(IValidationService)), IValidationService)
+            Assert.Equal({"Slab.dm Slab.co", "Slab.dm Slab.h"}, validation.Messages.Where(Function(m) m.Type = EValidationType.Error).Select(Function(m) m.PropertyName & " " & m.DepencyProperty).OrderBy(Function(t) t))
+            Assert.Null(position.Results)
         End Sub
 
     End Class
