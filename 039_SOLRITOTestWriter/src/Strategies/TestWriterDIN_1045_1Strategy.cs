@@ -29,8 +29,8 @@ namespace SOLRITO.TestWriter.Strategies
             sb.Append(Loads());
             sb.Append(Reinforcement());
             sb.Append(Concrete());
-            // The bond proof section is emitted only for solid slabs.
-            if (position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.Solid )
+            // The bond proof section is emitted only for prefabricated slabs.
+            if (position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.PrefabricatedSlab )
             {
                 sb.Append(BondProof());
             }
@@ -119,8 +119,8 @@ namespace SOLRITO.TestWriter.Strategies
             
             sb.AppendLine(String.Format("Assert.AreEqual({0}, HDBDIN.VEd / 1000, 0.0001) '[kN]", (cs.VEd / 1000).ToString(ci)));
             
-            // SIGMA_0, and Acrit further down, are asserted only for Highway slabs.
-            if (position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.Highway)
+            // SIGMA_0, and Acrit further down, are asserted only for bottom plates.
+            if (position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.BottomPlate)
             {
                 sb.AppendLine(String.Format("Assert.AreEqual({0}, HDBDIN.SIGMA_0 * 1000, 0.0001) '[kN/m²]", (cs.SIGMA_0 * 1000).ToString(ci)));
             }
@@ -168,7 +168,7 @@ namespace SOLRITO.TestWriter.Strategies
 
             sb.AppendLine("'Ergebisse");
 
-            if (position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.Highway)
+            if (position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.BottomPlate)
             {
                 // Acrit divided by 100 converts mm² to cm². For example, 250000 becomes 2500.
                 sb.AppendLine("Assert.AreEqual(" + (cs.Acrit / 100).ToString(ci) + ", HDBDIN.Acrit / 100, 0.0001) '[cm²]");

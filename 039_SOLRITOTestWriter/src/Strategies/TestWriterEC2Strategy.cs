@@ -29,9 +29,9 @@ namespace SOLRITO.TestWriter.Strategies
 
             sb.Append(StudRails());
 
-            // The bond proof input block is written only for hollow slabs; the matching result
+            // The bond proof input block is written only for prefabricated slabs; the matching result
             // block below uses the same condition.
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Hollow)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.PrefabricatedSlab)
             {
                 sb.Append(BondProof());
             }
@@ -56,9 +56,9 @@ namespace SOLRITO.TestWriter.Strategies
             // generated line applies the same division, so both sides compare in one unit with a
             // tolerance of 0.0001.
             sb.AppendLine($"Assert.AreEqual({(calc.VEd / 1000.0).ToString(ci)}, EC2.VEd / 1000, 0.0001) '[kN]");
-            // Soil pressure and the critical area are asserted only for full and Pririra slabs,
+            // Soil pressure and the critical area are asserted only for bottom plates and single foundations,
             // matching the Sigma0 input that Loads writes under the same condition.
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.FullSlab || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Pririra)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 // SIGMA_0 is multiplied by 1000 on both sides so the assertion reads in kN/m².
                 sb.AppendLine($"Assert.AreEqual({(calc.SIGMA_0 * 1000.0).ToString(ci)}, EC2.SIGMA_0 * 1000, 0.0001) '[kN/m²]");
@@ -105,7 +105,7 @@ namespace SOLRITO.TestWriter.Strategies
             }
 
             sb.AppendLine("'Ergebisse");
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.FullSlab || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Pririra)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 // Acrit is divided by 100 on both sides; a value of 250000 becomes 2500 in the
                 // assertion.
@@ -117,7 +117,7 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine($"Assert.AreEqual({calc.ucrit.ToString(ci)}, EC2.ucrit, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({calc.kappa.ToString(ci)}, EC2.kappa, 0.0001) '[mm]");
             sb.AppendLine($"Assert.AreEqual({(calc.VEd / 1000.0).ToString(ci)}, EC2.VEd / 1000, 0.0001) '[kN]");
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.FullSlab || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Pririra)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 sb.AppendLine($"Assert.AreEqual({(calc.VRdC11 / 1000.0).ToString(ci)}, EC2.VRdC11 / 1000, 0.0001) '[kN]");
             }
@@ -138,7 +138,7 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine($"Assert.AreEqual({calc.Elementanzahl.ToString()}, EC2.Elementanzahl)");
             sb.AppendLine($"Assert.AreEqual(\"{calc.TypInnen}\", EC2.TypInnen)");
             sb.AppendLine($"Assert.AreEqual(\"{calc.TypAussen}\", EC2.TypAussen)");
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Hollow)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.PrefabricatedSlab)
             {
                 sb.AppendLine(BondProofResults());
             }
@@ -167,7 +167,7 @@ namespace SOLRITO.TestWriter.Strategies
                 text.AppendLine($"Pos.Loads.StaticLoad.M_Y(PointMoment.kNm) = {position.Loads.StaticLoad.get_M_Y(SellaVia.Measurement.PointMoment.kNm).ToString(ci)}");
             }
             text.AppendLine();
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.FullSlab || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Pririra)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 text.AppendLine("'Bodenpressung");
                 text.AppendLine($"Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = {position.Loads.StaticLoad.get_Sigma0(SellaVia.Measurement.Distributedload.kN_m2).ToString(ci)}");

@@ -79,9 +79,9 @@ namespace SOLRITO.TestWriter.Strategies
 
             sb.Append(StudRails());
 
-            // Bond proof input exists only for flat slabs; the matching results block further down
+            // Bond proof input exists only for prefabricated slabs; the matching results block further down
             // uses the same condition, so both must change together.
-            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Flatslab)
+            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.PrefabricatedSlab)
                 sb.Append(BondProof());
 
             sb.Append(Openings());
@@ -168,9 +168,9 @@ namespace SOLRITO.TestWriter.Strategies
                 }
 
                 sb.AppendLine("'Ergebisse");
-                // ACrit appears only for foundation and insulation slabs, where the soil pressure
+                // ACrit appears only for bottom plates and single foundations, where the soil pressure
                 // reduces the punching load.
-                if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
+                if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation)
                 {
                     // ACrit is divided by 100 on both sides of the assert, so the expected and
                     // actual values share the scale noted as cm².
@@ -187,8 +187,8 @@ namespace SOLRITO.TestWriter.Strategies
                 sb.AppendLine($"Assert.AreEqual({(strategy.min_vRdc_m_crit).ToString(ci)}, strategy.min_vRdc_m_crit, 0.0001) '[kN/m2]");
 
                 sb.AppendLine($"Assert.AreEqual({(strategy.VEd / 1000).ToString(ci)}, strategy.VEd / 1000, 0.0001) '[kN]");
-                // VRdc is asserted only for foundation and insulation slabs.
-                if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
+                // VRdc is asserted only for bottom plates and single foundations.
+                if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation)
                     sb.AppendLine($"Assert.AreEqual({(strategy.VRdc / 1000).ToString(ci)}, strategy.VRdc / 1000, 0.0001) '[kN]");
                 sb.AppendLine($"Assert.AreEqual({(strategy.VRdmax / 1000.0).ToString(ci)}, strategy.VRdmax / 1000, 0.0001) '[kN]");
                 sb.AppendLine($"Assert.AreEqual({strategy.vmin_m2.ToString(ci)}, strategy.vmin_m2, 0.0001)");
@@ -279,8 +279,8 @@ namespace SOLRITO.TestWriter.Strategies
             // through the HdbZ calculation.
             if (position.Common.Product.Equals(EProduct.HDB) && position.Arrangement.Art == SOLRITO.Contracts.EnumDictionary.HDBArt.HDBZ)
                 HdbZResults();
-            // Flat-slab bond results follow the same condition as the bond input above.
-            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Flatslab)
+            // Prefabricated-slab bond results follow the same condition as the bond input above.
+            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.PrefabricatedSlab)
                 sb.AppendLine(BondProofResults());
 
 
@@ -343,8 +343,8 @@ namespace SOLRITO.TestWriter.Strategies
             }
             sb.AppendLine();
 
-            // Soil pressure input exists only for foundation and insulation slabs.
-            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
+            // Soil pressure input exists only for bottom plates and single foundations.
+            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation)
             {
                 sb.AppendLine("'Bodenpressung");
                 sb.AppendLine($"Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = {position.Loads.StaticLoad.get_Sigma0(Distributedload.kN_m2).ToString(ci)}");
@@ -354,9 +354,9 @@ namespace SOLRITO.TestWriter.Strategies
                 if (position.Loads.StaticLoad.IsLoadDin4149)
                 {
                     sb.AppendLine($"Pos.Loads.StaticLoad.PunchingShearforceEarthquake(PointLoad.kN) = {position.Loads.StaticLoad.PunchingShearforceEarthquake.Value(Pointload.kN).ToString(ci)}");
-                    // Because && binds tighter than ||, a foundation always gets Sigma0Earthquake,
-                    // while an insulation slab gets it only when IsSigma0Auto is set.
-                    if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation && position.Loads.StaticLoad.IsSigma0Auto)
+                    // Because && binds tighter than ||, a bottom plate always gets Sigma0Earthquake,
+                    // while a single foundation gets it only when IsSigma0Auto is set.
+                    if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation && position.Loads.StaticLoad.IsSigma0Auto)
                         sb.AppendLine($"Pos.Loads.StaticLoad.Sigma0Earthquake(Distributedload.kN_m2) = {position.Loads.StaticLoad.get_Sigma0Earthquake(Distributedload.kN_m2).ToString(ci)}");
                 }
                 sb.AppendLine();
@@ -431,7 +431,7 @@ namespace SOLRITO.TestWriter.Strategies
         {
             sb.AppendLine("'Eingabewerte");
             sb.AppendLine($"Assert.AreEqual({(strategy.VEd / 1000).ToString(ci)}, strategy.VEd / 1000, 0.0001) '[kN]");
-            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
+            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation)
                 sb.AppendLine($"Assert.AreEqual({(strategy.SIGMA_0 * 1000).ToString(ci)}, strategy.SIGMA_0 * 1000, 0.0001) '[kN/m²]");
             sb.AppendLine($"Assert.AreEqual({strategy.BetaFactor.ToString(ci)}, strategy.BetaFactor, 0.0001)");
             sb.AppendLine($"Assert.AreEqual({strategy.h.ToString(ci)}, strategy.h, 0.0001) '[mm]");
@@ -467,7 +467,7 @@ namespace SOLRITO.TestWriter.Strategies
             }
 
             sb.AppendLine("'Ergebisse");
-            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
+            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation)
             {
                 // The expected value reads ACrit while the generated code reads Acrit.
                 sb.AppendLine($"Assert.AreEqual({(strategy.ACrit / 100).ToString(ci)}, strategy.Acrit / 100, 0.0001) '[cm²]");
@@ -564,7 +564,7 @@ namespace SOLRITO.TestWriter.Strategies
         {
             sb.AppendLine("'Eingabewerte");
             sb.AppendLine($"Assert.AreEqual({(strategy.VEd / 1000).ToString(ci)}, strategy.VEd / 1000, 0.0001) '[kN]");
-            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
+            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation)
                 sb.AppendLine($"Assert.AreEqual({(strategy.SIGMA_0 * 1000).ToString(ci)}, strategy.SIGMA_0 * 1000, 0.0001) '[kN/m²]");
             sb.AppendLine($"Assert.AreEqual({strategy.BetaFak.ToString(ci)}, strategy.BetaFak, 0.0001)");
             sb.AppendLine($"Assert.AreEqual({strategy.h.ToString(ci)}, strategy.h, 0.0001) '[mm]");
@@ -609,7 +609,7 @@ namespace SOLRITO.TestWriter.Strategies
             }
 
             sb.AppendLine("'Ergebisse");
-            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
+            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation)
             {
                 sb.AppendLine($"Assert.AreEqual({(strategy.Acrit / 100).ToString(ci)}, strategy.Acrit / 100, 0.0001) '[cm²]");
                 sb.AppendLine();
@@ -628,7 +628,7 @@ namespace SOLRITO.TestWriter.Strategies
                 // value.
                 sb.AppendLine($"Assert.AreEqual({strategy.max_u0_d.ToString(ci)}, strategy.max_u0_d, 0.0001) "); //Ausgabe in m, da Projektwert
             }
-            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Foundation || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.Insulation)
+            if (position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SOLRITO.Contracts.EnumDictionary.SlabTyp.SingleFoundation)
                 sb.AppendLine($"Assert.AreEqual({(strategy.VRdC11 / 1000).ToString(ci)}, strategy.VRdC11 / 1000, 0.0001) '[kN]");
             sb.AppendLine($"Assert.AreEqual({(strategy.VRd_max_HDB / 1000.0).ToString(ci)}, strategy.VRd_max_HDB / 1000, 0.0001) '[kN]");
             sb.AppendLine();

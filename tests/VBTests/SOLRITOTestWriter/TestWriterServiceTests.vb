@@ -18,8 +18,8 @@ Namespace SOLRITOTestWriterTests
         ' vRd,c = 0.18/1.5 kappa (rho fck)^(1/3) d with kappa = 1 + sqrt(200/d), in N/mm.
         Private Shared ReadOnly vRdc As Double = 0.12 * (1 + Math.Sqrt(200 / 210.0)) * (1.0 * 30) ^ (1 / 3) * 210
 
-        ''' <summary>The lines of the test method written after the calculation; written counts the WriteTest events.</summary>
-        Private Shared Function WriteTest(designCode As String, art As EnumDictionary.HDBArt, ByRef written As Integer) As String()
+        ''' <summary>The lines of the test method written after the calculation; written counts the WriteTest events; a sigma0 [kN/m²] makes the slab a bottom plate with that soil pressure.</summary>
+        Private Shared Function WriteTest(designCode As String, art As EnumDictionary.HDBArt, ByRef written As Integer, Optional sigma0 As Double = 0) As String()
             Dim services As New ApplicationServices(ApplicationRuntime.Production)
             services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                                    GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly,
@@ -36,6 +36,10 @@ Namespace SOLRITOTestWriterTests
             position.Loads.StaticLoad.VEd(Pointload.kN) = 400
             position.Arrangement.Art = art
             position.Common.DesignCode = designCode
+            If sigma0 > 0 Then
+                position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
+                position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = sigma0
+            End If
             Dim writer = DirectCast(services.GetService(GetType(ITestWriterService)), ITestWriterService)
             Dim count = 0
             AddHandler writer.WriteTest, Sub(sender, e) count += 1
@@ -78,6 +82,19 @@ Namespace SOLRITOTestWriterTests
             Assert.Contains("Pos.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.HDBZ", test)
             Assert.Contains("Dim strategy = CType(Calculation.CalculationStrategy, HdbZ.Calculation.ETA.CalculationEU)", test)
             Assert.Equal(vRdc * (4 * 400 + 2 * Math.PI * 1.5 * 210) / 1000, Expected(test, "strategy.VRdc / 1000"), 6)
+        End Sub
+
+        <Fact>
+        Public Sub GroundSlabTestHoldsItsSoilPressure()
+            Dim written As Integer
+            Dim test = WriteTest("ETA", EnumDictionary.HDBArt.HDB2er3er, written, 150)
+
+            ' sigma0 = 150 kN/m² is written as input and asserted as SIGMA_0 [N/mm²] * 1000, with Acrit
+            ' = a b + 2 d (a + b) + pi d² of the inner column in cm².
+            Assert.Contains("Pos.Geometry.Slab.SlabType = SOLRITO.Contracts.EnumDictionary.SlabTyp.BottomPlate 'Bodenplatte", test)
+            Assert.Contains("Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = 150", test)
+            Assert.Equal(150, Expected(test, "strategy.SIGMA_0 * 1000"), 6)
+            Assert.Equal((400 * 400 + 2 * 210 * 800 + Math.PI * 210 ^ 2) / 100, Expected(test, "strategy.Acrit / 100"), 6)
         End Sub
 
     End Class
