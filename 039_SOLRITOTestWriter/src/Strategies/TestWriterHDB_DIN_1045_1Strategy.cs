@@ -28,9 +28,9 @@ namespace SOLRITO.TestWriter.Strategies
             sb.Append(Loads());
             sb.Append(Reinforcement());
             sb.Append(Concrete());
-            // The bond check inputs only exist for the Logged slab type; BondProof casts
+            // The bond check inputs only exist for prefabricated slabs; BondProof casts
             // LatticeBeam to BondProof and would fail for other slab types.
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Logged)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.PrefabricatedSlab)
                 sb.Append(BondProof());
             sb.Append(StudRails());
             sb.Append(Openings());
@@ -135,9 +135,9 @@ namespace SOLRITO.TestWriter.Strategies
             // Forces are stored in N and written in kN; the generated line divides by the same
             // 1000 so both sides compare in kN, e.g. 350000 N becomes 350.
             sb.AppendLine(string.Format("Assert.AreEqual({0}, HDBDIN.VEd / 1000, 0.0001) '[kN]", (hdbDIN.VEd / 1000.0).ToString(ci)));
-            // SIGMA_0 and, further down, Acrit are asserted only for the Jetstream and
-            // HolnlochNoPlank slab types.
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Jetstream || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.HolnlochNoPlank)
+            // SIGMA_0 and, further down, Acrit are asserted only for bottom plates and single
+            // foundations.
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
                 sb.AppendLine(string.Format("Assert.AreEqual({0}, HDBDIN.SIGMA_0 * 1000, 0.0001) '[kN/m²]", (hdbDIN.SIGMA_0 * 1000.0).ToString(ci)));
             sb.AppendLine("Assert.AreEqual(" + hdbDIN.BetaFak.ToString(ci) + ", HDBDIN.BetaFak, 0.0001)");
             sb.AppendLine("Assert.AreEqual(" + hdbDIN.h.ToString(ci) + ", HDBDIN.h, 0.0001) '[mm]");
@@ -186,7 +186,7 @@ namespace SOLRITO.TestWriter.Strategies
 
             //Ergebisse
             sb.AppendLine("'Ergebisse");
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Jetstream || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.HolnlochNoPlank)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.SingleFoundation)
             {
                 // Divided by 100 on both sides, so a stored 250000 is compared as 2500 in cm².
                 sb.AppendLine(string.Format("Assert.AreEqual({0}, HDBDIN.Acrit / 100, 0.0001) '[cm²]", (hdbDIN.Acrit / 100.0).ToString(ci)));
@@ -226,7 +226,7 @@ namespace SOLRITO.TestWriter.Strategies
 
             // Kept in step with the BondProof call above, so bond results are only asserted when
             // the bond inputs were also written.
-            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.Logged)
+            if (position.Geometry.Slab.SlabType == EnumDictionary.SlabTyp.PrefabricatedSlab)
                 sb.AppendLine(BondProofResults());
 
 

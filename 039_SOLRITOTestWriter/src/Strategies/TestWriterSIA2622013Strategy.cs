@@ -36,10 +36,10 @@ namespace SOLRITO.TestWriter.Strategies
             //Abmessungen
             sb.Append(Slab());
             sb.Append(Column());
-            // Foundations take their plan size from the single-foundation dimensions. Every other
+            // Single foundations take their plan size from the single-foundation dimensions. Every other
             // slab type writes the spans instead, so only one of the two pairs ever appears in a
             // script.
-            if (position.Geometry.Slab.SlabType == SlabTyp.Foundation)
+            if (position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
             {
                 sb.AppendLine("'Fundamentabmessungen");
                 sb.AppendLine("Pos.Geometry.Slab.SingleFoundationLX(Linear.cm) = " + position.Geometry.Slab.SingleFoundationLX[Linear.cm].ToString(ci));
@@ -244,9 +244,9 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine("'-statisch");
             sb.AppendLine("Pos.Loads.StaticLoad.VEd(PointLoad.kN) = " + position.Loads.StaticLoad.get_VEd(Pointload.kN).ToString(ci));
             sb.AppendLine();
-            // Only flat slabs and foundations carry the automatic soil pressure flag. Other slab
+            // Only bottom plates and single foundations carry the automatic soil pressure flag. Other slab
             // types get just a label. Sigma0 itself is written for every slab type.
-            if (position.Geometry.Slab.SlabType == SlabTyp.Flat || position.Geometry.Slab.SlabType == SlabTyp.Foundation)
+            if (position.Geometry.Slab.SlabType == SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
             {
                 sb.AppendLine("'Bodenpressung");
                 sb.AppendLine("Pos.Loads.StaticLoad.IsSigma0Auto = " + position.Loads.StaticLoad.IsSigma0Auto.ToString());

@@ -199,9 +199,9 @@ namespace SOLRITO.TestWriter.Strategies
             sb.AppendLine("Pos.Loads.StaticLoad.LoadIncreasePercent = " + position.Loads.StaticLoad.LoadIncreasePercent.ToString(ci));
             sb.AppendLine("");
             // Only the heading differs between the branches. Both write the same Sigma0 setter,
-            // labelled as ground pressure for augmented slab types and as live load otherwise.
-            if (position.Geometry.Slab.SlabType == SlabTyp.Augmented ||
-                position.Geometry.Slab.SlabType == SlabTyp.AugmentedSymmetrical)
+            // labelled as ground pressure for bottom plates and single foundations and as live load otherwise.
+            if (position.Geometry.Slab.SlabType == SlabTyp.BottomPlate ||
+                position.Geometry.Slab.SlabType == SlabTyp.SingleFoundation)
             {
                 sb.AppendLine("'Bodenpressung");
             }

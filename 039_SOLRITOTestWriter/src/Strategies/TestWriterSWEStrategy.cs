@@ -131,7 +131,7 @@ namespace SOLRITO.TestWriter.Strategies
             sbLoad.AppendLine("pos.Loads.StaticLoad.MX(PointMoment.kNm) = " + position.Loads.StaticLoad.get_Mx(SellaVia.Measurement.PointMoment.kNm).ToString(ci));
             sbLoad.AppendLine("pos.Loads.StaticLoad.M_Y(PointMoment.kNm) = " + position.Loads.StaticLoad.get_M_Y(SellaVia.Measurement.PointMoment.kNm).ToString(ci));
             sbLoad.AppendLine();
-            if (position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.Highway || position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.Railway)
+            if (position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.BottomPlate || position.Geometry.Slab.SlabType == Contracts.EnumDictionary.SlabTyp.SingleFoundation)
             {
                 sbLoad.AppendLine("'Bodenpressung");
                 sbLoad.AppendLine("Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = " + position.Loads.StaticLoad.get_Sigma0(SellaVia.Measurement.Distributedload.kN_m2).ToString(ci));
