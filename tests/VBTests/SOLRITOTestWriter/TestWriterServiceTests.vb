@@ -18,8 +18,8 @@ Namespace SOLRITOTestWriterTests
         ' vRd,c = 0.18/1.5 kappa (rho fck)^(1/3) d with kappa = 1 + sqrt(200/d), in N/mm.
         Private Shared ReadOnly vRdc As Double = 0.12 * (1 + Math.Sqrt(200 / 210.0)) * (1.0 * 30) ^ (1 / 3) * 210
 
-        ''' <summary>The lines of the test method written after the calculation; written counts the WriteTest events; a sigma0 [kN/m²] makes the slab a bottom plate with that soil pressure.</summary>
-        Private Shared Function WriteTest(designCode As String, art As EnumDictionary.HDBArt, ByRef written As Integer, Optional sigma0 As Double = 0) As String()
+        ''' <summary>The lines of the test method written after the calculation; written counts the WriteTest events; a sigma0 [kN/m²] makes the slab a bottom plate with that soil pressure; setUp changes the position further.</summary>
+        Private Shared Function WriteTest(designCode As String, art As EnumDictionary.HDBArt, ByRef written As Integer, Optional sigma0 As Double = 0, Optional setUp As Action(Of HDBPosition) = Nothing) As String()
             Dim services As New ApplicationServices(ApplicationRuntime.Production)
             services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                                    GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly,
@@ -40,6 +40,7 @@ Namespace SOLRITOTestWriterTests
                 position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
                 position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = sigma0
             End If
+            If setUp IsNot Nothing Then setUp(position)
             Dim writer = DirectCast(services.GetService(GetType(ITestWriterService)), ITestWriterService)
             Dim count = 0
             AddHandler writer.WriteTest, Sub(sender, e) count += 1
@@ -95,6 +96,26 @@ Namespace SOLRITOTestWriterTests
             Assert.Contains("Pos.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = 150", test)
             Assert.Equal(150, Expected(test, "strategy.SIGMA_0 * 1000"), 6)
             Assert.Equal((400 * 400 + 2 * 210 * 800 + Math.PI * 210 ^ 2) / 100, Expected(test, "strategy.Acrit / 100"), 6)
+        End Sub
+
+        <Fact>
+        Public Sub SingleFoundationTestHoldsItsFoundationDimensions()
+            Dim written As Integer
+            Dim test = WriteTest("SIA 262:2013", EnumDictionary.HDBArt.HDB2er3er, written,
+                                 setUp:=Sub(p)
+                                            p.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation
+                                            p.Geometry.Slab.SingleFoundationLX(Linear.mm) = 2000
+                                            p.Geometry.Slab.SingleFoundationLY(Linear.mm) = 2500
+                                            p.Loads.StaticLoad.IsSigma0Auto = True
+                                        End Sub)
+
+            ' SIA 262:2013 takes lx, ly of a single foundation from its dimensions: the test written
+            ' sets them (in cm) and IsSigma0Auto, and asserts the kernel's lx, ly in mm.
+            Assert.Contains("Pos.Geometry.Slab.SingleFoundationLX(Linear.cm) = 200", test)
+            Assert.Contains("Pos.Geometry.Slab.SingleFoundationLY(Linear.cm) = 250", test)
+            Assert.Contains("Pos.Loads.StaticLoad.IsSigma0Auto = True", test)
+            Assert.Equal(2000, Expected(test, "SIA262.lx"), 6)
+            Assert.Equal(2500, Expected(test, "SIA262.ly"), 6)
         End Sub
 
     End Class
