@@ -56,6 +56,7 @@ namespace SOLRITO.ViewModel
                 double tmp;
                 if (double.TryParse(value, out tmp))
                 {
+                    Position.Loads.StaticLoad.IsMoment = true;
                     Position.Loads.StaticLoad.set_Mx(MeasurementService.PointmomentUnit, tmp);
                 }
             }
@@ -69,6 +70,7 @@ namespace SOLRITO.ViewModel
                 double tmp;
                 if (double.TryParse(value, out tmp))
                 {
+                    Position.Loads.StaticLoad.IsMoment = true;
                     Position.Loads.StaticLoad.set_M_Y(MeasurementService.PointmomentUnit, tmp);
                 }
             }

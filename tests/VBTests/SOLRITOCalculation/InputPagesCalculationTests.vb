@@ -15,8 +15,8 @@ Namespace SOLRITOCalculationTests
     ''' </summary>
     Public Class InputPagesCalculationTests
 
-        <Fact>
-        Public Sub APositionEnteredThroughTheInputPagesIsCalculatedWithItsValues()
+        ''' <summary>An inner column 400 x 400 mm to EC2FRA, the program's model.</summary>
+        Private Shared Function NewPosition() As HDBPosition
             Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
             Dim position As New HDBPosition()
             position.Common.UnitCase = 1
@@ -26,6 +26,12 @@ Namespace SOLRITOCalculationTests
             position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
             ApplicationServices.getSingletonService(Of IViewController)().Model = position
             DirectCast(ApplicationServices.getSingletonService(Of IDesignCodeService)(), SellaVia.Common.IDesignCodeService).SetCodeAsString("EC2FRA")
+            Return position
+        End Function
+
+        <Fact>
+        Public Sub APositionEnteredThroughTheInputPagesIsCalculatedWithItsValues()
+            Dim position = NewPosition()
             Dim general As New GeneralInputViewModel()
             Dim slab As New GeometrySlabViewModel()
             Dim material As New MaterialViewModel()
@@ -65,6 +71,28 @@ Namespace SOLRITOCalculationTests
             ' 1.05 x 700 kN lies above VRd,c: studs are needed.
             Assert.True(results.IsReinforcementRequired)
             Assert.True(results.AnchorCount14 > 0)
+        End Sub
+
+        <Fact>
+        Public Sub MomentsTypedOnTheStaticLoadsPageReachTheLoadIncrease()
+            Dim position = NewPosition()
+            Dim slab As New GeometrySlabViewModel()
+            Dim loads As New StaticLoadsViewModel()
+            slab.dm_Value = "210"
+            loads.VEd_Value = "700"
+            loads.Mx_Value = "100"
+            loads.My_Value = "75"
+            slab.detach()
+            loads.detach()
+
+            ' Case 1 with a1 = b1 = a = b = 400, h = 2 d = 420, k = 0.6 (LoadIncreaseEC2):
+            ' u1 = 2 (a1 + b1) + 2 pi h, W1 = a1 (a - a1/2) + 2 b1 h + a b1 + pi h a + 4 h^2,
+            ' beta = 1 + u1 k sqrt(Mx^2 + My^2) / VEd / W1 = 1.251.
+            Dim u1 = 1600 + 2 * Math.PI * 420
+            Dim w1 = 400 * 200 + 2 * 400 * 420 + 400 * 400 + Math.PI * 420 * 400 + 4 * 420 ^ 2
+            Dim beta = 1 + u1 * 0.6 * 125000 / 700 / w1
+            Assert.Equal("100", loads.Mx_Value)
+            Assert.Equal((beta - 1) * 100, position.Loads.StaticLoad.LoadIncreasePercent, 9)
         End Sub
 
     End Class
