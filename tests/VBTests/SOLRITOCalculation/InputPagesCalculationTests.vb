@@ -67,6 +67,47 @@ Namespace SOLRITOCalculationTests
             Assert.True(results.AnchorCount14 > 0)
         End Sub
 
+        <Fact>
+        Public Sub ReinforcementEnteredAsAreasIsCalculatedWithTheRatioItGives()
+            Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+            Dim position As New HDBPosition()
+            position.Common.UnitCase = 1
+            position.Common.DesignCode = "EC2FRA"
+            position.Geometry.Column.a(Linear.mm) = 400
+            position.Geometry.Column.b(Linear.mm) = 400
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDB2er3er
+            ApplicationServices.getSingletonService(Of IViewController)().Model = position
+            DirectCast(ApplicationServices.getSingletonService(Of IDesignCodeService)(), SellaVia.Common.IDesignCodeService).SetCodeAsString("EC2FRA")
+            Dim slab As New GeometrySlabViewModel()
+            Dim material As New MaterialViewModel()
+            Dim loads As New StaticLoadsViewModel()
+
+            slab.h_Value = "300"
+            slab.dm_Value = "250"
+            slab.Concrete_Value = "C30/37"
+            material.InputOption_Value = EInputOptionsReinforcement.Area
+            ' The material page's frame now holds the area page (rohoptionareapage.xaml).
+            Dim area As New RohOptionAreaViewModel()
+            area.ax_Value = "20"
+            area.ay_Value = "16"
+            loads.VEd_Value = "900"
+            loads.LoadIncreasePercent_Value = "5"
+            Dim calculation = ApplicationServices.getSingletonService(Of ICalculationService)()
+            calculation.Start()
+            For Each viewModel As ViewModelBase In {slab, material, loads, area}
+                viewModel.detach()
+            Next
+
+            ' rho = sqrt(asx / (1000 d) x 100 * asy / (1000 d) x 100) = sqrt(0.8 x 0.64) %, to 3 places.
+            Dim rho = Math.Round(Math.Sqrt(2000 / 250000.0 * 100 * 1600 / 250000.0 * 100), 3)
+            Assert.Equal("0.716", area.p_Value)
+            Dim vRdc = 0.12 * (1 + Math.Sqrt(200 / 250.0)) * (rho * 30) ^ (1 / 3) * 250
+            Dim u1 = 4 * 400 + 2 * Math.PI * 2 * 250
+            Dim results = Assert.IsType(Of SOLRITO.Results.EC2CalculationResult)(position.Results)
+            Assert.True(calculation.Status.OK)
+            Assert.Equal(vRdc * u1 / 1000, results.VRdCt, 3)
+        End Sub
+
     End Class
 
 End Namespace
