@@ -37,6 +37,16 @@ Public Class Slab
         SingleFoundationLY = NewMeasurement("SingleFoundationLY", 0, Linear.mm)
         RhoProvider = New rhoSimple
         AddHandler m_materialOptions.PropertyChanged, AddressOf Forward
+        AddHandler PropertyChanged, AddressOf OnStaticHeightChanged
+    End Sub
+
+    ''' <summary>A computed ratio follows the slab's static heights.</summary>
+    Private Sub OnStaticHeightChanged(sender As Object, e As PropertyChangedEventArgs)
+        Dim calculated = TryCast(m_rhoProvider, RhoCalculationBase)
+        If calculated Is Nothing OrElse (e.PropertyName <> "Slab.dm" AndAlso e.PropertyName <> "Slab.DmY") Then Return
+        calculated.dm(Linear.mm) = dm(Linear.mm)
+        calculated.dmY(Linear.mm) = DmY(Linear.mm)
+        calculated.RohCalculation()
     End Sub
 
     Public Property SlabType As EnumDictionary.SlabTyp Implements IBaseSlab.SlabType

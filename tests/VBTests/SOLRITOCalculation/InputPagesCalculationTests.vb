@@ -83,13 +83,14 @@ Namespace SOLRITOCalculationTests
             Dim loads As New StaticLoadsViewModel()
 
             slab.h_Value = "300"
-            slab.dm_Value = "250"
+            slab.dm_Value = "200"
             slab.Concrete_Value = "C30/37"
             material.InputOption_Value = EInputOptionsReinforcement.Area
             ' The material page's frame now holds the area page (rohoptionareapage.xaml).
             Dim area As New RohOptionAreaViewModel()
             area.ax_Value = "20"
             area.ay_Value = "16"
+            slab.dm_Value = "250"
             loads.VEd_Value = "900"
             loads.LoadIncreasePercent_Value = "5"
             Dim calculation = ApplicationServices.getSingletonService(Of ICalculationService)()
