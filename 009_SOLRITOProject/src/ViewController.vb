@@ -290,18 +290,19 @@ Public Class ViewController : Implements Contracts.IViewController, Contracts.ID
                 m_orginalPositionBuffer = Nothing
             ElseIf TypeOf pData.SelectedElement Is HDBPosition Then
                 ' Model gets a Clone of the selected position, and the buffer gets a further
-                ' Clone of that. The buffer is what DataSelectedElementChanging compares Model
+                ' Clone of that once it is calculated (the calculation writes its rails and load
+                ' increase into it). The buffer is what DataSelectedElementChanging compares Model
                 ' against before the selection moves.
                 Dim pNewPosition As HDBPosition = DirectCast(pData.SelectedElement.Clone, HDBPosition)
                 '将设计规范ID赋值到所选element，以保存设计规范号
                 DirectCast(m_designCodeService, Common.IDesignCodeService).SetCodeAsString(pNewPosition.Common.DesignCode)
 
                 Model = pNewPosition
-                m_orginalPositionBuffer = DirectCast(DirectCast(pNewPosition, Data.DataElement).Clone, HDBPosition)  '修改前的位置到原始buffer
                 ' No calculation runs while the tree is creating a new position.
                 If Not pData.IsCreatingNewPosition Then
                     StartCalculation()
                 End If
+                m_orginalPositionBuffer = DirectCast(DirectCast(pNewPosition, Data.DataElement).Clone, HDBPosition)  '修改前的位置到原始buffer
             End If
         End If
 

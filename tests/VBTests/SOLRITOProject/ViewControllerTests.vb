@@ -58,6 +58,45 @@ Namespace SOLRITOProjectTests
             Assert.Equal({"1", "ETAD"}, {model.Text, model.Common.DesignCode})
         End Sub
 
+        <Fact>
+        Public Sub ACalculatedPositionSelectedAgainAsksForItsChangesOnlyWhenEdited()
+            ' The services as the program finds them in its folder; positions P1 and P2, inner column
+            ' 400 x 400 mm, h = 250 mm, d = 200 mm, C30/37, rho = 1.0 %, VEd = 600 kN, EC2D, each
+            ' calculated and applied to the project.
+            Dim app = ApplicationServices.GetInstance()
+            Dim controller = DirectCast(app.GetService(GetType(SOLRITO.Contracts.IViewController)), ViewController)
+            controller.Root.Clear()
+            controller.Clear()
+            Dim position = DirectCast(controller.Model, HDBPosition)
+            position.Geometry.Column.a(Linear.mm) = 400 : position.Geometry.Column.b(Linear.mm) = 400
+            position.Geometry.Slab.h(Linear.mm) = 250 : position.Geometry.Slab.dm(Linear.mm) = 200
+            position.Geometry.Slab.Concrete = "C30/37"
+            position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.0
+            position.Loads.StaticLoad.VEd(Pointload.kN) = 600
+            position.Common.DesignCode = "EC2D"
+            For Each name In {"P1", "P2"}
+                DirectCast(controller.Model, HDBPosition).Text = name
+                DirectCast(app.GetService(GetType(SOLRITO.Contracts.ICalculationService)), SOLRITO.Contracts.ICalculationService).Start()
+                controller.Add(controller.Model)
+            Next
+            Dim list = controller.Root.RootComponent.List
+            Dim questions As Integer = 0
+            Dim asked As EventHandler(Of SOLRITO.Contracts.PositionChangeEventArgs) = Sub(s, e) questions += 1
+            AddHandler controller.PositionChangeDialogRequested, asked
+
+            ' P1, P2 and P1 again, each calculated as it is selected; then P2 with P1's load edited.
+            controller.Root.SelectedElement = list(0)
+            controller.Root.SelectedElement = list(1)
+            controller.Root.SelectedElement = list(0)
+            Dim unedited = questions
+            DirectCast(controller.Model, HDBPosition).Loads.StaticLoad.VEd(Pointload.kN) = 650
+            controller.Root.SelectedElement = list(1)
+            RemoveHandler controller.PositionChangeDialogRequested, asked
+
+            Assert.Equal({0, 1}, {unedited, questions})
+        End Sub
+
     End Class
 
 End Namespace
