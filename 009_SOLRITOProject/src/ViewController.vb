@@ -152,10 +152,11 @@ Public Class ViewController : Implements Contracts.IViewController, Contracts.ID
         m_IPlusService = sender.GetService(Of Contracts.IPlusService)()
 
         ' The first position was made before the design code service was at hand: it gets the
-        ' default concrete of the code chosen now, as Clear gives it to a new position.
+        ' code chosen now and its default concrete, as Clear gives them to a new position.
         Dim dc As DesignCode = DirectCast(m_designCodeService, Common.IDesignCodeService).Code
-        If TypeOf Model Is HDBPosition AndAlso dc IsNot Nothing AndAlso dc.DefaultConcrete IsNot Nothing Then
-            DirectCast(Model, HDBPosition).Geometry.Slab.Concrete = dc.DefaultConcrete.Name
+        If TypeOf Model Is HDBPosition AndAlso dc IsNot Nothing Then
+            DirectCast(Model, HDBPosition).Common.DesignCode = dc.ID
+            If dc.DefaultConcrete IsNot Nothing Then DirectCast(Model, HDBPosition).Geometry.Slab.Concrete = dc.DefaultConcrete.Name
         End If
 
         '设备数据控制器，以及订阅事件

@@ -18,6 +18,9 @@ Namespace HdbZCalculationETATests
             services.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                                    GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
             position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
+            ' HDB-Z before the slab is entered: under the first position's code (ETAD) the kernel for
+            ' HDB elements would otherwise take these inputs and put its questions.
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 600
             position.Geometry.Column.b(Linear.mm) = 600
@@ -28,7 +31,6 @@ Namespace HdbZCalculationETATests
             position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
             DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.0
             position.Loads.StaticLoad.VEd(Pointload.kN) = vEd
-            position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
             position.Common.DesignCode = designCode
             Return DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService)
         End Function

@@ -20,6 +20,10 @@ Namespace SOLRITOCalculationTests
                                    GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly,
                                    GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation"), Reflection.Assembly.Load("SOLRITOSteelShearHead")})
             position = DirectCast(DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
+            ' The program's start refreshes its first position, which carries the code chosen (ETAD). Its
+            ' validation refuses VEd,E above VEd; the seismic cases below are calculated with it switched off.
+            DirectCast(services.GetService(GetType(IViewController)), SellaVia.Common.IController).Refresh()
+            DirectCast(services.GetService(GetType(IValidationService)), IValidationService).Enabled = False
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 400
             position.Geometry.Column.b(Linear.mm) = 400

@@ -23,6 +23,8 @@ Namespace SOLRITOCalculationKernelTests
             app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                               GetType(PerimeterService).Assembly, GetType(StudrailPositionService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
             Dim position = DirectCast(DirectCast(app.GetService(GetType(IViewController)), IViewController).Model, HDBPosition)
+            ' The program's start refreshes its first position, which carries the code chosen (ETAD).
+            DirectCast(app.GetService(GetType(IViewController)), SellaVia.Common.IController).Refresh()
             position.Common.UnitCase = 1
             position.Geometry.Column.a(Linear.mm) = 500 : position.Geometry.Column.b(Linear.mm) = 500
             position.Geometry.Slab.h(Linear.mm) = 250 : position.Geometry.Slab.dm(Linear.mm) = 210 : position.Geometry.Slab.DmY(Linear.mm) = 210

@@ -17,7 +17,7 @@ Namespace SOLRITOPerimeterTests
         Private Shared Function Services() As ApplicationServices
             Dim app As New ApplicationServices(ApplicationRuntime.Production)
             app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
-                              GetType(PerimeterService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
+                              GetType(PerimeterService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
             Return app
         End Function
 

@@ -58,6 +58,24 @@ Namespace SOLRITOProjectTests
             Assert.Equal({"1", "ETAD"}, {model.Text, model.Common.DesignCode})
         End Sub
 
+        <Fact>
+        Public Sub FirstPositionOfTheStartIsEditedAndValidatedUnderItsDesignCode()
+            ' The services as the program finds them in its folder, refreshed as 043's window does at start.
+            Dim app = DirectCast(ApplicationServices.GetInstance().CreateNewRuntime(), ApplicationServices)
+            Dim controller = DirectCast(app.GetService(GetType(SOLRITO.Contracts.IViewController)), ViewController)
+            controller.Refresh()
+            Dim position = DirectCast(controller.Model, HDBPosition)
+
+            position.Text = "A1"
+            position.Geometry.Slab.Concrete = "C30/37"
+            position.Geometry.Slab.dm(Linear.mm) = 110
+
+            ' The first code offered (ETAD), whose kernel checks d less the penetration depth against 120 mm.
+            Assert.Equal("ETAD", position.Common.DesignCode)
+            Dim validation = DirectCast(app.GetService(GetType(SOLRITO.Contracts.IValidationService)), SOLRITO.Contracts.IValidationService)
+            Assert.Contains("Slab.dm - Column.PenetrationDepth is lower than 120 mm", validation.Messages.Select(Function(m) m.Text))
+        End Sub
+
     End Class
 
 End Namespace
