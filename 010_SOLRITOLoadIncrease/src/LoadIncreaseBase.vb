@@ -14,7 +14,8 @@ Public MustInherit Class LoadIncreaseBase
     ''' <summary>Changes of eps or less are not taken over and not announced.</summary>
     Protected eps As Double = 0.0001
     Protected m_BETA As Double
-    Protected m_LoadIncrease As Double
+    ''' <summary>β last taken over: 1, no increase (0 %), until a first β is taken over.</summary>
+    Protected m_LoadIncrease As Double = 1.0
     Protected position As HDBPosition
     Protected viewController As IViewController
     Protected calculationService As ICalculationService

@@ -183,6 +183,34 @@ Namespace HdbZCalculationETATests
             Assert.Equal("HDB-Z 10/300/30/30", position.CAD.HdbZPositions(0).ElementName)
         End Sub
 
+        <Fact>
+        Public Sub HdbZOnTheFirstPositionOfTheStartTakesNoLoadIncreaseAndNeedsElements()
+            ' The services as the program finds them in its folder; the first position, refreshed at
+            ' start without a load (its beta is no number then), made HDB-Z under ETA.
+            Dim app = DirectCast(ApplicationServices.GetInstance().CreateNewRuntime(), ApplicationServices)
+            Dim controller = DirectCast(app.GetService(GetType(IViewController)), SellaVia.Common.IController)
+            controller.Refresh()
+            Dim position = DirectCast(controller.Model, HDBPosition)
+            position.Common.DesignCode = "ETA"
+            position.Geometry.Column.a(Linear.mm) = 350
+            position.Geometry.Column.b(Linear.mm) = 450
+            position.Geometry.Slab.dm(Linear.mm) = 235
+            position.Geometry.Slab.Concrete = "C35/45"
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
+            position.Loads.StaticLoad.VEd(Pointload.kN) = 900
+            Dim calculation = DirectCast(app.GetService(GetType(ICalculationService)), ICalculationService)
+
+            calculation.Start()
+
+            ' No load increase (beta = 1): 900 kN lies above VRd,c on u1 = 2 (a + b) + 2 pi 1.5 d
+            ' (rho = 1.0 %), so elements are arranged.
+            Assert.Equal(0.0, position.Loads.StaticLoad.LoadIncreasePercent)
+            Assert.True(calculation.Status.OK)
+            Dim results = Assert.IsType(Of HdbZ.Results.ETAResults)(position.Results)
+            Assert.Equal(0.12 * (1 + Math.Sqrt(200 / 235.0)) * 35 ^ (1 / 3) * 235 * (1600 + 2 * Math.PI * 1.5 * 235) / 1000, results.InnerPerimeter.VRdc, 3)
+            Assert.NotEmpty(position.CAD.HdbZPositions)
+        End Sub
+
     End Class
 
 End Namespace
