@@ -41,11 +41,11 @@ namespace SOLRITO.ViewModel
             set { setLength(Position.Geometry.Slab.h, value); }
         }
 
-        /// <summary>Gets or sets the mean static height.</summary>
+        /// <summary>Gets or sets the mean static height, of both directions (DmY as the Excel import sets it).</summary>
         public string dm_Value
         {
             get { return GiveRelevantDecimalPlaces(Position.Geometry.Slab.dm[MeasurementService.SlabLinearUnit]); }
-            set { setLength(Position.Geometry.Slab.dm, value); }
+            set { setLength(Position.Geometry.Slab.dm, value); setLength(Position.Geometry.Slab.DmY, value); }
         }
 
         /// <summary>Gets or sets the concrete cover on top.</summary>

@@ -110,7 +110,7 @@ Namespace SOLRITOCalculationTests
             Dim area As New RohOptionAreaViewModel()
             area.ax_Value = "20"
             area.ay_Value = "16"
-            slab.dm_Value = "250"
+            slab.dm_Value = "240"
             loads.VEd_Value = "900"
             loads.LoadIncreasePercent_Value = "5"
             Dim calculation = ApplicationServices.getSingletonService(Of ICalculationService)()
@@ -119,11 +119,12 @@ Namespace SOLRITOCalculationTests
                 viewModel.detach()
             Next
 
-            ' rho = sqrt(asx / (1000 d) x 100 * asy / (1000 d) x 100) = sqrt(0.8 x 0.64) %, to 3 places.
-            Dim rho = Math.Round(Math.Sqrt(2000 / 250000.0 * 100 * 1600 / 250000.0 * 100), 3)
-            Assert.Equal("0.716", area.p_Value)
-            Dim vRdc = 0.12 * (1 + Math.Sqrt(200 / 250.0)) * (rho * 30) ^ (1 / 3) * 250
-            Dim u1 = 4 * 400 + 2 * Math.PI * 2 * 250
+            ' rho = sqrt(asx / (1000 d) x 100 * asy / (1000 d) x 100) %, to 3 places, with the d typed
+            ' last in both directions.
+            Dim rho = Math.Round(Math.Sqrt(2000 / 240000.0 * 100 * 1600 / 240000.0 * 100), 3)
+            Assert.Equal("0.745", area.p_Value)
+            Dim vRdc = 0.12 * (1 + Math.Sqrt(200 / 240.0)) * (rho * 30) ^ (1 / 3) * 240
+            Dim u1 = 4 * 400 + 2 * Math.PI * 2 * 240
             Dim results = Assert.IsType(Of SOLRITO.Results.EC2CalculationResult)(position.Results)
             Assert.True(calculation.Status.OK)
             Assert.Equal(vRdc * u1 / 1000, results.VRdCt, 3)
