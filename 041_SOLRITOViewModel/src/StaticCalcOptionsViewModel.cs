@@ -14,7 +14,7 @@ namespace SOLRITO.ViewModel
     /// </summary>
     public class StaticCalcOptionsViewModel : ViewModelBase
     {
-        private HDBDIN1045_1CalcOption CalcOption
+        protected virtual HDBDIN1045_1CalcOption CalcOption
         {
             get { return Position.Loads.StaticLoad.CalcOptions.GetCalcOption<HDBDIN1045_1CalcOption>(); }
         }
