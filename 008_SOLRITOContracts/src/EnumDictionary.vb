@@ -90,25 +90,10 @@ Namespace EnumDictionary
         PrefabricatedSlab
         BottomPlate
         SingleFoundation
-        Flat
-        Flatslab
-        FullSlab
-        Solid
         SolidSlab
         Rib
-        Hollow
-        HolnlochNoPlank
-        Pririra
-        Insulation
-        Logged
-        Jetstream
-        Highway
-        Railway
-        Augmented
-        AugmentedSymmetrical
         ContinuesLeft
         ContinuesRight
-        Foundation
     End Enum
 
     ''' <summary>Element type of an arrangement (stud rails, steel shear heads, HDB-Z, ...).</summary>
