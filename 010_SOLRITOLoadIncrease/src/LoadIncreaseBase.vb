@@ -14,7 +14,7 @@ Public MustInherit Class LoadIncreaseBase
     ''' <summary>Changes of eps or less are not taken over and not announced.</summary>
     Protected eps As Double = 0.0001
     Protected m_BETA As Double
-    ''' <summary>β last taken over: 1, no increase (0 %), until a first β is taken over.</summary>
+    ''' <summary>β last taken over: 1, no increase (0 %), until a first β is taken over on the current model.</summary>
     Protected m_LoadIncrease As Double = 1.0
     Protected position As HDBPosition
     Protected viewController As IViewController
@@ -64,8 +64,9 @@ Public MustInherit Class LoadIncreaseBase
         If Enabled Then ModelPropertyChanged(sender, e)
     End Sub
 
-    ''' <summary>Recalculates from the current model, as after a change of the model.</summary>
+    ''' <summary>Recalculates from the current model, as after a change of the model, which has no β taken over yet.</summary>
     Public Sub Refresh() Implements IRefresh.Refresh
+        m_LoadIncrease = 1.0
         ModelPropertyChanged(viewController, New PropertyChangedEventArgs("IModel"))
     End Sub
 

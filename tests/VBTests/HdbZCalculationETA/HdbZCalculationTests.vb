@@ -211,6 +211,30 @@ Namespace HdbZCalculationETATests
             Assert.NotEmpty(position.CAD.HdbZPositions)
         End Sub
 
+        <Fact>
+        Public Sub HdbZOnAPositionAddedAfterACalculatedOneTakesItsLoadIncrease()
+            Dim app As ApplicationServices = Nothing
+            Dim position = SOLRITOLoadIncreaseTests.LoadIncreaseTests.PositionAddedAfterAnEdgeColumn(app)
+            position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
+            position.Geometry.Column.a(Linear.mm) = 350 : position.Geometry.Column.b(Linear.mm) = 450
+            position.Geometry.Slab.h(Linear.mm) = 280 : position.Geometry.Slab.dm(Linear.mm) = 235
+            position.Geometry.Slab.Concrete = "C35/45"
+            position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 0.8
+            position.Loads.StaticLoad.VEd(Pointload.kN) = 900
+            Dim calculation = DirectCast(app.GetService(GetType(ICalculationService)), ICalculationService)
+
+            calculation.Start()
+
+            ' ETAD's static check takes the position's 0 %, beta 1, not the edge column's 1.8589:
+            ' 900 kN needs 4 rings, ls = (0.3 + 0.5 * 3) d.
+            Assert.True(calculation.Status.OK)
+            Dim staticCheck = DirectCast(DirectCast(calculation.CalculationStrategy, HdbZ.Calculation.Contracts.IDesignCodeMultipleCalculation).BaseCalculation, HdbZ.Calculation.ETA.CalculationEU)
+            Assert.Equal(900000, staticCheck.VEd_x_BetaFactor, 6)
+            Assert.Equal(1.8 * 235, staticCheck.LsReq, 6)
+            Assert.Equal(4, position.CAD.HdbZPositions.Max(Function(p) p.RingNumber))
+        End Sub
+
     End Class
 
 End Namespace

@@ -64,6 +64,45 @@ Namespace SOLRITOLoadIncreaseTests
         Private Shared ReadOnly IssueBeta As Double = 1 + (1600 + 2 * Math.PI * 470) * (0.6 + (450 / 350 - 1) * 0.1) * 60000 / 600 /
                                                       (450 * 225 + 2 * 350 * 470 + 350 * 450 + Math.PI * 470 * 450 + 4 * 470 ^ 2)
 
+        ''' <summary>
+        ''' The services as the program finds them in its folder, its start refreshed (the template
+        ''' of new positions taken then: ETAD, no load); an edge column (case 2) 400 x 300 mm,
+        ''' h = 250, d = 205 mm, C30/37, rho = 1.1 %, VEd = 420 kN typed under ETAD, then EC2D,
+        ''' calculated and applied; then a new position added in the project tree, as the model.
+        ''' </summary>
+        Friend Shared Function PositionAddedAfterAnEdgeColumn(ByRef app As ApplicationServices) As HDBPosition
+            app = DirectCast(ApplicationServices.GetInstance().CreateNewRuntime(), ApplicationServices)
+            Dim controller = DirectCast(app.GetService(GetType(IViewController)), ViewController)
+            SellaVia.Data.StructureComponent.SpecificationForNewPosition = Nothing
+            controller.Refresh()
+            Dim p = Position(app)
+            p.Common.UnitCase = 2
+            p.Geometry.Column.a(Linear.mm) = 400 : p.Geometry.Column.b(Linear.mm) = 300
+            p.Geometry.Slab.h(Linear.mm) = 250 : p.Geometry.Slab.dm(Linear.mm) = 205
+            p.Geometry.Slab.Concrete = "C30/37"
+            p.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.Ratio
+            DirectCast(p.Geometry.Slab.RhoProvider, rhoSimple).Rho = 1.1
+            p.Loads.StaticLoad.VEd(Pointload.kN) = 420
+            p.Common.DesignCode = "EC2D"
+            DirectCast(app.GetService(GetType(ICalculationService)), ICalculationService).Start()
+            controller.Add(p)
+            controller.Root.AddNewPosition()
+            Return Position(app)
+        End Function
+
+        <Fact>
+        Public Sub APositionAddedInTheTreeAfterACalculatedOneKeepsItsLoadIncrease()
+            Dim app As ApplicationServices = Nothing
+            Dim added = PositionAddedAfterAnEdgeColumn(app)
+
+            ' The edge column took beta 1.8589; the new position has no load (its beta is no number)
+            ' and keeps the 0 % of its template.
+            Assert.Equal(85.89, DirectCast(DirectCast(app.GetService(GetType(IViewController)), ViewController).Root.RootComponent.List(0), HDBPosition).Loads.StaticLoad.LoadIncreasePercent, 2)
+            Assert.Equal({"2", "ETAD"}, {added.Text, added.Common.DesignCode})
+            Assert.Equal(0.0, added.Loads.StaticLoad.LoadIncreasePercent)
+            Assert.Equal(1.0, Provider(app).LoadIncrease)
+        End Sub
+
         <Fact>
         Public Sub NewEc2PositionWithAMomentGetsItsBeta()
             ' The position has its design code and moment when it is added to the project.
