@@ -2,12 +2,57 @@ Imports System.Xml
 Imports SellaVia.Measurement
 
 ''' <summary>
-''' Reinforcement ratio (in %) from the areas asX and asY per metre of slab width: rho = as / (1 m * d);
-''' the ratio of both directions is their geometric mean.
+''' Reinforcement ratio (in %) from an area per metre of slab width in each direction: rho = as / (1 m * d);
+''' the ratio of both directions is their geometric mean. Areas, bar counts and bar spacings share this
+''' base, not one another: the kernel asks for each in its own terms, told apart by type.
+''' </summary>
+<Serializable>
+Public MustInherit Class RhoAreaBase
+    Inherits RhoCalculationBase
+
+    ''' <summary>Area per metre of width in the x direction, in mm²/m.</summary>
+    Protected MustOverride Function AreaX() As Double
+
+    Protected MustOverride Function AreaY() As Double
+
+    Public Overrides Sub RohCalculation()
+        m_RohX = Ratio(AreaX(), m_dm.Value(Linear.mm))
+        m_RohY = Ratio(AreaY(), m_dmY.Value(Linear.mm))
+        m_Roh = Math.Sqrt(m_RohX * m_RohY)
+    End Sub
+
+    Protected Sub Changed(name As String)
+        RohCalculation()
+        OnPropertyChanged(name)
+    End Sub
+
+    Public Overrides Sub SetXMLValues(xmlNode As XmlNode)
+        m_dm.Value(Linear.mm) = Read(xmlNode, "dm")
+        m_dmY.Value(Linear.mm) = Read(xmlNode, "dmY")
+        RohCalculation()
+    End Sub
+
+    Private Shared Function Ratio(area As Double, d As Double) As Double
+        Return If(d > 0, area / (1000 * d) * 100, 0)
+    End Function
+
+    Protected Shared Function Values(ParamArray pairs() As (Name As String, Value As Double)) As String
+        Return "<Reinf>" & String.Concat(pairs.Select(Function(p) SellaVia.XML.ValueString(p.Name, p.Value.ToString()))) & "</Reinf>"
+    End Function
+
+    ''' <summary>The value under the provider's Reinf child of the node; 0 when it is missing.</summary>
+    Protected Shared Function Read(xmlNode As XmlNode, name As String) As Double
+        Return SellaVia.XML.GetAttributes(xmlNode?.SelectSingleNode("Reinf/" & name), "value", 0.0)
+    End Function
+
+End Class
+
+''' <summary>
+''' Reinforcement given as the areas asX and asY per metre of slab width.
 ''' </summary>
 <Serializable>
 Public Class reinfArea
-    Inherits RhoCalculationBase
+    Inherits RhoAreaBase
 
     Private ReadOnly m_asX As New Surface
     Private ReadOnly m_asY As New Surface
@@ -32,50 +77,23 @@ Public Class reinfArea
         End Set
     End Property
 
-    ''' <summary>Area per metre of width in the x direction, in mm²/m.</summary>
-    Protected Overridable Function AreaX() As Double
+    Protected Overrides Function AreaX() As Double
         Return m_asX.Value(Surface.mm2)
     End Function
 
-    Protected Overridable Function AreaY() As Double
+    Protected Overrides Function AreaY() As Double
         Return m_asY.Value(Surface.mm2)
     End Function
-
-    Public Overrides Sub RohCalculation()
-        m_RohX = Ratio(AreaX(), m_dm.Value(Linear.mm))
-        m_RohY = Ratio(AreaY(), m_dmY.Value(Linear.mm))
-        m_Roh = Math.Sqrt(m_RohX * m_RohY)
-    End Sub
-
-    Protected Sub Changed(name As String)
-        RohCalculation()
-        OnPropertyChanged(name)
-    End Sub
 
     Public Overrides Function GetXMLValues() As String
         Return Values(("dm", m_dm.Value(Linear.mm)), ("dmY", m_dmY.Value(Linear.mm)), ("asX", m_asX.Value(Surface.mm2)), ("asY", m_asY.Value(Surface.mm2)))
     End Function
 
     Public Overrides Sub SetXMLValues(xmlNode As XmlNode)
-        m_dm.Value(Linear.mm) = Read(xmlNode, "dm")
-        m_dmY.Value(Linear.mm) = Read(xmlNode, "dmY")
         m_asX.Value(Surface.mm2) = Read(xmlNode, "asX")
         m_asY.Value(Surface.mm2) = Read(xmlNode, "asY")
-        RohCalculation()
+        MyBase.SetXMLValues(xmlNode)
     End Sub
-
-    Private Shared Function Ratio(area As Double, d As Double) As Double
-        Return If(d > 0, area / (1000 * d) * 100, 0)
-    End Function
-
-    Protected Shared Function Values(ParamArray pairs() As (Name As String, Value As Double)) As String
-        Return "<Reinf>" & String.Concat(pairs.Select(Function(p) SellaVia.XML.ValueString(p.Name, p.Value.ToString()))) & "</Reinf>"
-    End Function
-
-    ''' <summary>The value under the provider's Reinf child of the node; 0 when it is missing.</summary>
-    Protected Shared Function Read(xmlNode As XmlNode, name As String) As Double
-        Return SellaVia.XML.GetAttributes(xmlNode?.SelectSingleNode("Reinf/" & name), "value", 0.0)
-    End Function
 
 End Class
 
@@ -84,7 +102,7 @@ End Class
 ''' </summary>
 <Serializable>
 Public Class BarDistanceAndDiameter
-    Inherits reinfArea
+    Inherits RhoAreaBase
 
     Private ReadOnly m_diameterX As New Linear
     Private ReadOnly m_diameterY As New Linear
@@ -167,7 +185,7 @@ End Class
 ''' </summary>
 <Serializable>
 Public Class BarCountAndDiameter
-    Inherits reinfArea
+    Inherits RhoAreaBase
 
     Private ReadOnly m_diameterX As New Linear
     Private ReadOnly m_diameterY As New Linear

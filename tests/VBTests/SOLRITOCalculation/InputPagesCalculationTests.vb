@@ -29,6 +29,26 @@ Namespace SOLRITOCalculationTests
             Return position
         End Function
 
+        ''' <summary>
+        ''' Calculates with each request answered as the kernel proposes (its first option, the dialog's
+        ''' default) and gives the IDs asked. A request asked a second time is cancelled, so that a run
+        ''' that would ask without end ends.
+        ''' </summary>
+        Private Shared Function CalculateAsked() As List(Of String)
+            Dim calculation = ApplicationServices.getSingletonService(Of ICalculationService)()
+            Dim asked As New List(Of String)
+            Dim answer As IRequesting.RequestingEventHandler =
+                Sub(sender, e)
+                    asked.Add(e.Request.ID)
+                    If asked.Count > 1 Then DirectCast(e.Request, IOptionsRequest).Answer = DirectCast(e.Request, IOptionsRequest).Options.Last()
+                End Sub
+            AddHandler calculation.Requesting, answer
+            calculation.Start()
+            RemoveHandler calculation.Requesting, answer
+            Assert.True(calculation.Status.OK)
+            Return asked
+        End Function
+
         <Fact>
         Public Sub APositionEnteredThroughTheInputPagesIsCalculatedWithItsValues()
             Dim position = NewPosition()
@@ -128,6 +148,72 @@ Namespace SOLRITOCalculationTests
             Dim results = Assert.IsType(Of SOLRITO.Results.EC2CalculationResult)(position.Results)
             Assert.True(calculation.Status.OK)
             Assert.Equal(vRdc * u1 / 1000, results.VRdCt, 3)
+        End Sub
+
+        ' Case 1: min rho = 0.125 VEd 1.15 / (450 d^2) = 0.302 %, rounded up to 0.31 %, with VEd = 500 kN
+        ' and d = 230 mm; as = d min rho = 713 mm2/m, rounded up to 720.
+
+        <Fact>
+        Public Sub BarCountsBelowTheMinimumRatioTakeTheCountsTheKernelOffers()
+            NewPosition()
+            Dim slab As New GeometrySlabViewModel()
+            Dim material As New MaterialViewModel()
+            Dim loads As New StaticLoadsViewModel()
+            slab.h_Value = "270"
+            slab.co_Value = "30"
+            slab.Concrete_Value = "C30/37"
+            slab.dm_Value = "230"
+            material.InputOption_Value = EInputOptionsReinforcement.BarCountAndDiameter
+            Dim count As New RohOptionCountAndDiameterViewModel()
+            count.NewBarDiameterX = "12"
+            count.NewBarDiameterY = "10"
+            count.countX_Value = "4"
+            count.countY_Value = "6"
+            loads.VEd_Value = "500"
+
+            Dim asked = CalculateAsked()
+
+            ' 720 / (pi 12^2 / 4) = 6.4 and 720 / (pi 10^2 / 4) = 9.2 bars, rounded up.
+            Assert.Equal({"RhoNxNyOptionsRequestMinRoh"}, asked)
+            Assert.Equal("7", count.countX_Value)
+            Assert.Equal("10", count.countY_Value)
+            ' rho = sqrt(7 pi 36 / 2300 x 10 pi 25 / 2300) %, above the minimum.
+            Assert.Equal("0.343", count.p_Value)
+            For Each viewModel As ViewModelBase In {slab, material, loads, count}
+                viewModel.detach()
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub BarSpacingsBelowTheMinimumRatioTakeTheSpacingsTheKernelOffers()
+            NewPosition()
+            Dim slab As New GeometrySlabViewModel()
+            Dim material As New MaterialViewModel()
+            Dim loads As New StaticLoadsViewModel()
+            slab.h_Value = "270"
+            slab.co_Value = "30"
+            slab.Concrete_Value = "C30/37"
+            slab.dm_Value = "230"
+            material.InputOption_Value = EInputOptionsReinforcement.BarDistanceAndDiameter
+            Dim spacing As New RohOptionDistanceAndDiameterViewModel()
+            spacing.NewBarDiameterX = "14"
+            spacing.NewBarDiameterY = "8"
+            spacing.distanceX_Value = "25"
+            spacing.distanceY_Value = "15"
+            loads.VEd_Value = "500"
+
+            Dim asked = CalculateAsked()
+
+            ' The spacing page shows cm: 1000 / (720 / (pi 14^2 / 4)) = 213.8 and
+            ' 1000 / (720 / (pi 8^2 / 4)) = 69.8 mm, rounded down to 10 mm.
+            Assert.Equal({"RhoDxDyOptionsRequestMinRoh"}, asked)
+            Assert.Equal("21", spacing.distanceX_Value)
+            Assert.Equal("6", spacing.distanceY_Value)
+            ' rho = sqrt(pi 49 / 210 / 2.3 x pi 16 / 60 / 2.3) %, above the minimum.
+            Assert.Equal("0.341", spacing.p_Value)
+            For Each viewModel As ViewModelBase In {slab, material, loads, spacing}
+                viewModel.detach()
+            Next
         End Sub
 
     End Class
