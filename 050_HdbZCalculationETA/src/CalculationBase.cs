@@ -973,8 +973,10 @@ namespace HdbZ.Calculation.ETA
                 RequestOption roOptionDxDy = new RequestOption("RhoDxDyOption", true);
                 opts.Insert(0, roOptionDxDy);
 
-                roOptionDxDy.Params.Add("sx", sx);
-                roOptionDxDy.Params.Add("sy", sy);
+                // Named as the HDB kernel and the spacing page name them: sy is the spacing of the x
+                // bars (BarDistanceX), sx that of the y bars.
+                roOptionDxDy.Params.Add("sx", sy);
+                roOptionDxDy.Params.Add("sy", sx);
 
                 // 1000 / spacing is the number of bars per metre.
                 int dsx = MathPlus.RoundUp<int>(Math.Sqrt((asx_ist * 4) / (1000.0 / rhoDxDy.get_BarDistanceX(Linear.mm) * Math.PI)));

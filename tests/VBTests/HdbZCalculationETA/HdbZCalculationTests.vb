@@ -147,6 +147,31 @@ Namespace HdbZCalculationETATests
         End Sub
 
         <Fact>
+        Public Sub BarSpacingsBelowTheMinimumRatioTakeTheSpacingsOfferedForEachDirection()
+            Dim position As HDBPosition = Nothing
+            Dim calculation = NewCalculation("ETAD", 400, 2300, position)
+            position.Geometry.Slab.dmY(Linear.mm) = 350
+            position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.BarDistanceAndDiameter
+            Dim bars = DirectCast(position.Geometry.Slab.RhoProvider, BarDistanceAndDiameter)
+            bars.DiameterX(Linear.mm) = 20
+            bars.BarDistanceX(Linear.mm) = 200
+            bars.DiameterY(Linear.mm) = 16
+            bars.BarDistanceY(Linear.mm) = 200
+            Dim asked As New List(Of String)
+            AddHandler calculation.Requesting, Sub(sender, e) asked.Add(e.Request.ID)
+
+            calculation.Start()
+
+            ' min rho = 1/8 VEd 1.15 / (450 d^2) = 0.60 % in each direction, as = 2100 mm2/m: the x bars
+            ' Ø20 at 1000 / (2100 / 314.2) = 149.6, the y bars Ø16 at 95.7 mm, rounded down to 10 mm.
+            Assert.Equal("RhoDxDyOptionsRequestMinRoh", asked.Single(Function(id) id.StartsWith("Rho")))
+            Assert.Equal(140, bars.BarDistanceX(Linear.mm), 6)
+            Assert.Equal(90, bars.BarDistanceY(Linear.mm), 6)
+            Assert.Equal(0.641, bars.GetRohX(), 6)
+            Assert.Equal(0.638, bars.GetRohY(), 6)
+        End Sub
+
+        <Fact>
         Public Sub SlabBelowTheElementHeightsEndsInError40()
             Dim position As HDBPosition = Nothing
             Dim calculation = NewCalculation("ETA", 200, 1400, position)
