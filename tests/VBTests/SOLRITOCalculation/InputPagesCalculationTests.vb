@@ -30,11 +30,24 @@ Namespace SOLRITOCalculationTests
         End Function
 
         ''' <summary>
-        ''' Calculates with each request answered as the kernel proposes (its first option, the dialog's
-        ''' default) and gives the IDs asked. A request asked a second time is cancelled, so that a run
-        ''' that would ask without end ends.
+        ''' The position of NewPosition, h = 270, d = 230 mm, C30/37, VEd = 500 kN, its reinforcement
+        ''' typed on the option page that the input option puts into the material page's frame (made
+        ''' by enter), calculated with each request answered as the kernel proposes (its first option,
+        ''' the dialog's default). Gives the IDs asked; a request asked a second time is cancelled, so
+        ''' that a run that would ask without end ends.
         ''' </summary>
-        Private Shared Function CalculateAsked() As List(Of String)
+        Private Shared Function CalculateBelowTheMinimum(inputOption As EInputOptionsReinforcement, enter As Func(Of ViewModelBase)) As List(Of String)
+            NewPosition()
+            Dim slab As New GeometrySlabViewModel()
+            Dim material As New MaterialViewModel()
+            Dim loads As New StaticLoadsViewModel()
+            slab.h_Value = "270"
+            slab.co_Value = "30"
+            slab.Concrete_Value = "C30/37"
+            slab.dm_Value = "230"
+            material.InputOption_Value = inputOption
+            Dim page = enter()
+            loads.VEd_Value = "500"
             Dim calculation = ApplicationServices.getSingletonService(Of ICalculationService)()
             Dim asked As New List(Of String)
             Dim answer As IRequesting.RequestingEventHandler =
@@ -45,6 +58,9 @@ Namespace SOLRITOCalculationTests
             AddHandler calculation.Requesting, answer
             calculation.Start()
             RemoveHandler calculation.Requesting, answer
+            For Each viewModel As ViewModelBase In {slab, material, loads, page}
+                viewModel.detach()
+            Next
             Assert.True(calculation.Status.OK)
             Return asked
         End Function
@@ -155,23 +171,16 @@ Namespace SOLRITOCalculationTests
 
         <Fact>
         Public Sub BarCountsBelowTheMinimumRatioTakeTheCountsTheKernelOffers()
-            NewPosition()
-            Dim slab As New GeometrySlabViewModel()
-            Dim material As New MaterialViewModel()
-            Dim loads As New StaticLoadsViewModel()
-            slab.h_Value = "270"
-            slab.co_Value = "30"
-            slab.Concrete_Value = "C30/37"
-            slab.dm_Value = "230"
-            material.InputOption_Value = EInputOptionsReinforcement.BarCountAndDiameter
-            Dim count As New RohOptionCountAndDiameterViewModel()
-            count.NewBarDiameterX = "12"
-            count.NewBarDiameterY = "10"
-            count.countX_Value = "4"
-            count.countY_Value = "6"
-            loads.VEd_Value = "500"
-
-            Dim asked = CalculateAsked()
+            Dim count As RohOptionCountAndDiameterViewModel = Nothing
+            Dim asked = CalculateBelowTheMinimum(EInputOptionsReinforcement.BarCountAndDiameter,
+                Function()
+                    count = New RohOptionCountAndDiameterViewModel()
+                    count.NewBarDiameterX = "12"
+                    count.NewBarDiameterY = "10"
+                    count.countX_Value = "4"
+                    count.countY_Value = "6"
+                    Return count
+                End Function)
 
             ' 720 / (pi 12^2 / 4) = 6.4 and 720 / (pi 10^2 / 4) = 9.2 bars, rounded up.
             Assert.Equal({"RhoNxNyOptionsRequestMinRoh"}, asked)
@@ -179,30 +188,20 @@ Namespace SOLRITOCalculationTests
             Assert.Equal("10", count.countY_Value)
             ' rho = sqrt(7 pi 36 / 2300 x 10 pi 25 / 2300) %, above the minimum.
             Assert.Equal("0.343", count.p_Value)
-            For Each viewModel As ViewModelBase In {slab, material, loads, count}
-                viewModel.detach()
-            Next
         End Sub
 
         <Fact>
         Public Sub BarSpacingsBelowTheMinimumRatioTakeTheSpacingsTheKernelOffers()
-            NewPosition()
-            Dim slab As New GeometrySlabViewModel()
-            Dim material As New MaterialViewModel()
-            Dim loads As New StaticLoadsViewModel()
-            slab.h_Value = "270"
-            slab.co_Value = "30"
-            slab.Concrete_Value = "C30/37"
-            slab.dm_Value = "230"
-            material.InputOption_Value = EInputOptionsReinforcement.BarDistanceAndDiameter
-            Dim spacing As New RohOptionDistanceAndDiameterViewModel()
-            spacing.NewBarDiameterX = "14"
-            spacing.NewBarDiameterY = "8"
-            spacing.distanceX_Value = "25"
-            spacing.distanceY_Value = "15"
-            loads.VEd_Value = "500"
-
-            Dim asked = CalculateAsked()
+            Dim spacing As RohOptionDistanceAndDiameterViewModel = Nothing
+            Dim asked = CalculateBelowTheMinimum(EInputOptionsReinforcement.BarDistanceAndDiameter,
+                Function()
+                    spacing = New RohOptionDistanceAndDiameterViewModel()
+                    spacing.NewBarDiameterX = "14"
+                    spacing.NewBarDiameterY = "8"
+                    spacing.distanceX_Value = "25"
+                    spacing.distanceY_Value = "15"
+                    Return spacing
+                End Function)
 
             ' The spacing page shows cm: 1000 / (720 / (pi 14^2 / 4)) = 213.8 and
             ' 1000 / (720 / (pi 8^2 / 4)) = 69.8 mm, rounded down to 10 mm.
@@ -211,9 +210,6 @@ Namespace SOLRITOCalculationTests
             Assert.Equal("6", spacing.distanceY_Value)
             ' rho = sqrt(pi 49 / 210 / 2.3 x pi 16 / 60 / 2.3) %, above the minimum.
             Assert.Equal("0.341", spacing.p_Value)
-            For Each viewModel As ViewModelBase In {slab, material, loads, spacing}
-                viewModel.detach()
-            Next
         End Sub
 
     End Class
