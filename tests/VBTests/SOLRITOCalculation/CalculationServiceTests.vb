@@ -33,6 +33,16 @@ Namespace SOLRITOCalculationTests
             Return DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService)
         End Function
 
+        ''' <summary>A column 350 x 450 mm in a slab h = 280 mm, d = 235 mm, C35/45, rho = 0.8 %.</summary>
+        Private Shared Sub EnterColumn350x450(position As HDBPosition)
+            position.Geometry.Column.a(Linear.mm) = 350
+            position.Geometry.Column.b(Linear.mm) = 450
+            position.Geometry.Slab.h(Linear.mm) = 280
+            position.Geometry.Slab.dm(Linear.mm) = 235
+            position.Geometry.Slab.Concrete = "C35/45"
+            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 0.8
+        End Sub
+
         <Fact>
         Public Sub Ec2PositionIsCalculatedAndGetsItsResults()
             Dim position As HDBPosition = Nothing
@@ -197,13 +207,7 @@ Namespace SOLRITOCalculationTests
         Public Sub EtaStudResistanceCoversTheLoadItsDiameterWasChosenFor()
             Dim position As HDBPosition = Nothing
             Dim calculation = NewCalculation("ETA", 1000, position)
-            ' A column 350 x 450 mm in a slab h = 280 mm, d = 235 mm, C35/45, rho = 0.8 %.
-            position.Geometry.Column.a(Linear.mm) = 350
-            position.Geometry.Column.b(Linear.mm) = 450
-            position.Geometry.Slab.h(Linear.mm) = 280
-            position.Geometry.Slab.dm(Linear.mm) = 235
-            position.Geometry.Slab.Concrete = "C35/45"
-            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 0.8
+            EnterColumn350x450(position)
             calculation.Start()
 
             ' The diameter is chosen so that two bars per rail carry beta VEd nue / fyd; VRd,sy counts
@@ -220,13 +224,7 @@ Namespace SOLRITOCalculationTests
         Public Sub Sia2622013OkRunGivesItsRotationAndResistanceAsNumbers()
             Dim position As HDBPosition = Nothing
             Dim calculation = NewCalculation("SIA 262:2013", 500, position)
-            ' A column 350 x 450 mm in a slab h = 280 mm, d = 235 mm, C35/45, rho = 0.8 %.
-            position.Geometry.Column.a(Linear.mm) = 350
-            position.Geometry.Column.b(Linear.mm) = 450
-            position.Geometry.Slab.h(Linear.mm) = 280
-            position.Geometry.Slab.dm(Linear.mm) = 235
-            position.Geometry.Slab.Concrete = "C35/45"
-            DirectCast(position.Geometry.Slab.RhoProvider, rhoSimple).Rho = 0.8
+            EnterColumn350x450(position)
             ' Approximation level 2 takes rs = 0.22 l from the spans, entered on the slab page in
             ' the main length unit (cm); ke = 0.9.
             ApplicationServices.getSingletonService(Of IViewController)().Model = position
