@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Security;
 using System.Text;
 
 namespace SellaVia.Movex
@@ -126,14 +127,14 @@ namespace SellaVia.Movex
 					// Element names are numbered from 1 by list index, e.g. the third item becomes
 					// <Item3>...</Item3>.
 					test.Append($"<Item{j + 1}>");
-					test.Append($"<ArtNum value=\"{positions[i].Items[j].ArtNum}\" />");
-					test.Append($"<Bezeichnung value=\"{positions[i].Items[j].Bezeichnung}\" />");
+					test.Append($"<ArtNum value=\"{SecurityElement.Escape(positions[i].Items[j].ArtNum)}\" />");
+					test.Append($"<Bezeichnung value=\"{SecurityElement.Escape(positions[i].Items[j].Bezeichnung)}\" />");
 					test.Append($"<Stueck value=\"{positions[i].Items[j].Stueck}\" />");
 
 					foreach (var item in positions[i].Items[j].AppendProperties)
 					{
 						// Each dictionary key becomes an element name, written after Stueck.
-						test.Append($"<{item.Key} value=\"{item.Value}\" />");
+						test.Append($"<{item.Key} value=\"{SecurityElement.Escape(item.Value)}\" />");
 					}
 					// The closing tag must use the same j + 1 as the opening tag.
 					test.Append($"</Item{j + 1}>");
