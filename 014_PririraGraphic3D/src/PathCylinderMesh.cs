@@ -178,9 +178,9 @@ namespace Pririra.Graphic3D
 
             if (Path == null) return;
 
-            // pathCount is EndIndex minus StartIndex, not the path length, yet it is compared with
-            // the absolute index i.
-            int pathCount = EndIndex - StartIndex;
+            // pathCount is the number of segments in the whole Path, so it is comparable with the
+            // absolute index i.
+            int pathCount = Path.Count - 1;
             double r = Diameter / 2.0;
             for (int i = StartIndex; i < EndIndex; i++)
             {
@@ -202,7 +202,7 @@ namespace Pririra.Graphic3D
                     for (int j = 0; j < partition; j++)
                         createTriangel(Path[StartIndex], pointsCollection[0][j], pointsCollection[0][(j + 1) % partition], false,
                             vertices, normals, indices, textures);
-                else if (EndIndex == Path.Count - 1 && EndIndex == i + 1)
+                if (EndIndex == Path.Count - 1 && EndIndex == i + 1)
                     for (int j = 0; j < partition; j++)
                         createTriangel(Path[EndIndex], pointsCollection[1][j], pointsCollection[1][(j + 1) % partition], true, vertices, normals, indices, textures);
             }
