@@ -79,6 +79,9 @@ namespace SOLRITO.AllPlan
             // Init and every section writer below work on analysisModel, not on the model passed
             // in.
             this.analysisModel = model.Clone() as AllPlanModel;
+            this.decisiveColumn = null;
+            this.decisiveWall = null;
+            this.innerWallSide = null;
             // Init must run before any XML is written, because the sections below read Case,
             // Border, Load, Mue, Rx and Ry, which Init sets on analysisModel.
             Init(analysisModel);
@@ -828,6 +831,7 @@ namespace SOLRITO.AllPlan
         {
             double m;
             double dmin = 0d;
+            bool found = false;
             PointD OutPut = new PointD();
 
             IXML_Wall wall = model.Walls[wallNumber];
@@ -849,10 +853,10 @@ namespace SOLRITO.AllPlan
                     // Only line loads within 2° of the wall direction count as loads on this wall.
                     if (m < 2)
                     {
-                        // A slot value of 0 is taken as "none found yet", so the first parallel
-                        // load sets the reference distance.
-                        if (model.LineLoadNumber[number] == 0)
+                        // The first parallel load sets the reference distance.
+                        if (!found)
                         {
+                            found = true;
                             dmin = Geo.Distance(ParamLineload.StartPoint.X, ParamLineload.StartPoint.Y, model.AgentPoint.X, model.AgentPoint.Y);
                             m = Geo.Distance(ParamLineload.EndPoint.X, ParamLineload.EndPoint.Y, model.AgentPoint.X, model.AgentPoint.Y);
 
@@ -887,9 +891,9 @@ namespace SOLRITO.AllPlan
                         }
                     }
                 }
-                // An index past the end of LineLoads leaves no usable load; Load_OK[8] then marks
-                // the wall load as missing.
-                if (model.LineLoadNumber[number] < model.LineLoads.Count)
+                // No parallel load, or an index past the end of LineLoads, leaves no usable load;
+                // Load_OK[8] then marks the wall load as missing.
+                if (found && model.LineLoadNumber[number] < model.LineLoads.Count)
                 {
                     ((XML_LineLoad)model.LineLoads[model.LineLoadNumber[number]]).LoadCalculation(OutPut, this.decisiveWall.Width);
                 }
@@ -951,11 +955,13 @@ namespace SOLRITO.AllPlan
             {
                 // Inserts a space after the first character of the material name, e.g. "C30/37"
                 // becomes "C 30/37".
-                model.Concrete = $"{model.Material[0].Name.Substring(0, 1)} {model.Material[0].Name.Substring(1)}";
+                IXML_Material mBuff = model.Material[model.Mesh.FEM_Elements[0].MaterialNo - 1];
+                model.Concrete = $"{mBuff.Name.Substring(0, 1)} {mBuff.Name.Substring(1)}";
 
                 for (int i = 1; i < model.Mesh.FEM_Elements.Count; i++)
                 {
-                    string sBuff = $"{model.Material[0].Name.Substring(0, 1)} {model.Material[0].Name.Substring(1)}";
+                    mBuff = model.Material[model.Mesh.FEM_Elements[i].MaterialNo - 1];
+                    string sBuff = $"{mBuff.Name.Substring(0, 1)} {mBuff.Name.Substring(1)}";
                     // The ordinal-culture string comparison keeps the alphabetically smallest
                     // name.
                     if (string.Compare(sBuff, model.Concrete) < 0)
