@@ -1411,10 +1411,10 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
 
                 Reporting.WriteLine();
                 Reporting.WriteLine("--- Neigung Druckstrebenwinkel Theta");
-                // A negative cot θ means none was entered, so one is derived from VRd,cc. If Vdmax
+                // A zero or negative cot θ means none was entered, so one is derived from VRd,cc. If Vdmax
                 // is at most VRd,cc, the value is negative or infinite; the clamp then moves it
                 // into the range 1.2 to 3.0.
-                if (m_cotTheta < 0)
+                if (m_cotTheta <= 0)
                 {
                     this.m_VRdcc = 0.24 * Math.Pow(m_fck, 1.0 / 3.0) * this.m_beff * m_z;
                     m_cotTheta = 1.2 / (1 - (this.m_VRdcc / m_Vdmax));
