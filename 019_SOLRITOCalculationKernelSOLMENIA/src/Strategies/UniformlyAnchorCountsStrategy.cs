@@ -70,6 +70,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.Strategies
 
             //試算平均
             int avg_nL = req_nA / (anchor_lines + 1);
+            int extra = 0;
 
             //如果去掉一個行數後，剩餘的根數也不足最小根數
             if (req_nA - anchor_lines * avg_nL < min_nL)
@@ -81,6 +82,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.Strategies
             {
                 //減少行數
                 anchor_lines = (req_nA / avg_nL) - 1;
+                extra = req_nA - (anchor_lines + 1) * avg_nL;
             }
 
             // The last row takes whatever is left, so the counts always sum to req_nA (after any
@@ -88,11 +90,11 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA.Strategies
             for (int i = 0; i < anchor_lines; i++)
             {
                 //輸出平均值
-                keystoneLayout.Add(avg_nL);
+                keystoneLayout.Add(i < extra ? avg_nL + 1 : avg_nL);
             }
 
             //多下來的放在一起
-            keystoneLayout.Add(req_nA - anchor_lines * avg_nL);
+            keystoneLayout.Add(req_nA - anchor_lines * avg_nL - extra);
             // Sorting and reversing puts the largest row first.
             keystoneLayout.Sort();
             keystoneLayout.Reverse();
