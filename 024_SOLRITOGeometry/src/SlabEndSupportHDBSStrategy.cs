@@ -181,11 +181,11 @@ namespace SOLRITO.Geometry
                 IRailList rails = m_container.GetService<IArrangementService>().StudRailList;
                 if (rails != null && rails.Count > 0)
                 {
-                    // The first rail counts by its insert point whatever its direction. Later
-                    // rails count only at 0, 90 or 180 degrees. A 0-degree rail reaches
+                    // The first rail counts by its insert point whatever its direction. All
+                    // rails also count at 0, 90 or 180 degrees. A 0-degree rail reaches
                     // InsertPoint.X + Length.
                     xMax = rails[0].InsertPoint.X;
-                    for (int i = 1; i <= rails.Count - 1; i++)
+                    for (int i = 0; i <= rails.Count - 1; i++)
                     {
                         if (rails[i].Direction.Angle == 90)
                         {
