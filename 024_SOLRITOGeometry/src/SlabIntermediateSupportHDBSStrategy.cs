@@ -20,7 +20,7 @@ namespace SOLRITO.Geometry
     {
         private IApplicationService m_container;
         /// <summary>
-        /// Set by GetSlabLength as the negative left extent. It is only valid after GetSlabLength
+        /// Set by GetSlabLength as the x of the left cut. It is only valid after GetSlabLength
         /// has run.
         /// </summary>
         private double m_leftStartX = 0;
@@ -99,8 +99,8 @@ namespace SOLRITO.Geometry
 
             List<Vector2D> pts = new List<Vector2D>();
 
-            // The right cut sits at m_leftStartX + total length. Example: left extent 1000 and
-            // total 2200 put it at x = 1200.
+            // The right cut sits at m_leftStartX + total length. Example: left start -1150 and
+            // total 2200 put it at x = 1050.
             double x_right = slabLength + m_leftStartX;
             pts.Add(new Vector2D(x_right, -m_GeometryModel.SlabWidth / 2d));
             for (int i = 1; i <= slicesHeight - 1; i++)
@@ -202,8 +202,8 @@ namespace SOLRITO.Geometry
                 IRailList rails = m_container.GetService<IArrangementService>().StudRailList;
                 if (rails != null && rails.Count > 0)
                 {
-                    xMax = rails[0].InsertPoint.X;
-                    xMinMax = rails[0].InsertPoint.X;
+                    xMax = rails[0].InsertPoint.X + (rails[0].Direction.Angle == 0 ? rails[0].Length : 0);
+                    xMinMax = rails[0].InsertPoint.X - (rails[0].Direction.Angle == 180 ? rails[0].Length : 0);
                     for (int i = 1; i <= rails.Count - 1; i++)
                     {
                         if (rails[i].Direction.Angle == 90)
@@ -253,8 +253,8 @@ namespace SOLRITO.Geometry
                 len2 = Math.Max(len2, (vm.Loads.Right.PointA.Value(Linear.mm) + geometryModel.SlabHeight));
             }
 
-            // The outline starts at -len1, so the support is centred on x = 0.
-            m_leftStartX = -len1;
+            // The outline starts len1 left of the support's left face, so the support is centred on x = 0.
+            m_leftStartX = -supportDepth / 2d - len1;
 
             var result = len1 + supportDepth + (len2);
 
