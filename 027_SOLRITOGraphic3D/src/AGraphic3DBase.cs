@@ -201,15 +201,15 @@ namespace SOLRITO.Graphic3D
 		}
 
 		/// <summary>
-		/// Each axis rotation gets the same angle, with the normalised component as its axis
-		/// length. A component of zero leaves a zero-length axis for that rotation.
+		/// The whole angle is applied about the normalised vector through RotationX; the Y and Z
+		/// rotations are reset to zero.
 		/// </summary>
 		public void rotate(Vector3D vector, double angle)
 		{
 			vector.Normalize();
-			rotateX(angle, vector.X);
-			rotateY(angle, vector.Y);
-			rotateZ(angle, vector.Z);
+			RotationX.Rotation = new AxisAngleRotation3D(vector, angle);
+			rotateY(0);
+			rotateZ(0);
 		}
 
 		public void rotate(Point3D center, double x, double y, double z)
@@ -331,9 +331,9 @@ namespace SOLRITO.Graphic3D
 				if (null != ModelGroup)
 					ModelGroup.Transform = TransformGroup;
 
-				// The same group is also set as the visual's own Transform, next to its use on
+				// The visual's own Transform stays identity, as the group already applies through
 				// ModelGroup.
-				Transform = TransformGroup;
+				Transform = Transform3D.Identity;
 			}
 			else
 			if (args.Property == CenterProperty)
