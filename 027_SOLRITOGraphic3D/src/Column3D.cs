@@ -128,7 +128,7 @@ namespace SOLRITO.Graphic3D
             else if (args.Property == AutoRefreshProperty)
             {
                 if (m_mesh != null)
-                    m_mesh.AutoRefresh = (Boolean)args.NewValue;
+                    m_mesh.AutoRefresh = (Boolean)args.NewValue && (!Column.isEdge() || (Column.X > 0.0001 && Column.Y > 0.0001 && Column.Z > 0.0001));
 
                 if (ReinforcementGrid != null)
                     ReinforcementGrid.AutoRefresh = (Boolean)args.NewValue;
@@ -379,6 +379,7 @@ namespace SOLRITO.Graphic3D
                 Center.OffsetZ = oTransZ.Y / 1000;
                 Transformation.OffsetZ = 0;
             }
+            rotate();
         }
     }
 }
