@@ -163,7 +163,7 @@ namespace SOLRITO.Graphic3D
                 pC = new PointD(p1.X, p1.Y + r0);
 
                 p2 = new PointD(pE.X + (width - l0), pE.Y - Math.Tan(angleE * Math.PI / 180) * (width - l0));
-                p4 = new PointD(pC.X + Math.Tan(angleC * Math.PI / 180) * (width - r0), pC.Y + (height - r0));
+                p4 = new PointD(pC.X + Math.Tan(angleC * Math.PI / 180) * (height - r0), pC.Y + (height - r0));
 
                 // The corner point is where the beam cut line and the column cut line intersect.
                 p1 = Geo.CutLines(pE, p2, pC, p4);
