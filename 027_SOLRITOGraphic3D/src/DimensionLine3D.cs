@@ -359,7 +359,7 @@ namespace SOLRITO.Graphic3D
 
       else if (args.Property == EditProperty) {
         if (args.OldValue != null)
-          Add ((Edit3D)args.OldValue);
+          Remove ((Edit3D)args.OldValue);
         if (args.NewValue != null) {
           Edit3D edit = (Edit3D)args.NewValue;
           Add (edit);
