@@ -126,10 +126,9 @@ namespace SOLRITO.Graphic3D
       {
          var ruA =  H; // Front/Left, Bottom
          var luA =  E; // Rear/Left, Bottom
-         // These corners are built from the origin, not Center, so they meet the H/E corners only
-         // when Center is the origin.
-         var luB =  default( PM.Point3D ) + topVectors[0] + ( new PM.Vector3D( 0, 0, 0.5 ) * Size.Z ); // Rear/Left, Up
-         var ruB =  default( PM.Point3D ) + topVectors[0] + ( new PM.Vector3D( 0, 0, -0.5 ) * Size.Z ); // Front/Left, Up
+         // These corners are built from Center, so they meet the H/E corners.
+         var luB =  Center + topVectors[0] + ( new PM.Vector3D( 0, 0, 0.5 ) * Size.Z ); // Rear/Left, Up
+         var ruB =  Center + topVectors[0] + ( new PM.Vector3D( 0, 0, -0.5 ) * Size.Z ); // Front/Left, Up
 
          // The quad is skipped when both side pairs coincide, because it would have zero area.
          if ( !PM.Point3D.Equals( ruA, ruB ) || !PM.Point3D.Equals( luA, luB ) )
@@ -142,8 +141,8 @@ namespace SOLRITO.Graphic3D
       {
          var ruA =  F; // Front/Right, Bottom
          var luA =  G; // Rear/Right, Bottom
-         var luB =  default( PM.Point3D ) + topVectors[topVectors.Count - 1] + ( new PM.Vector3D( 0, 0, -0.5 ) * Size.Z ); // Rear/Right, Up
-         var ruB =  default( PM.Point3D ) + topVectors[topVectors.Count - 1] + ( new PM.Vector3D( 0, 0, 0.5 ) * Size.Z ); // Front/Right, Up
+         var luB =  Center + topVectors[topVectors.Count - 1] + ( new PM.Vector3D( 0, 0, -0.5 ) * Size.Z ); // Rear/Right, Up
+         var ruB =  Center + topVectors[topVectors.Count - 1] + ( new PM.Vector3D( 0, 0, 0.5 ) * Size.Z ); // Front/Right, Up
 
          if ( !PM.Point3D.Equals( ruA, ruB ) || !PM.Point3D.Equals( luA, luB ) )
          {
@@ -180,16 +179,16 @@ namespace SOLRITO.Graphic3D
                D = rua + ( new PM.Vector3D( 0, j + 1, 0 ) * luyStep );
                // Clamping to the profile Y turns bands above a low profile point into slanted or
                // collapsed quads. createRectangle then reduces those to triangles.
-               A.Y =  Math.Min( t.Y, A.Y );
-               B.Y =  Math.Min( u.Y, B.Y );
-               C.Y =  Math.Min( u.Y, C.Y );
-               D.Y =  Math.Min( t.Y, D.Y );
+               A.Y =  Math.Min( lux.Y + t.Y, A.Y );
+               B.Y =  Math.Min( lux.Y + u.Y, B.Y );
+               C.Y =  Math.Min( lux.Y + u.Y, C.Y );
+               D.Y =  Math.Min( lux.Y + t.Y, D.Y );
 
 
                createRectangle( A, B, C, D, showsFront, vertices, normals, indices, textures );
 
                // Both top corners already touch the profile, so higher bands would be degenerate.
-               if ( C.Y == u.Y && D.Y == t.Y )
+               if ( C.Y == lux.Y + u.Y && D.Y == lux.Y + t.Y )
                {
                   break;
                }
@@ -197,7 +196,7 @@ namespace SOLRITO.Graphic3D
 
             // Still set here are C and D from the last band written, either after the break or
             // after all Layers bands.
-            if ( C.Y != u.Y || D.Y != t.Y )
+            if ( C.Y != lux.Y + u.Y || D.Y != lux.Y + t.Y )
             {
                A = D;
                B = C;
