@@ -160,11 +160,10 @@ namespace SOLRITO.Graphic3D
 
         protected override void OnMouseMove(object sender, MouseEventArgs args, bool isHit, RayMeshGeometry3DHitTestResult result)
         {
-            // Hovering overrides any colour set through Color, and leaving falls back to black
-            // rather than to Color.
+            // Hovering overrides any colour set through Color, and leaving falls back to Color.
             if (Control is TextBlock)
             {
-                ((TextBlock)Control).Foreground = isHit ? Brushes.Red : Brushes.Black;
+                ((TextBlock)Control).Foreground = isHit ? Brushes.Red : new SolidColorBrush(Color);
             }
         }
 
