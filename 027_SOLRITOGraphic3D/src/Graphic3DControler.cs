@@ -131,6 +131,7 @@ namespace SOLRITO.Graphic3D
         #region protected-method
         protected override void Dispose()
         {
+            ViewController = null;
             DataContext = null;
         }
         #endregion
