@@ -157,6 +157,7 @@ namespace SOLRITO.Graphic3D.HDBS
             DataContext = null;
             // Each empty using block only calls Dispose on the child; a null child is skipped by
             // the using statement.
+            if (Slab3D != null) this.removeBinding(Slab3D, Slab3D.SizeProperty, this.OnSlabSizeChanged);
             using (Slab3D) { }
             using (Support3D) { }
             using (BarList3D) { }
