@@ -377,7 +377,7 @@ namespace SOLRITO.Graphic3D.HDBS
             // The method returns true only when at least one rail exists.
             var hasRail = false;
             right = 6 * position.Geometry.Slab.D.get_Value(LinearUnit);
-            left = 6 * position.Geometry.Slab.D.get_Value(LinearUnit);
+            left = -6 * position.Geometry.Slab.D.get_Value(LinearUnit);
             if (position != null && railList != null && railList.Count > 0)
             {
                 hasRail = true;
