@@ -126,7 +126,6 @@ namespace SOLRITO.Graphic3D.Mesh
       textures.Add(new Point(0, 1));
       textures.Add(new Point(1, 1));
       textures.Add(new Point(1, 0));
-      textures.Add(new Point(0, 0));
     }
 
     public static MeshGeometry3D createRectangle(Point3D a, Point3D b, Point3D c, Point3D d, Boolean showsFront)
