@@ -257,7 +257,7 @@ namespace SOLRITO.Graphic3D
                   case 1:
                      {
                         PM.Point3D l;
-                        l = vertices[vertices.Count - 2 * ( Slices + 1 ) + 1];
+                        l = vertices[vertices.Count - 2 * ( Slices + 1 )];
                         xi = l.X;
                         yi = l.Y;
                         break;
