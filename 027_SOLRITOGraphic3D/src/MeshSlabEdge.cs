@@ -180,7 +180,7 @@ namespace SOLRITO.Graphic3D {
                 latitude = Height / 2 - i * Height / Stacks;
 
                 for (int j = 0; j <= Slices; j++) {
-                    azimuthStep = 2.0 * Math.PI / (double)Slices * j * Frequency + latitudeStep;
+                    azimuthStep = 2.0 * Math.PI / (double)Slices * (j - Slices) * Frequency + latitudeStep;
 
 
                     double _latitude = latitude;
