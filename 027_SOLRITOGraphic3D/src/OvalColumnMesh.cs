@@ -37,7 +37,7 @@ namespace SOLRITO.Graphic3D.Mesh
 
         protected override Freezable CreateInstanceCore()
         {
-            return new SteelShearHeadUMesh();
+            return new OvalColumnMesh();
         }
 
         protected override void Triangulate(DependencyPropertyChangedEventArgs args, Point3DCollection vertices, Vector3DCollection normals, Int32Collection indices, PointCollection textures)
