@@ -79,9 +79,9 @@ namespace SOLRITO.Graphic3D.NetGen
                     break;
 
                 case GeoType.Oval:
-                    // Here the round-end centres sit at ±longLb/2 with radius shortLb/2, so the
-                    // outline runs from -(longLb+shortLb)/2 to +(longLb+shortLb)/2 along X.
-                    longLb = Math.Max(Width, Depth);
+                    // Here the round-end centres sit at ±longLb/2 with radius shortLb/2, where longLb
+                    // is the straight length between centres, so the outline spans the longer side along X.
+                    longLb = Math.Max(Width, Depth) - Math.Min(Width, Depth);
                     shortLb = Math.Min(Width, Depth);
                     //1
                     contours.Add(new PointD(-longLb / 2, -shortLb / 2));
@@ -207,7 +207,7 @@ namespace SOLRITO.Graphic3D.NetGen
         }
         protected override Freezable CreateInstanceCore()
         {
-            return new MeshNetGenBox();
+            return new PolyMeshNetGenBox();
         }
 
     }
