@@ -44,7 +44,7 @@ namespace SOLRITO.Graphic3D
       {
         ObservableCollection<IReinforcementBar> allBars = new ObservableCollection<IReinforcementBar>();
 
-        if (DataContext.Reinforcement3DVisble)
+        if (DataContext.Reinforcement3DVisble && DataContext.ReinforcementGridResults != null)
         {
           foreach (var layer in DataContext.ReinforcementGridResults.LowerReinforcementLayer)
           {
