@@ -57,10 +57,13 @@ namespace SOLRITO.Graphic3D
 			switch (args.PropertyName)
 			{
 				case "Common.DesignCode":
-				case "Common.UnitCase":
-					// Design code or unit changes only resize the mesh. The opening list is left
+					// Design code changes only resize the mesh. The opening list is left
 					// as it is.
 					actions.Add(() => setGeometry(false));
+					break;
+				case "Common.UnitCase":
+					// The openings are placed by the unit case, so they are rebuilt with the mesh.
+					actions.Add(() => setGeometry(true));
 					break;
 				default:
 					// Slab, column and opening changes also rebuild the openings from the slab
