@@ -240,14 +240,14 @@ namespace SOLRITO.Graphic3D {
 			int alfa = 90;
 			int d = 5;
 
-			// The upper bound here is 180 plus alfaD, unlike the left tip and the side wall, which
-			// both stop near their own slope angle.
-			while (alfa < 180 + alfaD) {
+			// The upper bound here is 180 minus alfaD, mirroring the left tip and matching the
+			// side wall, which both stop near their own slope angle.
+			while (alfa < 180 - alfaD) {
 				var x2 = tipCenterPoint.X + (R2) * Math.Cos(degree * alfa);
 				var y2 = tipCenterPoint.Y + (R2) * Math.Sin(degree * alfa);
 
-				var x3 = tipCenterPoint.X + (R2) * Math.Cos(degree * Math.Min(alfa + d, 180 + alfaD));
-				var y3 = tipCenterPoint.Y + (R2) * Math.Sin(degree * Math.Min(alfa + d, 180 + alfaD));
+				var x3 = tipCenterPoint.X + (R2) * Math.Cos(degree * Math.Min(alfa + d, 180 - alfaD));
+				var y3 = tipCenterPoint.Y + (R2) * Math.Sin(degree * Math.Min(alfa + d, 180 - alfaD));
 
 				tipStartPoint = new Point3D(x3, y3, z);
 				tipEndPoint = new Point3D(x2, y2, z);
