@@ -377,11 +377,11 @@ namespace SOLRITO.Graphic3D
 
         foreach (MeshWrapper3D<AnchorMesh> object3d in Objects3D)
         {
-          // Only BHF3 anchors are mirrored when the rail is down. Other types are just moved below
-          // the strip.
-          if (isDown && AnchorTemplate.Type == HDBArt.BHF3)
+          // Only BHF3 anchors are mirrored when the rail is down and turned back when it is up.
+          // Other types are just moved below the strip.
+          if (AnchorTemplate.Type == HDBArt.BHF3)
           {
-            object3d.rotateX(180);
+            object3d.rotateX(isDown ? 180 : 0);
           }
 
           // The anchor sits half the strip thickness above or below the middle, with its base
