@@ -72,32 +72,27 @@ namespace SOLRITO.Graphic3D
       get { return GetValue(LanguageChangeCommandProperty) as ILanguageChangeCommand; }
       set
       {
-        // Unhooks the handler from the old command before hooking the new one, so a command never
-        // fires it twice.
-        if (value != this.LanguageChangeCommand)
-        {
-          if (this.LanguageChangeCommand != null)
-          {
-            this.LanguageChangeCommand.Executed -= m_languageChangedEventHandler;
-          }
-          SetValue(LanguageChangeCommandProperty, value);
-          if (value != null)
-          {
-            value.Executed += m_languageChangedEventHandler;
-          }
-        }
+        // The property changed callback moves the handler from the old command to the new one.
+        SetValue(LanguageChangeCommandProperty, value);
       }
     }
 
     /// <summary>Occurs when [language changed].</summary>
     private static void LanguageCommand(DependencyObject d, DependencyPropertyChangedEventArgs e)
     {
-      // Runs when the property is set through the dependency system, routing the value through the
-      // setter so the handler moves with it.
+      // Runs whenever the property changes, unhooking the handler from the old command before
+      // hooking the new one, so a command never fires it twice.
       View3D language = d as View3D;
 
       if (language != null)
-        language.LanguageChangeCommand = e.NewValue as ILanguageChangeCommand;
+      {
+        ILanguageChangeCommand oldCommand = e.OldValue as ILanguageChangeCommand;
+        if (oldCommand != null)
+          oldCommand.Executed -= language.m_languageChangedEventHandler;
+        ILanguageChangeCommand newCommand = e.NewValue as ILanguageChangeCommand;
+        if (newCommand != null)
+          newCommand.Executed += language.m_languageChangedEventHandler;
+      }
     }
 
     /// <summary>Called when [loaded].</summary>
