@@ -254,6 +254,7 @@ namespace SOLRITO.MergedPrinting.Services
 
                     // IsWaiting is cleared even for null, so a handler blocked in wait() is also
                     // released when the run ends and Position is reset.
+                    this.IsPrinting = this.Position != null;
                     this.IsWaiting = false;
                 }
             }
@@ -320,7 +321,7 @@ namespace SOLRITO.MergedPrinting.Services
                 // The print engine raises PrintPage once per page. When no position is in
                 // progress, the handler blocks here, pumping messages, until the controller
                 // assigns the next position, which clears IsWaiting.
-                if (!this.IsPrinting)
+                if (!this.IsPrinting && !this.IsCanceled)
                     this.wait();
 
                 if (this.Position != null && !this.IsCanceled)
@@ -356,7 +357,7 @@ namespace SOLRITO.MergedPrinting.Services
                 // marked another position as pending. If Position was reset to null at the end of
                 // the run, no page is drawn and this line alone decides the end.
                 if (!this.IsPrinting)
-                    e.HasMorePages = this.HasNextPosition;
+                    e.HasMorePages = this.HasNextPosition && !this.IsCanceled;
             }
 
             /// <summary>
