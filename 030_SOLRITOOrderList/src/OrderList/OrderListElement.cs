@@ -209,9 +209,8 @@ namespace SOLRITO.OrderList.OrderList
                                     s = string.Format("3126-{0}", _hdbPos.Geometry.Slab.Cu.Value(Linear.mm));
                                 }
                             }
-                            // Always two spacers per piece here; UpdateAccessoryCount later
-                            // replaces this with the HDB rule because isRISS stays false for this
-                            // case.
+                            // Always two spacers per piece here; UpdateAccessoryCount keeps this
+                            // rule for this case.
                             int ss = 2 * _count;
                             _accessories.Add(new Accessories.AccessorySpacer(s, ss));
                         }
@@ -388,7 +387,9 @@ namespace SOLRITO.OrderList.OrderList
             {
                 if (accessory.GetType() == typeof(Accessories.AccessorySpacer))
                 {
-                    if (!isRISS)
+                    if (_hdbPos.Arrangement.Art == HDBArt.RISS || _hdbPos.Arrangement.Art == HDBArt.RSS)
+                        ((Accessories.AccessorySpacer)accessory).Count = 2 * _count;
+                    else if (!isRISS)
                         ((Accessories.AccessorySpacer)accessory).Count = GetHDBSpacerCount();
                     else
                         ((Accessories.AccessorySpacer)accessory).Count = GetRISSSpacerCount();
