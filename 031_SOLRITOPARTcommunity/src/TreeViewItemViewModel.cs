@@ -64,9 +64,9 @@ namespace SOLRITO.PARTcommunity
 
             if(parent != null)
             {
-                if( parent.element is SellaVia.Data.StructureElement)
+                if( parent.element is SellaVia.Data.StructureComponent)
                 {
-                    if ((parent.element is SellaVia.Data.StructureElement) && (element is SellaVia.Data.StructureComponent)){
+                    if ((parent.element is SellaVia.Data.StructureComponent) && (element is SellaVia.Data.StructureElement)){
                         ((SellaVia.Data.StructureElement)element).Parent = (SellaVia.Data.StructureComponent)parent.element;
                     }
                 }
