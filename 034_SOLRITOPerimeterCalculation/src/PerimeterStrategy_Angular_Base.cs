@@ -115,6 +115,7 @@ namespace SOLRITO.Perimeter.Calculation
             if (perimeter.Sections.Count == 0) { return null; }
             needDeleteLines.Clear();
 
+            if (perimeter.Sections.Count > 1)
             {
                 // Wrap-around check across the list end; needs at least two sections, otherwise
                 // index 1 is out of range.
@@ -209,6 +210,7 @@ namespace SOLRITO.Perimeter.Calculation
                 }
             }
 
+            if (perimeter.Sections.Count == 0) { return null; }
             Vector2D v1 = null;
             Vector2D v2 = null;
             switch (startLocation)
