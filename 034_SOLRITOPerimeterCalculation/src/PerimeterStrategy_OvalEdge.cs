@@ -130,11 +130,11 @@ namespace SOLRITO.Perimeter.Calculation
             p.Negate();
             p.X = p.X - teX;
 
-            var d = new Vector2D(ls, 0.0);
+            var d = new Vector2D(1.0, 0.0);
             d.Rotate(model.EdgeX.Angle);
             d.Negate();
 
-            var np2 = p + d;
+            var np2 = p + d * ls;
             // The straight side starts at the foot of the perpendicular dropped from np2 onto the
             // cut line.
             var np1 = VectorGeo.GetPlumbPointOnLine(edgePointp, edgePointp2, np2);
@@ -169,7 +169,7 @@ namespace SOLRITO.Perimeter.Calculation
             // Flipping d gives the matching offset point on the right arc, which is on the
             // opposite side from the left one.
             d.Negate();
-            np2 = p + d;
+            np2 = p + d * ls;
             np1 = VectorGeo.GetPlumbPointOnLine(edgePointp, edgePointp2, np2);
             l = new LineSection(np1.X, np1.Y, np2.X, np2.Y);
             perimeter.Sections.Add(l);
