@@ -326,8 +326,8 @@ namespace SOLRITO.Perimeter.Calculation
                     }
                     
 
-                    // This dereferences arc, which is assigned only when arcV was found above.
-                    if (VectorGeo.IsPointOnRightSide(x_edge, x_edge_p, arc.StartVector))
+                    // arc is only used when arcV was found above.
+                    if (arcV != null && VectorGeo.IsPointOnRightSide(x_edge, x_edge_p, arc.StartVector))
                     {
                         plh.Sections.Add(arc);
                     }
