@@ -86,11 +86,13 @@ namespace SOLRITO.Perimeter.Calculation {
         perimeter.Sections.Add(sec);
       }
       // Quarter arcs of radius ls round the two bottom corners join the bottom line to the flanks;
-      // unlike the rectangular case they are added even when ls is zero.
-      arc = new ArcSection(-x0, -y0, ls, 180, 270);
-      perimeter.Sections.Add(arc);
-      arc = new ArcSection(x0, -y0, ls, -90, 0);
-      perimeter.Sections.Add(arc);
+      // as in the rectangular case they are left out when ls is zero.
+      if (ls > 0) {
+        arc = new ArcSection(-x0, -y0, ls, 180, 270);
+        perimeter.Sections.Add(arc);
+        arc = new ArcSection(x0, -y0, ls, -90, 0);
+        perimeter.Sections.Add(arc);
+      }
 
       return perimeter;
     }
