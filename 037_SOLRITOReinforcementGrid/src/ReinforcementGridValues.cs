@@ -1695,10 +1695,10 @@ namespace SOLRITO.ReinforcementGrid
 
       for (int i = 0; i < 2; i++)
       {
-        // All vertical bars have diameter 10. There are 2 + 38 + 2 = 42, summing to 6150.
+        // All vertical bars have diameter 10. There are 2 + 30 + 2 = 34, summing to 4950.
         meshBarsVertical.Add(new MeshBar() { Diameter = 10, Direction = 0, Distance = i == 0 ? 0 : 150 });
       }
-      for (int i = 0; i < 38; i++)
+      for (int i = 0; i < 30; i++)
       {
         meshBarsVertical.Add(new MeshBar() { Diameter = 10, Direction = 0, Distance = 150 });
       }
