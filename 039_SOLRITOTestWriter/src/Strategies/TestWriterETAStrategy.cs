@@ -414,7 +414,7 @@ namespace SOLRITO.TestWriter.Strategies
                     sb.AppendLine("'--- Werte aus der Erdbebenberechnung");
                     // The seismic block reassigns the same strategy variable in the generated
                     // code, so it must follow the static asserts.
-                    sb.AppendLine("strategy = CType((CType(Calculation.CalculationStrategy, HdbZ.Calculation.ETA.CalculationDE)).SeismicCalculation, HdbZ.Calculation.ETA.CalculationEU)");
+                    sb.AppendLine("strategy = CType((CType(Calculation.CalculationStrategy, HdbZ.Calculation.ETA.CalculationDE)).SeismicResults, HdbZ.Calculation.ETA.CalculationEU)");
                     sb.AppendLine();
                     // The load-increase asserts are skipped for the seismic pass because they were
                     // already written for the static pass.
@@ -843,10 +843,10 @@ namespace SOLRITO.TestWriter.Strategies
             // Da is rounded to whole mm with the "0" format, so 12.6 is written as 13.
             sb.AppendLine($"Pos.AnchorConfig.Da[Linear.mm] = {(double.IsNaN(positionHDBS.AnchorConfig.Da.Value(Linear.mm)) ? "double.NaN" : positionHDBS.AnchorConfig.Da.Value(Linear.mm).ToString("0"))};");
             // The regex takes the first two words of the flags text, for example
-            // "WithSteelShearHead, WithoutSteelShearHead"; if only one flag is set, group 2 is
-            // empty and the emitted line ends in a bare "EAnchorInputOption.".
-            System.Text.RegularExpressions.Match match = System.Text.RegularExpressions.Regex.Match(positionHDBS.AnchorConfig.InputOptions.ToString(), @"(\w*), ?(\w*)"); //find EAnchorInputOptions in string --> Example: WithSteelShearHead, WithoutSteelShearHead
-            sb.AppendLine($"Pos.AnchorConfig.InputOptions = EAnchorInputOption.{match.Groups[1].Value}|EAnchorInputOption.{match.Groups[2].Value};");
+            // "WithSteelShearHead, WithoutSteelShearHead"; if only one flag is set, only that
+            // flag is emitted.
+            System.Text.RegularExpressions.Match match = System.Text.RegularExpressions.Regex.Match(positionHDBS.AnchorConfig.InputOptions.ToString(), @"(\w+)(?:, ?(\w+))?"); //find EAnchorInputOptions in string --> Example: WithSteelShearHead, WithoutSteelShearHead
+            sb.AppendLine($"Pos.AnchorConfig.InputOptions = EAnchorInputOption.{match.Groups[1].Value}{(match.Groups[2].Success ? "|EAnchorInputOption." + match.Groups[2].Value : "")};");
             sb.AppendLine($"Pos.AnchorConfig.MaxAnchorCount = {positionHDBS.AnchorConfig.MaxAnchorCount.ToString()};");
             sb.AppendLine($"Pos.AnchorConfig.Sa[Linear.mm] = {positionHDBS.AnchorConfig.Sa.Value(Linear.mm).ToString(ci)};");
             sb.AppendLine($"Pos.AnchorConfig.Sb[Linear.mm] = {positionHDBS.AnchorConfig.Sb.Value(Linear.mm).ToString(ci)};");
