@@ -491,6 +491,18 @@ namespace SOLRITO.Validation.Default
                                                string.Format(format, "a", maxB));
                                 break;
 
+                            case EResultSpreadOfInfluence.Dm28:
+                                {
+                                    bool isA = getMaxSpreadOfInfluencePropertyCase4(Position) == "Column.a";
+                                    Remove(isA ? EValidationMessageID.ERR_DgreaterSOI_B : EValidationMessageID.ERR_DgreaterSOI_A);
+                                    Add(EValidationType.Error,
+                                               isA ? EValidationMessageID.ERR_DgreaterSOI_A : EValidationMessageID.ERR_DgreaterSOI_B,
+                                               getMaxSpreadOfInfluencePropertyCase4(Position),
+                                               "Slab.dm",
+                                               getMaxDOnSpreadOfInfluenceText(Position, result));
+                                }
+                                break;
+
                             // Both sides exceed their limit (result is 0x83), so both messages are
                             // raised and neither is removed.
                             case EResultSpreadOfInfluence.Case4A | EResultSpreadOfInfluence.Case4B:
@@ -1468,7 +1480,8 @@ namespace SOLRITO.Validation.Default
                     {
                         // For unit case 4 under these codes this call throws. It is only reached
                         // through getMaxDOnSpreadOfInfluenceText, which case 4 of
-                        // setMessageDgreaterSpreadOfInfluence never calls.
+                        // setMessageDgreaterSpreadOfInfluence calls only for Dm28, a result these
+                        // codes never give.
                         return getMaxSpreadOfInfluenceDIN(position);
                     }
 
@@ -1574,7 +1587,7 @@ namespace SOLRITO.Validation.Default
                     break;
 
                 // Case4 (0x80) on its own is never returned by the checks; only Case4A, Case4B or
-                // both are, and case 4 formats its own text without this method.
+                // both are, and case 4 formats their text without this method.
                 case EResultSpreadOfInfluence.Case4: // not set Case4_A or Case4_B
                     throw new InvalidOperationException();
 
