@@ -37,9 +37,9 @@ namespace SOLRITO.Validation.EC2HDBS
                 // For example, h = 250 mm gives 4 * sqrt(25) = 20, so 20 is allowed. h = 200 gives
                 // 17.9, so 16 is the largest allowed.
                 var max_da = 4.0 * Math.Sqrt(h / 10.0);
-                // For h below 62.5 mm no listed diameter qualifies, and Max() on the empty set
-                // throws InvalidOperationException.
-                maxDa = anchorDaList.Where((int n) => n < max_da + 0.001).Max();
+                // For h below 62.5 mm no listed diameter qualifies, and the maximum falls
+                // back to 0.
+                maxDa = anchorDaList.Where((int n) => n < max_da + 0.001).DefaultIfEmpty().Max();
                 double value = Position.AnchorConfigS.Da.Value(Linear.mm);
                 return value >= num && value <= maxDa + 0.001;
             }
