@@ -264,12 +264,12 @@ namespace SOLRITO.Validation
         #region IValidationService Implementation
 
         /// <summary>
-        /// Raises the "Common.DesignCode" check path only through OnPropertyChanged; with the name
-        /// "IModel" that handler does nothing.
+        /// Runs the "Common.DesignCode" path of ModelPropertyChanged, which reselects the kernel
+        /// for the position's design code, the HDBS kernel for an HDBS position.
         /// </summary>
         public void refresh()
         {
-            OnPropertyChanged(this, new PropertyChangedEventArgs("IModel"));
+            ModelPropertyChanged(this, new PropertyChangedEventArgs("Common.DesignCode"));
         }
 
         /// <summary>
@@ -432,7 +432,8 @@ namespace SOLRITO.Validation
                         if (Position != null)
                         {
                             addKernels(Position.Common.DesignCode);
-                            ActiveKernel = Kernels[Position.Common.DesignCode];
+                            if (Kernels.ContainsKey(Position.Common.DesignCode + (Position.IsHDBS ? "HDBS" : "")))
+                                ActiveKernel = Kernels[Position.Common.DesignCode + (Position.IsHDBS ? "HDBS" : "")];
                         }
                     }
                 }
