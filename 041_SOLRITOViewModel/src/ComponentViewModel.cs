@@ -94,9 +94,8 @@ namespace SOLRITO.ViewModel
             }
             set
             {
-                // The setters use the field without a null check, so they rely on a component
-                // being selected.
-                if (structureComponent.Text != value)
+                // The setters do nothing when no component is selected.
+                if (structureComponent != null && structureComponent.Text != value)
                 {
                     structureComponent.Text = value;
                     OnPropertyChanged("Designation");
@@ -121,7 +120,7 @@ namespace SOLRITO.ViewModel
             }
             set
             {
-                if (structureComponent.Comment != value)
+                if (structureComponent != null && structureComponent.Comment != value)
                 {
                     structureComponent.Comment = value;
                     OnPropertyChanged("Description");
