@@ -170,6 +170,10 @@ namespace SOLRITO.ViewModel
                 switch (Position.Common.DesignCode)
                 {
                     case "HDB + DIN 1045-1":
+                        {
+                            Model.IsConstructiveReinforcementVisible = Position.Common.Product == EProduct.Doppelkopf && !Position.Arrangement.Art.Equals(EnumDictionary.HDBArt.Durchstanzkelche);
+                            break;
+                        }
                     case "ETAD":
                         {
                             // Durchstanzkelche hides the constructive-reinforcement option under
