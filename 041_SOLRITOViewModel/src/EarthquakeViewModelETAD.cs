@@ -215,17 +215,17 @@ namespace SOLRITO.ViewModel
         }
 
         /// <summary>
-        /// The getter reads IsSigma0Auto while the setter writes IsSigma0AutoEarthquake.
+        /// The getter and the setter both use IsSigma0AutoEarthquake.
         /// </summary>
         public bool IsSigma0Auto_Value
         {
             get
             {
-                return m_position.Loads.StaticLoad.IsSigma0Auto;
+                return m_position.Loads.StaticLoad.IsSigma0AutoEarthquake;
             }
             set
             {
-                if (m_position.Loads.StaticLoad.IsSigma0Auto != value)
+                if (m_position.Loads.StaticLoad.IsSigma0AutoEarthquake != value)
                 {
                     m_position.Loads.StaticLoad.IsSigma0AutoEarthquake = value;
                     firePropertyChangedEvent(m_isSigma0InputEnabledArgs);
