@@ -427,6 +427,7 @@ namespace SOLRITO.ViewModel
 
             OnPropertyChanged(nameof(c_Value));
             OnPropertyChanged(nameof(e_Value));
+            OnPropertyChanged(nameof(PenetrationDepth_Value));
         }
         #endregion
 
