@@ -120,6 +120,7 @@ namespace SOLRITO.ViewModel
                 {
                     Position.Common.ShearReinforcementInputType = value;
                     firePropertyChanged("ShearReinforcementInputType_Value");
+                    firePropertyChanged("IsCalculationShearReinforcementInputType");
                 }
             }
         }
@@ -189,11 +190,13 @@ namespace SOLRITO.ViewModel
             {
                 case "IModel":
                     firePropertyChanged("ShearReinforcementInputType_Value");
+                    firePropertyChanged("IsCalculationShearReinforcementInputType");
                     firePropertyChanged("SupportType_Value");
 
                     break;
                 case "Common.ShearReinforcementInputType":
                    firePropertyChanged("ShearReinforcementInputType_Value");
+                   firePropertyChanged("IsCalculationShearReinforcementInputType");
                     break;
                 case "Common.SupportType":
                     firePropertyChanged("SupportType_Value");
