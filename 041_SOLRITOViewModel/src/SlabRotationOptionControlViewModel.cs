@@ -443,20 +443,25 @@ namespace SOLRITO.ViewModel
                     {
                         // Keep the list selection in step with a level changed elsewhere, and
                         // re-evaluate whether the level 3 inputs show.
-                        this.m_approximationLevelView.MoveCurrentTo ( m_option.ApproximationLevel );
+                        if ( m_option != null )
+                        {
+                            this.m_approximationLevelView.MoveCurrentTo ( m_option.ApproximationLevel );
+                        }
                         OnPropertyChanged ( nameof ( IsOption3InputVisible ) );
                         break;
                     }
 
                 case "Options.Current.Rs":
                     {
-                        OnPropertyChanged ( "BendingMoment_Value" );
+                        OnPropertyChanged ( nameof ( DistanceOfMomentZeroPointX_Value ) );
+                        OnPropertyChanged ( nameof ( DistanceOfMomentZeroPointY_Value ) );
                         break;
                     }
 
                 case "Options.Current.Msd":
                     {
-                        OnPropertyChanged ( "DistanceOfMomentZeroPoint_Value" );
+                        OnPropertyChanged ( nameof ( BendingMomentX_Value ) );
+                        OnPropertyChanged ( nameof ( BendingMomentY_Value ) );
                         break;
                     }
 
@@ -478,14 +483,16 @@ namespace SOLRITO.ViewModel
                 case nameof(MainLinearUnit):
                     {
                         OnPropertyChanged(nameof(MainLinearUnit_Value));
-                        OnPropertyChanged("DistanceOfMomentZeroPoint_Value");
+                        OnPropertyChanged(nameof(DistanceOfMomentZeroPointX_Value));
+                        OnPropertyChanged(nameof(DistanceOfMomentZeroPointY_Value));
                         break;
                     }
 
                 case nameof(LineMomentUnit):
                     {
                         OnPropertyChanged(nameof(LineMomentUnit_Value));
-                        OnPropertyChanged("BendingMoment_Value");
+                        OnPropertyChanged(nameof(BendingMomentX_Value));
+                        OnPropertyChanged(nameof(BendingMomentY_Value));
                         break;
                     }
 
