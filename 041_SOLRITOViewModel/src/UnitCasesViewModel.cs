@@ -124,9 +124,14 @@ namespace SOLRITO.ViewModel
 
                     if (imageSource == null)
                     {
-                        System.Drawing.Bitmap EmptyIcon = new System.Drawing.Bitmap(16, 16);
-                        System.Drawing.Graphics.FromImage(EmptyIcon).Clear(System.Drawing.Color.White);
-                        imageSource = loadBitmap(EmptyIcon);
+                        using (System.Drawing.Bitmap EmptyIcon = new System.Drawing.Bitmap(16, 16))
+                        {
+                            using (System.Drawing.Graphics emptyGraphics = System.Drawing.Graphics.FromImage(EmptyIcon))
+                            {
+                                emptyGraphics.Clear(System.Drawing.Color.White);
+                            }
+                            imageSource = loadBitmap(EmptyIcon);
+                        }
                     }
 
                     // A culture is listed only when it also appears in
@@ -151,10 +156,21 @@ namespace SOLRITO.ViewModel
             {
                 // The HBITMAP from GetHbitmap is converted at its full size; Int32Rect.Empty means
                 // the whole image.
-                return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(source.GetHbitmap(), IntPtr.Zero, Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions());
+                IntPtr hBitmap = source.GetHbitmap();
+                try
+                {
+                    return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions());
+                }
+                finally
+                {
+                    DeleteObject(hBitmap);
+                }
             }
             return null;
         }
+
+        [System.Runtime.InteropServices.DllImport("gdi32.dll")]
+        private static extern bool DeleteObject(IntPtr hObject);
 
         /// <summary>
         /// set the bool flags by the current case value
@@ -941,9 +957,9 @@ namespace SOLRITO.ViewModel
         {
             if (country != null)
             {
-                // Both cultures are switched only when neither already equals the target; if only
-                // one of them matches, nothing changes and false is returned.
-                if (!Thread.CurrentThread.CurrentCulture.Equals(country.CultureInfo) && !Thread.CurrentThread.CurrentUICulture.Equals(country.CultureInfo))
+                // Both cultures are switched when either differs from the target; if both already
+                // match, nothing changes and false is returned.
+                if (!Thread.CurrentThread.CurrentCulture.Equals(country.CultureInfo) || !Thread.CurrentThread.CurrentUICulture.Equals(country.CultureInfo))
                 {
                     Thread.CurrentThread.CurrentCulture = country.CultureInfo;
                     Thread.CurrentThread.CurrentUICulture = country.CultureInfo;
