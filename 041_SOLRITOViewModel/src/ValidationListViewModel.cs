@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
+using System.Text.RegularExpressions;
 using SOLRITO.Contracts;
 using SOLRITO.ViewModel.Ressource;
 
@@ -245,9 +246,10 @@ namespace SOLRITO.ViewModel
                     if (string.IsNullOrEmpty(strA[i])) continue;
                     var item = varNameService[strA[i]];
                     if (item == null) continue;
-                    // Replace swaps every occurrence in the whole text, including inside longer
-                    // words containing the token.
-                    result = result.Replace(strA[i], item.ToString());
+                    // Only whole tokens delimited like the split above are swapped, not parts of
+                    // longer words containing the token.
+                    var replacement = item.ToString();
+                    result = Regex.Replace(result, "(?<=^|[ (),])" + Regex.Escape(strA[i]) + "(?=[ (),]|\\.?$)", m => replacement);
                 }
                 return result;
             }
