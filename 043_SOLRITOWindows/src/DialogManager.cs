@@ -35,15 +35,18 @@ namespace SOLRITO.Windows
 
         private void RequestService_Requesting(object sender, RequestEventArgs e)
         {
-            // Assumes a strategy already exists, which only happens after an "IModel" notification
-            // carrying a recognised design code.
-            dialogShowStrategy.ShowDialog(e.Request);
+            // A strategy exists only after an "IModel" notification carrying a recognised design
+            // code; until then the request is not shown.
+            if (dialogShowStrategy != null)
+            {
+                dialogShowStrategy.ShowDialog(e.Request);
+            }
         }
 
         private void SetDialogShowStrategy()
         {
-            // Codes are compared as exact, case-sensitive strings. A code not listed here leaves
-            // the previous strategy in place, along with the position it was built with.
+            // Codes are compared as exact, case-sensitive strings. A code not listed here clears
+            // the strategy, so no strategy bound to an earlier position stays in place.
             switch (this.position.Common.DesignCode)
             {
                 case "HDB + DIN 1045-1":
@@ -104,6 +107,9 @@ namespace SOLRITO.Windows
 						break;
 				case "ESP":
                     dialogShowStrategy = new DialogShowStrategyBase(this.position);
+                    break;
+                default:
+                    dialogShowStrategy = null;
                     break;
             }
         }
