@@ -305,14 +305,16 @@ namespace SOLRITO.Windows
         private bool LoadFile(string restorationFileName)
         {
             this.Cursor = System.Windows.Input.Cursors.Wait;
+            IViewController aViewController = null;
+            IModel selectedModel = null;
 
             try
             {
                 // Reset IModel binding on complete system before file is loaded
-                IViewController aViewController = ApplicationServices.GetInstance().GetService(typeof(IViewController)) as IViewController;
+                aViewController = ApplicationServices.GetInstance().GetService(typeof(IViewController)) as IViewController;
                 // Order matters: remember the model, then clear, disable and detach the
                 // controller, so that nothing stays bound to the old data while it is replaced.
-                IModel selectedModel = aViewController.Model;
+                selectedModel = aViewController.Model;
                 aViewController.Clear();
                 aViewController.Enabled = false;
                 aViewController.Model = null;
@@ -355,6 +357,15 @@ namespace SOLRITO.Windows
             {
                 // There is no finally block, so the cursor is restored separately on this path.
                 this.Cursor = System.Windows.Input.Cursors.Arrow;
+                if (aViewController != null)
+                {
+                    if (aViewController.Model == null)
+                    {
+                        aViewController.Model = selectedModel;
+                    }
+                    aViewController.Enabled = true;
+                    aViewController.Refresh();
+                }
                 MessageBox.Show(exc.Message, exc.Source, MessageBoxButton.OK, MessageBoxImage.Error);
                 return (false);
             }
@@ -426,11 +437,14 @@ namespace SOLRITO.Windows
                 if (cntrl != null && cntrl.ProgramStartType.Value == EnumDictionary.ProgramStartType.LASTSETTINGS)
                 {
                     var vc = ApplicationServices.GetInstance().GetService(typeof(IViewController)) as IViewController;
-                    var pos = vc.Model as HDBPosition;
-                    var posxml = pos.GetXML();
-                    // Stores the current model as XML when the program should reopen the last
-                    // element at start.
-                    SellaVia.Setting.SetValue("Options", "LastPosition", posxml);
+                    var pos = vc != null ? vc.Model as HDBPosition : null;
+                    if (pos != null)
+                    {
+                        var posxml = pos.GetXML();
+                        // Stores the current model as XML when the program should reopen the last
+                        // element at start.
+                        SellaVia.Setting.SetValue("Options", "LastPosition", posxml);
+                    }
                 }
                 // Runs after SetValue, so LastPosition is written together with the other
                 // settings.
