@@ -65,7 +65,7 @@ namespace SOLRITO.Windows
                 // Math.Round rounds midpoints to even, so 242.5 mm is stored as 242.
                 return (int)Math.Round(maxLatticeGirderLength, 0);
             }
-            throw new NotImplementedException();
+            return Binding.DoNothing;
         }
     }
 }
