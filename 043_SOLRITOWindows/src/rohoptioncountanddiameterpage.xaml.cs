@@ -75,8 +75,9 @@ namespace SOLRITO.Windows
                     {
                         // Inserts only if appending a separator still parses, which refuses a
                         // second one.
-                        comboBox.Text = comboBox.Text.Insert(textBox.SelectionStart, decimalSeparators[e.Text[0]]);
-                        textBox.SelectionStart = textBox.SelectionStart + 2;
+                        int caret = textBox.SelectionStart;
+                        comboBox.Text = comboBox.Text.Insert(caret, decimalSeparators[e.Text[0]]);
+                        textBox.SelectionStart = caret + 1;
                     }
 
                     // Always handled, so the raw separator is never added on top.
