@@ -81,8 +81,9 @@ namespace SOLRITO.Windows
                     {
                         // The separator is inserted only if appending it to the current text still
                         // parses, so a second separator is refused.
-                        comboBox.Text = comboBox.Text.Insert(textBox.SelectionStart, decimalSeparators[e.Text[0]]);
-                        textBox.SelectionStart = textBox.SelectionStart + 2;
+                        int caretIndex = textBox.SelectionStart;
+                        comboBox.Text = comboBox.Text.Insert(caretIndex, decimalSeparators[e.Text[0]]);
+                        textBox.SelectionStart = caretIndex + 1;
                     }
 
                     // Always handled here, so the originally typed character is never inserted as
