@@ -178,7 +178,7 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Controls
             if (m_isDisposed)
                 return;
             // Handlers are raised and bindings cleared only when disposing is true; Disposed is
-            // still raised on the finalizer path.
+            // likewise raised only then.
             if (disposing)
             {
                 // äeéÌóÃòaé˚Ç™ÇÕÇÃë±ÇØÇÈÇÃÇé¶ÇÈÇΩÇﬂÇÃÉCÉxÉìÉgÇî≠â
@@ -198,7 +198,8 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Controls
             base.Dispose(disposing);
 
             // äeéÌóÃòaé˚Ç™ÇÕÇÃéÊÇËñêÇ–ÇéãîıÇµÇΩÇ±Ç∆Çé¶Ç∑ÉCÉxÉìÉgÇî≠âÇµÇ‹Ç∑ÅB
-            this.fireDisposed();
+            if (disposing)
+                this.fireDisposed();
         }
 
         /// <summary>
