@@ -117,6 +117,10 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
 
         void OnLayersChangedCore(object sender, NotifyCollectionChangedEventArgs e)
         {
+            if (AssociatedObject == null)
+            {
+                return;
+            }
             ObservableCollection<Layer> layers = this.Layers;
             // Falls back to the sender when Layers is unset, so an event from a collection still
             // hooked keeps working.
