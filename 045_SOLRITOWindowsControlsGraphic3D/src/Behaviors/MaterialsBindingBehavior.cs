@@ -44,7 +44,7 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
                 {
                     ((ObservableCollection<Material>)e.OldValue).CollectionChanged -= OnMaterialsChanged;
                 }
-                if (e.NewValue != null)
+                if (e.NewValue != null && AssociatedObject != null)
                 {
                     ((ObservableCollection<Material>)e.NewValue).CollectionChanged += OnMaterialsChanged;
                     // A null value unhooks the old collection without clearing the viewport's
@@ -63,6 +63,10 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
                 AssociatedObject.AddHandler(View3DViewportLayout.DisposedEvent, new RoutedEventHandler(OnDisposed));
             }
 
+            if (this.Materials != null)
+            {
+                this.Materials.CollectionChanged += OnMaterialsChanged;
+            }
             this.ResetMaterialChange();
 
             base.OnAttached();
@@ -74,6 +78,7 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
             // other code stay.
             if (this.Materials != null)
             {
+                this.Materials.CollectionChanged -= OnMaterialsChanged;
                 foreach (Material material in this.Materials)
                 {
                     if (this.AssociatedObject.Materials.Contains(material))
