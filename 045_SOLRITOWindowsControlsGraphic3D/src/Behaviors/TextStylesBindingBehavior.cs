@@ -66,6 +66,11 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
                 AssociatedObject.AddHandler(View3DViewportLayout.DisposedEvent, new RoutedEventHandler(OnDisposed));
             }
 
+            if (this.TextStyles != null)
+            {
+                this.TextStyles.CollectionChanged -= OnTextStylesChanged;
+                this.TextStyles.CollectionChanged += OnTextStylesChanged;
+            }
             // Syncs a value bound before attachment, when AssociatedObject was not yet available.
             this.ResetTextStylesChange();
 
@@ -78,6 +83,7 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
             // code stay.
             if (this.TextStyles != null)
             {
+                this.TextStyles.CollectionChanged -= OnTextStylesChanged;
                 foreach (TextStyle style in this.TextStyles)
                 {
                     if (this.AssociatedObject.TextStyles.Contains(style))
@@ -129,6 +135,10 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
 
         void OnTextStylesChangedCore(object sender, NotifyCollectionChangedEventArgs e)
         {
+            if (AssociatedObject == null)
+            {
+                return;
+            }
             ObservableCollection<TextStyle> textStyles = this.TextStyles;
             // Falls back to the sender when TextStyles is unset, so events from a still-hooked
             // collection are not lost.
