@@ -198,8 +198,8 @@ namespace SOLRITO.Windows.Docking
                 }
                 catch
                 {
-                    // The retry happens only when the saved file failed in CSM mode. Any other
-                    // failure is swallowed and leaves the controllers uninitialised.
+                    // The resource retry happens only when the saved file failed in CSM mode. Any
+                    // other failure falls back to the next executable command in list order.
                     if (cmd.Parameter == m_layoutFileProvider.Value && HdbData.StartProgramMode == EnumDictionary.ProgramMode.CSM)
                     {   // FallbackDock gets loaded if the normal docking layout could not be loaded
                         cmd = commands.Where(cmd_ => cmd_.CanExecute() && (cmd_.Parameter is DefaultLayoutResourceStreamProvider))
@@ -214,6 +214,19 @@ namespace SOLRITO.Windows.Docking
                         // Overwrites the unreadable file with the fallback layout, so the next
                         // start loads a readable one.
                         SaveState();
+                    }
+                    else
+                    {
+                        ParameterCommand failed = cmd;
+                        cmd = commands.SkipWhile(cmd_ => cmd_ != failed).Skip(1)
+                                     .FirstOrDefault(cmd_ => cmd_.CanExecute());
+
+                        if (cmd != null)
+                        {
+                            cmd.Execute();
+                        }
+
+                        InitControllers();
                     }
                 }
 
