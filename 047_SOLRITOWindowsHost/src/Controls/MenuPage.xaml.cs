@@ -26,6 +26,7 @@ using System.Resources;
 using HDBProjExpl = global::SOLRITO.Windows.ProjectExplorerPage;
 using System.Windows.Input;
 using System.Windows.Interop;
+using System.Runtime.InteropServices;
 
 namespace SOLRITO.Windows.Host.Controls
 {
@@ -233,11 +234,22 @@ namespace SOLRITO.Windows.Host.Controls
             return new Image { Source = loadBitmap(source) };
         }
 
+        [DllImport("gdi32.dll")]
+        private static extern bool DeleteObject(IntPtr hObject);
+
         private static BitmapSource loadBitmap(System.Drawing.Bitmap source)
             {
-                return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
-                    source.GetHbitmap(), IntPtr.Zero, Int32Rect.Empty,
-                    BitmapSizeOptions.FromEmptyOptions());
+                IntPtr hBitmap = source.GetHbitmap();
+                try
+                {
+                    return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
+                        hBitmap, IntPtr.Zero, Int32Rect.Empty,
+                        BitmapSizeOptions.FromEmptyOptions());
+                }
+                finally
+                {
+                    DeleteObject(hBitmap);
+                }
             }
 
         private void InitButtonEvents()
