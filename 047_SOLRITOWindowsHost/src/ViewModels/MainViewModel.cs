@@ -133,11 +133,12 @@ namespace SOLRITO.Windows.Host.ViewModels
         private bool LoadFile(string restorationFileName)
         {
             Application.Current.MainWindow.Cursor = Cursors.Wait;
+            IModel model = null;
             try
             {
                 // The previous model is kept so it can be put back if loading leaves the
                 // controller without one. The controller is disabled for the duration of the load.
-                IModel model = viewController.Model;
+                model = viewController.Model;
                 viewController.Clear();
                 viewController.Enabled = false;
                 viewController.Model = null;
@@ -176,6 +177,10 @@ namespace SOLRITO.Windows.Host.ViewModels
             }
             catch (Exception e)
             {
+                if (viewController.Model is null)
+                    viewController.Model = model;
+                viewController.Enabled = true;
+                viewController.Refresh();
                 Application.Current.MainWindow.Cursor = Cursors.Arrow;
                 MessageBox.Show(e.Message, e.Source, MessageBoxButton.OK, MessageBoxImage.Stop);
                 return false;
