@@ -1372,9 +1372,11 @@ namespace SOLRITO.Windows.Host.ViewModels
 		{
 			// Finds the group holding the current code. If the code is missing from every group,
 			// for example after filtering by Enabled, the selection stays null.
-			this.SelectedDesignCodeGroup = this.DesignCodeGroups.Where(n => n.DesignCodes.Contains((IHDBDesignCode)this.designCodeService.Code)).FirstOrDefault();
-			if (this.selectedDesignCodeGroup != null)
-				this.selectedDesignCodeGroup.SelectedDesignCode = (IHDBDesignCode)this.designCodeService.Code;
+			var currentCode = (IHDBDesignCode)this.designCodeService.Code;
+			var matchingGroup = this.DesignCodeGroups.Where(n => n.DesignCodes.Contains(currentCode)).FirstOrDefault();
+			if (matchingGroup != null)
+				matchingGroup.SelectedDesignCode = currentCode;
+			this.SelectedDesignCodeGroup = matchingGroup;
 			OnPropertyChanged("IsDesignCodesFromGroupVisible");
 		}
 
