@@ -27,9 +27,9 @@ namespace HdbZ.Arrangement
             // Loops over rings 3 to RingCount-1 only, so the diagonal layout never reaches the
             // outermost ring. With RingCount 3 this loop does nothing.
             for (int i = 3; i < arrangementModel.RingCount; i++) CreateRing(arrangementModel, arrangement, i);
-            // The outermost ring always uses the base layout without diagonals. With RingCount 1,
-            // ring 1 is built twice, once as an inner ring and once here.
-            base.CreateRing(arrangementModel, arrangement, arrangementModel.RingCount);
+            // An outermost ring beyond the inner rings uses the base layout without diagonals. With
+            // RingCount 1, ring 1 is already built as an inner ring and is not built again here.
+            if (arrangementModel.RingCount > startRing) base.CreateRing(arrangementModel, arrangement, arrangementModel.RingCount);
 
             // Pruning only runs when the edge is inclined by more than 0.1; a practically
             // horizontal edge keeps every element.
