@@ -237,6 +237,7 @@ namespace HdbZ.Calculation.ServiceProvider
             {
                 notifyPropertyChangedController.PropertyChanged -= ModelPropertyChanged;
                 notifyPropertyChangedController.PropertyChanged -= inputAssignment.ModelPropertyChanged;
+                ((IController)ViewController).Detach(this);
             }
         }
 
