@@ -67,7 +67,7 @@ namespace HdbZ.Geometry.Plan
             Vector2D pc1 = new Vector2D(0, MathPlus.Interpolation(p1.Points[0].X, p1.Points[0].Y, p1.Points[1].X, p1.Points[1].Y, 0));
             Contours.Add(p1);
                                     
-            sp.Y *= -1; ep.Y *= -1;
+            sp.Y *= -1; ep.Y *= -1; normal.X *= -1;
             Polygon p2 = new Polygon() { Points = { (sp-normal), (ep-normal) } };
             Vector2D pc2 = new Vector2D(0, MathPlus.Interpolation(p2.Points[0].X, p2.Points[0].Y, p2.Points[1].X, p2.Points[1].Y, 0));
             Contours.Add(p2);
