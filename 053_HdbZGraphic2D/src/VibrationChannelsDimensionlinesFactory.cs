@@ -352,11 +352,23 @@ namespace HdbZ.Graphic2D {
                 var p1 = new SellaVia.Math.Vector2D();
                 var p2 = new SellaVia.Math.Vector2D();
 
-                p1.X = translateCorridors.Min( n => Math.Min( n.StartVec.X , n.EndVec.X ) ) - offset;
-                p1.Y = translateCorridors.Min( n => Math.Min( n.StartVec.Y , n.EndVec.Y ) ) - offset;
+                if ( translateCorridors.Count() > 0 ) {
+                    p1.X = translateCorridors.Min( n => Math.Min( n.StartVec.X , n.EndVec.X ) ) - offset;
+                    p1.Y = translateCorridors.Min( n => Math.Min( n.StartVec.Y , n.EndVec.Y ) ) - offset;
 
-                p2.X = translateCorridors.Max( n => Math.Max( n.StartVec.X , n.EndVec.X ) ) + offset;
-                p2.Y = translateCorridors.Max( n => Math.Max( n.StartVec.Y , n.EndVec.Y ) ) + offset;
+                    p2.X = translateCorridors.Max( n => Math.Max( n.StartVec.X , n.EndVec.X ) ) + offset;
+                    p2.Y = translateCorridors.Max( n => Math.Max( n.StartVec.Y , n.EndVec.Y ) ) + offset;
+                }
+                else {
+                    // Rotation only: the box is a square around the origin, as in Case5.
+                    var radius = rotateCorridors.OfType<IRotateCorridor>().Max( n => n.Radius );
+
+                    p1.X = -radius - offset;
+                    p1.Y = -radius - offset;
+
+                    p2.X = radius + offset;
+                    p2.Y = radius + offset;
+                }
 
                 // Only when both kinds of corridor exist, the largest radius extends the box on
                 // the side away from the column edge: downward when the edge is up, upward
