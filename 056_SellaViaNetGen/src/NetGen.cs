@@ -21,6 +21,7 @@ namespace SellaVia.NetGen
         private List<INetGenFront> fronts = new List<INetGenFront>();
 
         private double nueFactor = 1.2;
+        private double startArea;
         private int stepIncrement = 1;
 
         System.ComponentModel.BackgroundWorker NetGenWorker;
@@ -37,6 +38,8 @@ namespace SellaVia.NetGen
 
         private void NetGenWorker_RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
+            if (e.Error != null)
+                this.hasErrors = true;
             this.OnFinished();
         }
 
@@ -139,6 +142,7 @@ namespace SellaVia.NetGen
                         // present as belonging to the outline front.
                         this.CreateContour();
                         this.CreateOpenings();
+                        this.startArea = this.FrontArea(this.fronts[0]);
 
                         NetGenWorker.RunWorkerAsync();
                     }
@@ -306,7 +310,7 @@ namespace SellaVia.NetGen
             // returns to it and stays one closed walk.
             if (minPointFront.PointIndices[minPointIndex + front.PointIndices.Count] != minPointFront.PointIndices[minPointIndex])
             {
-                if (minPointFront.PointIndices[(minPointIndex + front.PointIndices.Count + 1) % front.PointIndices.Count] != minPointFront.PointIndices[minPointIndex])
+                if (minPointFront.PointIndices[(minPointIndex + front.PointIndices.Count + 1) % minPointFront.PointIndices.Count] != minPointFront.PointIndices[minPointIndex])
                     minPointFront.PointIndices.Insert(minPointIndex + front.PointIndices.Count + 1, minPointFront.PointIndices[minPointIndex]);
             }
 
@@ -331,7 +335,7 @@ namespace SellaVia.NetGen
         private void CreateNet()
         {
             // Auxiliary variables
-            double originalArea = fronts.Count > 0 ? FrontArea(fronts[0]) : 0;
+            double originalArea = fronts.Count > 0 ? this.startArea : 0;
 
             this.isCancel = false;
             if (fronts.Count == 0)
