@@ -367,9 +367,12 @@ namespace SellaVia.NetGen
             if (fronts.Count == 0)
                 return false;
             #endregion
-            // The first front is always the outer contour, because CreateContour adds it before
-            // any opening.
-            double initialArea = FrontArea(fronts[0], data);
+            // The reference area is taken from the outline itself, because in step mode the first
+            // front may no longer be the outer one.
+            PointD[] contourPoints = new PointD[data.Contour.Count + 1];
+            data.Contour.CopyTo(contourPoints);
+            contourPoints[data.Contour.Count] = data.Contour[0];
+            double initialArea = Geo.GetPolygonArea(contourPoints);
             Stopwatch watch = new Stopwatch();
             watch.Reset();
             watch.Start();
