@@ -1564,7 +1564,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             {
                 Reporting.WriteLine();
                 Reporting.WriteLine("--- Neigung Druckstrebenwinkel Theta");
-                if (m_cotTheta < 0)
+                if (m_cotTheta <= 0)
                 {
                     this.m_VRdcc = 0.24 * Math.Pow(m_fck, 1.0 / 3.0) * this.m_beff * m_z;
                     m_cotTheta = 1.2 / (1 - (this.m_VRdcc / m_Vdmax));
@@ -1746,7 +1746,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
                 Reporting.WriteLine();
                 Reporting.WriteLine("--- Neigung Druckstrebenwinkel Theta");
 
-                if (m_cotTheta < 0)
+                if (m_cotTheta <= 0)
                 {
                     this.m_VRdcc = 0.24 * Math.Pow(m_fck, 1.0 / 3.0) * this.m_beff * m_z;
                     m_cotTheta = 1.2 / (1 - (this.m_VRdcc / m_Vdmax));
@@ -1848,7 +1848,7 @@ namespace SOLRITO.Calculation.Kernel.SOLMENIA
             {
                 Reporting.WriteLine();
                 Reporting.WriteLine("--- Neigung Druckstrebenwinkel Theta");
-                if (m_cotTheta < 0)
+                if (m_cotTheta <= 0)
                 {
                     this.m_VRdcc = 0.24 * Math.Pow(m_fck, 1.0 / 3.0) * this.m_beff * m_z;
                     m_cotTheta = 1.2 / (1 - (this.m_VRdcc / m_Vdmax));
