@@ -92,6 +92,23 @@ namespace SOLRITO.AllPlan.Tests
         }
 
         [Fact]
+        public void TheConcreteIsTheMaterialOfTheSlabElements()
+        {
+            string file = ModelFile();
+            string element = $"<noi:FEM_SLAB_ELEMENT><noi:GEOMETRY><noi:GEO_POLYLINE2D>{Rectangle(5000, 500, 1000, 1000)}</noi:GEO_POLYLINE2D></noi:GEOMETRY>"
+                + "<noi:FEM_SLAB_ELEMENT_STYLE depth=\"250\"><noi:FEM_ELEMENT_STYLE materialNr=\"2\"/></noi:FEM_SLAB_ELEMENT_STYLE></noi:FEM_SLAB_ELEMENT>";
+            File.WriteAllText(file, File.ReadAllText(file)
+                .Replace("name=\"C30/37\"/>", "name=\"C25/30\"/><noi:FEM_MATERIAL_SETTINGS materialNr=\"2\" name=\"C35/45\"/>")
+                .Replace("<noi:OWNED_FEM_SUPPORTS>", "<noi:OWNED_FEM_ELEMENTS>" + element + element + "</noi:OWNED_FEM_ELEMENTS><noi:OWNED_FEM_SUPPORTS>"));
+
+            var doc = new XmlDocument();
+            doc.LoadXml(Service.Load(file));
+
+            // Both elements are of material 2, not of the first material in the list.
+            Assert.Equal("C 35/45", Value(doc.SelectSingleNode("DOCUMENT/CALCULATION_LIST/SOLRITO_CALCULATION"), "Geometry/Slab/Concrete"));
+        }
+
+        [Fact]
         public void TheProgramOpensTheModelAsThePositionOfTheClickedColumn()
         {
             var services = ApplicationServices.GetInstance();
