@@ -247,6 +247,7 @@ namespace SOLRITO.Graphic3D
             this.AutoRefresh = false;
             ServiceContainer = null;
             DataContext = null;
+            if (SteelShearHead3D != null) removeBinding(SteelShearHead3D, ASteelShearHead3D.OpeningListProperty, OnSteelShearHeadOpeningsChanged);
             using (Slab3D)
             { }
             using (Column3D)
