@@ -106,12 +106,9 @@ namespace Pririra.Graphic3D
             indices.Add(offset + 1);
             indices.Add(offset + 2);
 
-            // Four texture points are added for three vertices, so texture count runs ahead of
-            // vertex count.
             textures.Add(new Point(0, 1));
             textures.Add(new Point(1, 1));
             textures.Add(new Point(1, 0));
-            textures.Add(new Point(0, 0));
         }
 
         public static MeshGeometry3D createRectangle(Point3D a, Point3D b, Point3D c, Point3D d, bool showsFront)
