@@ -139,6 +139,9 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
 
         private void OnBlocksChangedCore(object sender, System.Collections.Specialized.NotifyCollectionChangedEventArgs e)
         {
+            if (AssociatedObject == null)
+                return;
+
             ObservableCollection<Block> blocks = Blocks;
 
             // When the property reads null, the collection that raised the event is used instead.
@@ -316,6 +319,8 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
 
         private void OnEntitiesChangedCore(object sender, System.Collections.Specialized.NotifyCollectionChangedEventArgs e)
         {
+            if (AssociatedObject == null)
+                return;
 
             ObservableCollection<Entity> entities = Entities;
 
