@@ -230,11 +230,11 @@ namespace SOLRITO.Perimeter.Calculation
             // -teX).
             p.Y = p.Y - teX;
 
-            var d = new Vector2D(ls, 0.0);
+            var d = new Vector2D(1.0, 0.0);
             d.Rotate(model.EdgeX.Angle);
             d.Negate();
 
-            var np1 = p + d;
+            var np1 = p + d * ls;
             var np2 = VectorGeo.GetPlumbPointOnLine(edgePointp, edgePointp2, np1);
             var l = new LineSection(np2.X, np2.Y, np1.X, np1.Y);
             perimeter.Sections.Add(l);
@@ -249,7 +249,7 @@ namespace SOLRITO.Perimeter.Calculation
             p.Y = p.Y + teX;
 
             d.Negate();
-            np1 = p + d;
+            np1 = p + d * ls;
             np2 = VectorGeo.GetPlumbPointOnLine(edgePointp, edgePointp2, np1);
 
             // A tilted cut leaves the right straight and part of the upper arc standing. With no
@@ -310,11 +310,11 @@ namespace SOLRITO.Perimeter.Calculation
             // upper arc and the left straight at x = -r stays whole.
             p.Y = p.Y + teX;
 
-            var d = new Vector2D(ls, 0.0);
+            var d = new Vector2D(1.0, 0.0);
             d.Rotate(model.EdgeX.Angle);
             d.Negate();
 
-            var np1 = p + d;
+            var np1 = p + d * ls;
             var np2 = VectorGeo.GetPlumbPointOnLine(edgePointp, edgePointp2, np1);
             var l = new LineSection(np2.X, np2.Y, np1.X, np1.Y);
             perimeter.Sections.Add(l);
@@ -339,7 +339,7 @@ namespace SOLRITO.Perimeter.Calculation
 
 
             d.Negate();
-            np1 = p + d;
+            np1 = p + d * ls;
             np2 = VectorGeo.GetPlumbPointOnLine(edgePointp, edgePointp2, np1);
 
             l = new LineSection(np2.X, np2.Y, np1.X, np1.Y);
