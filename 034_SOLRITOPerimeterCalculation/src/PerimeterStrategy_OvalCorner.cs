@@ -282,10 +282,10 @@ namespace SOLRITO.Perimeter.Calculation
                 CD11.Negate();
                 CD11.X -= arcR;
 
-                Vector2D CD12 = new Vector2D(ls, 0);
+                Vector2D CD12 = new Vector2D(1, 0);
                 CD12.Rotate(90 + y_Angle);
                 CD12.Negate();
-                CD11 += CD12;
+                CD11 += CD12 * ls;
 
 
                 Vector2D CD2 = VectorGeo.GetPlumbPointOnLine(CD0, CD100, CD11);
