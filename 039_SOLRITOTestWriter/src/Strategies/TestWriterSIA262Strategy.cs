@@ -398,10 +398,11 @@ namespace SOLRITO.TestWriter.Strategies
             // format, which rounds to a whole mm. For example, 12.6 becomes 13.
             sb.AppendLine(string.Format("Pos.AnchorConfig.Da[Linear.mm] = {0};", double.IsNaN(positionHDBS.AnchorConfig.Da[Linear.mm]) ? "double.NaN" : positionHDBS.AnchorConfig.Da[Linear.mm].ToString("0")));
             // A flags value prints its members as "A, B". The regex takes the first two names and
-            // rejoins them with | so the generated line compiles as a combined flag.
-            var anchorAlign = Regex.Match(positionHDBS.AnchorConfig.InputOptions.ToString(), @"(\w*), ?(\w*)");
-            sb.AppendLine(string.Format("Pos.AnchorConfig.InputOptions = EAnchorInputOption.{0}|EAnchorInputOption.{1};",
-                anchorAlign.Groups[1].Value, anchorAlign.Groups[2].Value));
+            // rejoins them with | so the generated line compiles as a combined flag; a single
+            // flag is written alone.
+            var anchorAlign = Regex.Match(positionHDBS.AnchorConfig.InputOptions.ToString(), @"(\w+)(?:, ?(\w+))?");
+            sb.AppendLine(string.Format("Pos.AnchorConfig.InputOptions = EAnchorInputOption.{0}{1};",
+                anchorAlign.Groups[1].Value, anchorAlign.Groups[2].Success ? "|EAnchorInputOption." + anchorAlign.Groups[2].Value : ""));
             sb.AppendLine(string.Format("Pos.AnchorConfig.MaxAnchorCount = {0};", positionHDBS.AnchorConfig.MaxAnchorCount));
             sb.AppendLine(string.Format("Pos.AnchorConfig.Sa[Linear.mm] = {0};", positionHDBS.AnchorConfig.Sa[Linear.mm].ToString(ci)));
             sb.AppendLine(string.Format("Pos.AnchorConfig.Sb[Linear.mm] = {0};", positionHDBS.AnchorConfig.Sb[Linear.mm].ToString(ci)));
