@@ -65,6 +65,22 @@ namespace SOLRITO.Validation.Tests
         }
 
         [Fact]
+        public void AnHdbSPositionKeepsItsOwnKernelWhenTheDesignCodeServiceIsReplaced()
+        {
+            // cot theta = 1.1 is allowed by the HDB-S kernel of ETAA, not by its plain kernel.
+            position.Common.DesignCode = "ETAA";
+            position.Common.UnitCase = (int)EUnitCase.VectorBased;
+            position.MaterialS.CotTheta = 1.1;
+            Assert.Empty(service.Messages);
+
+            var codes = service.GetType().GetProperty("DesignCodeService");
+            var designCodeService = codes.GetValue(service);
+            codes.SetValue(service, null);
+            codes.SetValue(service, designCodeService);
+            Assert.Empty(service.Messages);
+        }
+
+        [Fact]
         public void AnEdgeColumnSideBeyondTheSpreadOfInfluenceIsReportedWithItsLimit()
         {
             // ETA, unit case 2, in cm: 6.0 * 20 - Min(30, 3.0 * 20) = 90 for Column.b.
@@ -76,6 +92,18 @@ namespace SOLRITO.Validation.Tests
 
             position.Geometry.Column[Linear.mm] = 800;
             Assert.Empty(service.Messages);
+        }
+
+        [Fact]
+        public void AnInnerColumnSideBeyondTwoPointEightDmIsReportedUnderONorm97()
+        {
+            // ÖNorm97, unit case 4: Column.a = 600 is the larger side and exceeds 2.8 * 200 = 560.
+            position.Common.DesignCode = "ÖNorm97";
+            position.Common.UnitCase = 4;
+            position.Geometry.Slab.dm[Linear.mm] = 200;
+            position.Geometry.Column.set_a(Linear.mm, 600);
+            position.Geometry.Column[Linear.mm] = 300;
+            Assert.Equal(new[] { "is greater than 56 (2.8 * Slab.dm)" }, Texts("Column.a"));
         }
 
         [Fact]
