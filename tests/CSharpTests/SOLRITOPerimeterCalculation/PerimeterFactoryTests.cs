@@ -95,6 +95,17 @@ namespace SOLRITO.Perimeter.Calculation.Tests
         }
 
         [Fact]
+        public void PlasticValuesOfAWallendAtTheColumnFace_AreTheCentroidOfItsThreeSides()
+        {
+            // Wall 30 thick, influence length 100, edge on top, ls = 0: the bottom side of 30 at
+            // y = -50 and two flanks of 100 centred on y = 0.
+            var model = new WallendModel(100, 30) { EdgeType = EEdgeType.Edge, EdgeX = Edge(EMathDirection.Positive) };
+            var values = PerimeterFactory.CreatePlasticShearStessDistributionValues(PerimeterFactory.CreatePerimeter(model, 0));
+            Assert.Equal(0, values.xs, 6);
+            Assert.Equal(30 * -50.0 / 230, values.ys, 6);
+        }
+
+        [Fact]
         public void PlasticValuesOfAnInnerRectangle_MatchTheClosedFormW1()
         {
             // c1 = 40, c2 = 20, perimeter at 2d = 10: W1 = c1²/2 + c1c2 + 4c2d + 16d² + 2πdc1
