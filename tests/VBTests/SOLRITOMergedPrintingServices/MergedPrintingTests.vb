@@ -32,6 +32,16 @@ Namespace SOLRITOMergedPrintingServicesTests
         End Sub
 
         <Fact>
+        Public Sub APrintRunAfterACancelEndsWithoutWaitingForAPosition()
+            Dim domain = ProgramDomain.Run(AddressOf PrintAfterCancel)
+            Try
+                Assert.False(CBool(domain.GetData("more")))
+            Finally
+                AppDomain.Unload(domain)
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub MergedPrintingServiceIsFoundByTheProgram()
             Dim service = ApplicationServices.GetInstance().GetService(GetType(IMergedPrintingService))
             Assert.Equal("SOLRITO.MergedPrinting.Services.MergedPrintingService", service.GetType().FullName)
@@ -76,6 +86,22 @@ Namespace SOLRITOMergedPrintingServicesTests
             Next
             AppDomain.CurrentDomain.SetData("pages", pages.Where(Function(info) info.StartsWith("Printing")).ToArray())
             AppDomain.CurrentDomain.SetData("more", page.HasMorePages)
+        End Sub
+
+        ''' <summary>
+        ''' A printing object cancelled once is printed again, as from the preview: no run starts, so
+        ''' the page handler must not wait for a position.
+        ''' </summary>
+        Public Shared Sub PrintAfterCancel()
+            Const Member = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+            Dim run = Activator.CreateInstance(Type.GetType("SOLRITO.MergedPrinting.Services.MergedPrintingService+PrintingObject, SOLRITOMergedPrintingServices"))
+            run.GetType().GetMethod("Cancel").Invoke(run, Nothing)
+            Dim document = DirectCast(run.GetType().GetProperty("PrintDocument").GetValue(run), PrintDocument)
+            Using image As New Bitmap(827, 1169), g = Graphics.FromImage(image)
+                Dim page As New PrintPageEventArgs(g, New Rectangle(98, 39, 689, 1051), New Rectangle(0, 0, 827, 1169), New PageSettings())
+                GetType(PrintDocument).GetMethod("OnPrintPage", Member).Invoke(document, {page})
+                AppDomain.CurrentDomain.SetData("more", page.HasMorePages)
+            End Using
         End Sub
 
         Private Shared Function NewPosition(name As String, column As Double, vEd As Double) As HDBPosition
