@@ -1112,9 +1112,12 @@ namespace SOLRITO.Windows.Host.ViewModels
 					{
 						// A blank white 16×16 image stands in when no flag exists, so every entry
 						// still has an icon.
-						Bitmap b = new Bitmap(16, 16);
-						Graphics.FromImage(b).Clear(Color.White);
-						imageSource = loadBitmap(b);
+						using (Bitmap b = new Bitmap(16, 16))
+						{
+							using (Graphics g = Graphics.FromImage(b))
+								g.Clear(Color.White);
+							imageSource = loadBitmap(b);
+						}
 					}
 					m_countries.Add(new Country(arrLanguages[i].CultureInfo, arrLanguages[i].DisplayName, imageSource));
 				}
@@ -1123,15 +1126,26 @@ namespace SOLRITO.Windows.Host.ViewModels
 
 		private static BitmapSource loadBitmap(Bitmap source)
 		{
-			// GetHbitmap creates a GDI bitmap handle that this code does not release; each call
-			// holds one handle.
+			// The GDI bitmap handle from GetHbitmap is deleted once the BitmapSource holds a copy.
 			if (source != null)
-				return
-					 System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(source.GetHbitmap(), IntPtr.Zero, Int32Rect.Empty,
-																				  BitmapSizeOptions.FromEmptyOptions());
+			{
+				IntPtr hBitmap = source.GetHbitmap();
+				try
+				{
+					return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty,
+																					  BitmapSizeOptions.FromEmptyOptions());
+				}
+				finally
+				{
+					DeleteObject(hBitmap);
+				}
+			}
 			else
 				return null;
 		}
+
+		[System.Runtime.InteropServices.DllImport("gdi32.dll")]
+		private static extern bool DeleteObject(IntPtr hObject);
 
 		private void OnLanguageChanged(object sender, CultureInfo newCulture, CultureInfo oldCulture)
 		{
