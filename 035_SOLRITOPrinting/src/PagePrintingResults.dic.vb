@@ -742,7 +742,7 @@ Partial Friend Class PagePrintingResults
     ''' <summary>
     ''' Replaces every token that has a variable name entry with that entry's text. Tokens are split
     ''' on spaces, brackets and commas. A trailing dot is stripped only for splitting and stays in
-    ''' the result. Replace swaps every occurrence, including occurrences inside longer words.
+    ''' the result. Only whole tokens delimited like the split are swapped, not parts of longer words.
     ''' </summary>
     Private Function parseString(ByVal str As String, ByVal varNameService As IVarNameService) As String
         Dim sTmp As String = str
@@ -755,7 +755,8 @@ Partial Friend Class PagePrintingResults
             If (Not String.IsNullOrEmpty(vals(i))) Then
                 Dim wrapper = varNameService.Items(vals(i))
                 If (wrapper IsNot Nothing) Then
-                    sTmp = sTmp.Replace(vals(i), wrapper.ToString())
+                    Dim replacement As String = wrapper.ToString()
+                    sTmp = System.Text.RegularExpressions.Regex.Replace(sTmp, "(?<=^|[ (),])" & System.Text.RegularExpressions.Regex.Escape(vals(i)) & "(?=[ (),]|\.?$)", Function(m) replacement)
                 End If
 
             End If
