@@ -38,8 +38,9 @@ namespace HdbZ.Arrangement
                 CreateRing(arrangementModel, arrangement, ring);
             }
 
-            // The last ring always uses the base layout, not the override below.
-            base.CreateRing(arrangementModel, arrangement, arrangementModel.RingCount);
+            // A last ring beyond the inner rings uses the base layout, not the override below.
+            if (arrangementModel.RingCount > innerRingsLimit)
+                base.CreateRing(arrangementModel, arrangement, arrangementModel.RingCount);
 
             // Trimming runs after every ring is placed, so elements of all rings beyond either
             // slab edge are removed.
