@@ -35,7 +35,8 @@ namespace HdbZ.Arrangement
                 CreateRing(arrangementModel, arrangement, ring);
             }
 
-            base.CreateRing(arrangementModel, arrangement, arrangementModel.RingCount);
+            if (arrangementModel.RingCount > innerRingsLimit)
+                base.CreateRing(arrangementModel, arrangement, arrangementModel.RingCount);
         }
 
         protected override void CreateRing(IArrangementModel arrangementModel, Arrangement arrangement, int ringNumber)
