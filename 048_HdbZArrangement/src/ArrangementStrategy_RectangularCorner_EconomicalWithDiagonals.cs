@@ -29,7 +29,7 @@ namespace HdbZ.Arrangement
 
             for (int i = 3; i < arrangementModel.RingCount; i++) CreateRing(arrangementModel, arrangement, i);
                         
-            base.CreateRing(arrangementModel, arrangement, arrangementModel.RingCount);
+            if (arrangementModel.RingCount > startRing) base.CreateRing(arrangementModel, arrangement, arrangementModel.RingCount);
 
             // Both edges are always pruned here, whatever their angle, because the column sits at
             // a corner.
