@@ -75,5 +75,22 @@ namespace HdbZ.Arrangement.Tests
             Assert.All(arrangement.Elements, n => Assert.All(n.BoundsContur, p => Assert.True(p.Y <= 500)));
             Assert.Contains(arrangement.Elements, n => n.InsertPoint.Y < -200);
         }
+
+        [Fact]
+        public void EconomicalEdgeLayoutOfOneRing_PlacesEachElementOnce()
+        {
+            var column = new CircleModel(400)
+            {
+                dm = 200,
+                EdgeType = EEdgeType.Edge,
+                EdgeX = new EdgeModel { r = 300, Direction = EMathDirection.Positive }
+            };
+            var model = new Model { GeometryModel = column, RingCount = 1, ArrangementType = EHdbZArrangement.经济对角线 };
+
+            IHDBZArrangement arrangement = HDBZArrangementStrategyFactory.GetHDBZArrangementStrategy().GetArrangement(model);
+
+            Assert.NotEmpty(arrangement.Elements);
+            Assert.Equal(arrangement.Elements.Count, arrangement.Elements.Select(n => (Math.Round(n.InsertPoint.X, 3), Math.Round(n.InsertPoint.Y, 3))).Distinct().Count());
+        }
     }
 }
