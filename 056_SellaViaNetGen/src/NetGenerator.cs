@@ -686,7 +686,7 @@ namespace SellaVia.NetGen
                 minPointFront.PointIndices.Insert(minPointIndex + i + 1, front.PointIndices[currentIndexPos]);
             }
             if (minPointFront.PointIndices[minPointIndex + front.PointIndices.Count] != minPointFront.PointIndices[minPointIndex] &&
-                minPointFront.PointIndices[(minPointIndex + front.PointIndices.Count + 1)%front.PointIndices.Count] != minPointFront.PointIndices[minPointIndex])
+                minPointFront.PointIndices[(minPointIndex + front.PointIndices.Count + 1)%minPointFront.PointIndices.Count] != minPointFront.PointIndices[minPointIndex])
             {
                 minPointFront.PointIndices.Insert(minPointIndex + front.PointIndices.Count + 1, minPointFront.PointIndices[minPointIndex]);
             }
