@@ -32,5 +32,21 @@ namespace HdbZ.Calculation.Tests
             provider.StartCalculation();
             Assert.Null(provider.Status);
         }
+
+        [Fact]
+        public void ADetachedProviderNoLongerFollowsTheModel()
+        {
+            var services = new ApplicationServices(ApplicationRuntime.Production);
+            services.LoadServices(new[] { typeof(ApplicationServices).Assembly });
+            var position = (HDBPosition)((IServiceProvider)services).GetService<IViewController>().Model;
+            position.Geometry.Slab.Concrete = "C30/37";
+            position.Common.DesignCode = "ETA";
+            var provider = CalculationStrategyProviderFactory.GetCalculationStrategyProvider(services, position);
+            provider.Attach();
+            provider.Detach();
+
+            position.Common.DesignCode = "ETANOR";
+            Assert.IsType<CalculationEU>(provider.CalculationStrategy);
+        }
     }
 }
