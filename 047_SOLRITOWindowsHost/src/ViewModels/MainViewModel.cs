@@ -768,7 +768,8 @@ namespace SOLRITO.Windows.Host.ViewModels
                 if (optionsService != null && optionsService.ProgramStartType.Value == EnumDictionary.ProgramStartType.LASTSETTINGS)
                 {
                     IViewController view = ApplicationServices.GetInstance().GetService(typeof(IViewController)) as IViewController;
-                    Setting.SetValue("Options", "LastPosition", (view.Model as HDBPosition).GetXML());
+                    if (view?.Model is HDBPosition position)
+                        Setting.SetValue("Options", "LastPosition", position.GetXML());
                 }
 
                 SaveSettings();
