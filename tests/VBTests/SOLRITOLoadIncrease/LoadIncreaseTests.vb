@@ -43,7 +43,7 @@ Namespace SOLRITOLoadIncreaseTests
         End Function
 
         ''' <summary>
-        ''' The services as the program finds them in its folder, on the position of the issue: a
+        ''' The services as the program finds them in its folder, on this position: a
         ''' column 350 x 450 mm, d = 235 mm, VEd = 600 kN, Mx = 60 kNm.
         ''' </summary>
         Private Shared Function ProgramServices(ByRef p As HDBPosition) As ApplicationServices
@@ -61,8 +61,8 @@ Namespace SOLRITOLoadIncreaseTests
         ''' The inner column of ProgramServices: h = 2 d = 470, u1 = 2 (a + b) + 2 pi h,
         ''' W1 = b^2 / 2 + 2 a h + a b + pi h b + 4 h^2, k = 0.6 + (b / a - 1) 0.1.
         ''' </summary>
-        Private Shared ReadOnly IssueBeta As Double = 1 + (1600 + 2 * Math.PI * 470) * (0.6 + (450 / 350 - 1) * 0.1) * 60000 / 600 /
-                                                      (450 * 225 + 2 * 350 * 470 + 350 * 450 + Math.PI * 470 * 450 + 4 * 470 ^ 2)
+        Private Shared ReadOnly ColumnBeta As Double = 1 + (1600 + 2 * Math.PI * 470) * (0.6 + (450 / 350 - 1) * 0.1) * 60000 / 600 /
+                                                       (450 * 225 + 2 * 350 * 470 + 350 * 450 + Math.PI * 470 * 450 + 4 * 470 ^ 2)
 
         ''' <summary>
         ''' The services as the program finds them in its folder, its start refreshed (the template
@@ -111,7 +111,7 @@ Namespace SOLRITOLoadIncreaseTests
             Dim app = ProgramServices(p)
             DirectCast(app.GetService(GetType(IDataElementService)), IDataElementService).Add(p)
 
-            Assert.Equal((IssueBeta - 1) * 100, Position(app).Loads.StaticLoad.LoadIncreasePercent, 9)
+            Assert.Equal((ColumnBeta - 1) * 100, Position(app).Loads.StaticLoad.LoadIncreasePercent, 9)
         End Sub
 
         <Fact>
@@ -124,7 +124,7 @@ Namespace SOLRITOLoadIncreaseTests
             ' The perimeter that 034 builds from the ETA kernel at 2 d about the inner column has
             ' EC2's u1 and W1.
             Assert.IsType(Of LoadIncreaseFromPerimeterETA)(Provider(app))
-            Assert.Equal(IssueBeta, Provider(app).LoadIncrease, 9)
+            Assert.Equal(ColumnBeta, Provider(app).LoadIncrease, 9)
         End Sub
 
         <Fact>
