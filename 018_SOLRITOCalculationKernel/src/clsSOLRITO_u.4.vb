@@ -80,7 +80,7 @@ Partial Public Class clsSOLRITO_u
                     ' moves the angle seen from the arc centre into that corner's quadrant. When
                     ' xx equals xM, the division gives ±infinity and Atan gives ±90° before the
                     ' offset, with no error.
-                    Gamma1 = AddWinkel + Atan((yy - yM) / (xx - xM)) * 180.0 / 3.141592653589793
+                    Gamma1 = AddWinkel + Atan((yy - yM) / (xx - xM)) * 180.0 / PI
                     ' Gamma1 and Gamma2 are passed by value, so only the local copies change. When
                     ' both ends of the cut fall inside the arc, the next branch recomputes the
                     ' length with both corrected angles and replaces this value.
@@ -90,7 +90,7 @@ Partial Public Class clsSOLRITO_u
                     'Liegt der Ende-Alpha2 in einem Bogenrand, nur Teil bis Alpha2 anteilsmäßig berücksichtigen
                     xx = x_Schnittpunkt_Kreis(Kennung, xM, yM, TanGrad(Alpha2), ls)
                     yy = TanGrad(Alpha2) * xx
-                    Gamma2 = AddWinkel + Atan((yy - yM) / (xx - xM)) * 180.0 / 3.141592653589793
+                    Gamma2 = AddWinkel + Atan((yy - yM) / (xx - xM)) * 180.0 / PI
                     Get_Bogen_delta_ui = (6.283185307179586 * ls * (Gamma1 - Gamma2) / 360.0)
                 End If
             End If
@@ -175,18 +175,18 @@ Err_Get_Bogen_Sektor:
                     If SE <= Alpha1_(i) And SA >= Alpha2_(i) Then
                         ' This is an arc on a circle of diameter SEP + 2·ls. Example: SEP = 0.4,
                         ' ls = 0.1 and a 90° sector give π·0.6·90/360 ≈ 0.471.
-                        dui_(i) = ((3.141592653589793 * (SEP + 2 * ls) * (SE - SA) / 360))
+                        dui_(i) = ((PI * (SEP + 2 * ls) * (SE - SA) / 360))
                     ElseIf Alpha1_(i) <= SE And Alpha2_(i) >= SA Then
                         'Sektorgrenze schneidet Randlinie (il)
-                        dui_(i) = (3.141592653589793 * (SEP + 2 * ls) * (Alpha1_(i) - Alpha2_(i)) / 360)
+                        dui_(i) = (PI * (SEP + 2 * ls) * (Alpha1_(i) - Alpha2_(i)) / 360)
                     Else
                         ' Only one of these two checks can match here, since a cut with both ends
                         ' inside the sector is taken by the branch above.
                         If Alpha1_(i) > SA And Alpha1_(i) < SE Then
-                            dui_(i) = (3.141592653589793 * (SEP + 2 * ls) * (Alpha1_(i) - SA) / 360)
+                            dui_(i) = (PI * (SEP + 2 * ls) * (Alpha1_(i) - SA) / 360)
                         End If
                         If Alpha2_(i) < SE And Alpha2_(i) > SA Then
-                            dui_(i) = ((3.141592653589793 * (SEP + (2 * ls)) * (SE - Alpha2_(i))) / 360)
+                            dui_(i) = ((PI * (SEP + (2 * ls)) * (SE - Alpha2_(i))) / 360)
                         End If
 
                     End If
