@@ -37,7 +37,7 @@ internal class PlasticShearStessDistributionValuesStrategy
 				IArcSection arcSection = section as IArcSection;
 				// Distance from arc centre to arc centroid, r²·2·sin(θ/2)/L with θ in degrees.
 				// Example: r=1, θ=180 gives L=π and distance 2/π ≈ 0.637.
-				double num3 = 2.0 * Math.Pow(arcSection.Radius, 2.0) * Math.Sin(arcSection.Angle / 2.0 * 3.141592653589793 / 180.0) / arcSection.length;
+				double num3 = 2.0 * Math.Pow(arcSection.Radius, 2.0) * Math.Sin(arcSection.Angle / 2.0 * Math.PI / 180.0) / arcSection.length;
 				// The centroid lies on the bisector of the arc's opening angle, so the bisector is
 				// scaled to that distance.
 				Vector2D vector2D = VectorGeo.BisectorsOfAnAngle(arcSection.StartVector - arcSection.CenterVector, arcSection.EndVector - arcSection.CenterVector);
@@ -169,7 +169,7 @@ internal class PlasticShearStessDistributionValuesStrategy
 
 	private Vector2D Arc_Centroid(IArcSection arc)
 	{
-		double num = 2.0 * Math.Pow(arc.Radius, 2.0) * Math.Sin(arc.Angle / 2.0 * 3.141592653589793 / 180.0) / arc.length;
+		double num = 2.0 * Math.Pow(arc.Radius, 2.0) * Math.Sin(arc.Angle / 2.0 * Math.PI / 180.0) / arc.length;
 		Vector2D vector2D = VectorGeo.BisectorsOfAnAngle(arc.StartVector - arc.CenterVector, arc.EndVector - arc.CenterVector);
 		vector2D.Normalize();
 		vector2D *= num;
