@@ -50,33 +50,33 @@ namespace HdbZ.Calculation.ETA
                 return;
             }
 
-            double NotUsed_l_directional_element = 0;
+            double l_directional_element = 0;
 
             if (SlabType == EnumDictionary.SlabTyp.BottomPlate)
             {
                 if (m_Is_As_necessary)
                 {
                     // Example: erf_ls 300, distance factor 1.5, d 200 gives 300 + 300 + 200 = 800.
-                    NotUsed_l_directional_element = m_erf_ls + m_DistanceFactor_ua * d + d;
+                    l_directional_element = m_erf_ls + m_DistanceFactor_ua * d + d;
                 }
                 else if (m_ls_Acrit <= d + 0.0001)
                 {
-                    NotUsed_l_directional_element = 2 * d;
+                    l_directional_element = 2 * d;
                 }
                 else
                 {
-                    NotUsed_l_directional_element = 3 * d;
+                    l_directional_element = 3 * d;
                 }
             }
             else
             {
                 if (m_Is_As_necessary)
                 {
-                    NotUsed_l_directional_element = m_erf_ls + m_DistanceFactor_ua * d + d;
+                    l_directional_element = m_erf_ls + m_DistanceFactor_ua * d + d;
                 }
                 else
                 {
-                    NotUsed_l_directional_element = 3 * d;
+                    l_directional_element = 3 * d;
                 }
             }
 
@@ -88,62 +88,62 @@ namespace HdbZ.Calculation.ETA
                     l_bar_y_Formula = "{0} + 2 * l</BOT/bd/>";
                     // Two directional lengths on each axis, e.g. a 400, length 600 gives 400 +
                     // 1200 = 1600.
-                    l_bar_x = a + 2 * NotUsed_l_directional_element;
-                    l_bar_y = b + 2 * NotUsed_l_directional_element;
+                    l_bar_x = a + 2 * l_directional_element;
+                    l_bar_y = b + 2 * l_directional_element;
                     break;
                 case 2:
                     l_bar_x_Formula = "{0} + 2 * l</BOT/bd/>";
                     l_bar_y_Formula = "{0} + l</BOT/bd/>";
-                    l_bar_x = a + 2 * NotUsed_l_directional_element;
+                    l_bar_x = a + 2 * l_directional_element;
                     // Only one directional length on y; e is added in its place on the other side.
-                    l_bar_y = b + NotUsed_l_directional_element + e;
+                    l_bar_y = b + l_directional_element + e;
                     break;
                 case 3:
                     l_bar_x_Formula = "{0} + l</BOT/bd/>";
                     l_bar_y_Formula = "{0} + 2 * l</BOT/bd/>";
-                    l_bar_x = a + NotUsed_l_directional_element + c;
-                    l_bar_y = b + 2 * NotUsed_l_directional_element;
+                    l_bar_x = a + l_directional_element + c;
+                    l_bar_y = b + 2 * l_directional_element;
                     break;
                 case 4:
                     l_bar_x_Formula = "{0} + l</BOT/bd/>";
                     l_bar_y_Formula = "{0} + l</BOT/bd/>";
-                    l_bar_x = a + NotUsed_l_directional_element + c;
-                    l_bar_y = b + NotUsed_l_directional_element + e;
+                    l_bar_x = a + l_directional_element + c;
+                    l_bar_y = b + l_directional_element + e;
                     break;
                 case 5:
                     l_bar_x_Formula = "{0} + 2 * l</BOT/bd/>";
                     l_bar_y_Formula = "{0} + 2 * l</BOT/bd/>";
-                    l_bar_x = a + 2 * NotUsed_l_directional_element;
+                    l_bar_x = a + 2 * l_directional_element;
                     // Case 5 uses a single dimension for both directions, so y copies x.
                     l_bar_y = l_bar_x;
                     break;
                 case 6:
                     l_bar_x_Formula = "{0} + 2 * l</BOT/bd/>";
                     l_bar_y_Formula = "{0} + l</BOT/bd/>";
-                    l_bar_x = a + 2 * NotUsed_l_directional_element;
-                    l_bar_y = a + NotUsed_l_directional_element + e;
+                    l_bar_x = a + 2 * l_directional_element;
+                    l_bar_y = a + l_directional_element + e;
                     break;
                 case 7:
                     l_bar_x_Formula = "{0} + l</BOT/bd/>";
                     l_bar_y_Formula = "{0} + l</BOT/bd/>";
-                    l_bar_x = a + NotUsed_l_directional_element + c;
-                    l_bar_y = a + NotUsed_l_directional_element + e;
+                    l_bar_x = a + l_directional_element + c;
+                    l_bar_y = a + l_directional_element + e;
                     break;
                 case 8:
                     l_bar_x_Formula = "{0} + 2 * l</BOT/bd/>";
                     l_bar_y_Formula = "{0} + 2 * l</BOT/bd/>";
                     // Cases 8 and 9 add a single length although their formula text shows 2 ·
                     // l_bd.
-                    l_bar_x = a + NotUsed_l_directional_element;
-                    l_bar_y = a + NotUsed_l_directional_element;
+                    l_bar_x = a + l_directional_element;
+                    l_bar_y = a + l_directional_element;
                     l_bar_x_Slablength = l_bar_x - a;
                     l_bar_x_Slablength_Formula = "{0} + l</BOT/bd/>";
                     break;
                 case 9:
                     l_bar_x_Formula = "{0} + 2 * l</BOT/bd/>";
                     l_bar_y_Formula = "{0} + 2 * l</BOT/bd/>";
-                    l_bar_x = a + 2 * NotUsed_l_directional_element;
-                    l_bar_y = b + NotUsed_l_directional_element;
+                    l_bar_x = a + 2 * l_directional_element;
+                    l_bar_y = b + l_directional_element;
                     l_bar_y_Slablength = l_bar_y - b;
                     l_bar_y_Slablength_Formula = "{0} + l</BOT/bd/>";
                     break;
