@@ -112,39 +112,39 @@ namespace SellaVia.Movex
 		/// <returns>XML Repräsentation des Objektes.</returns>
 		public string GetXML()
 		{
-			StringBuilder test = new StringBuilder();
-			test.Append("<MOVEX_CONFIG>");
+			StringBuilder config = new StringBuilder();
+			config.Append("<MOVEX_CONFIG>");
 
 			for (int i = 0; i < positions.Count; i++)
 			{
-				test.Append("<POSITION>");
+				config.Append("<POSITION>");
 				// The marking passes through XML.RemoveNotAllowXMLChars before it is put into the
 				// attribute.
-				test.Append($"<Position value=\"{XML.RemoveNotAllowXMLChars(positions[i].Marking)}\"/>");
+				config.Append($"<Position value=\"{XML.RemoveNotAllowXMLChars(positions[i].Marking)}\"/>");
 
 				for (int j = 0; j < positions[i].Items.Count; j++)
 				{
 					// Element names are numbered from 1 by list index, e.g. the third item becomes
 					// <Item3>...</Item3>.
-					test.Append($"<Item{j + 1}>");
-					test.Append($"<ArtNum value=\"{SecurityElement.Escape(positions[i].Items[j].ArtNum)}\" />");
-					test.Append($"<Bezeichnung value=\"{SecurityElement.Escape(positions[i].Items[j].Bezeichnung)}\" />");
-					test.Append($"<Stueck value=\"{positions[i].Items[j].Stueck}\" />");
+					config.Append($"<Item{j + 1}>");
+					config.Append($"<ArtNum value=\"{SecurityElement.Escape(positions[i].Items[j].ArtNum)}\" />");
+					config.Append($"<Bezeichnung value=\"{SecurityElement.Escape(positions[i].Items[j].Bezeichnung)}\" />");
+					config.Append($"<Stueck value=\"{positions[i].Items[j].Stueck}\" />");
 
 					foreach (var item in positions[i].Items[j].AppendProperties)
 					{
 						// Each dictionary key becomes an element name, written after Stueck.
-						test.Append($"<{item.Key} value=\"{SecurityElement.Escape(item.Value)}\" />");
+						config.Append($"<{item.Key} value=\"{SecurityElement.Escape(item.Value)}\" />");
 					}
 					// The closing tag must use the same j + 1 as the opening tag.
-					test.Append($"</Item{j + 1}>");
+					config.Append($"</Item{j + 1}>");
 				}
 
-				test.Append("</POSITION>");
+				config.Append("</POSITION>");
 			}
 
-			test.Append("</MOVEX_CONFIG>");
-			return test.ToString();
+			config.Append("</MOVEX_CONFIG>");
+			return config.ToString();
 		}
 	}
 }
