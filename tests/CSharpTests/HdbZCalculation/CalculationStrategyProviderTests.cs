@@ -12,16 +12,22 @@ namespace HdbZ.Calculation.Tests
     // tests/VBTests/HdbZCalculationETA.
     public class CalculationStrategyProviderTests
     {
-        [Fact]
-        public void ANewDesignCodeSelectsItsCalculationAndACodeWithoutOneNone()
+        private static ICalculationStrategyProvider AttachedProviderOfAnEtaPosition(out HDBPosition position)
         {
             var services = new ApplicationServices(ApplicationRuntime.Production);
             services.LoadServices(new[] { typeof(ApplicationServices).Assembly });
-            var position = (HDBPosition)((IServiceProvider)services).GetService<IViewController>().Model;
+            position = (HDBPosition)((IServiceProvider)services).GetService<IViewController>().Model;
             position.Geometry.Slab.Concrete = "C30/37";
             position.Common.DesignCode = "ETA";
             var provider = CalculationStrategyProviderFactory.GetCalculationStrategyProvider(services, position);
             provider.Attach();
+            return provider;
+        }
+
+        [Fact]
+        public void ANewDesignCodeSelectsItsCalculationAndACodeWithoutOneNone()
+        {
+            var provider = AttachedProviderOfAnEtaPosition(out HDBPosition position);
             Assert.IsType<CalculationEU>(provider.CalculationStrategy);
 
             position.Common.DesignCode = "ETANOR";
@@ -36,13 +42,7 @@ namespace HdbZ.Calculation.Tests
         [Fact]
         public void ADetachedProviderNoLongerFollowsTheModel()
         {
-            var services = new ApplicationServices(ApplicationRuntime.Production);
-            services.LoadServices(new[] { typeof(ApplicationServices).Assembly });
-            var position = (HDBPosition)((IServiceProvider)services).GetService<IViewController>().Model;
-            position.Geometry.Slab.Concrete = "C30/37";
-            position.Common.DesignCode = "ETA";
-            var provider = CalculationStrategyProviderFactory.GetCalculationStrategyProvider(services, position);
-            provider.Attach();
+            var provider = AttachedProviderOfAnEtaPosition(out HDBPosition position);
             provider.Detach();
 
             position.Common.DesignCode = "ETANOR";
