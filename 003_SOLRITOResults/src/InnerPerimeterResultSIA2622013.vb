@@ -14,8 +14,8 @@ Public Class InnerPerimeterResultSIA2622013
   Implements IInnerPerimeterResultSIA2622013(Of EnumDictionary.PerimeterType)
 
   ''' <summary>
-  ''' Excluded from serialization and set only in the constructor, which deserialization does not
-  ''' run.
+  ''' Excluded from serialization; set in the constructor and resolved again on first use after
+  ''' deserialization.
   ''' </summary>
   <NonSerialized>
   Dim m_measurementService As AppMeasureUnit = Nothing
@@ -40,6 +40,7 @@ Public Class InnerPerimeterResultSIA2622013
 
   Protected Property MeasurementService As AppMeasureUnit
     Get
+      If m_measurementService Is Nothing Then m_measurementService = ApplicationServices.GetInstance.GetService(Of AppMeasureUnit)
       Return m_measurementService
     End Get
     Private Set(value As AppMeasureUnit)
