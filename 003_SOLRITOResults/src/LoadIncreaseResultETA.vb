@@ -5,6 +5,7 @@ Imports SOLRITO.Contracts
 ''' Adds no members; the EC2 load-increase results are reused to meet the ETA load-increase
 ''' interface.
 ''' </summary>
+<Serializable()>
 Public Class LoadIncreaseResultETA
     Inherits LoadIncreaseResultEC2
     Implements IETALoadIncreaseResults
