@@ -251,7 +251,7 @@ Public Class Quaternion
             End Select
         End If
         'Improve possible invalid initialisation
-        If mqElement(0) = Double.NaN Then mqElement(0) = CInt(mqElement(0) = 1)
+        If Double.IsNaN(mqElement(0)) Then mqElement(0) = CInt(mqElement(0) = 1)
     End Sub
 
     '***********************************************************************************************************************
@@ -321,7 +321,7 @@ Public Class Quaternion
             rfAngle = 2 * System.Math.Acos(mqElement(0))
         End If
 
-        If rfAngle = Double.NaN Then rfAngle = 0
+        If Double.IsNaN(rfAngle) Then rfAngle = 0
         ' Returneen Grad
         Return rfAngle * 180.0 / System.Math.PI
     End Function
