@@ -277,9 +277,9 @@ End Class
         '------------------------------
         If Count = 0 Then CreatePoints(4)
 
-        SetPoint(0, AX, AY)
+        SetPoint(0, AX, AY, AZ)
         SetPointDelta(1, cx, 0) 'X2/Y2
-        SetPointDelta(2, 0, cy)  'X3/Y3
+        SetPointDelta(2, 0, cy, cz)  'X3/Y3
         SetPointDelta(3, -cx, 0)  'X4/Y4
     End Sub
 End Class
@@ -1092,6 +1092,10 @@ End Class
 #Region "Scaling"
     Public Overrides Sub Scaling(ByVal x As Double, ByVal y As Double, ByVal z As Double)
         'skaliert Kreis mit den Faktoren "X", "Y" und "Z"
+        mRadiusPoint.X = mMPoint.X
+        mRadiusPoint.Y = mMPoint.Y + _Radius
+        mRadiusPoint.Z = mMPoint.Z
+
         mMPoint.X *= x
         mMPoint.Y *= y
         mMPoint.Z *= z
@@ -1101,7 +1105,7 @@ End Class
         mRadiusPoint.Z *= z
 
         ' The new radius is the distance between the scaled centre and the scaled mRadiusPoint,
-        ' which SetMinMax and DXF leave at the top point. Centre (2,3), radius 1 and factors x =
+        ' which is set to the top point before scaling. Centre (2,3), radius 1 and factors x =
         ' 2, y = 3 give centre (4,9), top point (4,12) and radius 3.
         _Radius = System.Math.Sqrt((mMPoint.X - mRadiusPoint.X) ^ 2 + (mMPoint.Y - mRadiusPoint.Y) ^ 2 + (mMPoint.Z - mRadiusPoint.Z) ^ 2)
 
