@@ -229,6 +229,8 @@ Public Class LineLoad
             mHeight = height * System.Math.Abs(q / maxLoadValue)
         End If
 
+        '已有舊資料先清除
+        Me.Clear()
         ' For any other LoadType nothing but the label is drawn.
         Select Case loadType
             Case LoadType.Load
