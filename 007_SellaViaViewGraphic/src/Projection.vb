@@ -227,7 +227,7 @@ Public Class Projection
         m_normn(0) = xwr - m_eyept(0)
         m_normn(1) = ywr - m_eyept(1)
         m_normn(2) = zwr - m_eyept(2)
-        ' Z is up. When eye and reference both lie on the Z axis, the view runs along Z, so up
+        ' Z is up. When the eye lies directly above or below the reference, the view runs along Z, so up
         ' becomes +Y when looking down and -Y when looking up.
         m_upvec(0) = 0.0
         m_upvec(1) = 0.0
@@ -235,8 +235,7 @@ Public Class Projection
         '
         ' Sonderfaelle
         '
-        If Abs(xwe) < INV_EPS_GI And Abs(ywe) < INV_EPS_GI And
-                                    Abs(xwr) < INV_EPS_GI And Abs(ywr) < INV_EPS_GI Then
+        If Abs(xwr - xwe) < INV_EPS_GI And Abs(ywr - ywe) < INV_EPS_GI Then
             If zwe >= zwr Then
                 m_upvec(1) = +1.0
             Else
