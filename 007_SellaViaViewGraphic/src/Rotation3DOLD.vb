@@ -122,9 +122,9 @@ Public Class Rotation3DOLD
 
     Public Sub Save()
         ClearMatrix(Save_Matrix)
-        Save_Matrix = Matrix
+        Save_Matrix = CType(Matrix.Clone(), Double(,))
     End Sub
     Public Sub Restore()
-        Matrix = Save_Matrix
+        Matrix = CType(Save_Matrix.Clone(), Double(,))
     End Sub
 End Class
