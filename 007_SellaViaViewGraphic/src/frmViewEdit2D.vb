@@ -80,6 +80,7 @@ Public Class frmViewEdit2D
     Private Sub frmView_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         ' KeyData includes modifiers, so, for example, Shift+F2 does not match F2.
+        If _Picture IsNot Nothing Then
         Select Case e.KeyData
 
             Case Keys.Escape
@@ -95,6 +96,7 @@ Public Class frmViewEdit2D
                 _Picture.Viewport.ZoomCenter(-0.25)
                 e.Handled = True
         End Select
+        End If ' _Picture IsNot Nothing
 
         ' This is checked on KeyCode, so Ctrl is recognised alone or together with other keys.
         ' Every KeyDown, including auto-repeat while the key is held, flips the opacity.
@@ -427,6 +429,9 @@ Public Class frmViewEdit2D
         Set(value As vp_Picture)
 
             ' The value must not be Nothing, because its Viewport is read right away.
+            If _Picture IsNot Nothing AndAlso _Picture.Viewport IsNot Nothing Then
+                RemoveHandler _Picture.Viewport.DoEdit, AddressOf Viewport_DoEdit
+            End If
             _Picture = value
             If _Picture.Viewport IsNot Nothing Then
 
