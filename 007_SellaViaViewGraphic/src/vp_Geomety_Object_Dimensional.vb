@@ -30,6 +30,7 @@ Public Class vp_Dimensional_Line
     Private _StartPoint As vp_Point = New vp_Point
     Private _EndPoint As vp_Point = New vp_Point
     Private _DriveAngle As Double = 0.0
+    <NonSerialized()> Private _HighlightFont As Font
 
     Public SpecialRoundingRule As Func(Of Double, Double)
 
@@ -541,15 +542,18 @@ Public Class vp_Dimensional_Line
     End Function
 
     Public Overrides Sub SetHightLighting(ByVal g As Graphics, ByVal hightLighting As Boolean)
+        Dim oldFont As Font = _HighlightFont
         If hightLighting Then
             mDLText.Color = Color.Blue
             ' A new Font is built from the current one each time. The object is redrawn
             ' immediately on the given Graphics.
-            mDLText.Font = New Font(mDLText.Font, FontStyle.Underline)
+            _HighlightFont = New Font(mDLText.Font, FontStyle.Underline)
         Else
             mDLText.Color = Color.Black
-            mDLText.Font = New Font(mDLText.Font, FontStyle.Regular)
+            _HighlightFont = New Font(mDLText.Font, FontStyle.Regular)
         End If
+        mDLText.Font = _HighlightFont
+        If oldFont IsNot Nothing Then oldFont.Dispose()
         Draw(g)
     End Sub
 
@@ -729,15 +733,15 @@ Public Class vp_DimensionalAngle
         mDL_TextAlign = TextAlign
 
         'Linien zeichnen
-        Linie(0).SetValue(P0.X + BaseDistance + ML_Abst, 0, P0.X + BaseDistance + ML_Abst + ML_lo + ML_lu, 0)
+        Linie(0).SetValue(P0.X + BaseDistance + ML_Abst, P0.Y, P0.X + BaseDistance + ML_Abst + ML_lo + ML_lu, P0.Y)
         Linie(0).Drive(P0, StartWinkel)
-        Linie(1).SetValue(P0.X + BaseDistance + ML_Abst, 0, P0.X + BaseDistance + ML_Abst + ML_lo + ML_lu, 0)
+        Linie(1).SetValue(P0.X + BaseDistance + ML_Abst, P0.Y, P0.X + BaseDistance + ML_Abst + ML_lo + ML_lu, P0.Y)
         Linie(1).Drive(P0, EndWinkel)
-        Linie(2).SetValue(P0.X + BaseDistance + ML_Abst + ML_lo - ML_ls / 2, ML_ls / 2, _
-                          P0.X + BaseDistance + ML_Abst + ML_lo + ML_ls / 2, -ML_ls / 2)
+        Linie(2).SetValue(P0.X + BaseDistance + ML_Abst + ML_lo - ML_ls / 2, P0.Y + ML_ls / 2, _
+                          P0.X + BaseDistance + ML_Abst + ML_lo + ML_ls / 2, P0.Y - ML_ls / 2)
         Linie(2).Drive(P0, StartWinkel)
-        Linie(3).SetValue(P0.X + BaseDistance + ML_Abst + ML_lo - ML_ls / 2, ML_ls / 2, _
-                          P0.X + BaseDistance + ML_Abst + ML_lo + ML_ls / 2, -ML_ls / 2)
+        Linie(3).SetValue(P0.X + BaseDistance + ML_Abst + ML_lo - ML_ls / 2, P0.Y + ML_ls / 2, _
+                          P0.X + BaseDistance + ML_Abst + ML_lo + ML_ls / 2, P0.Y - ML_ls / 2)
         Linie(3).Drive(P0, EndWinkel)
         'Bogen zeichnen
 
@@ -764,7 +768,7 @@ Public Class vp_DimensionalAngle
 
         'Text ausgeben
         TextPunkt.X = P0.X + BaseDistance + ML_Abst + ML_lo + ML_AbMt
-        TextPunkt.Y = 0
+        TextPunkt.Y = P0.Y
         ' The label sits on the bisector at radius r + ML_AbMt. Its angle minus 90° makes it
         ' run tangent to the arc.
         TextWinkel = (EndWinkel + StartWinkel) / 2
@@ -853,6 +857,7 @@ Public Class vp_ArcMoment
     Dim _allowHightlighting As Boolean = True
     Dim _allowMouseOver As Boolean = False
     Dim _allowMouseClick As Boolean = False
+    Dim _HighlightFont As Font
 
 
     ''' <summary> Default Konstruktor</summary>
@@ -1091,13 +1096,16 @@ Public Class vp_ArcMoment
     End Function
 
     Public Sub SetHightLighting(g As Graphics, hightLighting As Boolean) Implements IEditable.SetHightLighting
+        Dim oldFont As Font = _HighlightFont
         If (hightLighting) Then
             _Text.Color = Color.Blue
-            _Text.Font = New Font(_Text.Font, FontStyle.Underline)
+            _HighlightFont = New Font(_Text.Font, FontStyle.Underline)
         Else
             _Text.Color = Color.Black
-            _Text.Font = New Font(_Text.Font, FontStyle.Regular)
+            _HighlightFont = New Font(_Text.Font, FontStyle.Regular)
         End If
+        _Text.Font = _HighlightFont
+        If oldFont IsNot Nothing Then oldFont.Dispose()
         Draw(g)
     End Sub
 
