@@ -159,7 +159,7 @@ Public Class vp_PartPicture
 
         If m_ObjList.Contains(viewObj) Then
 
-            Dim index As Integer = m_ObjList.Count
+            Dim index As Integer = m_ObjList.Count - 1
 
             m_ObjList.Remove(viewObj)
 
@@ -379,6 +379,8 @@ Public Class vp_PartPicture
 
         Next
 
+        If min.X > max.X Then Exit Sub
+
         mBounds.X = min.X
         mBounds.Y = min.Y
         mBounds.Width = max.X - min.X
@@ -589,6 +591,7 @@ Public NotInheritable Class vp_Picture
             If Not _IsClearing Or Not Me.Viewport.IsFrozen Then objG.Clear(Me.m_BackColor)
 
             If Me.Visible Then Me.Draw(objG)
+            objG.Dispose()
 
             'Nach dem Unterlegen auf dem Cover anzeigen
             If Not Me.Viewport.Cover Is Nothing Then
