@@ -65,7 +65,7 @@ Public Class vp_PolygonArrow
     Sub SetValue(ax As Double, ay As Double, length As Double, angle As Double)
         ' Defaults to a shank 5% of the length wide and a head factor of 0.1. Both overwrite the
         ' stored HeadFactor and ShankWidth.
-        SetValue(ax, ay, length, 0.05 * length, 0.1, angle)
+        SetValue(ax, ay, length, 0.05 * System.Math.Abs(length), 0.1, angle)
     End Sub
 
     Sub SetValue(ax As Double, ay As Double, length As Double, shankWidth As Double, headFactor As Double, angle As Double)
@@ -107,7 +107,7 @@ Public Class vp_PolygonArrow
         If length < 0 Then
             Me.Drive(outline(0), 180.0)
             Me.Move(absLength, 0)
-            Me.Drive(outline(0), angle)
+            Me.Drive(outline(4), angle)
         Else
             Me.Drive(outline(0), angle)
         End If
