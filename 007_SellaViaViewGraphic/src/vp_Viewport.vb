@@ -526,7 +526,9 @@ Public Class vp_Viewport
         Dim w As Single = bottomright.XDraw - topleft.XDraw
         Dim h As Single = topleft.YDraw - bottomright.YDraw
 
-        g.DrawRectangle(New Pen(color, 2.0F), topleft.XDraw, topleft.YDraw - h, w, h)
+        Using p As New Pen(color, 2.0F)
+            g.DrawRectangle(p, topleft.XDraw, topleft.YDraw - h, w, h)
+        End Using
 
     End Sub
 
@@ -906,6 +908,7 @@ Public Class vp_Viewport
                     Clipboard.SetDataObject(m_Cover.Image, True)
                 End If
             End If
+            b.Dispose()
         End If
     End Sub
 
@@ -924,6 +927,7 @@ Public Class vp_Viewport
                     m_Cover.Image.Save(FileName, ImageFormat)
                 End If
             End If
+            b.Dispose()
         End If
     End Sub
 
