@@ -95,7 +95,7 @@ Public Class CAD
         If Not Object.ReferenceEquals(Me.m_hdbZPositions, Nothing) Then
             xmlValues.Append("<HdbZPositions>")
             For Each hdbZPosition In Me.m_hdbZPositions
-                xmlValues.AppendFormat("<Position ElementName=""{0}"">", hdbZPosition.ElementName)
+                xmlValues.AppendFormat("<Position ElementName=""{0}"">", System.Security.SecurityElement.Escape(hdbZPosition.ElementName))
                 xmlValues.Append(XML.ValueString("InsertPointX", hdbZPosition.InsertPoint.X.ToString))
                 xmlValues.Append(XML.ValueString("InsertPointY", hdbZPosition.InsertPoint.Y.ToString))
                 ' The angle of Direction is stored rather than the vector itself. Loading rebuilds
