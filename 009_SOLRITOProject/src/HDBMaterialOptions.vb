@@ -151,17 +151,17 @@ Public Class HDBMaterialOptions
         End If
       Next
     End If
-    _MaterialOptions = _MaterialOptions.Clone()
     If Not _MaterialOptions Is Nothing Then
+      _MaterialOptions = _MaterialOptions.Clone()
       For i As Integer = 0 To _MaterialOptions.Count - 1
         If TypeOf (_MaterialOptions(i)) Is IModel Then
           AddHandler DirectCast(_MaterialOptions(i), System.ComponentModel.INotifyPropertyChanged).PropertyChanged, AddressOf Me.CalcOptions_PropertyChanged
         End If
       Next
+      For i As Integer = 0 To _MaterialOptions.Count - 1
+        DirectCast(_MaterialOptions(i), IDataXMLValues).SetXMLValues(node)
+      Next
     End If
-    For i As Integer = 0 To _MaterialOptions.Count - 1
-      DirectCast(_MaterialOptions(i), IDataXMLValues).SetXMLValues(node)
-    Next
   End Sub
 
 #End Region
