@@ -149,9 +149,10 @@ Public Class HdbData
     Private Function GetHashCodeFromXML() As String
         ' If the XML is Nothing, an empty string is hashed instead.
         Dim inputBuf = Encoding.UTF8.GetBytes(If(Me.GetXML, String.Empty))
-        Dim provider = New Security.Cryptography.MD5CryptoServiceProvider()
-        Dim byteHash As Byte() = provider.ComputeHash(inputBuf)
-        ' The digest is returned as hex pairs separated by dashes.
-        Return BitConverter.ToString(byteHash)
+        Using provider = New Security.Cryptography.MD5CryptoServiceProvider()
+            Dim byteHash As Byte() = provider.ComputeHash(inputBuf)
+            ' The digest is returned as hex pairs separated by dashes.
+            Return BitConverter.ToString(byteHash)
+        End Using
     End Function
 End Class
