@@ -241,6 +241,8 @@ Public Class SIA2622013TotalCollapseMaterialOption
     dictionary.Add(Me.GetType().ToString() & ".ReinforcementInclination", Me.ReinforcementInclination)
     If dictionary.Contains(Me.GetType().ToString() & ".IsReinforcementInsteadSecuring") Then dictionary.Remove(Me.GetType().ToString() & ".IsReinforcementInsteadSecuring")
     dictionary.Add(Me.GetType().ToString() & ".IsReinforcementInsteadSecuring", Me.IsReinforcementInsteadSecuring)
+    If dictionary.Contains(Me.GetType().ToString() & ".IsAsres_necessary") Then dictionary.Remove(Me.GetType().ToString() & ".IsAsres_necessary")
+    dictionary.Add(Me.GetType().ToString() & ".IsAsres_necessary", Me.IsAsres_necessary)
 
   End Sub
 
@@ -254,6 +256,7 @@ Public Class SIA2622013TotalCollapseMaterialOption
     If dictionary.Contains(Me.GetType().ToString() & ".DuctilityClass") Then Me.DuctilityClass = CStr(dictionary(Me.GetType().ToString() & ".DuctilityClass"))
     If dictionary.Contains(Me.GetType().ToString() & ".ReinforcementInclination") Then Me.ReinforcementInclination = CInt(dictionary(Me.GetType().ToString() & ".ReinforcementInclination"))
     If dictionary.Contains(Me.GetType().ToString() & ".IsReinforcementInsteadSecuring") Then Me.IsReinforcementInsteadSecuring = CBool(dictionary(Me.GetType().ToString() & ".IsReinforcementInsteadSecuring"))
+    If dictionary.Contains(Me.GetType().ToString() & ".IsAsres_necessary") Then Me.IsAsres_necessary = CBool(dictionary(Me.GetType().ToString() & ".IsAsres_necessary"))
   End Sub
 
 
