@@ -429,9 +429,9 @@ Public Class ViewController : Implements Contracts.IViewController, Contracts.ID
             pEscapedText &= ch
         Next
         text = pEscapedText
-        ' \z ties the optional "(n)" and the trailing spaces to the very end of the position
-        ' text.
-        Dim pPattern As String = String.Format("{0} *(\((?<num>\d*)\))? *\z", text)
+        ' \A ties the name to the start of the position text, and \z ties the optional "(n)"
+        ' and the trailing spaces to the very end of the position text.
+        Dim pPattern As String = String.Format("\A{0} *(\((?<num>\d*)\))? *\z", text)
         Dim pMaxNumer As Integer = -1
         Dim pMatch As Match
         ' Where is lazy. Count() is what runs the lambda over every position, and the lambda
