@@ -88,6 +88,7 @@ Public Class LoadIncreaseService
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not disposedValue Then
             If disposing Then
+                LoadIncrease_Provider = Nothing
                 ViewController = Nothing
             End If
         End If
