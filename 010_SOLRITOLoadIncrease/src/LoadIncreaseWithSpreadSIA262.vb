@@ -96,7 +96,11 @@ Public Class LoadIncreaseWithSpreadSIA262
         Me.VdEx = 2.0 * Math.Max(Math.Max(ExA, ExB), Math.Max(ExC, ExD))
 
         ' VdEx is read back in kN, the same unit it was written in just above.
-        Dim BetaEx As Double = Vinf / VdEx(Pointload.kN)
+        ' The ratio does not depend on the load, so with no load it is taken from the areas.
+        Dim BetaEx As Double = NHase / (2.0 * Math.Max(Math.Max(Aa + Ab, Ab + Ac), Math.Max(Ac + Ad, Aa + Ad)))
+        If VdEx(Pointload.kN) <> 0 Then
+            BetaEx = Vinf / VdEx(Pointload.kN)
+        End If
         BetaEx = Math.Min(BetaEx, 0.9)
         position.Loads.StaticLoad.LoadIncreasePercent = BetaEx
     End Sub
