@@ -30,8 +30,9 @@ Public Class DalnonoContact
 
     Private Shared Sub ShowDialog()
 
-        Dim form As New frmDalnonoContact
-        form.Display(_CountryContacts)
+        Using form As New frmDalnonoContact
+            form.Display(_CountryContacts)
+        End Using
 
     End Sub
 
