@@ -21,7 +21,6 @@ Public Class ExtractEmbeddedPDF
         Dim manifestResourceNames As String() = currentAssembly.GetManifestResourceNames()
 
         For Each resourceName As String In manifestResourceNames
-            Dim stream As Stream = currentAssembly.GetManifestResourceStream(resourceName)
             Dim sb As New StringBuilder()
             ' The namespace prefix is removed and the dot-separated parts become folders, except
             ' the last two, which form name and extension. For example,
@@ -47,7 +46,7 @@ Public Class ExtractEmbeddedPDF
             Next
             Dim name As String = Path.Combine(saveDirectory, sb.ToString())
 
-            Using fs As New FileStream(name, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+            Using stream As Stream = currentAssembly.GetManifestResourceStream(resourceName), fs As New FileStream(name, FileMode.Create, FileAccess.ReadWrite)
                 Await stream.CopyToAsync(fs)
             End Using
         Next
