@@ -351,7 +351,8 @@ Public Class frmAdminConfigCustomDialog
                 With body
                     'Body mit LF, normal mit %0a und  "%0a","%0d"
                     .Append("&body=")
-                    ' AppendLine also adds a raw Environment.NewLine after each encoded break.
+                    ' AppendLine also adds a raw Environment.NewLine after each encoded break; these are
+                    ' taken out below.
                     .AppendLine(STR_newLine)
                     .AppendLine($"{My.Resources.RequestRegForCitrixOrTerminalServer}")
                     .AppendLine(STR_newLine)
@@ -371,7 +372,7 @@ Public Class frmAdminConfigCustomDialog
                     .AppendLine(STR_newLine)
                     .AppendLine(STR_newLine)
                     .AppendLine($"{My.Resources.EmailContactDetails}")
-                    _mailbody = .ToString()
+                    _mailbody = .ToString().Replace(Environment.NewLine, String.Empty)
                 End With
 
                 SendEmailWithRequestForRegistrationExtracted(_mailbody, _mailsubject, aMailApp)
@@ -470,21 +471,21 @@ Public Class frmAdminConfigCustomDialog
         ' A culture name starting with "de" selects the German PDF, any other selects the English
         ' one. Deleting a missing file does nothing, so the extract below always writes a fresh
         ' copy.
-        Dim path As String = System.Environment.GetEnvironmentVariable("TEMP")
-        Dim filename As String = String.Empty
-        If Threading.Thread.CurrentThread.CurrentUICulture.Name.StartsWith("de") Then
-            filename = $"{path}\HowTo_DE.pdf"
-            My.Computer.FileSystem.GetFileInfo(filename.ToString).Delete()
-        Else
-            filename = $"{path}\HowTo_EN.pdf"
-            My.Computer.FileSystem.GetFileInfo(filename.ToString).Delete()
-        End If
-
-        ' The await resumes on the UI thread, so the following MessageBox and SendToBack run
-        ' there.
-        Await handler.EnsureUnpacked(path)
-
         Try
+            Dim path As String = System.Environment.GetEnvironmentVariable("TEMP")
+            Dim filename As String = String.Empty
+            If Threading.Thread.CurrentThread.CurrentUICulture.Name.StartsWith("de") Then
+                filename = $"{path}\HowTo_DE.pdf"
+                My.Computer.FileSystem.GetFileInfo(filename.ToString).Delete()
+            Else
+                filename = $"{path}\HowTo_EN.pdf"
+                My.Computer.FileSystem.GetFileInfo(filename.ToString).Delete()
+            End If
+
+            ' The await resumes on the UI thread, so the following MessageBox and SendToBack run
+            ' there.
+            Await handler.EnsureUnpacked(path)
+
             Process.Start(filename)
         Catch ex As Exception
             MessageBox.Show($"Citrix_TerminalServer_Config.frmAdminConfigCustomDialog.btnHelp(){Environment.NewLine}{ex.GetType()}{Environment.NewLine}{ex.Message}{Environment.NewLine}{ex.TargetSite}{Environment.NewLine}{ex.StackTrace}", _MessageBoxCaption, MessageBoxButtons.OK, MessageBoxIcon.Error)
