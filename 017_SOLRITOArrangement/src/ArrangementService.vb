@@ -83,11 +83,15 @@ Public Class ArrangementService
             If disposing Then
                 ' Im Dispose-Vorgang aufzuräumende Ressourcen (verwaltete und nicht verwaltete Ressourcen) 
                 ' freigeben
-                _ViewController.Detach(Me)
+                If Not _ViewController Is Nothing Then
+                    _ViewController.Detach(Me)
+                End If
                 _ViewController = Nothing
 
-                RemoveHandler _Calculation.Cleared, AddressOf Calculation_Cleared
-                RemoveHandler _Calculation.Calculated, AddressOf Calculation_Calculated
+                If Not _Calculation Is Nothing Then
+                    RemoveHandler _Calculation.Cleared, AddressOf Calculation_Cleared
+                    RemoveHandler _Calculation.Calculated, AddressOf Calculation_Calculated
+                End If
                 _Calculation = Nothing
 
             End If
@@ -132,7 +136,9 @@ Public Class ArrangementService
         If (Not _StudRailList Is Nothing) Then
             _StudRailList.Clear()
         End If
-        Automatic = True
+        If Not _Position Is Nothing Then
+            Automatic = True
+        End If
         OnPropertyChanged("Clear")
     End Sub
     Private Sub Calculation_Cleared(sender As Object, e As EventArgs)
