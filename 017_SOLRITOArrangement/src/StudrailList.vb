@@ -24,7 +24,7 @@ Public Class StudrailList
 
 	''' <summary>
 	''' -1 means the count has not been computed yet. IntermediateAreaCount computes it on first
-	''' read and Clear resets it.
+	''' read and adding, inserting, removing or clearing rails resets it.
 	''' </summary>
 	Private _IntermediateElementsCount As Integer = -1
 
@@ -147,6 +147,7 @@ Public Class StudrailList
 #End Region
 
 	Public Sub Add(ByVal item As IStudRail) Implements System.Collections.Generic.ICollection(Of IStudrail).Add
+		_IntermediateElementsCount = -1
 		_RailList.Add(item)
 		firePropertyChanged("Add")
 	End Sub
@@ -166,6 +167,7 @@ Public Class StudrailList
 	End Sub
 
 	Public Function Remove(ByVal item As IStudRail) As Boolean Implements System.Collections.Generic.ICollection(Of IStudrail).Remove
+		_IntermediateElementsCount = -1
 		Return _RailList.Remove(item)
 	End Function
 
@@ -174,10 +176,12 @@ Public Class StudrailList
 	End Function
 
 	Public Sub Insert(index As Integer, item As IStudrail) Implements IList(Of IStudrail).Insert
+		_IntermediateElementsCount = -1
 		_RailList.Insert(index, item)
 	End Sub
 
 	Public Sub RemoveAt(index As Integer) Implements IList(Of IStudrail).RemoveAt
+		_IntermediateElementsCount = -1
 		_RailList.RemoveAt(index)
 	End Sub
 
@@ -201,6 +205,7 @@ Public Class StudrailList
 		' The rail is added before its values are read. If SetXMLValues throws, the half-filled
 		' rail stays in the list.
 		Dim studrail As IStudRail = New Studrail
+		_IntermediateElementsCount = -1
 		_RailList.Add(studrail)
 		' Studrail must implement IDataXMLValues or the DirectCast throws.
 		DirectCast(studrail, IDataXMLValues).SetXMLValues(xmlNode)
