@@ -175,6 +175,7 @@ Public MustInherit Class StudrailPositionsStrategySOLRITOBase
 			Dim angle As Double = 180
 
 			GetTangenteToOpening(_Position.Geometry.OpeningsList(i), nP1, nP2)
+			If nP1 Is Nothing Or nP2 Is Nothing Then Continue For
 
 			Dim v1 As New Vector2D(nP1)
 			Dim v2 As New Vector2D(nP2)
