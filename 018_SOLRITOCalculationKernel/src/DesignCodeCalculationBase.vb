@@ -1023,6 +1023,7 @@ Public MustInherit Class DesignCodeCalculationBase
         m_VEd = 0
         m_VEddynMax = 0
         m_BETA = 0
+        m_BETAfak = (100.0# + m_BETA) / 100.0#
         m_co = 0
         m_cu = 0
         m_vRd_ct_m = 0
@@ -1089,6 +1090,7 @@ Public MustInherit Class DesignCodeCalculationBase
         m_select16 = AV(16) And m_select16
         m_select18 = AV(18) And m_select18
         m_select20 = AV(20) And m_select20
+        m_select24 = AV(24) And m_select24
         m_select25 = AV(25) And m_select25
 
 
