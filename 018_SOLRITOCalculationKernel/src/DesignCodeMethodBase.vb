@@ -1356,8 +1356,10 @@ Anord_bestimmt:
         Get_VRd_ct_a()
         m_vorh_ua = m_ua_HDB
         m_OuterPerimeterType = m_TempPerimeterType
+        detok = (m_VEd * m_BETA_red <= m_VRd_ct_a_HDB)
 
         PerimeterCalculationSetUiPerimeter("ua", m_lsExisting + 1.5 * m_d)
+        Return detok
     End Function
 
     ''' <summary>
