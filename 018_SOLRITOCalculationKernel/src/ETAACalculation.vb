@@ -63,12 +63,12 @@ Public Class ETAACalculation : Inherits ETACalculation
         m_kappa_a = Math.Min(2, 1 + Math.Sqrt(200 / m_d))
         m_min_vRd_ct_m_a = 0.0525 / m_GAMMA_C * Math.Pow(m_kappa_a, 1.5) * Math.Sqrt(m_fck) * m_d
         ' The ≥ 800 test comes first, so the interpolating branch only covers 600 < d < 800.
-        ' The interpolation runs on m_dm_crit. Example: dm_crit = 700 gives 0.0525 − 0.0075 =
+        ' The interpolation runs on m_d. Example: d = 700 gives 0.0525 − 0.0075 =
         ' 0.045.
         If m_d >= 800 Then
             m_min_vRd_ct_m_a = 0.0375 / m_GAMMA_C * Math.Pow(m_kappa_a, 1.5) * Math.Sqrt(m_fck) * m_d
         ElseIf m_d > 600 Then
-            m_min_vRd_ct_m_a = (0.0525 - 0.015 * (m_dm_crit - 600) / 200) / m_GAMMA_C * Math.Pow(m_kappa_a, 1.5) * Math.Sqrt(m_fck) * m_d
+            m_min_vRd_ct_m_a = (0.0525 - 0.015 * (m_d - 600) / 200) / m_GAMMA_C * Math.Pow(m_kappa_a, 1.5) * Math.Sqrt(m_fck) * m_d
         End If
 
         m_CRdc_a = lambda / m_GAMMA_C
@@ -214,6 +214,7 @@ Public Class ETAACalculation : Inherits ETACalculation
                 m_aIsBladeColumn = False
                 m_bIsBladeColumn = False
                 ST.IsBladeColumn = False
+                m_IsBladeColumn = False
                 m_a1 = m_A
                 m_b1 = m_B
                 CreateGeometryModelAction?.Invoke()
@@ -353,7 +354,7 @@ Public Class ETAACalculation : Inherits ETACalculation
                 m_u0_VRd_max = aEquivalent + aEquivalent - m_du0
                 m_ASt_u0 = aEquivalent ^ 2
             Case 8
-                m_u0_VRd_max = 2 * m_A
+                m_u0_VRd_max = 2 * m_A - m_du0
                 m_ASt_u0 = m_A ^ 2 - (m_A - m_B) ^ 2
             Case 9
                 m_u0_VRd_max = m_a1 + 2 * m_b1 - m_du0
