@@ -96,8 +96,9 @@ Partial Public Class ETACalculation
         End Get
         Set(value As String)
             ' Only an actual change of value acts. Each change into "ETA" divides fcd by 0.85
-            ' once, and leaving "ETA" does not multiply it back.
+            ' once, and leaving "ETA" multiplies it back.
             If m_DesignCode <> value Then
+                If m_DesignCode = "ETA" Then m_fcd *= 0.85
                 m_DesignCode = value
                 If m_DesignCode = "ETA" Then
                     m_Alfa = 1.0
@@ -772,7 +773,7 @@ Partial Public Class ETACalculation
         If m_d >= 800.0 Then
             Me.m_min_vRd_ct_m_a = 0.0375 / m_GAMMA_C * m_kappa_a ^ 1.5 * System.Math.Sqrt(m_fck) * m_d
         ElseIf m_d > 600.0 Then
-            Me.m_min_vRd_ct_m_a = (0.0525 - 0.015 * (m_dm_crit - 600.0) / 200.0) / m_GAMMA_C * m_kappa_a ^ 1.5 * System.Math.Sqrt(m_fck) * m_d
+            Me.m_min_vRd_ct_m_a = (0.0525 - 0.015 * (m_d - 600.0) / 200.0) / m_GAMMA_C * m_kappa_a ^ 1.5 * System.Math.Sqrt(m_fck) * m_d
         End If
 
 
