@@ -123,6 +123,9 @@ Partial Public Class ETACalculation
             ' becomes "/140".
             m_typinnen = Replace(m_typinnen, "1x", "")
 
+            m_lel2 = 0.0
+            m_lel3 = 0.0
+            m_lel4 = 0.0
             m_l = m_lel1
 
         End If
@@ -314,7 +317,7 @@ Partial Public Class ETACalculation
 
 
     Private Sub Get_Typ_Name_complete_SteelShearHead()
-        Dim l_landarray(12) As Double
+        Dim l_landarray(13) As Double
         Dim i As Integer
         m_lu = 75.0                                                   'Länge der U-Schlaufen
 
@@ -324,7 +327,7 @@ Partial Public Class ETACalculation
         m_typ = "SOLRITO-" & m_dA & "/"
         m_typinnen = m_typ & m_ha & "-" & (m_fbump) & "/"
         Dim l_d As Double = m_d
-        ' Unused entries must stay zero, because the name sums all twelve entries plus m_lu
+        ' Unused entries must stay zero, because the name sums all entries plus m_lu
         ' rather than using m_lel1.
         For i = 1 To 12 Step 1
             l_landarray(i) = 0.0
@@ -362,7 +365,7 @@ Partial Public Class ETACalculation
             m_l11 = l_landarray(11)
             m_l12 = l_landarray(12)
             Dim l_sum As Double = m_lu
-            For i = 1 To 12
+            For i = 1 To UBound(l_landarray)
                 l_sum = l_sum + l_landarray(i)
             Next i
             m_typinnen = m_typinnen & l_sum & "-SP (" & m_l1 & "/" & m_l2 & "/" & m_l3
@@ -408,7 +411,7 @@ Partial Public Class ETACalculation
             m_l12 = l_landarray(12)
             l_sum = m_lu
 
-            For i = 1 To 12
+            For i = 1 To UBound(l_landarray)
                 l_sum = l_sum + l_landarray(i)
             Next i
             m_typinnen = m_typinnen & l_sum & "-SP (" & m_l1 & "/" & m_l2 & "/" & m_l3 & "/" & m_l4
