@@ -258,7 +258,7 @@ Partial Public Class ETACalculation
             Dim ASt As Double
             Select Case m_Fall
                 Case 1, 2, 3, 4,
-                     9
+                     9, 10
                     ' For example, A = B = 400 gives 452. Fall values not listed leave ASt at
                     ' 0, which passes the ASt < 500 test.
                     ASt = 1.13 * Sqrt(.A * .B)
