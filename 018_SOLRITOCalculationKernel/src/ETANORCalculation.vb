@@ -177,9 +177,9 @@ Public Class ETANORCalculation
         If m_d >= 800 Then
             m_min_vRd_ct_m_a = 0.0375 / m_GAMMA_C * m_kappa_a ^ (3 / 2) * Math.Sqrt(m_fck) * m_d
         ElseIf m_d > 600 Then
-            ' Interpolates on m_dm_crit from 0.0525 at 600 to 0.0375 at 800, so m_dm_crit =
+            ' Interpolates on m_d from 0.0525 at 600 to 0.0375 at 800, so m_d =
             ' 700 gives 0.045.
-            m_min_vRd_ct_m_a = (0.0525 - (0.015 * (m_dm_crit - 600) / 200)) / m_GAMMA_C * m_kappa_a ^ (3 / 2) * Math.Sqrt(m_fck) * m_d
+            m_min_vRd_ct_m_a = (0.0525 - (0.015 * (m_d - 600) / 200)) / m_GAMMA_C * m_kappa_a ^ (3 / 2) * Math.Sqrt(m_fck) * m_d
         End If
 
         m_CRdc_a = _cRdc_criticalU / m_GAMMA_C
