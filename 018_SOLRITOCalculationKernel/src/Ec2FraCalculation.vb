@@ -529,6 +529,7 @@ Partial Public Class Ec2FraCalculation
    Private Sub Get_u0_Value_Case4()
       Dim lu As Double = m_ucrit_fac * m_dm_crit
       InRS.Save_Fall("fall1")
+      Get_du_holes(lu, True)
       Dim lDiff As Double = 2 * (m_A + m_B) + 2 * lu * Math.PI - m_dui
       ' Get_VRdct copies this value into m_InnerPerimeterType.
       m_TempPerimeterType = Contracts.EnumDictionary.PerimeterType.CircleSpiral3x
@@ -1210,6 +1211,9 @@ Partial Public Class Ec2FraCalculation
          m_typinnen = m_typinnen & "/" & m_lu & ")"
          ' Removes a count of one, so 1x100 becomes 100.
          m_typinnen = Replace(m_typinnen, "1x", "")
+         m_lel2 = 0
+         m_lel3 = 0
+         m_lel4 = 0
          m_l = m_lel1
 
       End If
@@ -1904,7 +1908,7 @@ Partial Public Class Ec2FraCalculation
                               Else
                                  m_lsExisting = ((m_nStud - 2) * 3 / 4 + 1) * m_dm_crit
                               End If
-                           Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31
+                           Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                               m_lsExisting = ((m_nStud - 2) * 3 / 4 + 1) * m_dm_crit
                         End Select
                      Else
