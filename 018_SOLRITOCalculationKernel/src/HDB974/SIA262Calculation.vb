@@ -860,7 +860,8 @@ Namespace HDB974
 
         ''' <summary>
         ''' Every branch where the minimum is not met returns False, so the run stops. Yes only sets
-        ''' m_IsRepeated; No and write-back set error 100.
+        ''' m_IsRepeated, and only while the larger minimum stays within max_roh; above it, and on No
+        ''' or write-back, error 100 is set.
         ''' </summary>
         Private Function RohGreaterEqualMinRoh() As Boolean
             Dim max_roh As Double
@@ -873,6 +874,7 @@ Namespace HDB974
             Dim toleranz As Double = 0.0001
             If m_min_roh_x > m_roh_x + toleranz Or m_min_roh_y > m_roh_y + toleranz Then
 
+                max_roh = System.Math.Max(m_min_roh_x, m_min_roh_y)
                 If max_roh > Me.max_roh Then m_ErrorCode = 100
 
                 Dim param = New ParameterRequest(Of YesNoRequest)("RohGreaterEqualMinRoh", YesNoRequest.Yes)
@@ -888,7 +890,7 @@ Namespace HDB974
                 Select Case param.Answer
                     Case YesNoRequest.Yes
 
-                        m_IsRepeated = True
+                        m_IsRepeated = max_roh <= Me.max_roh
                         Return False
                     Case YesNoRequest.No
                         m_ErrorCode = 100
@@ -1803,6 +1805,7 @@ Namespace HDB974
                     If _u2 < _u1 Then
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_3
+                        __1 = m_dui
                     Else
                         m_dui = __1
                     End If
@@ -1815,6 +1818,7 @@ Namespace HDB974
                     If _u2 < _u1 Then
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_1
+                        __1 = m_dui
                     Else
                         m_dui = __1
                     End If
@@ -1957,17 +1961,17 @@ Namespace HDB974
                     Case eU_TYP_SIA.Red
                         ' The distance is half the depth from Get_dm(dm_5_ucrit), which with a
                         ' steel shear head is m_dmX.
-                        Return Get_u_SIA43627(Get_dm(edm.dm_5_ucrit) * 0.5)
+                        GetU = Get_u_SIA43627(Get_dm(edm.dm_5_ucrit) * 0.5)
                     Case eU_TYP_SIA.Krit
-                        Return Get_u(Get_dm(edm.dm_5_ucrit) * 0.5)
+                        GetU = Get_u(Get_dm(edm.dm_5_ucrit) * 0.5)
                 End Select
             Else
 
-                Return Get_u_SIA43627(Get_dm(edm.dm_5_ucrit) * 0.5)
+                GetU = Get_u_SIA43627(Get_dm(edm.dm_5_ucrit) * 0.5)
             End If
 
-            ' Reached only when m_u_Type is neither Red nor Krit. The function then returns 0, and
-            ' this is the only place GetU sets m_InnerPerimeterType.
+            ' When m_u_Type is neither Red nor Krit the function returns 0. This is the only place
+            ' GetU sets m_InnerPerimeterType.
             m_InnerPerimeterType = m_TempPerimeterType
         End Function
 
@@ -2021,7 +2025,7 @@ Namespace HDB974
                             ' the degree helpers SinGrad, CosGrad and TanGrad.
                             If m_Anom > m_b1 ^ 2 / (2 * Math.Tan(m_Alpha_Rotaxis)) Then
                                 m_a0 = (m_Anom / m_b1) + m_b1 / (2 * Math.Tan(m_Alpha_Rotaxis))
-                                If m_a0 > m_A Then m_a0 = m_a1
+                                If m_a0 > m_a1 Then m_a0 = m_a1
                                 m_a0 = 2 * (m_a0 + m_d)
                                 m_b0 = 2 * (m_b1 + m_d)
                             Else
