@@ -491,6 +491,7 @@ Namespace HDB974
                     Else
                         m_a1 = m_A
                         b1 = 3 * dm + m_A
+                        m_aIsBladeColumn = False
                         m_b1 = System.Math.Min(b1, m_B)
                         m_bIsBladeColumn = System.Math.Abs(m_B - m_b1) > 0.01
                     End If
