@@ -599,9 +599,9 @@ Public Class OpeningFunctions
                 schnittW2_3 = Functions.AtanGrad(schnittP3_x - HKreis_xM, schnittP3_y - HKreis_yM)
                 schnittW2_4 = Functions.AtanGrad(schnittP4_x - HKreis_xM, schnittP3_y - HKreis_yM)
 
-                If Winkel_p1 < 0.001 Then
-                    Winkel_p1 += 360
-                    Winkel_p2 += 360
+                If HKreis_Winkel - 90 < 0.001 Then
+                    Winkel_p1 = HKreis_Winkel + 270
+                    Winkel_p2 = HKreis_Winkel + 450
                     If schnittW2_1 < 270 Then schnittW2_1 += 360
                     If schnittW2_2 < 270 Then schnittW2_2 += 360
                     If schnittW2_3 < 270 Then schnittW2_3 += 360
@@ -626,9 +626,9 @@ Public Class OpeningFunctions
                 schnittW2_3 = Functions.AtanGrad(schnittP3_x - HKreis_xM, schnittP3_y - HKreis_yM)
                 schnittW2_4 = Functions.AtanGrad(schnittP4_x - HKreis_xM, schnittP3_y - HKreis_yM)
 
-                If Winkel_p1 < 0.001 Then
-                    Winkel_p1 += 360
-                    Winkel_p2 += 360
+                If HKreis_Winkel - 90 < 0.001 Then
+                    Winkel_p1 = HKreis_Winkel + 270
+                    Winkel_p2 = HKreis_Winkel + 450
                     If schnittW2_1 < 270 Then schnittW2_1 += 360
                     If schnittW2_2 < 270 Then schnittW2_2 += 360
                     If schnittW2_3 < 270 Then schnittW2_3 += 360
@@ -652,9 +652,9 @@ Public Class OpeningFunctions
                 schnittW2_3 = Functions.AtanGrad(schnittP3_x - HKreis_xM, schnittP3_y - HKreis_yM)
                 schnittW2_4 = Functions.AtanGrad(schnittP3_x - HKreis_xM, schnittP4_y - HKreis_yM)
 
-                If Winkel_p1 < 0.001 Then
-                    Winkel_p1 += 360
-                    Winkel_p2 += 360
+                If HKreis_Winkel - 90 < 0.001 Then
+                    Winkel_p1 = HKreis_Winkel + 270
+                    Winkel_p2 = HKreis_Winkel + 450
                     If schnittW2_1 < 270 Then schnittW2_1 += 360
                     If schnittW2_2 < 270 Then schnittW2_2 += 360
                     If schnittW2_3 < 270 Then schnittW2_3 += 360
@@ -679,9 +679,9 @@ Public Class OpeningFunctions
                 schnittW2_3 = Functions.AtanGrad(schnittP3_x - HKreis_xM, schnittP3_y - HKreis_yM)
                 schnittW2_4 = Functions.AtanGrad(schnittP3_x - HKreis_xM, schnittP4_y - HKreis_yM)
 
-                If Winkel_p1 < 0.001 Then
-                    Winkel_p1 += 360
-                    Winkel_p2 += 360
+                If HKreis_Winkel - 90 < 0.001 Then
+                    Winkel_p1 = HKreis_Winkel + 270
+                    Winkel_p2 = HKreis_Winkel + 450
                     If schnittW2_1 < 270 Then schnittW2_1 += 360
                     If schnittW2_2 < 270 Then schnittW2_2 += 360
                     If schnittW2_3 < 270 Then schnittW2_3 += 360
