@@ -207,6 +207,9 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase
 
             m_lel1 = Math.Round(m_zcf * m_dv) + (m_nStud - 3) * Math.Round(m_zdf * m_dv) ' Gesamtlänge des Elements
             m_lel1 = m_lel1 + m_lu
+            m_lel2 = 0
+            m_lel3 = 0
+            m_lel4 = 0
             ' l2 and l3 each get half of (zcf - 0.35) dv, and l1 takes the rest, so the three
             ' sum to Math.Round(zcf * dv). Example: dv 200 and zcf 1.0 give 70/65/65.
             Length(2) = Math.Round((m_zcf - 0.35) / 2 * m_dv)
