@@ -492,7 +492,7 @@ Partial Public Class SIA2622013Calculation
                 m_l_bar_x_Formula = "{0} + 2 * l</BOT/bd/>"
                 m_l_bar_y_Formula = "{0} + l</BOT/bd/>"
                 m_l_bar_x = Math.Min(Math.Max(m_A + 2 * m_lsExisting + 5 * m_dv, m_A + 6 * m_dv), 2 * m_rs_x)
-                m_l_bar_y = Math.Min(Math.Max(m_A + m_lsExisting + 2.5 * m_dv, m_A + 3 * m_dv), m_rs_y + m_B / 2) + m_E
+                m_l_bar_y = Math.Min(Math.Max(m_A + m_lsExisting + 2.5 * m_dv, m_A + 3 * m_dv), m_rs_y + m_A / 2) + m_E
             Case 7
                 m_l_bar_x_Formula = "{0} + l</BOT/bd/>"
                 m_l_bar_y_Formula = "{0} + l</BOT/bd/>"
