@@ -332,6 +332,12 @@ Public Class SIA2622013VariantsCalculation
       ' Returns at once, leaving the variant at ii selected and skipping the cost selection and
       ' the message refresh.
       If m_Variants(ii).IsRepeated = True Then
+        If (m_SelectedVariant Is StudAutomatic) = False Then
+          RemoveHandler DirectCast(StudAutomatic, IRequesting).Requesting, AddressOf DesignCodeCalculation_Requesting
+          RemoveHandler DirectCast(StudAutomatic, INotifyPropertyChanged).PropertyChanged, AddressOf DesignCodeCalculation_PropertyChanged
+          AddHandler DirectCast(m_SelectedVariant, IRequesting).Requesting, AddressOf DesignCodeCalculation_Requesting
+          AddHandler DirectCast(m_SelectedVariant, INotifyPropertyChanged).PropertyChanged, AddressOf DesignCodeCalculation_PropertyChanged
+        End If
         Exit Sub
       End If
     Next
