@@ -559,6 +559,7 @@ Public Class SIA262VariantsCalculation
         For Each validationMessage In m_ValidationMessages
             validationService.RemoveExternalMessage(validationMessage)
         Next
+        m_ValidationMessages.Clear()
 
         If Not m_SelectedVariant Is Nothing Then
             Dim sia = CType(m_SelectedVariant, SIA262Calculation)
