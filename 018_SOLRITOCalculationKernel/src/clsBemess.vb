@@ -198,9 +198,9 @@ Public Class clsBemess
                     ElemabstD = (((0.134 * lq) ^ 2) + ((h / 8) + (lq / 2)) ^ 2) ^ (1 / 2)
                     If h / 4 > ElemabstD Then ElemabstD = h / 4
                     ElemabstB = (((0.134 * lq) ^ 2) + ((m / 8) + (lq / 2)) ^ 2) ^ (1 / 2)
-                    If m / 4 > ElemabstB Then ElemabstB = h / 4
-                    ElemabstDaus = (((0.2929 * ls) ^ 2) + ((h / 8) + (ls / 2)) ^ 2) ^ (1 / 2)
-                    ElemabstBaus = (((0.2929 * ls) ^ 2) + ((m / 8) + (ls / 2)) ^ 2) ^ (1 / 2)
+                    If m / 4 > ElemabstB Then ElemabstB = m / 4
+                    ElemabstDaus = (((0.134 * ls) ^ 2) + ((h / 8) + (ls / 2)) ^ 2) ^ (1 / 2)
+                    ElemabstBaus = (((0.134 * ls) ^ 2) + ((m / 8) + (ls / 2)) ^ 2) ^ (1 / 2)
 
                 ' Mixed codes use different divisors for h and m, so the D and B floors differ.
                 ' Only the divided side is floored.
@@ -494,7 +494,7 @@ Public Class clsBemess
                     ElemabstD = (((0.2929 * lq) ^ 2) + ((h / 4) + (lq / ((2) ^ 0.5))) ^ 2) ^ (1 / 2)
                     If h / 2 > ElemabstD Then ElemabstD = h / 2
                     ElemabstB = (((0.2929 * lq) ^ 2) + ((m / 4) + (lq / ((2) ^ 0.5))) ^ 2) ^ (1 / 2)
-                    If m / 2 > ElemabstB Then ElemabstB = h / 2
+                    If m / 2 > ElemabstB Then ElemabstB = m / 2
                     ElemabstDaus = (((0.2929 * ls) ^ 2) + ((h / 4) + (ls / ((2) ^ 0.5))) ^ 2) ^ (1 / 2)
                     ElemabstBaus = (((0.2929 * ls) ^ 2) + ((h / 4) + (ls / ((2) ^ 0.5))) ^ 2) ^ (1 / 2)
 
@@ -513,7 +513,7 @@ Public Class clsBemess
                     ElemabstD = (((0.134 * lq) ^ 2) + ((h / 4) + (lq / 2)) ^ 2) ^ (1 / 2)
                     If h / 2 > ElemabstD Then ElemabstD = h / 2
                     ElemabstB = (((0.134 * lq) ^ 2) + ((h / 4) + (lq / 2)) ^ 2) ^ (1 / 2)
-                    If m / 2 > ElemabstB Then ElemabstB = h / 2
+                    If h / 2 > ElemabstB Then ElemabstB = h / 2
                     ElemabstDaus = (((0.134 * ls) ^ 2) + ((h / 4) + (ls / 2)) ^ 2) ^ (1 / 2)
                     ElemabstBaus = (((0.134 * ls) ^ 2) + ((h / 4) + (ls / 2)) ^ 2) ^ (1 / 2)
 
