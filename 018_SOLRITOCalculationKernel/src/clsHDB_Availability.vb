@@ -136,8 +136,9 @@ Public Class clsHDB_Availability
                     spezialha = m_Specialha(5)
                 Case 24, 25 'Durchmesser [mm]
                     spezialha = m_Specialha(6)
+                ' spezialha stays 0 here, as in Init, so a diameter outside the table is special
+                ' only for ha <= 0.
                 Case Else
-                    IsSpecialHa = True
             End Select
 
             Return m_ha <= spezialha
