@@ -108,15 +108,15 @@ Public Class clsHDB_DATA_Öffnungen
     End Sub
 
     ''' <summary>
-    ''' Needs an earlier Restore_Save; otherwise RestoreDatenCol is Nothing and the loop fails. The
-    ''' snapshot objects themselves go into the list with keys renumbered from " 1", and m_Change is
+    ''' Needs an earlier Restore_Save; otherwise RestoreDatenCol is Nothing and the loop fails. Copies
+    ''' of the snapshot objects go into the list with keys renumbered from " 1", and m_Change is
     ''' not touched.
     ''' </summary>
     Public Sub Restore()
         DatenCol = Nothing : DatenCol = New Collection
         DatenID = 1
         For n As Integer = 1 To RestoreDatenCol.Count
-            DatenCol.Add(RestoreDatenCol(n), Str(DatenID))
+            DatenCol.Add(CType(RestoreDatenCol(n), clsSOLRITO_Öffnung).Clone, Str(DatenID))
             DatenID += 1
         Next
     End Sub
