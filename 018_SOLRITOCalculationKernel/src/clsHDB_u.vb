@@ -62,8 +62,8 @@ Partial Public Class clsSOLRITO_u
                 sc = St.b / 2 + St.ry
         End Select
 
-        ' Without affin all four quarter sectors (1, 4, 7, 10) are always set, with 1 equal to 4
-        ' and 7 equal to 10.
+        ' Without affin all four quarter sectors (1, 4, 7, 10) are always set, with 1 equal to 7
+        ' and 4 equal to 10.
         If Not affin Then
             mSektor(1) = True
             mSektor(4) = True
@@ -73,9 +73,9 @@ Partial Public Class clsSOLRITO_u
             Select Case St.Fall
                 Case "fall1", "fall2", "fall3", "fall4"
                     mAlfa(1) = 2 * AtanGrad(mSa, mSb)
-                    mAlfa(4) = mAlfa(1)
-                    mAlfa(7) = 2 * AtanGrad(mSb, mSa)
-                    mAlfa(10) = mAlfa(7)
+                    mAlfa(4) = 2 * AtanGrad(mSb, mSa)
+                    mAlfa(7) = mAlfa(1)
+                    mAlfa(10) = mAlfa(4)
                 Case "fall5", "fall6", "fall7"
                     mAlfa(1) = 45
                     mAlfa(4) = 45
