@@ -435,10 +435,10 @@ Public Class clsSOLRITO_Stütze
                 iPt = Geo.CutLines(mMPunkt.X, mMPunkt.Y, Px, Py, mMaxX, mMinY, mMaxX, mMaxY)
                 If iPt IsNot Nothing Then Return iPt
             Case "fall5", "fall6", "fall7"
-                Dim iWinkel As Double = ATN2(Px - mMPunkt.X, Py - mMPunkt.Y)
+                Dim iWinkel As Double = Math.Atan2(Py - mMPunkt.Y, Px - mMPunkt.X)
                 iPt = New clsPoint()
-                iPt.X = Cos(iWinkel) * md / 2
-                iPt.Y = Sin(iWinkel) * md / 2
+                iPt.X = mMPunkt.X + Cos(iWinkel) * md / 2
+                iPt.Y = mMPunkt.Y + Sin(iWinkel) * md / 2
                 Return iPt
             Case Else
 
