@@ -59,8 +59,8 @@ Public Class clsSOLRITO_Öffnung
 
     Public ReadOnly Property a As Double
         Get
-            ' Threshold here is 0.01, while Lochform switches at 0.0001.
-            If m_dy > 0.01 Then
+            ' Uses the same threshold as Lochform.
+            If Lochform = EnumDictionary.eLochform.eRechteck Then
                 a = m_dx * m_dy
             Else
                 a = 0.25 * PI * m_dx ^ 2
@@ -114,7 +114,7 @@ Public Class clsSOLRITO_Öffnung
             ' Each setter reruns Berechnen with the values set so far. While an opening is being
             ' filled in, the sector reflects partial geometry; only the last assignment's result
             ' stands.
-            SetMinMax_X()
+            SetMinMax()
         End Set
     End Property
 
@@ -239,8 +239,7 @@ Public Class clsSOLRITO_Öffnung
 
     ''' <summary>
     ''' Flags are copied first and geometry last. The geometry setters recompute both sectors, so
-    ''' the copy's effective sector comes from its geometry, not from the source. dua is not copied
-    ''' and stays 0.
+    ''' the copy's effective sector comes from its geometry, not from the source.
     ''' </summary>
     Public Function Clone() As clsSOLRITO_Öffnung
         Clone = New clsSOLRITO_Öffnung(m_serviceContainer, m_calculationKernelService)
@@ -256,6 +255,7 @@ Public Class clsSOLRITO_Öffnung
         Clone.Winkel_VOLLHINTER_Stütze = Winkel_VOLLHINTER_Stütze
 
         Clone.dui = dui
+        Clone.dua = dua
         Clone.dAlfaA = dAlfaA
 
         Clone.innerhalb15hm = innerhalb15hm
