@@ -299,7 +299,7 @@ Partial Public Class clsSOLRITO_u
                             mAlfa_E(1) = mAlfa_E(1) + 360
                         End If
 
-                        mAlfa_E(7) = AtanGrad(-mSa, mSbx)
+                        mAlfa_E(7) = AtanGrad(-mSa, -mSbx)
 	
 				End If
 
@@ -715,10 +715,10 @@ Partial Public Class clsSOLRITO_u
                         mG1(9) = 180 + alpha4/2
 
                     Else
-                        mAlfa_A(6) = 90 - a17/2
-                        mAlfa_E(8) = 90 + a17/2
-                        mG2(6) = 90 - alpha4/2
-                        mG1(8) = 90 + alpha4/2
+                        mAlfa_A(6) = 180 - a17/2
+                        mAlfa_E(8) = 180 + a17/2
+                        mG2(6) = 180 - alpha4/2
+                        mG1(8) = 180 + alpha4/2
 
                     End If
 
@@ -915,10 +915,10 @@ Partial Public Class clsSOLRITO_u
                             mG2(2) = 90 - alpha4/2
                             mG1(6) = 90 + alpha4/2
                         Else
-                            mAlfa_A(2) = 90 - a17/2
-                            mAlfa_E(6) = 90 + a17/2
-                            mG2(2) = 90 - alpha4/2
-                            mG1(6) = 90 + alpha4/2
+                            mAlfa_A(3) = 90 - a17/2
+                            mAlfa_E(5) = 90 + a17/2
+                            mG2(3) = 90 - alpha4/2
+                            mG1(5) = 90 + alpha4/2
                         End If
                     ElseIf PL.Rand_Rechts = True Then
                         mSektor(6) = True
@@ -935,10 +935,10 @@ Partial Public Class clsSOLRITO_u
                             mG1(9) = 180 + alpha4/2
 
                         Else
-                            mAlfa_A(6) = 90 - a17/2
-                            mAlfa_E(8) = 90 + a17/2
-                            mG2(6) = 90 - alpha4/2
-                            mG1(8) = 90 + alpha4/2
+                            mAlfa_A(6) = 180 - a17/2
+                            mAlfa_E(8) = 180 + a17/2
+                            mG2(6) = 180 - alpha4/2
+                            mG1(8) = 180 + alpha4/2
 
                         End If
                     End If
@@ -1051,7 +1051,7 @@ Partial Public Class clsSOLRITO_u
                 End If
 
             Case is = "fall7"
-                If mSbx > 0 And mSby > 0 Then
+                If mSbx > 0.001 Or mSby > 0.001 Then
                 If PL.Rand_Oben = True Then
                     If PL.Rand_Links = True Then
                         mWhS_A = mAlfa_E(1) - 360
