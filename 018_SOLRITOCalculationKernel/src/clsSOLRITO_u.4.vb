@@ -563,7 +563,7 @@ Err_Get_Kreis_Sektor:
                                    mBeta(1), mBeta(1), 0, 1, XE / 2.0,
                                    YE / 2.0, 0, ls)
         XA(3) = Get_Bogen_delta_ui(3, Schnittwinkel.Alpha1, Schnittwinkel.Alpha2,
-                                   90 - mBeta(1), 90, 90 - mBeta(1), 1, XE / 2.0,
+                                   90 - mBeta(1), 90, mBeta(1), 1, XE / 2.0,
                                    YE / 2.0, 0, ls)
 
         If mSektor(4) Then
