@@ -634,6 +634,7 @@ End Select
         If (PResult.X - PA.X < -0.00001 Or PResult.X - PA.X > 0.00001) And (PE.X - PA.X < -0.00001 Or PE.X - PA.X > 0.00001) Then
             tX = (PResult.X - PA.X) / (PE.X - PA.X)
         Else
+            If Abs(PResult.X - PA.X) <= 0.00001 And Abs(PResult.Y - PA.Y) <= 0.00001 Then Return 0
             Return ((PResult.Y - PA.Y) / (PE.Y - PA.Y))
         End If
 
