@@ -79,9 +79,9 @@ Partial Public Class clsSOLRITO_u
             Select Case St.Fall
                 Case "fall1", "fall2", "fall3", "fall4"
                     mAlfa(1) = 2 * AtanGrad(mSa, mSb)
-                    mAlfa(4) = mAlfa(1)
-                    mAlfa(7) = 2 * AtanGrad(mSb, mSa)
-                    mAlfa(10) = mAlfa(7)
+                    mAlfa(7) = mAlfa(1)
+                    mAlfa(4) = 2 * AtanGrad(mSb, mSa)
+                    mAlfa(10) = mAlfa(4)
                 Case "fall5", "fall6", "fall7"
                     mAlfa(1) = 45
                     mAlfa(4) = 45
