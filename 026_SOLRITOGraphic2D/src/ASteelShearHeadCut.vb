@@ -269,7 +269,7 @@ Public MustInherit Class ASteelShearHeadCut
 
     Private Sub CreateHEBProfileCut(profile As SteelShearHeadProfile, hebProfile As SteelShearHeadHEBProfile)
 
-        Dim profileHSP = DirectCast(profile, SteelShearHeadProfile_HSP)
+        Dim profileHSP = TryCast(profile, SteelShearHeadProfile_HSP)
 
         If Viewport Is Nothing OrElse profileHSP Is Nothing OrElse hebProfile Is Nothing Then Exit Sub
 
