@@ -189,7 +189,7 @@ Public MustInherit Class ASteelShearHeadPlan
 
         init(serviceContainer, profile, uProfile)
 
-        If showDimensionLines Then
+        If showDimensionLines AndAlso Not profile Is Nothing Then
 
             Dim width As Double
             Dim height As Double
