@@ -283,12 +283,14 @@ Public Class BarCut : Inherits AbstractBindingPartPicture
 
 
             For Each anchorData As IAnchor In anchors
-                Dim anchorGraphic = New AnchorCut(anchorData, Viewport, serviceController.StudRailAnchorColor)
+                Dim anchorGraphic = New AnchorCut(anchorData, Viewport, If(Object.ReferenceEquals(serviceController, Nothing), Color.Empty, serviceController.StudRailAnchorColor))
                 MyBase.Add(anchorGraphic)
 
                 ' This keeps each anchor's fill tied to the shared colour setting after
                 ' construction.
-                m_bindings.AddOneWay(Function() serviceController.StudRailAnchorColor, Function() anchorGraphic.FillColor, Nothing)
+                If Not Object.ReferenceEquals(serviceController, Nothing) Then
+                    m_bindings.AddOneWay(Function() serviceController.StudRailAnchorColor, Function() anchorGraphic.FillColor, Nothing)
+                End If
                 m_anchorList.Add(anchorGraphic)
 
                 If isRISS(anchorData.Type) Then
