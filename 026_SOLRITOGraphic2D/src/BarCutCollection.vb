@@ -107,6 +107,7 @@ Public Class BarCutCollection : Inherits vp_PartPicture
 
     Sub Init(ByRef position As HDBPosition)
         Clear()
+        m_barList.Clear()
         m_position = position
     End Sub
 
