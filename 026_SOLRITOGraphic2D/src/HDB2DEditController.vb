@@ -137,6 +137,7 @@ Public Class HDB2DEditController : Implements SellaVia.ViewGraphic.IEditControll
         _CurrentUnit = HDB2DMeasurementController.GetInstance().LinearUnit
         _CurrentUnitObject = Nothing
         _CurrentMeasurementUnitPropertyInfo = Nothing
+        _Value = String.Empty
         _UnitSymbol = _CurrentUnit.Symbol
 
         Select Case ID
