@@ -125,12 +125,13 @@ Namespace HDBS
 
 			Dim provider As ColorProxyController = m_serviceProvider.GetService(Of ColorProxyController)()
 
-			For Each point In dimensionPointsLeft
+			For i As Integer = 0 To dimensionPointsLeft.Count - 1
+				Dim point As PointD = dimensionPointsLeft(i)
 				Dim point2 As New PointD
 				' The last point has no successor, so the loop ends there. A list with fewer than
 				' two points draws nothing.
-				If dimensionPointsLeft.IndexOf(point) >= dimensionPointsLeft.Count - 1 Then Exit For
-				point2 = dimensionPointsLeft(dimensionPointsLeft.IndexOf(point) + 1)
+				If i >= dimensionPointsLeft.Count - 1 Then Exit For
+				point2 = dimensionPointsLeft(i + 1)
 
 				Dim dimensionLine As New vp_Dimensional_Line(Me.Viewport)
 				If provider IsNot Nothing Then
@@ -143,10 +144,11 @@ Namespace HDBS
 				dimensionLine.SetValue(point.X, point.Y, point2.X, point2.Y, "")
 			Next
 
-			For Each point In dimensionPointsRight
+			For i As Integer = 0 To dimensionPointsRight.Count - 1
+				Dim point As PointD = dimensionPointsRight(i)
 				Dim point2 As New PointD
-				If dimensionPointsRight.IndexOf(point) >= dimensionPointsRight.Count - 1 Then Exit For
-				point2 = dimensionPointsRight(dimensionPointsRight.IndexOf(point) + 1)
+				If i >= dimensionPointsRight.Count - 1 Then Exit For
+				point2 = dimensionPointsRight(i + 1)
 
 				Dim dimensionLine As New vp_Dimensional_Line(Me.Viewport)
 				If provider IsNot Nothing Then
@@ -297,9 +299,11 @@ Namespace HDBS
 						If element.DistanceToInsertPoint > firstRightStudRailElement.DistanceToInsertPoint Then firstRightStudRailElement = element
 					Next
 
-					For Each anchor In firstRightStudRailElement.Anchors
-						anchorDistance = anchorDistance + anchor.Distance
-					Next
+					If firstRightStudRailElement IsNot Nothing Then
+						For Each anchor In firstRightStudRailElement.Anchors
+							anchorDistance = anchorDistance + anchor.Distance
+						Next
+					End If
 				End If
 			Else
 				If leftStudRail IsNot Nothing Then
@@ -308,9 +312,11 @@ Namespace HDBS
 						If element.DistanceToInsertPoint > firstLeftStudRailElement.DistanceToInsertPoint Then firstLeftStudRailElement = element
 					Next
 
-					For Each anchor In firstLeftStudRailElement.Anchors
-						anchorDistance = anchorDistance + anchor.Distance
-					Next
+					If firstLeftStudRailElement IsNot Nothing Then
+						For Each anchor In firstLeftStudRailElement.Anchors
+							anchorDistance = anchorDistance + anchor.Distance
+						Next
+					End If
 				End If
 			End If
 			If (leftSide And leftStudRail IsNot Nothing And firstLeftStudRailElement IsNot Nothing) Then
