@@ -195,9 +195,9 @@ Namespace HDBS
             m_HeightFactor = 1
             If loads.VEd.Value(Lineload.kN_m) <> 0 Then
                 If m_isLineLoad Then
-                    m_HeightFactor = m_maxHeight / loads.VEd.Value(Lineload.kN_m)
+                    m_HeightFactor = m_maxHeight / Math.Abs(loads.VEd.Value(Lineload.kN_m))
                 Else
-                    m_HeightFactor = m_maxHeight / (loads.VEd.Value(Lineload.kN_m) * _pos.Geometry.Slab.Beff.Value(Linear.m))
+                    m_HeightFactor = m_maxHeight / (Math.Abs(loads.VEd.Value(Lineload.kN_m)) * _pos.Geometry.Slab.Beff.Value(Linear.m))
                 End If
 
             End If
