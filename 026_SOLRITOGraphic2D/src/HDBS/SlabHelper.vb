@@ -27,12 +27,12 @@ Public Class SlabHelper
         Dim csList = serviceContainer.GetService(Of IArrangementService)()
         If csList IsNot Nothing Then
             Dim rl = csList.StudRailList
-            ' The first rail seeds both extremes whatever its direction. Later rails count only at
-            ' angles 90, 0 or about 180.
+            ' The first rail seeds both extremes whatever its direction. Every rail, the first
+            ' included, then counts only at angles 90, 0 or about 180.
             If rl IsNot Nothing AndAlso rl.Count > 0 Then
                 leftXPos = rl.Item(0).InsertPoint.X
                 rightXPos = rl.Item(0).InsertPoint.X
-                For i As Integer = 1 To rl.Count - 1
+                For i As Integer = 0 To rl.Count - 1
                     ' 90 and 0 are compared exactly; 180 allows a tolerance of 0.01.
                     If rl(i).Direction.Angle = 90 Then
                         leftXPos = Math.Min(leftXPos, rl(i).InsertPoint.X)
