@@ -160,19 +160,21 @@ Namespace HDBS
                     End If
 
                     ' n points give n - 1 lines, and zero or one point gives none.
-                    For Each point In leftPoints
+                    For i As Integer = 0 To leftPoints.Count - 1
+                        Dim point As SellaVia.Math.PointD = leftPoints.Item(i)
                         Dim nextPoint As SellaVia.Math.PointD = Nothing
-                        If leftPoints.IndexOf(point) < (leftPoints.Count - 1) Then
-                            nextPoint = leftPoints.Item(leftPoints.IndexOf(point) + 1)
+                        If i < (leftPoints.Count - 1) Then
+                            nextPoint = leftPoints.Item(i + 1)
                             Call CreateDimensionLine(point, nextPoint)
                         End If
 
                     Next
 
-                    For Each point In rightPoints
+                    For i As Integer = 0 To rightPoints.Count - 1
+                        Dim point As SellaVia.Math.PointD = rightPoints.Item(i)
                         Dim nextPoint As SellaVia.Math.PointD = Nothing
-                        If rightPoints.IndexOf(point) < (rightPoints.Count - 1) Then
-                            nextPoint = rightPoints.Item(rightPoints.IndexOf(point) + 1)
+                        If i < (rightPoints.Count - 1) Then
+                            nextPoint = rightPoints.Item(i + 1)
                             Call CreateDimensionLine(point, nextPoint)
 
                         End If
