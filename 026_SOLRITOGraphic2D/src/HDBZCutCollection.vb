@@ -119,12 +119,12 @@ Public Class HDBZCutCollection
 
 		Next
 
-		' Single foundations repeat every ring on the negative side, so each name is counted
-		' twice in the legend.
+		' Single foundations repeat every ring on the negative side.
 		If m_position.Geometry.Slab.SlabType.Equals(EnumDictionary.SlabTyp.SingleFoundation) Then
 			dist = -m_position.Geometry.Column.a(measurementUnit) / 2
 			For i = 1 To rings
 				Dim innerElement As IHDBZPosition = elementList.Where(Function(d) d.RingNumber = i).FirstOrDefault()
+				If innerElement Is Nothing Then Continue For
 				If dic.ContainsKey(innerElement.ElementName) = False Then
 					dic.Add(innerElement.ElementName, 1)
 				Else
@@ -154,7 +154,7 @@ Public Class HDBZCutCollection
 
 		Me.SetBounds()
 		For Each gr As String In dic.Keys
-			Dim legendText As String = String.Format("{0}x {2}", elementList.Count, dic(gr), gr)
+			Dim legendText As String = String.Format("{0}x {1}", elementList.Where(Function(d) d.ElementName = gr).Count(), gr)
 			Legend.Add(legendText)
 		Next
 	End Sub
