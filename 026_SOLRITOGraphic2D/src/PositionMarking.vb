@@ -33,7 +33,7 @@ Public Class PositionMarking
     Public Overloads Sub SetValues(ByVal x As Double, ByVal y As Double, ByVal posNumber As String, ByVal posMarking As String) Implements IMarking.SetValues
         Clear()
 
-        m_positionNumber = posMarking
+        m_positionNumber = posNumber
 
         'große Kreis
         Dim csys As New ViewGraphic.vp_Circle()
