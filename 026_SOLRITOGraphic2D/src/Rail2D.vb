@@ -345,7 +345,7 @@ Public Class StudRailPlan
         If _studRail.RailType = SOLRITO.Contracts.StudRailType.DefaultRail Then
             For Each element As StudRailElementPlan In Collection
                 If _studRail.IsLoadBearing Then
-                    element.FillColor = _colorController.StudRailBarColor
+                    If _colorController IsNot Nothing Then element.FillColor = _colorController.StudRailBarColor
                 Else
                     element.FillColor = Color.LightGoldenrodYellow
                 End If
