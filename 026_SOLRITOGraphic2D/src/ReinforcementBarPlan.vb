@@ -38,6 +38,7 @@ Public Class ReinforcementBarPlan
 
         ' AngleBetween returns unsigned degrees in the range 0..180.
         Dim angle = Vector3D.AngleBetween(bar.Direction, New Vector3D(1, 0, 0))
+        If bar.Direction.Y < 0 Then angle = -angle
         ' Rotation comes before Move, so the bar turns about its own start point and not about the
         ' insertion point.
         contur.Drive(New vp_Point(), angle)
@@ -77,10 +78,11 @@ Public Class ReinforcementBarPlan
             ' and 30 give 20. TileFlipX mirrors the gradient beyond it.
             Dim end_point = New PointF(poly.Point(0).XDraw * (1 + ((poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw) - 1) / 2), poly.Point(0).YDraw * (1 + ((poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw) - 1) / 2))
 
-            Dim myLinGrBrush As New LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw), end_point, Color1, Color2)
-            myLinGrBrush.WrapMode = WrapMode.TileFlipX
+            Using myLinGrBrush As New LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw), end_point, Color1, Color2)
+                myLinGrBrush.WrapMode = WrapMode.TileFlipX
 
-            g.FillPolygon(myLinGrBrush, points)
+                g.FillPolygon(myLinGrBrush, points)
+            End Using
 
         End If
 
