@@ -103,8 +103,9 @@ Public Class SlabCut
                             ' here.
                             ls = MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(lsAvailable, m_measurementService.MainLinearUnit, Linear.cm)
                             hmMultiplicator = 1
+                        Else
+                            hmMultiplicator = 2
                         End If
-                        hmMultiplicator = 2
                     End If
                 End If
             End If
@@ -210,7 +211,7 @@ Public Class SlabCut
 
             m_penetrationLine.SetPoint(0, polygon.Point(2).X, polygon.Point(2).Y)
             m_penetrationLine.SetPointDelta(1, 0, column.PenetrationDepth(measurementUnit))
-            m_penetrationLine.SetPointDelta(2, -column.a(measurementUnit), 0)
+            m_penetrationLine.SetPointDelta(2, -If(condition, column.b(measurementUnit), column.a(measurementUnit)), 0)
         End If
 
         ' Dash-dot line along x = 0 from the stub end to the far slab face.
