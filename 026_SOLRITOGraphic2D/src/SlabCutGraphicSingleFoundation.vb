@@ -88,8 +88,8 @@ Public Class SlabCutGraphicSingleFoundation
         ' The whole drawing is rebuilt for any change; changedProperty is not used to narrow
         ' it.
         initPolygon(m_position.Common.UnitCase)
-        SetBounds()
         CreateInputDimensionLines()
+        SetBounds()
     End Sub
 
     Protected Sub setDimensionLines(bars As BarCutCollection)
