@@ -257,6 +257,7 @@ Public Class SteelShearHeadProfile
     Public Sub New(ByVal name As String, ByVal type As HDRC.EnumDictionary.ESteelShearHeadType, ByVal a As Double, ByVal e As Double, ByVal h As Double, ByVal x As Double, ByVal b As Double, ByVal s As Double)
         Me.New()
         Me.Name = name
+        Me.Type = type
         Me.A = Linear.Create(a, Linear.mm)
         Me.E = Linear.Create(e, Linear.mm)
         Me.H = Linear.Create(h, Linear.mm)
