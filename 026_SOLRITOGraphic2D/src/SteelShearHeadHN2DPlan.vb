@@ -32,9 +32,10 @@ Public Class SteelShearHeadHN2DPlan
         Dim contentRectangle = New vp_Rectangle()
         Me.Add(contentRectangle)
         If Not colors Is Nothing Then
-            contentRectangle.FillColor = colors.SteelShearHeadColor
+            Dim rectangle = contentRectangle
+            rectangle.FillColor = colors.SteelShearHeadColor
             m_bindings.AddOneWay(Function() colors.SteelShearHeadColor,
-                                 Function() contentRectangle.FillColor)
+                                 Function() rectangle.FillColor)
         End If
         CType(contentRectangle, vp_RectangleP).SetValue(-dB2 / 2.0, -dB1 / 2.0, dB2 / 2.0, dB1 / 2.0)
 
@@ -44,9 +45,10 @@ Public Class SteelShearHeadHN2DPlan
         contentRectangle = New vp_Rectangle()
         Me.Add(contentRectangle)
         If Not colors Is Nothing Then
-            contentRectangle.FillColor = colors.SteelShearHeadColor
+            Dim strip = contentRectangle
+            strip.FillColor = colors.SteelShearHeadColor
             m_bindings.AddOneWay(Function() colors.SteelShearHeadColor,
-                                 Function() contentRectangle.FillColor)
+                                 Function() strip.FillColor)
         End If
         CType(contentRectangle, vp_RectangleP).SetValue(-dH / 2.0, -dHC / 2.0, dH / 2.0, dHC / 2.0)
         ' Each strip is centred beside the central rectangle in x and placed just outside the
@@ -56,9 +58,10 @@ Public Class SteelShearHeadHN2DPlan
         contentRectangle = New vp_Rectangle()
         Me.Add(contentRectangle)
         If Not colors Is Nothing Then
-            contentRectangle.FillColor = colors.SteelShearHeadColor
+            Dim strip = contentRectangle
+            strip.FillColor = colors.SteelShearHeadColor
             m_bindings.AddOneWay(Function() colors.SteelShearHeadColor,
-                                 Function() contentRectangle.FillColor)
+                                 Function() strip.FillColor)
         End If
         CType(contentRectangle, vp_RectangleP).SetValue(-dH / 2.0, -dHC / 2.0, dH / 2.0, dHC / 2.0)
         contentRectangle.Move((dH + dB2) / 2.0, -dWeb / 2.0 - dHC / 2.0)
@@ -66,9 +69,10 @@ Public Class SteelShearHeadHN2DPlan
         contentRectangle = New vp_Rectangle()
         Me.Add(contentRectangle)
         If Not colors Is Nothing Then
-            contentRectangle.FillColor = colors.SteelShearHeadColor
+            Dim strip = contentRectangle
+            strip.FillColor = colors.SteelShearHeadColor
             m_bindings.AddOneWay(Function() colors.SteelShearHeadColor,
-                                 Function() contentRectangle.FillColor)
+                                 Function() strip.FillColor)
         End If
         CType(contentRectangle, vp_RectangleP).SetValue(-dH / 2.0, -dHC / 2.0, dH / 2.0, dHC / 2.0)
         contentRectangle.Move(-(dH + dB2) / 2.0, dWeb / 2.0 + dHC / 2.0)
@@ -183,7 +187,7 @@ Public Class SteelShearHeadOpening
     Public Sub New(viewport As vp_Viewport, r As Double, p As vp_Point)
         MyBase.New(viewport)
         init(r)
-        MyBase.Move(p.X, p.Y)
+        Move(p.X, p.Y)
     End Sub
 
     Public Property R As Double
