@@ -313,6 +313,7 @@ Public Class SupportPlan
 
                     If (Not colorController Is Nothing) Then
                         GraphicPoly.FillColor = colorController.ColumnColor
+                        Me.m_bindings.Clear()
 
                         Me.m_bindings.AddOneWay(Function() colorController.ColumnColor, Function() GraphicPoly.FillColor, Nothing)
                     End If
