@@ -60,15 +60,15 @@ Partial Public Class frmHDBViewEdit
                 End If
 
                 MyBase.Picture = value
-                DirectCast(Picture.Viewport, IMouseOverHandler).Attach(Me)
-                DirectCast(Picture.Viewport, IMouseClickHandler).Attach(Me)
 
                 If Not MyBase.Picture Is Nothing Then
+                    DirectCast(Picture.Viewport, IMouseOverHandler).Attach(Me)
+                    DirectCast(Picture.Viewport, IMouseClickHandler).Attach(Me)
                     AddHandler MyBase.Picture.MeasureDistance.Started, AddressOf MeasureDistance_Started
                     AddHandler MyBase.Picture.MeasureDistance.Stoped, AddressOf MeasureDistance_Stoped
+                    ' Lets the picture's context menu take its file name from this form's GetFileName.
+                    Me.Picture.ContextMenuProvider.GetFileName = AddressOf Me.GetFileName
                 End If
-                ' Lets the picture's context menu take its file name from this form's GetFileName.
-                Me.Picture.ContextMenuProvider.GetFileName = AddressOf Me.GetFileName
 
             End If
 
@@ -217,7 +217,7 @@ Partial Public Class frmHDBViewEdit
             Return
         End If
         If e.ClickedItem Is ReinforcementGridOptionsToolStripButton Then
-            _ReinforcementGridService.ShowReinforcementGridOptionsDialog()
+            If Not _ReinforcementGridService Is Nothing Then _ReinforcementGridService.ShowReinforcementGridOptionsDialog()
             Return
         End If
         If e.ClickedItem Is PerimeterToolStripButton Then
@@ -337,11 +337,11 @@ Partial Public Class frmHDBViewEdit
                 _SelectedPictureElement = Nothing
                 _SelectedPictureElementHDBZ = Nothing
             End If
-            EditContextMenuStrip.Show(ViewBox, New Point(ViewBox.Bounds.X + e.X, ViewBox.Bounds.Y + e.Y))
+            EditContextMenuStrip.Show(ViewBox, New Point(e.X, e.Y))
 
             ' Shows the menu a second time if the first call did not make it visible.
             If Not EditContextMenuStrip.Visible Then
-                EditContextMenuStrip.Show(ViewBox, New Point(ViewBox.Bounds.X + e.X, ViewBox.Bounds.Y + e.Y))
+                EditContextMenuStrip.Show(ViewBox, New Point(e.X, e.Y))
             End If
         End If
     End Sub
@@ -428,7 +428,12 @@ Partial Public Class frmHDBViewEdit
 
     Private Sub InsertElementHDBZ()
         If Not _SelectedPictureElementHDBZ Is Nothing Then
-            _CopyElementHDBZ = _SelectedPictureElementHDBZ.Clone
+            Dim storedCopy As IHDBZPosition = _CopyElementHDBZ
+            If storedCopy IsNot Nothing Then
+                _CopyElementHDBZ = storedCopy.Clone
+            Else
+                _CopyElementHDBZ = _SelectedPictureElementHDBZ.Clone
+            End If
             _CopyElementHDBZ.MotionCorridors = _SelectedPictureElementHDBZ.MotionCorridors
             Dim viewController As IViewController = CType(ApplicationServices.GetInstance.GetService(GetType(IViewController)), IViewController)
             If Not IsNothing(viewController) Then
@@ -446,19 +451,20 @@ Partial Public Class frmHDBViewEdit
 
                 Dim arrangementService As IArrangementService = DirectCast(ApplicationServices.GetInstance.GetService(GetType(IArrangementService)), IArrangementService)
 
-                ' Offsets the copy from the original. If the direction is within 1 degree of 45 or
+                ' Offsets the copy from the clicked element. If the direction is within 1 degree of 45 or
                 ' 225, dX becomes 100. Example: angle 44.5 moves the copy by (100, 50).
                 Dim dX As Double = 50.0
                 Dim dY As Double = 50.0
-                If System.Math.Abs(_CopyElementHDBZ.Direction.Angle - 45.0) < 1.0 Or System.Math.Abs(_CopyElementHDBZ.Direction.Angle - 225.0) < 1.0 Then dX = 100.0
+                If System.Math.Abs(_SelectedPictureElementHDBZ.Direction.Angle - 45.0) < 1.0 Or System.Math.Abs(_SelectedPictureElementHDBZ.Direction.Angle - 225.0) < 1.0 Then dX = 100.0
                 ' DragDropStudRail runs only if the move succeeds; InsertElement below runs in
                 ' either case.
-                If _CopyElementHDBZ.MotionCorridors.MoveStudRail(_CopyElementHDBZ, 5.0, 5.0, New SellaVia.Math.Vector2D(_CopyElementHDBZ.InsertPoint.X + dX, _CopyElementHDBZ.InsertPoint.Y + dY)) Then
+                If _CopyElementHDBZ.MotionCorridors.MoveStudRail(_CopyElementHDBZ, 5.0, 5.0, New SellaVia.Math.Vector2D(_SelectedPictureElementHDBZ.InsertPoint.X + dX, _SelectedPictureElementHDBZ.InsertPoint.Y + dY)) Then
                     If Not arrangementService Is Nothing Then arrangementService.DragDropStudRail()
                 End If
 
                 If Not arrangementService Is Nothing Then arrangementService.InsertElement(_CopyElementHDBZ, _SelectedPictureElementHDBZ)
             End If
+            _CopyElementHDBZ = storedCopy
         End If
     End Sub
 
