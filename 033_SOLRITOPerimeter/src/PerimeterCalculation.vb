@@ -1092,9 +1092,9 @@ Public Class PerimeterCalculation
                 End Select
             End If
 
-            ' A missing tangent ends the whole loop, so every opening after this one is
-            ' ignored too, not only the current one.
-            If nP1 Is Nothing Or nP2 Is Nothing Then Exit For
+            ' A missing tangent skips only the current opening. The openings after it are
+            ' still cut.
+            If nP1 Is Nothing Or nP2 Is Nothing Then Continue For
 
             OpenningCutLines(ls, u, o, nP1, nP2)
 
