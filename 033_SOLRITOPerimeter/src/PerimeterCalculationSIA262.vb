@@ -393,7 +393,7 @@ Public Class PerimeterCalculationSIA262
         l.Translate(m_A / 2 - m_a0, -m_A / 2 - ls)
 
         l = CType(u.Gross.LineList(1), PerimeterLine)
-        l.SetValues(0, 0, m_a0, 0)
+        l.SetValues(0, 0, m_b0, 0)
         l.Translate(m_A / 2 + ls, -m_A / 2)
         l.RotateAt(90, l.StartPoint)
 
