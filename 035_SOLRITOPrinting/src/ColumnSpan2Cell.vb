@@ -114,7 +114,9 @@ Friend Class ColumnSpan2Cell
         ' Mid
         If MidLineVisible Then
             ' Set MidLineVisible to False to drop the line between the upper and lower halves.
-            g.DrawLine(New Pen(Brushes.Black, 0.25), rect.X, rect.Y + rect.Height / 2.0F, rect.X + rect.Width, rect.Y + rect.Height / 2.0F)
+            Using midPen As New Pen(Brushes.Black, 0.25)
+                g.DrawLine(midPen, rect.X, rect.Y + rect.Height / 2.0F, rect.X + rect.Width, rect.Y + rect.Height / 2.0F)
+            End Using
         End If
     End Sub
 
