@@ -104,6 +104,7 @@ Friend Class PagePrintingOrderList : Inherits APrintingSubject
             'Printing the header
             .OutTextRow(g, $"{My.Resources.OrderListRessource.HALFENHDBOrderList}")
             .Font = fontReference
+            fontBig.Dispose()
             .Row += 1
             .LineRow(g)
 
@@ -272,9 +273,12 @@ Friend Class PagePrintingOrderList : Inherits APrintingSubject
             height -= 2 * PageFrame.HeightRow
 
             ' All three resources must be embedded under the names built by getImageStream.
-            Dim img0 = Image.FromStream(getImageStream("SIA.OrderList.0.jpg"))
-            Dim img1 = Image.FromStream(getImageStream("SIA.OrderList.1.jpg"))
-            Dim img2 = Image.FromStream(getImageStream("SIA.OrderList.2.jpg"))
+            Dim stream0 = getImageStream("SIA.OrderList.0.jpg")
+            Dim stream1 = getImageStream("SIA.OrderList.1.jpg")
+            Dim stream2 = getImageStream("SIA.OrderList.2.jpg")
+            Dim img0 = Image.FromStream(stream0)
+            Dim img1 = Image.FromStream(stream1)
+            Dim img2 = Image.FromStream(stream2)
 
 
             ' Width follows the aspect ratio. A 400x200 image drawn 20 high becomes 40 wide.
@@ -288,6 +292,13 @@ Friend Class PagePrintingOrderList : Inherits APrintingSubject
             w = height * (img2.Width / img2.Height)
             x = PageFrame.ClientBound.Left + (width * 2)
             g.DrawImage(img2, x, PageFrame.Current.Y, w, CSng(height))
+
+            img0.Dispose()
+            img1.Dispose()
+            img2.Dispose()
+            stream0.Dispose()
+            stream1.Dispose()
+            stream2.Dispose()
 
         End If
     End Sub
