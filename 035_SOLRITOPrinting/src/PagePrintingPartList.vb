@@ -62,6 +62,7 @@ Friend Class PagePrintingPartList : Inherits APrintingSubject
 
             .OutTextRow(g, $"{My.Resources.PartsListRessource.DalnonoHDBPartsList}")
             .Font = fontReference
+            fontBig.Dispose()
             .Row += 2
 
             DrawPositionsTableHeader(g, cnxTabs)
@@ -143,6 +144,7 @@ Friend Class PagePrintingPartList : Inherits APrintingSubject
 
             .OutTextMultiRowf(g, $"{My.Resources.PartsListRessource.DalnonoHDBPartsListComposition}")
             .Font = fontReference
+            fontBig.Dispose()
             .Row += 2
 
             DrawSumTableHeader(g, totalTabs)
