@@ -521,9 +521,6 @@ Partial Friend Class PagePrintingResults
 
                 pGeoPlan.Viewport.Size(xGraphic, yGraphic, widthGraphic, heightGraphic, False)
                 pGeoPlan.Reset()
-                ' This label shows scaleGraphic, which still holds the section's scale at this
-                ' point.
-                .OutTextRowf(g, $"</TAB/25/>{My.Resources.DrawingRessource.Scale} 1:{CInt(scaleGraphic).ToString("")}")
 
                 Dim scaleEvaluation1 = scaleGraphic
 
@@ -537,6 +534,8 @@ Partial Friend Class PagePrintingResults
                     scaleEvaluated = scaleGraphic / scaleEvaluation1
                     scaleGraphic = scaleEvaluation1
                 End If
+                ' The plan label shows the scale the plan is printed at.
+                .OutTextRowf(g, $"</TAB/25/>{My.Resources.DrawingRessource.Scale} 1:{CInt(scaleGraphic).ToString("")}")
 
                 pGeoPlan.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                 pGeoPlan.Viewport.Reset()
