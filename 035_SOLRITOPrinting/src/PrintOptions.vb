@@ -37,9 +37,9 @@ Public Class PrintOptions : Implements IPrintOption
     ''' <summary>
     ''' The fallback is the culture name from index 3, so "de-CH" gives "CH". The fallback is
     ''' computed even when a setting exists, and a culture name shorter than three characters
-    ''' throws.
+    ''' gives an empty fallback.
     ''' </summary>
-    Public Property Address As String = Setting.GetValue(Of String)("Culture", "Address", Threading.Thread.CurrentThread.CurrentCulture.Name.Substring(3)) Implements IPrintOption.Address
+    Public Property Address As String = Setting.GetValue(Of String)("Culture", "Address", Threading.Thread.CurrentThread.CurrentCulture.Name.Substring(System.Math.Min(3, Threading.Thread.CurrentThread.CurrentCulture.Name.Length))) Implements IPrintOption.Address
 
     ''' <summary>
     ''' This copy is field by field; the clone gets its own side notation values instead of a shared
