@@ -457,7 +457,7 @@ Public Class PrintingItem
                         ' name at the end stays visible.
                         For iTry As Integer = 1 To positionString.Length
                             If g.MeasureString("..." & positionString.Substring(positionString.Length - iTry), m_pageFrame.Font).Width > 65 Then
-                                positionString = "..." & positionString.Substring((positionString.Length - iTry - 1))
+                                positionString = "..." & positionString.Substring((positionString.Length - iTry + 1))
                                 Exit For
                             End If
                         Next
