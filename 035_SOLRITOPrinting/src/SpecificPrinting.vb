@@ -55,7 +55,7 @@ Public Class SpecificShortPrintingSWE
 				Me.PrintLine(g, InputRessource.IdeallyCircularColumnDiameter, "d", "id,BHB", s, symb)
 
 				s = result.InnerPerimeter.UBHB.ToString(locAppMeasureUnit.Format(CType(locAppMeasureUnit.MainLinearUnit, MeasurementUnit)))
-				symb = CType(locAppMeasureUnit.LineloadUnit, MeasurementUnit).Symbol
+				symb = CType(locAppMeasureUnit.MainLinearUnit, MeasurementUnit).Symbol
 				Me.PrintLine(g, InputRessource.PerimeterAsEdgeColumn, "u", "1,BHB", s, symb)
 
 				s = result.InnerPerimeter.FV1Id.ToString(locAppMeasureUnit.Format(CType(locAppMeasureUnit.MaterialDistributedloadUnit, MeasurementUnit)))
