@@ -65,7 +65,7 @@ Public Class SpecificPrintingDIN10451
 
         Select Case Me.Pos.Common.UnitCase
           Case 5, 6, 7
-            calc &= String.Format("c = " & V(Results.LoadIncreaseResults.Cx, locAppMeasureUnit.MainLinearUnit), V(Results.LoadIncreaseResults.C, locAppMeasureUnit.MainLinearUnit))
+            calc &= String.Format("c = {0}", V(Results.LoadIncreaseResults.C, locAppMeasureUnit.MainLinearUnit))
           Case Else
             calc &= String.Format("c = " & V(Results.LoadIncreaseResults.C, locAppMeasureUnit.MainLinearUnit))
         End Select
