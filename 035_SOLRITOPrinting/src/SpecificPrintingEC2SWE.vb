@@ -187,7 +187,7 @@ Public Class SpecificPrintingEC2SWE
                     If EC.InnerPerimeter.ls_ACrit > 0.1 Then
                         PrintLine(g, $"u</bot/crit/> ({V(EC.InnerPerimeter.ls_ACrit, CType(LocAppMeasureUnit.MainLinearUnit, SellaVia.Measurement.MeasurementUnit))})", String.Empty, V(EC.InnerPerimeter.ucrit_ls_ACrit, CType(LocAppMeasureUnit.MainLinearUnit, SellaVia.Measurement.MeasurementUnit)), True)
                     Else
-                        PrintLine(g, "u</bot/crit/> {0}", String.Empty, V(EC.InnerPerimeter.UCrit, CType(LocAppMeasureUnit.MainLinearUnit, SellaVia.Measurement.MeasurementUnit)), True)
+                        PrintLine(g, "u</bot/crit/>", String.Empty, V(EC.InnerPerimeter.UCrit, CType(LocAppMeasureUnit.MainLinearUnit, SellaVia.Measurement.MeasurementUnit)), True)
                     End If
 
                     PrintLine(g, "</sym/k/>", "</ITA/min/> { 1 + </sqr/2/>200/d[mm] </sqr/E/> ; 2 }", EC.Kappa.ToString("0.00"), True)
