@@ -497,7 +497,7 @@ Public Class SpecificPrintingETAD
                     .OutTextRowf(g, My.Resources.InputRessource.ProofOfPunchingShearResistanceNotRealised)
                     .LineRow(g)
                 End If
-                PrintErrors(g, results)
+                If GetSeismicResults() Is Nothing Then PrintErrors(g, results)
                 retVal = False
             Else
                 If results.IsDynamicsCalculated Then
