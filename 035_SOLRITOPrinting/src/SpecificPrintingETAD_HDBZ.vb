@@ -482,7 +482,7 @@ Public Class SpecificPrintingETAD_HDBZ
 				' errors are printed.
 				If VEd > results.InnerPerimeter.VRdmax Or results.ErrorID <> 0 Then
 					.OutTextRow()
-					If Me Is GetType(SpecificPrintingETA) Then
+					If GetSeismicResults() Is Nothing Then
 						.LineRow(g)
 						.OutTextRowf(g, InputRessource.ProofOfPunchingShearResistanceNotRealised)
 						.LineRow(g)
