@@ -22,7 +22,7 @@ Public Class SpecificPrintingETANOR_HDBS
 	''' <summary>
 	''' Must run before PrintInput. It sets _varNameService, _t2Support and _perBeff, which
 	''' PrintInput reads. Without it PrintInput fails on the first variable lookup, and the
-	''' catch reduces the whole input page to one blank row.
+	''' catch ends the input page with a blank row and the exception's message.
 	''' </summary>
 	Public Overrides Sub PrintHeader(ByVal g As Graphics, ByVal Page As Int32)
 		_varNameService = ServiceContainer.GetService(Of IVarNameService)()
@@ -73,7 +73,7 @@ Public Class SpecificPrintingETANOR_HDBS
 		Dim IsDueToLoad As Boolean = Pos.Common.ShearReinforcementInputType() = HDBS.EShearReinforcementInputType.InputAswReq
 		Dim IsDueToForce As Boolean = Pos.Common.ShearReinforcementInputType() = HDBS.EShearReinforcementInputType.InputVd
 		' Any failure here, such as a missing variable key or a result of another type, ends
-		' the section with one blank row. Lines not yet printed are dropped without notice.
+		' the section with one blank row and the exception's message.
 		Try
 #Region "Input overview positions"
 			With _PageFrame
@@ -189,6 +189,7 @@ Public Class SpecificPrintingETANOR_HDBS
 #End Region
 		Catch ex As Exception
 			_PageFrame.OutTextRow(False)
+			_PageFrame.OutTextRow(g, ex.Message)
 		End Try
 	End Sub
 
