@@ -890,9 +890,9 @@ Public Class SpecificPrintingHDBDIN10451
         ' Both sides are rounded to one decimal before comparing.
         Dim value As Double = Math.Round(results.VRdSy, 1)
 
-        If value < Math.Round(results.VEdBetaFactor, 1) Then
+        If value < Math.Round(Math.Max(results.VEdBetaFactor, results.maxVEddynBetaDynFactor), 1) Then
             ch = "<"c
-        ElseIf value > Math.Round(results.VEdBetaFactor, 1) Then
+        ElseIf value > Math.Round(Math.Max(results.VEdBetaFactor, results.maxVEddynBetaDynFactor), 1) Then
             ch = ">"c
         Else
             ch = "="c
