@@ -63,7 +63,7 @@ Public Class SpecificPrintingOenorm97
         'Aufr. fact. f5'
         locvalue = (1 + Pos.Loads.StaticLoad.LoadIncreasePercent / 100.0).ToString("0.00")
 
-        locSym = "%"
+        locSym = ""
 
         PrintLine(g, My.Resources.InputRessource.LoadIncrease, locVarNameService.Items("StaticLoad.LoadIncreasePercent").Name, locVarNameService.Items("StaticLoad.LoadIncreasePercent").Index, locvalue, locSym)
         ' The percentage is turned into a factor in the same way as the static one, so 15
