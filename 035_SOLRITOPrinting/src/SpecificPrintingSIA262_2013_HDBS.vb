@@ -245,6 +245,8 @@ Public Class SpecificPrintingSIA262_2013_HDBS
         Catch ex As Exception
             With _PageFrame
                 .OutTextRow(False)
+                .OutTextRowf(g, ex.Message)
+                .OutTextRow(False)
             End With
         End Try
 
