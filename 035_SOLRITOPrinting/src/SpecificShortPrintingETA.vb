@@ -574,8 +574,8 @@ Public Class SpecificShortPrintingETA
 
 #Region "Print Reinforcement"
     Protected Overrides Sub PrintReinforcement(ByRef g As System.Drawing.Graphics)
-        ' The reinforcement cases read MaxRho from these results, so static results must exist
-        ' before this runs.
+        ' The reinforcement cases read MaxRho from these results and leave out the maximum
+        ' comparison when there are none.
         Dim staticRessults = GetStaticResults()
 
         Dim sWert As String, sName As String, txt As String
@@ -616,7 +616,7 @@ Public Class SpecificShortPrintingETA
 
                 sWert = F(Pos.Geometry.Slab.RhoProvider.GetRoh(), "0.00")
                 sName = "%"
-                sName = sName & symbolString(Pos.Geometry.Slab.RhoProvider.GetRoh(), staticRessults.MaxRho) & F(staticRessults.MaxRho, "0.00") & " %"
+                If staticRessults IsNot Nothing Then sName = sName & symbolString(Pos.Geometry.Slab.RhoProvider.GetRoh(), staticRessults.MaxRho) & F(staticRessults.MaxRho, "0.00") & " %"
                 PrintLine(g, My.Resources.InputRessource.ReinforcementRatio, locVarNameService.Items("rhoSimple.Rho").Name, locVarNameService.Items("rhoSimple.Rho").Index, sWert, sName)
 
             Case 2  ' Reinforcementoption 2
@@ -640,7 +640,7 @@ Public Class SpecificShortPrintingETA
 
                 sWert = F(Pos.Geometry.Slab.RhoProvider.GetRoh(), "0.00")
                 sName = "%"
-                sName = sName & symbolString(Pos.Geometry.Slab.RhoProvider.GetRoh(), staticRessults.MaxRho) & F(staticRessults.MaxRho, "0.00") & " %"
+                If staticRessults IsNot Nothing Then sName = sName & symbolString(Pos.Geometry.Slab.RhoProvider.GetRoh(), staticRessults.MaxRho) & F(staticRessults.MaxRho, "0.00") & " %"
                 PrintLine(g, My.Resources.InputRessource.ReinforcementRatio, locVarNameService.Items("rhoSimple.Rho").Name, locVarNameService.Items("rhoSimple.Rho").Index, sWert, sName)
 
             Case 3  ' Reinforcementoption 3
@@ -665,7 +665,7 @@ Public Class SpecificShortPrintingETA
 
                 sWert = F(Pos.Geometry.Slab.RhoProvider.GetRoh(), "0.00")
                 sName = "%"
-                sName = sName & symbolString(Pos.Geometry.Slab.RhoProvider.GetRoh(), staticRessults.MaxRho) & F(staticRessults.MaxRho, "0.00") & " %"
+                If staticRessults IsNot Nothing Then sName = sName & symbolString(Pos.Geometry.Slab.RhoProvider.GetRoh(), staticRessults.MaxRho) & F(staticRessults.MaxRho, "0.00") & " %"
                 PrintLine(g, My.Resources.InputRessource.ReinforcementRatio, locVarNameService.Items("rhoSimple.Rho").Name, locVarNameService.Items("rhoSimple.Rho").Index, sWert, sName)
 
             Case 0 ' ReinforcementOption 0
@@ -677,11 +677,11 @@ Public Class SpecificShortPrintingETA
 
                 ' Placeholders 0 to 2 are tab stops. The maximum comparison sits in brackets after
                 ' the symbol instead of after the unit.
-                _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</BOT/{5}/> ({8}{9} %)</TAB/{1}/>=</TAB/{2}/>{6} {7}",
+                _PageFrame.OutTextRowf(g, String.Format("{3}</TAB/{0}/>{4}</BOT/{5}/>{8}</TAB/{1}/>=</TAB/{2}/>{6} {7}",
                                             tabDescription, tabVarname, ar, My.Resources.InputRessource.ReinforcementRatio,
                                             locVarNameService.Items("rhoSimple.Rho").Name, locVarNameService.Items("rhoSimple.Rho").Index,
                                             sWert, sName & " " & txt,
-                                            symbolString(Pos.Geometry.Slab.RhoProvider.GetRoh(), staticRessults.MaxRho), staticRessults.MaxRho.ToString("0.0##")))
+                                            If(staticRessults Is Nothing, String.Empty, " (" & symbolString(Pos.Geometry.Slab.RhoProvider.GetRoh(), staticRessults.MaxRho) & staticRessults.MaxRho.ToString("0.0##") & " %)")))
 
         End Select
 
