@@ -136,8 +136,8 @@ Public Class SpecificShortPrintingETANOR_HDBS
         ' the slab type.
         Dim isShear As Boolean = Me.Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputAswReq
         Dim isMoment As Boolean = Me.Pos.Common.ShearReinforcementInputType = EShearReinforcementInputType.InputVd
-        ' Any exception stops the rest of the input block. Rows already written stay, and only one
-        ' empty row follows.
+        ' Any exception stops the rest of the input block. Rows already written stay, followed by
+        ' the exception message and one empty row.
         Try
             With Me._PageFrame
                 If _t2Support Then
@@ -237,6 +237,7 @@ Public Class SpecificShortPrintingETANOR_HDBS
                 .OutTextRow()
             End With
         Catch ex As Exception
+            _PageFrame.OutTextRow(g, ex.Message)
             _PageFrame.OutTextRow()
         End Try
 
