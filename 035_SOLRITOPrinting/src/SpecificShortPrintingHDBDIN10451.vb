@@ -73,7 +73,7 @@ Public Class SpecificShortPrintingHDBDIN10451
                     PrintLine(g, InputRessource.LoadIncrease, locVarNameService.Items("StaticLoad.LoadIncreasePercent").Name, "red", results.BetaRed.ToString("0.00") & " " & InputRessource.HDBApproval, unit)
                     Exit Sub
                 Case HDBDIN1045_1CalcOption.InnerPerimeterOptions.Heft_691
-                    PrintLine(g, InputRessource.LoadIncrease, locVarNameService.Items("StaticLoad.LoadIncreasePercent").Name, "red", results.BetaRed.ToString("0.00") & " (Heft 525)", unit)
+                    PrintLine(g, InputRessource.LoadIncrease, locVarNameService.Items("StaticLoad.LoadIncreasePercent").Name, "red", results.BetaRed.ToString("0.00") & " (Heft 691)", unit)
                     Exit Sub
             End Select
         End If
