@@ -64,7 +64,7 @@ Public Class SpecificShortPrintingSIA262_2013 : Inherits SpecificPrintingSIA262_
                 PrintLine(g, $"{My.Resources.InputRessource.DynLoad} (Min/Max)",
                       locVarNameService.Items("StaticLoad.VEd").Name,
                       locVarNameService.Items("StaticLoad.VEd").Index & ",min / max,dyn",
-                      val, unit)
+                      val, locAppMeasureUnit.PointloadUnit.Symbol)
             End If
         End If
 
