@@ -77,6 +77,7 @@ Public Class InnerPerimeterResultETA
 #Region "Properties"
     Protected Property MeasurementService As AppMeasureUnit
         Get
+            If m_measurementService Is Nothing Then m_measurementService = DirectCast(ApplicationServices.GetInstance(), IServiceProvider).GetService(Of AppMeasureUnit)()
             Return m_measurementService
         End Get
         Private Set(value As AppMeasureUnit)
