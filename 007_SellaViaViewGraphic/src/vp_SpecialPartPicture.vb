@@ -223,6 +223,7 @@ Public Class vp_LineLoad
 
     Private _DLText As vp_Text
     Private _Poly As vp_RectangleP
+    Private _HighlightFont As Font
 
     Private _LineColor As Color = Color.Blue
     Private _ShowHead As Boolean = True
@@ -484,14 +485,17 @@ Public Class vp_LineLoad
     ''' regular. The load is redrawn immediately on the given Graphics.
     ''' </summary>
     Public Sub SetHightLighting(g As Drawing.Graphics, hightLighting As Boolean) Implements IHightLighting.SetHightLighting
+        Dim oldFont As Font = _HighlightFont
         If hightLighting Then
             _DLText.Color = _LineColor
             Dim style As FontStyle = FontStyle.Underline
-            _DLText.Font = New Font(_DLText.Font, style)
+            _HighlightFont = New Font(_DLText.Font, style)
         Else
             _DLText.Color = Color.Black
-            _DLText.Font = New Font(_DLText.Font, FontStyle.Regular)
+            _HighlightFont = New Font(_DLText.Font, FontStyle.Regular)
         End If
+        _DLText.Font = _HighlightFont
+        If oldFont IsNot Nothing Then oldFont.Dispose()
         Me.Draw(g)
     End Sub
 
