@@ -510,13 +510,19 @@ Public Class vp_Text
 
         Try
             If mFillColor <> Color.Transparent Then
-                g.FillRectangle(New SolidBrush(Me.mFillColor), rt.Left, rt.Top, rt.Width, rt.Height)
+                Using fillBrush As New SolidBrush(Me.mFillColor)
+                    g.FillRectangle(fillBrush, rt.Left, rt.Top, rt.Width, rt.Height)
+                End Using
             End If
 
-            g.DrawString(Me.ContentText, Me._Font, New SolidBrush(Me.Color), rt)
+            Using textBrush As New SolidBrush(Me.Color)
+                g.DrawString(Me.ContentText, Me._Font, textBrush, rt)
+            End Using
 
             If Me._Overline Then
-                g.DrawLine(New Pen(Me.Color, Me.CurrentLineWith), rt.Left, rt.Top, rt.Left + rt.Width, rt.Top)
+                Using overlinePen As New Pen(Me.Color, Me.CurrentLineWith)
+                    g.DrawLine(overlinePen, rt.Left, rt.Top, rt.Left + rt.Width, rt.Top)
+                End Using
             End If
             ' The inverted transform maps mouse coordinates back into the text frame, where rt
             ' lies at the origin. IsMouseOver relies on it.
