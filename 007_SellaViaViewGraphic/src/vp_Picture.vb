@@ -369,11 +369,11 @@ Public Class vp_PartPicture
 
             If m_ObjList(i).Visible Then
 
-                min.X = CSng(System.Math.Min(min.X, m_ObjList(i).Bounds.X))
-                max.X = CSng(System.Math.Max(max.X, m_ObjList(i).Bounds.X + m_ObjList(i).Bounds.Width))
+                min.X = System.Math.Min(min.X, m_ObjList(i).Bounds.X)
+                max.X = System.Math.Max(max.X, m_ObjList(i).Bounds.X + m_ObjList(i).Bounds.Width)
                 '
-                min.Y = CSng(System.Math.Min(min.Y, m_ObjList(i).Bounds.Y))
-                max.Y = CSng(System.Math.Max(max.Y, m_ObjList(i).Bounds.Y + m_ObjList(i).Bounds.Height))
+                min.Y = System.Math.Min(min.Y, m_ObjList(i).Bounds.Y)
+                max.Y = System.Math.Max(max.Y, m_ObjList(i).Bounds.Y + m_ObjList(i).Bounds.Height)
 
             End If
 
@@ -584,7 +584,7 @@ Public NotInheritable Class vp_Picture
         If Not Me.Viewport.UnderCover Is Nothing Then
             ' Drawing goes into the UnderCover image, and Cover is refreshed afterwards to
             ' show it.
-            Dim objG As Graphics = Graphics.FromImage(CType(Me.Viewport.UnderCover, Image))
+            Dim objG As Graphics = Graphics.FromImage(Me.Viewport.UnderCover)
             ' The background is wiped unless a clear is under way while the viewport is
             ' frozen. In that case the previous image stays and only visible content is drawn
             ' over it.
@@ -793,9 +793,9 @@ Public MustInherit Class vp_DimensionalObject
     Protected Sub SetMLDimension()
         ' *** Multiplaktor für Maßzahl ***
         Select Case Viewport.PrimeLMeasure
-            Case vp_Viewport.eLongMeasure.e_MM : ML_Fakt *= CSng(1000)
-            Case vp_Viewport.eLongMeasure.e_CM : ML_Fakt *= CSng(100)
-            Case vp_Viewport.eLongMeasure.e_M : ML_Fakt *= CSng(1)
+            Case vp_Viewport.eLongMeasure.e_MM : ML_Fakt *= 1000
+            Case vp_Viewport.eLongMeasure.e_CM : ML_Fakt *= 100
+            Case vp_Viewport.eLongMeasure.e_M : ML_Fakt *= 1
         End Select
         ML_lo = CSng(0.15 * ML_Fakt) : ML_lu = CSng(0.425 * ML_lo)
         ML_Abst = ML_lo : ML_u = ML_lo / 4 : ML_ls = ML_lo / 2

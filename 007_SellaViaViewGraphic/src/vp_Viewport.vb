@@ -985,7 +985,7 @@ Public Class vp_Viewport
 
         ' A delta near 0 means reset to the base size. FontSize is raised with the delta as
         ' given, even when clamping changed the result.
-        If CType(System.Math.Abs(deltaSize), Double) < 0.001 Then
+        If System.Math.Abs(deltaSize) < 0.001 Then
             Me.CurrentFontSize = m_BaseFontSize
         Else
             CurrentFontSize += deltaSize
