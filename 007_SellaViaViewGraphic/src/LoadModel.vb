@@ -147,7 +147,7 @@ Public Class LineloadBase3D
     Friend Overridable Overloads Sub SetValueMoment(m As Double, ByVal startPoint As PointF, ByVal endPoint As PointF,
                                   ByVal height As Double)
         Dim lLength As Double = System.Math.Sqrt((endPoint.X - startPoint.X) ^ 2 + (endPoint.Y - startPoint.Y) ^ 2)
-        Dim aTheta As Double = System.Math.Atan2((endPoint.Y - startPoint.Y), (endPoint.X - startPoint.X)) * (180% / 3.14159265358979)
+        Dim aTheta As Double = System.Math.Atan2((endPoint.Y - startPoint.Y), (endPoint.X - startPoint.X)) * 180 / System.Math.PI
 
         Dim plg As New vp_Polygon
         Me.Add(plg)
