@@ -175,6 +175,21 @@ Namespace SOLRITOLoadIncreaseTests
         End Sub
 
         <Fact>
+        Public Sub Sia262WithSpreadWithoutALoadKeepsTheFactorOfItsSpans()
+            ' Inner column, spans LA = 6 m and LB = LC = LD = 3 m: the areas Aa = 5.4, Ab = Ad = 3.825
+            ' and Ac = 2.25 give VEd / VdEx = 15.3 / (2 (Aa + Ab)), whatever the load.
+            Dim app = Services("SIA 262", New SIA262CalcOption, 1, 400, 210, 0, 0)
+            Dim spans = Position(app).Loads.StaticLoad.CalcOptions.GetCalcOption(Of SIA262CalcOption)()
+            spans.InnerOptions = SIA262CalcOption.InnerPerimeterOptions.LoadIncreaseWithSpread
+            spans.LA(Linear.m) = 6 : spans.LB(Linear.m) = 3 : spans.LC(Linear.m) = 3 : spans.LD(Linear.m) = 3
+            Assert.IsType(Of LoadIncreaseWithSpreadSIA262)(Provider(app))
+            Assert.Equal(15.3 / 18.45, Position(app).Loads.StaticLoad.LoadIncreasePercent, 9)
+
+            Position(app).Loads.StaticLoad.VEd(Pointload.kN) = 0
+            Assert.Equal(15.3 / 18.45, Position(app).Loads.StaticLoad.LoadIncreasePercent, 9)
+        End Sub
+
+        <Fact>
         Public Sub EtaAfterSwitchBackFromHdbZ()
             ' Made HDB-Z before the design code is set: the HDB-Z calculation has no kernel method
             ' to derive beta from, so the load increase stays 0. Back to HDB elements (as a Yes to

@@ -40,6 +40,18 @@ Namespace SOLRITOProjectTests
             Assert.Equal("Wall (3)", controller.Root.SelectedElement.Text)
         End Sub
 
+        <Fact>
+        Public Sub TheCopyNumberCountsNoNameThatOnlyEndsWithTheModelName()
+            Dim controller As New ViewController
+            controller.Add(New HDBPosition With {.Text = "Wall"})
+            controller.Add(New HDBPosition With {.Text = "Old Wall (5)"})
+            DirectCast(controller.Model, HDBPosition).Text = "Wall"
+
+            controller.CopyDataElement()
+
+            Assert.Equal("Wall (1)", controller.Root.SelectedElement.Text)
+        End Sub
+
     End Class
 
 End Namespace
