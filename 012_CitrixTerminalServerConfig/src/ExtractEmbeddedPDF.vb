@@ -17,7 +17,6 @@ Public Class ExtractEmbeddedPDF
 
         Dim currentAssembly As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly
 
-        Dim directoryName As String = Path.GetDirectoryName(currentAssembly.Location)
         Dim manifestResourceNames As String() = currentAssembly.GetManifestResourceNames()
 
         For Each resourceName As String In manifestResourceNames

@@ -289,7 +289,6 @@ Public Class frmAdminConfigCustomDialog
 
     Private Function BuildEmailText() As String
         Dim body As New StringBuilder()
-        Dim _mailbody As String = String.Empty
         Dim userID As String = String.Empty
         Dim oS As String = String.Empty
 
