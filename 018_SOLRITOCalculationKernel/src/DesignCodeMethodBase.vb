@@ -999,6 +999,9 @@ Anord_bestimmt:
             m_typinnen = m_typinnen & "/" & m_lu & ")"
             ' A single repeated gap is written without a count, so 1x150 becomes 150.
             m_typinnen = Replace(m_typinnen, "1x", "")
+            m_lel2 = 0
+            m_lel3 = 0
+            m_lel4 = 0
             m_l = m_lel1
         End If
         m_l = m_lel1 + m_lel2 + m_lel3 + m_lel4
