@@ -1172,7 +1172,7 @@ Anord_bestimmt:
     Protected Overridable Sub Get_Is3Stud()
         Dim ref As Double
         Select Case m_Fall
-            Case 1, 2, 3, 4, 9
+            Case 1, 2, 3, 4, 9, 10
                 ref = 1.13 * Math.Sqrt(m_A * m_B)
             Case 5, 6, 7
                 ref = m_A

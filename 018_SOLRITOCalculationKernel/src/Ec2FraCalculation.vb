@@ -871,7 +871,7 @@ Partial Public Class Ec2FraCalculation
    Protected Overrides Sub Get_Is3Stud()
       Dim hu As Double
       Select Case m_Fall
-         Case 1, 2, 3, 4, 9
+         Case 1, 2, 3, 4, 9, 10
             hu = 1.13 * Math.Sqrt(m_A * m_B)
          Case 5, 6, 7
             hu = m_A
