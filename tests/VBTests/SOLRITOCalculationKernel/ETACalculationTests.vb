@@ -18,7 +18,7 @@ Namespace SOLRITOCalculationKernelTests
     Public Class ETACalculationTests
 
         ''' <summary>The position calculated; the calculation strategy of the service (seismic: under DIN 4149, VEd also the earthquake force).</summary>
-        Friend Shared Function Strategy(designCode As String, vEd As Double, rho As Double, seismic As Boolean) As ICalculationStrategy
+        Friend Shared Function Strategy(designCode As String, vEd As Double, rho As Double, seismic As Boolean, Optional configure As Action(Of HDBPosition) = Nothing) As ICalculationStrategy
             Dim app As New ApplicationServices(ApplicationRuntime.Production)
             app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(SOLRITO.LoadIncrease.LoadIncreaseServiceFactory).Assembly,
                               GetType(PerimeterService).Assembly, GetType(StudrailPositionService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
@@ -37,13 +37,14 @@ Namespace SOLRITOCalculationKernelTests
             position.Loads.StaticLoad.PunchingShearforceEarthquake(Pointload.kN) = vEd
             position.Arrangement.Art = SOLRITO.Contracts.EnumDictionary.HDBArt.HDB2er3er
             position.Common.DesignCode = designCode
+            configure?.Invoke(position)
             Dim calculation = DirectCast(app.GetService(GetType(ICalculationService)), ICalculationService)
             calculation.Start()
             Return calculation.CalculationStrategy
         End Function
 
-        Private Shared Function Calculate(designCode As String, vEd As Double, Optional rho As Double = 1.0) As ETACalculation
-            Return DirectCast(Strategy(designCode, vEd, rho, False), ETACalculation)
+        Private Shared Function Calculate(designCode As String, vEd As Double, Optional rho As Double = 1.0, Optional configure As Action(Of HDBPosition) = Nothing) As ETACalculation
+            Return DirectCast(Strategy(designCode, vEd, rho, False, configure), ETACalculation)
         End Function
 
         <Fact>
@@ -102,6 +103,20 @@ Namespace SOLRITOCalculationKernelTests
             Assert.False(austria.IsOk)
             Assert.Equal(1100, austria.ErrNr)
             Assert.True(europe.IsOk)
+        End Sub
+
+        <Fact>
+        Public Sub EtaMinimumResistanceOfTheOuterZoneInterpolatesOnD()
+            ' Outside the studs vRd,c,min = f / gammaC kappa^1.5 sqrt(fck) with f = 0.0525 up to d = 600 and
+            ' 0.0375 from d = 800, linear in d between: d = 700 gives 0.045, whatever the column's
+            ' penetration depth takes off dm,crit (here 550 mm, which would give 0.05625).
+            Dim c = Calculate("ETA", 900, configure:=Sub(p)
+                                                          p.Geometry.Slab.h(Linear.mm) = 800 : p.Geometry.Slab.dm(Linear.mm) = 700 : p.Geometry.Slab.DmY(Linear.mm) = 700
+                                                          p.Geometry.Column.PenetrationDepth(Linear.mm) = 150
+                                                      End Sub)
+
+            Dim kappa = 1 + Math.Sqrt(200 / 700.0)
+            Assert.Equal(0.045 / 1.5 * kappa ^ 1.5 * Math.Sqrt(30), c.vmin_a_m2, 9)
         End Sub
 
     End Class
