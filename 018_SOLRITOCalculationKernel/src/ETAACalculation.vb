@@ -157,10 +157,10 @@ Public Class ETAACalculation : Inherits ETACalculation
                 IsBladeColumn = ST.IsBladeColumn
 
             Case 9
-                Dim mb1Temp As Double = Math.Min(a, 2.8 * m_dm_crit)
-                m_a1 = Math.Min(mb1Temp, a)
-                Dim ma1Temp As Double = Math.Min(2 * a, 5.6 * m_dm_crit - a1)
-                m_b1 = Math.Min(ma1Temp, b)
+                Dim aTemp As Double = Math.Min(a, 2.8 * m_dm_crit)
+                m_a1 = Math.Min(aTemp, a)
+                Dim bTemp As Double = Math.Min(2 * a, 5.6 * m_dm_crit - a1)
+                m_b1 = Math.Min(bTemp, b)
 
                 Dim mBStiefel As Double = 11 * m_dm_crit - 2 * (m_a1 + m_b1)
 
