@@ -1876,6 +1876,7 @@ Namespace HDB974
                     If _u2 < _u1 Then
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_3
+                        __1 = m_dui
                     Else
                         m_dui = __1
                     End If
@@ -1886,6 +1887,7 @@ Namespace HDB974
                     If _u2 < _u1 Then
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_1
+                        __1 = m_dui
                     Else
                         m_dui = __1
                     End If
