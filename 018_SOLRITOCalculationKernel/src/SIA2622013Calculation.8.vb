@@ -32,6 +32,7 @@ Partial Public Class SIA2622013Calculation
         ' A ratio up to 0.0001 below the minimum still passes. With a minimum of 0.30, a provided
         ' mean of 0.29995 is accepted and 0.2999 is not.
         If Math.Sqrt(m_roh_x * m_roh_y) < (min_roh - factor) Then
+            roh = Math.Max(m_min_roh_x, m_min_roh_y)
             If roh > max_roh Then
                 m_ErrorCode = 100
             End If
@@ -57,7 +58,7 @@ Partial Public Class SIA2622013Calculation
                     Return False
                 Else
                     ' If a minimum exceeds max_roh, no options are offered, only a yes/no notice.
-                    ' The result is False whatever the answer, and no error code is set here.
+                    ' The result is False whatever the answer; error 100 is already set above.
                     Dim request As New ParameterRequest(Of YesNoRequest)("RohGreaterEqualMinRoh", YesNoRequest.No)
                     request.Params.Add("min_roh_Mx", Me.m_min_roh_x)
                     request.Params.Add("min_roh_My", Me.m_min_roh_y)
