@@ -510,6 +510,7 @@ Public Class SIA2622013VariantsCalculation
     For Each item In m_ValidationMessages
       m_ValidationService.RemoveExternalMessage(item)
     Next
+    m_ValidationMessages.Clear()
 
     If Me.m_SelectedVariant IsNot Nothing Then
       Dim result = DirectCast(Me.m_SelectedVariant, SIA2622013Calculation)
