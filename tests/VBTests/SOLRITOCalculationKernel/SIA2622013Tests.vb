@@ -7,11 +7,12 @@ Namespace SOLRITOCalculationKernelTests
 
     ''' <summary>
     ''' SIA 262:2013 on the inner square column of the SIA 262 tests (400 x 400 mm, d = 210 mm,
-    ''' C30/37, rho = 1.0 %), approximation level 1, driven through its variants calculation.
+    ''' C30/37, rho = 1.0 %), approximation level 1 unless a test asks for 2, driven through its
+    ''' variants calculation.
     ''' </summary>
     Public Class SIA2622013Tests
 
-        Private Shared Function Calculate(vEd As Double, rho As Double) As SIA2622013Calculation
+        Private Shared Function Calculate(vEd As Double, rho As Double, Optional level As Integer = 1) As SIA2622013Calculation
             Dim app As New ApplicationServices(ApplicationRuntime.Production)
             app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly})
             Dim position = DirectCast(DirectCast(app.GetService(GetType(IViewController)), SellaVia.Common.IController).Model, HDBPosition)
@@ -44,7 +45,7 @@ Namespace SOLRITOCalculationKernelTests
                 .roh_x = rho : .roh_y = rho
                 .fsd = 434.7826086956522
                 .MostGrainSize = 32
-                .ApproximationLevel = 1
+                .ApproximationLevel = level
             End With
             variants.Start()
             Return DirectCast(variants.SelectedVariant, SIA2622013Calculation)
@@ -79,6 +80,16 @@ Namespace SOLRITOCalculationKernelTests
             Assert.False(c.IsOk)
             Assert.Equal(10, c.ErrNr)
             Assert.False(c.Status.OK)
+        End Sub
+
+        <Fact>
+        Public Sub MinimumRatioAboveTheMaximumEndsInTheErrorResult()
+            ' Level 2 checks the ratio for the minimum moments: 6 MN asks for 2.18 %, above the
+            ' maximum ratio 0.425 fcd / fsd, so nothing is designed and error 100 is the result.
+            Dim c = Calculate(6000000, 0.5, 2)
+            Assert.True(c.min_roh_x > c.max_roh)
+            Assert.False(c.IsOk)
+            Assert.Equal(100, c.ErrNr)
         End Sub
 
     End Class
