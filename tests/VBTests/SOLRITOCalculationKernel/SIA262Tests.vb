@@ -86,6 +86,16 @@ Namespace SOLRITOCalculationKernelTests
             Assert.Equal(100, DirectCast(c, ICalculationErrorResult).ErrorID)
         End Sub
 
+        <Fact>
+        Public Sub MinimumRatioAboveTheMaximumEndsInTheErrorResult()
+            ' 6 MN asks for a minimum ratio above the maximum 0.425 fcd / fsd. Nobody answers, so the
+            ' question keeps its Yes: still error 100, and the run is not repeated.
+            Dim c = Calculate(6000000, 0.5, False)
+            Assert.False(c.IsRepeated)
+            Assert.False(c.IsOk)
+            Assert.Equal(100, c.ErrNr)
+        End Sub
+
     End Class
 
 End Namespace
