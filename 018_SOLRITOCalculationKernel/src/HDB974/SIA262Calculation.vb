@@ -1739,7 +1739,7 @@ Namespace HDB974
 
             Dim _u1 As Double
             Dim _u2 As Double
-            Dim __1 As Double
+            Dim _dui1 As Double
             Select Case m_Fall
                 Case 1
                     m_aA0 = m_a1
@@ -1754,7 +1754,7 @@ Namespace HDB974
                     m_TempPerimeterType = PerimeterType.Type_0
                     ' Keeps the full-perimeter deduction so m_dui can go back to it when the edge
                     ' candidate is not shorter.
-                    __1 = m_dui
+                    _dui1 = m_dui
                     m_b0 = m_b1 + m_E '????? warum B, es bleibt m_A/2 bis B/2 offen  + m_E ????
                     m_bLu = m_b0
                     m_bA0 = m_b0
@@ -1768,13 +1768,13 @@ Namespace HDB974
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_1
                     Else
-                        m_dui = __1
+                        m_dui = _dui1
                     End If
                 Case 3
                     Get_du_holes(ls, False)
                     _u1 = 2 * (m_a1 + m_b1) + 2 * (ls) * Math.PI - m_dui
                     m_TempPerimeterType = PerimeterType.Type_0
-                    __1 = m_dui
+                    _dui1 = m_dui
                     m_a0 = m_a1 + m_c '???? warum b ,es bleibt m_b - m_b1/2 offen???
                     m_aLu = m_a0
                     m_aA0 = m_a0
@@ -1785,14 +1785,14 @@ Namespace HDB974
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_1
                     Else
-                        m_dui = __1
+                        m_dui = _dui1
                     End If
 
                 Case 4
                     Get_du_holes(ls, False)
                     _u1 = 2 * (m_a1 + m_b1) + 2 * (ls) * Math.PI - m_dui
                     m_TempPerimeterType = PerimeterType.Type_0
-                    __1 = m_dui
+                    _dui1 = m_dui
                     m_a0 = m_a1 + m_c
                     m_aLu = m_a0
                     m_aA0 = m_a0
@@ -1805,9 +1805,9 @@ Namespace HDB974
                     If _u2 < _u1 Then
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_3
-                        __1 = m_dui
+                        _dui1 = m_dui
                     Else
-                        m_dui = __1
+                        m_dui = _dui1
                     End If
                     ' Get_du_holes runs with the case saved as "fall2" and restored straight
                     ' after, so the deduction follows that layout.
@@ -1818,9 +1818,9 @@ Namespace HDB974
                     If _u2 < _u1 Then
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_1
-                        __1 = m_dui
+                        _dui1 = m_dui
                     Else
-                        m_dui = __1
+                        m_dui = _dui1
                     End If
                     InRS.Save_Fall("fall3")
                     Get_du_holes(ls, True)
@@ -1830,7 +1830,7 @@ Namespace HDB974
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_1
                     Else
-                        m_dui = __1
+                        m_dui = _dui1
                     End If
                 Case 5
                     Get_du_holes(ls, False)
@@ -1844,7 +1844,7 @@ Namespace HDB974
                     Get_du_holes(ls, False)
                     _u1 = (m_A + 2 * ls) * Math.PI - m_dui
                     m_TempPerimeterType = PerimeterType.Type_0
-                    __1 = m_dui
+                    _dui1 = m_dui
                     m_b0 = m_A / 2 + m_E
                     ' 180° marks a half-circle edge layout for the opening routines.
                     m_delta = 180
@@ -1856,7 +1856,7 @@ Namespace HDB974
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_1
                     Else
-                        m_dui = __1
+                        m_dui = _dui1
                     End If
                     _u2 = 12 * m_d * (m_A + 2 * (ls)) / m_A
                     If _u2 < _u1 Then _u1 = _u2
@@ -1864,7 +1864,7 @@ Namespace HDB974
                     Get_du_holes(ls, False)
                     _u1 = (m_A + 2 * ls) * Math.PI - m_dui
                     m_TempPerimeterType = PerimeterType.Type_0
-                    __1 = m_dui
+                    _dui1 = m_dui
                     m_a0 = m_A / 2 + m_c
                     m_b0 = m_A / 2 + m_E
                     m_delta = 90
@@ -1876,9 +1876,9 @@ Namespace HDB974
                     If _u2 < _u1 Then
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_3
-                        __1 = m_dui
+                        _dui1 = m_dui
                     Else
-                        m_dui = __1
+                        m_dui = _dui1
                     End If
                     InRS.Save_Fall("fall6")
                     Get_du_holes(ls, True)
@@ -1887,9 +1887,9 @@ Namespace HDB974
                     If _u2 < _u1 Then
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_1
-                        __1 = m_dui
+                        _dui1 = m_dui
                     Else
-                        m_dui = __1
+                        m_dui = _dui1
                     End If
                     InRS.Save_Fall("fall6")
                     Get_du_holes(ls, True)
@@ -1899,7 +1899,7 @@ Namespace HDB974
                         _u1 = _u2
                         m_TempPerimeterType = PerimeterType.Type_1
                     Else
-                        m_dui = __1
+                        m_dui = _dui1
                     End If
                     ' The corner of a round column uses a 10·d cap instead of 12·d.
                     _u2 = (10 * m_d * (m_A + 2 * (ls)) / m_A)
