@@ -864,7 +864,7 @@ Namespace HDB974
         ''' or write-back, error 100 is set.
         ''' </summary>
         Private Function RohGreaterEqualMinRoh() As Boolean
-            Dim max_roh As Double
+            Dim min_roh As Double
 
             ' Get_min_rohM recomputes m0d(0) and the minimum ratios from the current VEd, so the
             ' comparison always uses this run's load.
@@ -874,8 +874,8 @@ Namespace HDB974
             Dim toleranz As Double = 0.0001
             If m_min_roh_x > m_roh_x + toleranz Or m_min_roh_y > m_roh_y + toleranz Then
 
-                max_roh = System.Math.Max(m_min_roh_x, m_min_roh_y)
-                If max_roh > Me.max_roh Then m_ErrorCode = 100
+                min_roh = System.Math.Max(m_min_roh_x, m_min_roh_y)
+                If min_roh > Me.max_roh Then m_ErrorCode = 100
 
                 Dim param = New ParameterRequest(Of YesNoRequest)("RohGreaterEqualMinRoh", YesNoRequest.Yes)
                 param.Params.Add("min_roh_Mx", m_min_roh_x)
@@ -890,7 +890,7 @@ Namespace HDB974
                 Select Case param.Answer
                     Case YesNoRequest.Yes
 
-                        m_IsRepeated = max_roh <= Me.max_roh
+                        m_IsRepeated = min_roh <= Me.max_roh
                         Return False
                     Case YesNoRequest.No
                         m_ErrorCode = 100
