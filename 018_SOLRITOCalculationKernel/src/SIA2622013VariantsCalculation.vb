@@ -503,12 +503,12 @@ Public Class SIA2622013VariantsCalculation
   End Function
 
   Private Sub CalculationMessagesRefresh()
-    Dim m_ValidationService = ServiceContainer.GetService(Of IValidationService)()
+    Dim validationService = ServiceContainer.GetService(Of IValidationService)()
 
     ' Messages this class added on earlier runs are withdrawn before the current selection is
     ' checked.
     For Each item In m_ValidationMessages
-      m_ValidationService.RemoveExternalMessage(item)
+      validationService.RemoveExternalMessage(item)
     Next
     m_ValidationMessages.Clear()
 
@@ -534,7 +534,7 @@ Public Class SIA2622013VariantsCalculation
 
             If message IsNot Nothing Then
               m_ValidationMessages.Add(message)
-              m_ValidationService.AddExternalMessage(message)
+              validationService.AddExternalMessage(message)
             End If
           End If
         End If
