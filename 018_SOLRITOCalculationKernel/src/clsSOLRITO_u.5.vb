@@ -522,8 +522,8 @@ End Select
         'PA1 und PE1 provide the cutting part/section between first and second line
         'PA1 und PE1 provide another cutting part/section between first and third line
         'PA1 und PE1 provide nothing, cutting point exist neither between first and second nor between first and third line
-        Dim PA2sInPE1sPA2_PE2sPlane As Boolean = PointOnPlane2D(PA1, PA2, PE2, PE3)
-        Dim PE1sInPE1sPA2_PE2sPlane As Boolean = PointOnPlane2D(PE1, PA2, PE2, PE3)
+        Dim PA1sInPA2sPE2_PE3sPlane As Boolean = PointOnPlane2D(PA1, PA2, PE2, PE3)
+        Dim PE1sInPA2sPE2_PE3sPlane As Boolean = PointOnPlane2D(PE1, PA2, PE2, PE3)
         Dim pt_RSCut_firstAndSecondLine As PointD = Geo.CutLines(PA1, PE1, PA2, PE2)
         Dim pt_RSCut_firstAndThirdLine As PointD = Geo.CutLines(PA1, PE1, PA3, PE3)
         Dim t_Cut_firstAndSecondLine As Double
@@ -555,10 +555,10 @@ End Select
         Else
             t_PA1AndPE2 = detFactorT(pt_RSCut_firstAndThirdLine, PA1, PE1).Value
         End If
-        If PA2sInPE1sPA2_PE2sPlane Then 'Wenn ein PA1 innerhalb von Ebene liegt, d.h. auf der Linie liegt
+        If PA1sInPA2sPE2_PE3sPlane Then 'Wenn ein PA1 innerhalb von Ebene liegt, d.h. auf der Linie liegt
 
             ' PA1 and PE1 both inside means the whole segment counts.
-            If PE1sInPE1sPA2_PE2sPlane Then ' auch PA2 liegt innerhalb von Ebene Seite liegend D.h. das Ergebnis ist gleich dem Abstand zwischen PA1 und PE1
+            If PE1sInPA2sPE2_PE3sPlane Then ' auch PA2 liegt innerhalb von Ebene Seite liegend D.h. das Ergebnis ist gleich dem Abstand zwischen PA1 und PE1
                 GettedCutSectionLength = Geo.Distance(PA1, PE1)
             Else    ' PE1 liegt außerhalb der Ebene
 
@@ -577,9 +577,9 @@ End Select
                 End If
 
             End If
-        ElseIf PE1sInPE1sPA2_PE2sPlane Then 'wenn ein PE1 innerhalb von Ebene liegt, d.h. auf der Linie liegt aber PA1 nicht
+        ElseIf PE1sInPA2sPE2_PE3sPlane Then 'wenn ein PE1 innerhalb von Ebene liegt, d.h. auf der Linie liegt aber PA1 nicht
 
-            'PA2sInPE1sPA2_PE2sPlane ist automatisch False
+            'PA1sInPA2sPE2_PE3sPlane ist automatisch False
             If t_Cut_firstAndSecondLine > 0 And t_PA1AndPE1 > 0 And t_PA1AndPE1 <= 1 Then 'wenn hier end nicht included, dann suchen nach zweitem Schnittpunkt
                 GettedCutSectionLength = Geo.Distance(PE1, pt_RSCut_firstAndSecondLine)
             ElseIf t_Cut_firstAndThirdLine > 0 And t_PA1AndPE2 > 0 And t_PA1AndPE2 <= 1 Then
