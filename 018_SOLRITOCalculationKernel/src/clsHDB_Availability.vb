@@ -218,7 +218,7 @@ Public Class clsHDB_Availability
             ' While writing back or copying, no message is shown and no early exit happens, but
             ' m_ErrorCode stays 1000.
             If irequest IsNot Nothing AndAlso irequest.IsDataWritingBack <> True _
-            AndAlso irequest.IsDataCopying <> True Then '#310877 Buttonerkennung beim Kopieren rausgenommen #311102
+            AndAlso irequest.IsDataCopying <> True Then
                 ' The message names the bound that failed. Example: 18 mm with ha = 300 exceeds
                 ' 295 and reports maxha.
                 If (ha < minha) Then
