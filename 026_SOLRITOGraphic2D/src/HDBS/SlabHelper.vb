@@ -10,7 +10,7 @@ Namespace HDBS
 Public Class SlabHelper
 
     ''' <summary>
-    ''' Returns lL + t + lR. Example: t = 20, H = 25, no rails, not SUSPENDED_1_SIDE, no loads gives
+    ''' Returns lL + t + lR. Example: t = 20, H = 25, no rails, EndSupport, no loads gives
     ''' lL = 0 and lR = 150, so the result is 170.
     ''' </summary>
     Public Shared Function GetSlabPartsLength(serviceContainer As IApplicationService, pos As IPositionHDBS, ByRef lL As Double, ByRef lR As Double, ByRef t As Double) As Double
@@ -53,7 +53,7 @@ Public Class SlabHelper
         addToRight = (rightXPos / 10) - (t / 2)
         ' When the rails do not pass the wall face, the default is 6 × H, e.g. H = 25 gives 150.
         lR = CDbl(IIf(addToRight > 0, addToRight + slab.H.Value(ml), 6 * slab.H.Value(ml)))
-        ' lL stays 0 unless the support is SUSPENDED_1_SIDE.
+        ' lL stays 0 unless the support is IntermediatesSupports.
         lL = CDbl(IIf(pos.Common.SupportType.Equals(ESupportType.IntermediatesSupports), CDbl(IIf(addToLeft > 0, addToLeft + slab.H.Value(ml), 6 * slab.H.Value(ml))), 0))
 
         ' And evaluates every operand, so the load values are read even when the support type does
