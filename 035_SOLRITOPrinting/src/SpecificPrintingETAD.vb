@@ -492,12 +492,12 @@ Public Class SpecificPrintingETAD
                 Return GetSeismicResults() IsNot Nothing
             ElseIf (locCurrentLoad > results.VRdMaxHDB) Or (results.ErrorID <> 0) Then
                 .OutTextRow(False)
-                If Me Is GetType(SpecificPrintingETA) Then
+                If GetSeismicResults() Is Nothing Then
                     .LineRow(g)
                     .OutTextRowf(g, My.Resources.InputRessource.ProofOfPunchingShearResistanceNotRealised)
                     .LineRow(g)
+                    PrintErrors(g, results)
                 End If
-                If GetSeismicResults() Is Nothing Then PrintErrors(g, results)
                 retVal = False
             Else
                 If results.IsDynamicsCalculated Then
