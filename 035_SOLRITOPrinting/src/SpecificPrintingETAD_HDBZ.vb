@@ -478,16 +478,16 @@ Public Class SpecificPrintingETAD_HDBZ
 				Return GetSeismicResults() IsNot Nothing
 
 			Else
-				' Exceeding VRd,max or any error ends the inner check with False after the
-				' errors are printed.
+				' Exceeding VRd,max or any error ends the inner check with False. The notice and
+				' errors are printed here only without seismic results; else the caller prints them.
 				If VEd > results.InnerPerimeter.VRdmax Or results.ErrorID <> 0 Then
 					.OutTextRow()
 					If GetSeismicResults() Is Nothing Then
 						.LineRow(g)
 						.OutTextRowf(g, InputRessource.ProofOfPunchingShearResistanceNotRealised)
 						.LineRow(g)
+						PrintErrors(g, results)
 					End If
-					PrintErrors(g, results)
 					Return False
 				Else
 					' The dynamic check at the critical perimeter is printed only when the
