@@ -118,7 +118,8 @@ Public Class SpecificShortPrintingETA_HDBS
                End With
            Catch ex As Exception
                ' Any failure while printing stops the section at that point. Rows already printed
-               ' stay, and only a blank row is added.
+               ' stay, followed by the exception message and a blank row.
+               _PageFrame.OutTextRow(g, ex.Message)
                _PageFrame.OutTextRow(False)
            End Try
 
