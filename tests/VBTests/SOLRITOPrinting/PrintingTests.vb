@@ -220,6 +220,19 @@ Namespace SOLRITOPrintingTests
             Assert.Contains("Soil pressure</TAB/80/>σ</BOT/0/></TAB/105/>=</TAB/110/>150 kN/m²", shortReport.Text)
         End Sub
 
+        <Theory>
+        <InlineData("")>
+        <InlineData("de")>
+        Public Sub OptionsAreMadeUnderACultureWithoutRegion(culture As String)
+            Dim previous = Threading.Thread.CurrentThread.CurrentCulture
+            Try
+                Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.GetCultureInfo(culture)
+                Assert.Equal(String.Empty, New PrintOptions().Address)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = previous
+            End Try
+        End Sub
+
         <Fact>
         Public Sub PrintingServiceIsFoundByTheProgram()
             Assert.IsType(Of SOLRITO.Printing.Printing)(ApplicationServices.GetInstance().GetService(GetType(IPrintingService)))
