@@ -69,6 +69,7 @@ Public Class PositionMarking
     Public Overloads Sub SetValues(ByVal insertPoint As ViewGraphic.vp_Point, ByVal referencePoint As ViewGraphic.vp_Point, ByVal posNumber As Integer)
         Clear()
 
+        m_positionNumber = posNumber.ToString
 
         'große Kreis
         Dim csys As New ViewGraphic.vp_Circle()
