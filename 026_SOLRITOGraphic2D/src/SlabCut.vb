@@ -85,6 +85,7 @@ Public Class SlabCut
         MyBase.Init(position)
         ' Reads polygon points, so it must run after the polygon is set up.
         CreateInputDimensionLines()
+        SetBounds()
     End Sub
 
     Public Overrides Sub InitPrinting(specification As String)
@@ -124,6 +125,7 @@ Public Class SlabCut
         ' The input lines depend on slab values, so they are rebuilt.
         ClearDimLines()
         CreateInputDimensionLines()
+        SetBounds()
     End Sub
     ''' <summary>
     ''' Initialize all GraphicObjects of the Slab
