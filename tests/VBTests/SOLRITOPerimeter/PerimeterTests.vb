@@ -102,6 +102,20 @@ Namespace SOLRITOPerimeterTests
         End Sub
 
         <Fact>
+        Public Sub AnOpeningInsideTheColumnLeavesTheCutOfTheNextOpening()
+            ' A round pipe of 100 mm at the column centre has no tangents from it and cuts nothing;
+            ' the opening after it still shades the right side as on its own.
+            Dim app = Services()
+            Calculate(app, "DIN 1045-1", 1, 400, 300)
+            Dim pipe As New Opening
+            pipe.xs(Linear.mm) = 0 : pipe.ys(Linear.mm) = 0 : pipe.dx(Linear.mm) = 100 : pipe.dy(Linear.mm) = 0
+            Position(app).Geometry.OpeningsList.Add(pipe)
+            Position(app).Geometry.OpeningsList.Add(Opening())
+
+            Assert.Equal(2 * (400 + 300) + 2 * Math.PI * 315 - 2 * 515 * 200 / 1300.0, Ucrit(app).Net.length(Linear.mm), 2)
+        End Sub
+
+        <Fact>
         Public Sub Ec2CornerColumnAtItsNearEdgeGetsTheEdgeShape()
             ' Corner column (case 4) with c = 0 and e = 2000 mm: the edge perimeter b + 2 (a + c) + pi ls
             ' (ls = 2 d = 420) is the shortest, so the kernel takes the edge with c and the drawn ucrit
