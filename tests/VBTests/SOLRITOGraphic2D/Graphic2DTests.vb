@@ -203,6 +203,33 @@ Namespace SOLRITOGraphic2DTests
         End Sub
 
         <Fact>
+        Public Sub HdbZSectionOfASingleFoundationSkipsARingWithoutElements()
+            ' An HDB-Z position as above (ETA, 600 x 600 mm column, h = 300 mm, d = 250 mm) on a
+            ' footing 2000 x 2000 mm. With the elements of its second ring taken out of the results,
+            ' the section draws each other ring on both sides of the column.
+            m_position.Geometry.Column.a(Linear.mm) = 600
+            m_position.Geometry.Column.b(Linear.mm) = 600
+            m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation
+            m_position.Geometry.Slab.SingleFoundationLX.Value(Linear.mm) = 2000
+            m_position.Geometry.Slab.SingleFoundationLY.Value(Linear.mm) = 2000
+            m_position.Geometry.Slab.h(Linear.mm) = 300
+            m_position.Geometry.Slab.dm(Linear.mm) = 250
+            m_position.Loads.StaticLoad.VEd(Pointload.kN) = 2300
+            m_position.Loads.StaticLoad.LoadIncreasePercent = 10
+            m_position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
+            m_position.Common.DesignCode = "ETA"
+            Show()
+            Assert.True(m_calculation.Status.OK)
+            Dim elements = DirectCast(m_position.Results, HdbZ.Results.ETAResults).Arrangement.Elements
+            Dim rings = elements.Max(Function(e) e.RingNumber)
+            elements.RemoveAll(Function(e) e.RingNumber = 2)
+            Dim section = Parts(Of HDBZCutCollection)(m_graphic.Picture.Collection.OfType(Of GeoCut).Single()).Single()
+            section.Modify()
+
+            Assert.Equal(2 * (rings - 1), Parts(Of HDBZCut)(section).Count())
+        End Sub
+
+        <Fact>
         Public Sub SingleFoundationPlanShowsTheFootingWithItsSides()
             m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation
             m_position.Geometry.Slab.SingleFoundationLX.Value(Linear.mm) = 1200
