@@ -173,19 +173,24 @@ Namespace SOLRITOGraphic2DTests
             Assert.Equal(Color.LightGray.ToArgb(), ColorAt(ColumnCentre() + SideRails(0).Start + SideRails(0).Direction * 22.5))
         End Sub
 
-        <Fact>
-        Public Sub HdbZPositionPlanDrawsTheElementsOfItsResults()
-            ' A 600 x 600 mm column in a ground slab h = 300 mm, d = 250 mm, VEd = 2300 kN + 10 %,
-            ' of element type HDB-Z under ETA: the calculation arranges its rings of elements.
+        ''' <summary>A 600 x 600 mm column on the given slab type, h = 300 mm, d = 250 mm, VEd = 2300 kN + 10 %, HDB-Z under ETA.</summary>
+        Private Sub EnterHdbZPosition(slabType As EnumDictionary.SlabTyp)
             m_position.Geometry.Column.a(Linear.mm) = 600
             m_position.Geometry.Column.b(Linear.mm) = 600
-            m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
+            m_position.Geometry.Slab.SlabType = slabType
             m_position.Geometry.Slab.h(Linear.mm) = 300
             m_position.Geometry.Slab.dm(Linear.mm) = 250
             m_position.Loads.StaticLoad.VEd(Pointload.kN) = 2300
             m_position.Loads.StaticLoad.LoadIncreasePercent = 10
             m_position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
             m_position.Common.DesignCode = "ETA"
+        End Sub
+
+        <Fact>
+        Public Sub HdbZPositionPlanDrawsTheElementsOfItsResults()
+            ' A 600 x 600 mm column in a ground slab h = 300 mm, d = 250 mm, VEd = 2300 kN + 10 %,
+            ' of element type HDB-Z under ETA: the calculation arranges its rings of elements.
+            EnterHdbZPosition(EnumDictionary.SlabTyp.BottomPlate)
             Show()
 
             ' Each element of the results' arrangement is drawn once, and no stud rail.
@@ -207,17 +212,9 @@ Namespace SOLRITOGraphic2DTests
             ' An HDB-Z position as above (ETA, 600 x 600 mm column, h = 300 mm, d = 250 mm) on a
             ' footing 2000 x 2000 mm. With the elements of its second ring taken out of the results,
             ' the section draws each other ring on both sides of the column.
-            m_position.Geometry.Column.a(Linear.mm) = 600
-            m_position.Geometry.Column.b(Linear.mm) = 600
-            m_position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.SingleFoundation
+            EnterHdbZPosition(EnumDictionary.SlabTyp.SingleFoundation)
             m_position.Geometry.Slab.SingleFoundationLX.Value(Linear.mm) = 2000
             m_position.Geometry.Slab.SingleFoundationLY.Value(Linear.mm) = 2000
-            m_position.Geometry.Slab.h(Linear.mm) = 300
-            m_position.Geometry.Slab.dm(Linear.mm) = 250
-            m_position.Loads.StaticLoad.VEd(Pointload.kN) = 2300
-            m_position.Loads.StaticLoad.LoadIncreasePercent = 10
-            m_position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
-            m_position.Common.DesignCode = "ETA"
             Show()
             Assert.True(m_calculation.Status.OK)
             Dim elements = DirectCast(m_position.Results, HdbZ.Results.ETAResults).Arrangement.Elements
