@@ -116,9 +116,8 @@ Public Class SpecificPrintingETA_HDBS
 
         With _PageFrame
 
-            ' Any exception while printing the input ends the section with a blank row. Rows
-            ' already output stay on the page, and the remaining input rows are silently
-            ' skipped.
+            ' Any exception while printing the input ends the section with a blank row and the
+            ' exception's message. Rows already output stay on the page.
             Try
 
                 'Für 2-seitige Lagerung Tabulator bei L EIN Rückzug machen damit alle in einer Flucht sind
@@ -365,6 +364,7 @@ Public Class SpecificPrintingETA_HDBS
             Catch ex As Exception
 
                 _PageFrame.OutTextRow()
+                _PageFrame.OutTextRow(g, ex.Message)
 
             End Try
 
