@@ -86,8 +86,8 @@ Public Class SpecificPrintingETA_EU_HDBS
         Dim bShearRequired As Boolean = Pos.Common.ShearReinforcementInputType = SOLRITO.Contracts.HDBS.EShearReinforcementInputType.InputAswReq
         Dim _bShearForce As Boolean = (Pos.Common.ShearReinforcementInputType = SOLRITO.Contracts.HDBS.EShearReinforcementInputType.InputVd)
 
-        ' Any exception in the input section is swallowed and leaves only a blank row. The
-        ' report then continues with the input section cut short.
+        ' Any exception in the input section ends it with a blank row and the exception's
+        ' message. The report then continues with the input section cut short.
         Try
 
             With _PageFrame
@@ -224,6 +224,7 @@ Public Class SpecificPrintingETA_EU_HDBS
 
         Catch ex As Exception
             _PageFrame.OutTextRow(False)
+            _PageFrame.OutTextRow(g, ex.Message)
         End Try
     End Sub
 
