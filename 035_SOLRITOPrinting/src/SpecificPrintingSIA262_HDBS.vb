@@ -218,6 +218,7 @@ Public Class SpecificPrintingSIA262_HDBS
             End With
         Catch ex As Exception
             _PageFrame.OutTextRow()
+            _PageFrame.OutTextRow(g, ex.Message)
         End Try
     End Sub
 
