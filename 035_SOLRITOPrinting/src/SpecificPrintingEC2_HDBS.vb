@@ -87,8 +87,8 @@ Public Class SpecificPrintingEC2_HDBS
     End Sub
 
     Public Overrides Sub PrintInput(g As Graphics, Page As Integer)
-        ' Any exception ends the input section where it occurs. Rows already written stay on
-        ' the page and nothing else is reported.
+        ' Any exception ends the input section where it occurs, with a blank row and the
+        ' exception's message. Rows already written stay on the page.
         Try
             With Me._PageFrame
                 If _t2Support Then
@@ -270,7 +270,8 @@ Public Class SpecificPrintingEC2_HDBS
                 .OutTextRow(False)
             End With
         Catch ex As Exception
-
+            _PageFrame.OutTextRow(False)
+            _PageFrame.OutTextRow(g, ex.Message)
         End Try
     End Sub
 
