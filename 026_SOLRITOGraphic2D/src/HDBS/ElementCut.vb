@@ -71,8 +71,10 @@ Public Class StudRailElementCut
 
     ' The parallel view shows only the first anchor, at x = 0, the strip's centre line.
     If _isParallel Then
-      Dim anchorCut = New AnchorCut(_studRailElement.Anchors(0), Viewport, colorProxy.StudRailAnchorColor)
-      m_bindings.AddOneWay(Function() colorProxy.StudRailAnchorColor, Function() anchorCut.FillColor)
+      Dim anchorCut = New AnchorCut(_studRailElement.Anchors(0), Viewport, If(colorProxy Is Nothing, Color.Empty, colorProxy.StudRailAnchorColor))
+      If Not colorProxy Is Nothing Then
+        m_bindings.AddOneWay(Function() colorProxy.StudRailAnchorColor, Function() anchorCut.FillColor)
+      End If
       MyBase.Add(anchorCut)
       If _isDown Then
         anchorCut.Move(thickness, level + ConvertLinear(_studRailElement.Anchors(0).ha / 2.0R).Value(measurementUnit))
@@ -81,8 +83,10 @@ Public Class StudRailElementCut
       End If
     Else
       For Each v In _studRailElement.Anchors
-        Dim anchorCut = New AnchorCut(v, Viewport, colorProxy.StudRailAnchorColor)
-        m_bindings.AddOneWay(Function() colorProxy.StudRailAnchorColor, Function() anchorCut.FillColor)
+        Dim anchorCut = New AnchorCut(v, Viewport, If(colorProxy Is Nothing, Color.Empty, colorProxy.StudRailAnchorColor))
+        If Not colorProxy Is Nothing Then
+          m_bindings.AddOneWay(Function() colorProxy.StudRailAnchorColor, Function() anchorCut.FillColor)
+        End If
         MyBase.Add(anchorCut)
         ' Anchor x positions are running sums of the spacings. For example, distances 50, 100 and
         ' 100 mm give x = 5, 15 and 25 cm.
