@@ -125,8 +125,10 @@ Public Class StudRailElementCut
     Dim colorProxy = m_serviceProvider.GetService(Of ColorProxyController)()
     If _studRailElement.Anchors.Count > 0 Then
       Dim line = New vp_Dimensional_Line(Viewport)
-      line.LineColor = colorProxy.DimensionLineColor
-      m_bindings.AddOneWay(Function() colorProxy.DimensionLineColor, Function() line.LineColor)
+      If Not colorProxy Is Nothing Then
+        line.LineColor = colorProxy.DimensionLineColor
+        m_bindings.AddOneWay(Function() colorProxy.DimensionLineColor, Function() line.LineColor)
+      End If
       MyBase.Add(line)
       ' First spacing, from the rail start to the first anchor.
       line.SetValue(buff.X, buff.Y, buff.X + ConvertLinear(_studRailElement.Anchors(0).Distance).Value(measurementUnit), 0.0R, "")
@@ -140,8 +142,10 @@ Public Class StudRailElementCut
         span += ConvertLinear(_studRailElement.Anchors(i).Distance).Value(measurementUnit)
       Next
       Dim line = New vp_Dimensional_Line(Viewport)
-      line.LineColor = colorProxy.DimensionLineColor
-      m_bindings.AddOneWay(Function() colorProxy.DimensionLineColor, Function() line.LineColor)
+      If Not colorProxy Is Nothing Then
+        line.LineColor = colorProxy.DimensionLineColor
+        m_bindings.AddOneWay(Function() colorProxy.DimensionLineColor, Function() line.LineColor)
+      End If
       MyBase.Add(line)
       line.TextPortrayal = SellaVia.ViewGraphic.vp_DimensionalObject.eTextPortrayal.Text
       ' With 4 anchors, Anchors(1).Distance = 100 mm and a cm secondary unit, the label is "3x10".
@@ -151,16 +155,20 @@ Public Class StudRailElementCut
 
       If _studRailElement.Anchors.Count > 1 Then
         Dim line = New vp_Dimensional_Line(Viewport)
-        line.LineColor = colorProxy.DimensionLineColor
-        m_bindings.AddOneWay(Function() colorProxy.DimensionLineColor, Function() line.LineColor)
+        If Not colorProxy Is Nothing Then
+          line.LineColor = colorProxy.DimensionLineColor
+          m_bindings.AddOneWay(Function() colorProxy.DimensionLineColor, Function() line.LineColor)
+        End If
         MyBase.Add(line)
         line.SetValue(buff.X, buff.Y, buff.X + ConvertLinear(_studRailElement.Anchors(1).Distance).Value(measurementUnit), 0.0R, "")
         buff.X += ConvertLinear(_studRailElement.Anchors(1).Distance).Value(measurementUnit)
       End If
     End If
       Dim lengthLine = New vp_Dimensional_Line(Viewport)
-      lengthLine.LineColor = colorProxy.DimensionLineColor
-      m_bindings.AddOneWay(Function() colorProxy.DimensionLineColor, Function() lengthLine.LineColor)
+      If Not colorProxy Is Nothing Then
+        lengthLine.LineColor = colorProxy.DimensionLineColor
+        m_bindings.AddOneWay(Function() colorProxy.DimensionLineColor, Function() lengthLine.LineColor)
+      End If
       MyBase.Add(lengthLine)
       ' The end point reduces to Length, so this last line closes the chain from the last anchor
       ' to the rail end.
