@@ -208,8 +208,8 @@ Public MustInherit Class DesignCodeMethodBase
                 m_TempPerimeterType = Contracts.EnumDictionary.PerimeterType.InnerColumn
                 ' Every branch first computes the full circle around the column, then tries the
                 ' edge-bounded alternatives and keeps the smallest perimeter. m_dui must match the
-                ' perimeter finally chosen, so the circle's deduction is stored in u2 and put back
-                ' whenever an alternative is rejected.
+                ' perimeter finally chosen, so the deduction of the perimeter kept so far is stored
+                ' in u2 and put back whenever an alternative is rejected.
                 u2 = m_dui
                 Get_du_holes(ls, True) 'u-shaped perimeter--> outer column
                 u1 = m_a1 + 2 * (m_B + m_E) + ls * Math.PI - m_dui
@@ -247,6 +247,7 @@ Public MustInherit Class DesignCodeMethodBase
                 If u1 < retVal Then
                     retVal = u1
                     m_TempPerimeterType = Contracts.EnumDictionary.PerimeterType.OuterCornerColumn
+                    u2 = m_dui
                 Else
                     m_dui = u2
                 End If
@@ -262,6 +263,7 @@ Public MustInherit Class DesignCodeMethodBase
                 If u1 < retVal Then
                     retVal = u1
                     m_TempPerimeterType = Contracts.EnumDictionary.PerimeterType.OuterColumnE
+                    u2 = m_dui
                 Else
                     m_dui = u2
                 End If
@@ -307,6 +309,7 @@ Public MustInherit Class DesignCodeMethodBase
                 If u1 < retVal Then
                     retVal = u1
                     m_TempPerimeterType = Contracts.EnumDictionary.PerimeterType.OuterCornerColumn
+                    u2 = m_dui
                 Else
                     m_dui = u2
                 End If
@@ -320,6 +323,7 @@ Public MustInherit Class DesignCodeMethodBase
                 If u1 < retVal Then
                     retVal = u1
                     m_TempPerimeterType = Contracts.EnumDictionary.PerimeterType.OuterColumnE
+                    u2 = m_dui
                 Else
                     m_dui = u2
                 End If
