@@ -536,6 +536,7 @@ Partial Public Class ETACalculation
                 m_aIsBladeColumn = False
                 m_bIsBladeColumn = False
                 ST.IsBladeColumn = False
+                Me.m_IsBladeColumn = False
                 m_a1 = m_A
                 m_b1 = m_B
 
