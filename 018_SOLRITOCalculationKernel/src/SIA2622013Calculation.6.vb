@@ -113,7 +113,7 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Imp
         Dim ueb As Double
         'Checking for 3 Stud arrangement
         Select Case m_Fall
-            Case 1, 2, 3, 4, 9
+            Case 1, 2, 3, 4, 9, 10
                 ' 1.13 * √(A * B) is the diameter of a circle with the same area. For A = B =
                 ' 400 this gives 452 mm, which is below the 500 mm limit.
                 ueb = 1.13 * Math.Sqrt(m_A * m_B) 'ql to u in the bladed zone
