@@ -119,7 +119,7 @@ Partial Public Class ETACalculation
                             Else
                                 m_lsExisting = ((m_nStud - 2) * m_zdf + m_zcf) * m_dm_crit
                             End If
-                        Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31
+                        Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                             m_lsExisting = ((m_nStud - 2) * m_zdf + m_zcf) * m_dm_crit
                     End Select
                 Else
