@@ -104,11 +104,9 @@ namespace HdbZ.Calculation.ETA
             }
             else if (d > 600)
             {
-                // For 600 < d < 800 the coefficient goes linearly from 0.0525 to 0.0375. The
-                // interpolation uses m_dm_crit while the branch tests d, so they differ when the
-                // penetration depth is not zero.
+                // For 600 < d < 800 the coefficient goes linearly from 0.0525 to 0.0375.
                 m_min_vRd_ct_m_a =
-                    ((0.0525 - 0.015 * (m_dm_crit - 600) / 200) / m_GAMMA_C) * Math.Pow(m_kappa_a, 1.5)
+                    ((0.0525 - 0.015 * (d - 600) / 200) / m_GAMMA_C) * Math.Pow(m_kappa_a, 1.5)
                     * Math.Sqrt(fck) * d;
             }
             //计算跨中区域承载力

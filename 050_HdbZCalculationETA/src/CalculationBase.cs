@@ -1524,7 +1524,7 @@ namespace HdbZ.Calculation.ETA
             }
             else if (d > 600)
             {
-                m_min_vRd_ct_m_a = (0.0525 - (0.015 * (m_dm_crit - 600.0) / (200.0))) / m_GAMMA_C * Math.Pow(m_kappa_a, 1.5) * Math.Sqrt(fck) * (d);
+                m_min_vRd_ct_m_a = (0.0525 - (0.015 * (d - 600.0) / (200.0))) / m_GAMMA_C * Math.Pow(m_kappa_a, 1.5) * Math.Sqrt(fck) * (d);
             }
 
             // 0.10 for ETAD, 0.12 otherwise.
