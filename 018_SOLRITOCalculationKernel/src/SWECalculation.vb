@@ -965,6 +965,7 @@ Public Class SWECalculation
                 If D2 < u_temp Then
                     u_temp = D2
                     m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.corner
+                    dui_temp = m_dui
                 Else
                     m_dui = dui_temp
                 End If
@@ -978,6 +979,7 @@ Public Class SWECalculation
                 If D1 < u_temp Then
                     u_temp = D1
                     m_TempPerimeterType = SOLRITO.Contracts.EnumDictionary.PerimeterType.edge_updown_Inner
+                    dui_temp = m_dui
                 Else
                     m_dui = dui_temp
                 End If
