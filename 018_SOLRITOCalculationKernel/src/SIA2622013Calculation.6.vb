@@ -349,13 +349,13 @@ Partial Public Class SIA2622013Calculation : Inherits DesignCodeMethodBase : Imp
                 m_IsBladeColumn = ST.IsBladeColumn
                 Return ST.IsBladeColumn
 
-            ' m_IsBladeColumn is not updated here and keeps whatever value it had before.
             Case Else
 
                 m_aIsBladeColumn = False
                 m_bIsBladeColumn = False
 
                 ST.IsBladeColumn = False
+                m_IsBladeColumn = False
                 m_a1 = m_A
                 m_b1 = m_B
 
