@@ -260,6 +260,24 @@ Namespace HdbZCalculationETATests
             Assert.Equal(4, position.CAD.HdbZPositions.Max(Function(p) p.RingNumber))
         End Sub
 
+        <Fact>
+        Public Sub MinimumOutsideTheCriticalSectionInterpolatesOnDWhenTheColumnPenetratesTheSlab()
+            For Each designCode In {"ETA", "ETAA"}
+                Dim position As HDBPosition = Nothing
+                Dim calculation = NewCalculation(designCode, 750, 9000, position)
+                position.Geometry.Column.PenetrationDepth(Linear.mm) = 50
+
+                calculation.Start()
+
+                ' d = 700 mm lies between 600 and 800 mm, so vmin = f / 1.5 k^(3/2) fck^(1/2), k = 1 +
+                ' sqrt(200 / d), takes f = 0.0525 - 0.015 (d - 600) / 200 = 0.045, whatever the 50 mm
+                ' that the column reaches into the slab take off d_crit. Shown in kN/m2.
+                Assert.True(calculation.Status.OK)
+                Dim results = Assert.IsType(Of HdbZ.Results.ETAResults)(position.Results)
+                Assert.Equal(0.045 / 1.5 * (1 + Math.Sqrt(200 / 700.0)) ^ 1.5 * Math.Sqrt(30) * 1000, results.OuterPerimeter.vmin_a_m2, 6)
+            Next
+        End Sub
+
     End Class
 
 End Namespace
