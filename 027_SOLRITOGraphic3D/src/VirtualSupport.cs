@@ -146,7 +146,7 @@ namespace SOLRITO.Graphic3D
                     // The larger of X and Z is used so the footprint still ends flush with the far
                     // slab edge after the 90/180/270 turn.
                     case EUnitCase.CRF3: if (m_column.IsEdgeLeft) return 0; return m_vSlab.X - System.Math.Max(X,Z);
-                    case EUnitCase.CRF4: if (m_column.IsEdgeLeft) return 0; if (m_column.IsEdgeRight) return m_vSlab.X - Z; return (m_vSlab.Z - Z) / 2.0;
+                    case EUnitCase.CRF4: if (m_column.IsEdgeLeft) return 0; if (m_column.IsEdgeRight) return m_vSlab.X - Z; return (m_vSlab.X - X) / 2.0;
 
                     default: return 0;
                 }
