@@ -102,14 +102,14 @@ namespace SOLRITO.ViewModel
 
         /// <summary>
         /// Does nothing unless the provider is BarDistanceAndDiameter. Current diameters are read
-        /// in mm before the list is cleared and are written back afterwards.
+        /// in the slab length unit before the list is cleared and are written back afterwards.
         /// </summary>
         private void fillBarDiameterList()
         {
             if (Position.Geometry.Slab.RhoProvider is BarDistanceAndDiameter barDistance == false) { return; }
 
-            double diameterX = barDistance.get_DiameterX(Linear.mm);
-            double diameterY = barDistance.get_DiameterY(Linear.mm);
+            double diameterX = barDistance.get_DiameterX(LinearSlabMeasureUnit);
+            double diameterY = barDistance.get_DiameterY(LinearSlabMeasureUnit);
 
             distanceDiameterList.Clear();
             for(int i =0; i < designCode.STeelDiameter.Count; i++)
@@ -120,8 +120,7 @@ namespace SOLRITO.ViewModel
                 distanceDiameterList.Add(new ImageTextObjectProvider<Linear>(_barDiameter.Value(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit)),string.Empty, _barDiameter));
             }
 
-            // The mm values are assigned as strings; the setter parses them in the slab unit, so
-            // they match only when that unit is mm.
+            // The values are assigned as strings; the setter parses them in the same slab unit.
             NewBarDiameterX = diameterX.ToString();
             NewBarDiameterY = diameterY.ToString();
             OnPropertyChanged("distanceDiameterList");
