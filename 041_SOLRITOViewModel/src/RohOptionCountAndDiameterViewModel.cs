@@ -91,15 +91,15 @@ namespace SOLRITO.ViewModel
         }
 
         /// <summary>
-        /// Does nothing unless the provider is BarCountAndDiameter. Diameters are read in mm before
-        /// the list is cleared and written back after it is refilled.
+        /// Does nothing unless the provider is BarCountAndDiameter. Diameters are read in the slab
+        /// length unit before the list is cleared and written back after it is refilled.
         /// </summary>
         private void fillBarDiameterList()
         {
             if (Position.Geometry.Slab.RhoProvider is BarCountAndDiameter barCount == false) { return; }
 
-            double diameterX = barCount.get_DiameterX(Linear.mm);
-            double diameterY = barCount.get_DiameterY(Linear.mm);
+            double diameterX = barCount.get_DiameterX(LinearSlabMeasureUnit);
+            double diameterY = barCount.get_DiameterY(LinearSlabMeasureUnit);
 
             countDiameterList.Clear();
             for (int i = 0; i < designCode.STeelDiameter.Count; i++)
@@ -108,7 +108,7 @@ namespace SOLRITO.ViewModel
                 countDiameterList.Add(new ImageTextObjectProvider<Linear>(_barDiameter.Value(LinearSlabMeasureUnit).ToString(MeasurementService.Format(LinearSlabMeasureUnit)),string.Empty, _barDiameter));
             }
 
-            // Values in mm are passed as text and parsed in the slab unit by the setter.
+            // Values are passed as text and parsed in the same slab unit by the setter.
             NewBarDiameterX = diameterX.ToString();
             NewBarDiameterY = diameterY.ToString();
             OnPropertyChanged("countDiameterList");
