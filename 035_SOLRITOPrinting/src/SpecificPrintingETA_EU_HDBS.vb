@@ -28,9 +28,9 @@ Public Class SpecificPrintingETA_EU_HDBS
         ' section.
         _varNameService = ServiceContainer.GetService(Of IVarNameService)
 
-        ' Reset on every header, so each report starts in single-column layout. Every
-        ' two-column branch below depends on this flag being True by the time it runs.
-        _t2Support = False
+        ' Set on every header from the support type: intermediate supports print both sides.
+        ' Every two-column branch below depends on this flag being True by the time it runs.
+        _t2Support = (Pos.Common.SupportType = SOLRITO.Contracts.HDBS.ESupportType.IntermediatesSupports)
         Me._perBeff = $"/{Me.V(_varNameService.Items("HDBS.Slab.Beff").Name,
                               _varNameService.Items("HDBS.Slab.Beff").Index)}"
 

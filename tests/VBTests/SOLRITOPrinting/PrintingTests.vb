@@ -87,8 +87,8 @@ Namespace SOLRITOPrintingTests
     ''' </summary>
     Public Class PrintingTests
 
-        Private Shared Function Print(longPrinting As Boolean, vEd As Double, Optional rho As Double = 1.0, Optional groundSlabHdbZ As Boolean = False, Optional groundSlab As Boolean = False) As (Pages As Integer, Text As String, WaterMark As Boolean)
-            Dim domain = ProgramDomain.Run(AddressOf PrintInDomain, "long", longPrinting, "vEd", vEd, "rho", rho, "hdbz", groundSlabHdbZ, "ground", groundSlab)
+        Private Shared Function Print(longPrinting As Boolean, vEd As Double, Optional rho As Double = 1.0, Optional groundSlabHdbZ As Boolean = False, Optional groundSlab As Boolean = False, Optional hdbsBothSides As Boolean = False) As (Pages As Integer, Text As String, WaterMark As Boolean)
+            Dim domain = ProgramDomain.Run(AddressOf PrintInDomain, "long", longPrinting, "vEd", vEd, "rho", rho, "hdbz", groundSlabHdbZ, "ground", groundSlab, "hdbs", hdbsBothSides)
             Try
                 Return (CInt(domain.GetData("pages")), CStr(domain.GetData("text")), CBool(domain.GetData("watermark")))
             Finally
@@ -125,6 +125,21 @@ Namespace SOLRITOPrintingTests
             If CBool(data.GetData("hdbz")) Then
                 position.Arrangement.Art = EnumDictionary.HDBArt.HDBZ
                 position.Geometry.Slab.SlabType = EnumDictionary.SlabTyp.BottomPlate
+            End If
+            If CBool(data.GetData("hdbs")) Then
+                ' HDB-S over an intermediate support: a slab d = 200 mm over a 300 mm wall, 150 kN/m
+                ' (left) and 200 kN/m (right), as the HDB-S calculation test enters it.
+                position.Common.UnitCase = EUnitCase.VectorBased
+                position.Common.SupportType = SOLRITO.Contracts.HDBS.ESupportType.IntermediatesSupports
+                Dim hdbs As SOLRITO.Contracts.HDBS.IPositionHDBS = position
+                hdbs.Geometry.Slab.H(Linear.mm) = 250
+                hdbs.Geometry.Slab.D(Linear.mm) = 200
+                hdbs.Geometry.Support.T(Linear.mm) = 300
+                hdbs.Material.Concrete = "C30/37"
+                hdbs.Material.RhoL = 1.0
+                hdbs.Material.GrainSize(Linear.mm) = 32
+                hdbs.Loads.Left.VEd(Lineload.kN_m) = 150
+                hdbs.Loads.Right.VEd(Lineload.kN_m) = 200
             End If
             DirectCast(services.GetService(GetType(IDesignCodeService)), SellaVia.Common.IDesignCodeService).SetCodeAsString("ETA")
             DirectCast(services.GetService(GetType(ICalculationService)), ICalculationService).Start()
@@ -218,6 +233,16 @@ Namespace SOLRITOPrintingTests
             Assert.Contains("  (</BOLD/Floor slab/>)", longReport.Text)
             Assert.Contains("Soil pressure</TAB/80/></sym/s/></BOT/0/></TAB/105/>=</TAB/110/>150 kN/m²", longReport.Text)
             Assert.Contains("Soil pressure</TAB/80/>σ</BOT/0/></TAB/105/>=</TAB/110/>150 kN/m²", shortReport.Text)
+        End Sub
+
+        <Fact>
+        Public Sub HdbsReportOverAnIntermediateSupportPrintsBothSides()
+            Dim report = Print(True, 0, hdbsBothSides:=True)
+
+            ' The left side's values in the first column, the right side's in the second.
+            Assert.Contains("</BOLD/Left side/></TAB/140/></BOLD/Right side/>", report.Text)
+            Assert.Contains("=  150 kN/m</TAB/140/>200 kN/m", report.Text)
+            Assert.Contains("Type chosen Left side: 3 x [", report.Text)
         End Sub
 
         <Theory>
