@@ -22,11 +22,12 @@ namespace SOLRITO.Windows
         }
 
         /// <summary>
-        /// Returns the parameter whatever the value, so any write-back sets the source to it.
+        /// Returns the parameter only for true (false when Inverted), the state Convert gives for
+        /// an equal value; otherwise the source is left as it is.
         /// </summary>
         public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture)
         {
-            return parameter;
+            return value is bool isChecked && (Inverted ^ isChecked) ? parameter : Binding.DoNothing;
         }
     }
 }
