@@ -60,11 +60,18 @@ namespace SOLRITO.ReinforcementGrid
 
         /// <summary>
         /// Runs on the worker thread and fills param.Results, which RunWorkerCompleted publishes.
-        /// The offset fields are shared state, so two runs must not overlap.
+        /// The offset fields are shared state, so two runs must not overlap: a run cancelled by a
+        /// newer one stops before its next layer.
         /// </summary>
         private void DoWork(object sender, DoWorkEventArgs e)
         {
             CalculationParameter param = e.Argument as CalculationParameter;
+            BackgroundWorker worker = sender as BackgroundWorker;
+            if (worker.CancellationPending)
+            {
+                e.Cancel = true;
+                return;
+            }
 
             // The model is read again each run, so a position swapped on the controller since
             // construction is used.
@@ -102,6 +109,12 @@ namespace SOLRITO.ReinforcementGrid
             // iterate through all element options
             foreach (IReinforcementGridElementOptions elementOption in param.Options.ElementOptions)
             {
+                if (worker.CancellationPending)
+                {
+                    e.Cancel = true;
+                    return;
+                }
+
                 // The element type strings must match the option types exactly; unknown types are
                 // skipped without notice.
                 switch (elementOption.ElementType)
@@ -151,6 +164,12 @@ namespace SOLRITO.ReinforcementGrid
         /// </summary>
         private void RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
+            // A cancelled run has no result.
+            if (e.Cancelled)
+            {
+                return;
+            }
+
             CalculationParameter param = e.Result as CalculationParameter;
             Results = param.Results;
 
@@ -172,8 +191,8 @@ namespace SOLRITO.ReinforcementGrid
                 // wait until thread is idle
                 if (m_worker.IsBusy)
                 {
-                    // CancellationPending is never checked in DoWork, so the old run keeps going
-                    // to its end; a new worker is made so the new run starts at once.
+                    // DoWork checks CancellationPending before each layer, so the old run stops at
+                    // the next one; a new worker is made so the new run starts at once.
                     m_worker.CancelAsync();
                     HdbApplication.DoEvents();
 

@@ -150,5 +150,23 @@ namespace SOLRITO.ReinforcementGrid.Tests
             Assert.Equal(new IReinforcementGridElementOptions[] { upper2, lower, element.Options }, options.ElementOptions);
             Assert.Equal(new IReinforcementGridElementOptions[] { upper2, element.Options }, dialog.UpperElements);
         }
+
+        [Fact]
+        public void RunCancelledByANewerOneLeavesTheLayerHeightsAlone()
+        {
+            // The newer run has set the lower layer height to 55; the old worker, cancelled before
+            // its run began, must not set it back to the bottom cover.
+            var type = typeof(ReinforcementCalculationManager);
+            var manager = new ReinforcementCalculationManager(viewController);
+            type.GetField("_lowerOffsett", Member).SetValue(manager, 55.0);
+            var oldWorker = new System.ComponentModel.BackgroundWorker { WorkerSupportsCancellation = true };
+            oldWorker.CancelAsync();
+            var args = new System.ComponentModel.DoWorkEventArgs(new CalculationParameter { Options = position.ReinforcementGridOptions, Results = new ReinforcementGridResults() });
+
+            type.GetMethod("DoWork", Member).Invoke(manager, new object[] { oldWorker, args });
+
+            Assert.True(args.Cancel);
+            Assert.Equal(55.0, type.GetField("_lowerOffsett", Member).GetValue(manager));
+        }
     }
 }
