@@ -202,7 +202,7 @@ namespace SOLRITO.Graphic3D
                     case EUnitCase.Typ_10: return (m_vSlab.Z - Z) / 2.0;
                     case EUnitCase.Typ_2:
                     case EUnitCase.Typ_4: if (m_column.IsEdgeUp) return m_column.get_e(LinearUnit); return m_vSlab.Z - Z - m_column.get_e(LinearUnit);
-                    case EUnitCase.Typ_5: return (m_vSlab.X - X) / 2.0;
+                    case EUnitCase.Typ_5: return (m_vSlab.Z - Z) / 2.0;
                     case EUnitCase.Typ_6: if (m_column.IsEdgeUp) return m_column.get_e(LinearUnit); if (m_column.IsEdgeDown) return m_vSlab.Z - Z - m_column.get_e(LinearUnit); return (m_vSlab.Z - Z) / 2.0;
                     case EUnitCase.Typ_7: if (m_column.IsEdgeUp) return m_column.get_c(LinearUnit); return m_vSlab.Z - Z - m_column.get_c(LinearUnit);
                     case EUnitCase.CRF3: if (m_column.IsEdgeUp) return 0; return m_vSlab.Z - System.Math.Max(X, Z);
