@@ -471,26 +471,34 @@ namespace SOLRITO.AllPlan
                         m_Node = m_NodeBuffer;
                         if (GetChildNodes(m_Node, "GEO_POLYGON2D"))
                         {
-                            // The polygon size comes from the ground-plan outline and needs at
-                            // least 8 points. Height is the shorter of edges 3→4 and 6→7, width
-                            // the shorter of edges 1→2 and 2→3, and the rotation is the direction
-                            // of edge 1→2. The centre is the second child of the polygon node.
+                            // The polygon size comes from the ground-plan outline. With at least
+                            // 8 points, height is the shorter of edges 3→4 and 6→7, width the
+                            // shorter of edges 1→2 and 2→3, and the rotation is the direction of
+                            // edge 1→2; a shorter outline, e.g. a triangle, takes the size of its
+                            // bounding box. The centre is the second child of the polygon node.
                             column.Typ = eTypColumn.Polygon;
-                            column.Height = Math.Min(
-                                Math.Sqrt(Math.Pow((column.Points[4].X - column.Points[3].X), 2d) +
-                                          Math.Pow((column.Points[4].Y - column.Points[3].Y), 2d)),
-                                Math.Sqrt(Math.Pow((column.Points[7].X - column.Points[6].X), 2d) +
-                                          Math.Pow((column.Points[7].Y - column.Points[6].Y), 2d))
-                                );
-                            column.Width = Math.Min(
-                                Math.Sqrt(Math.Pow((column.Points[2].X - column.Points[1].X), 2d) +
-                                          Math.Pow((column.Points[2].Y - column.Points[1].Y), 2d)),
-                                Math.Sqrt(Math.Pow((column.Points[3].X - column.Points[2].X), 2d) +
-                                          Math.Pow((column.Points[3].Y - column.Points[2].Y), 2d))
-                                );
+                            if (column.Points.Count < 8)
+                            {
+                                column.SetPolygonHeightWidth();
+                            }
+                            else
+                            {
+                                column.Height = Math.Min(
+                                    Math.Sqrt(Math.Pow((column.Points[4].X - column.Points[3].X), 2d) +
+                                              Math.Pow((column.Points[4].Y - column.Points[3].Y), 2d)),
+                                    Math.Sqrt(Math.Pow((column.Points[7].X - column.Points[6].X), 2d) +
+                                              Math.Pow((column.Points[7].Y - column.Points[6].Y), 2d))
+                                    );
+                                column.Width = Math.Min(
+                                    Math.Sqrt(Math.Pow((column.Points[2].X - column.Points[1].X), 2d) +
+                                              Math.Pow((column.Points[2].Y - column.Points[1].Y), 2d)),
+                                    Math.Sqrt(Math.Pow((column.Points[3].X - column.Points[2].X), 2d) +
+                                              Math.Pow((column.Points[3].Y - column.Points[2].Y), 2d))
+                                    );
 
-                            column.RotationAngle = Math.Atan2(column.Points[2].Y - column.Points[1].Y,
-                                                              column.Points[2].X - column.Points[1].X);
+                                column.RotationAngle = Math.Atan2(column.Points[2].Y - column.Points[1].Y,
+                                                                  column.Points[2].X - column.Points[1].X);
+                            }
 
                             column.Center.X = GetAttributeValue<double>(m_Node.ChildNodes[1], "x");
                             column.Center.Y = GetAttributeValue<double>(m_Node.ChildNodes[1], "y");

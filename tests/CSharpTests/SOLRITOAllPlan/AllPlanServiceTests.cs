@@ -203,6 +203,25 @@ namespace SOLRITO.AllPlan.Tests
             Assert.Contains("<SOLRITO_CALCULATION>", analysed);
         }
 
+        private static string PolygonColumn(string outline, double x, double y) =>
+            $"<noi:ARCH_COLUMN><noi:GEO_GROUNDPLAN>{outline}</noi:GEO_GROUNDPLAN><noi:GEOMETRY>"
+            + $"<noi:GEO_POLYGON2D>{outline}<noi:POINT x=\"{x}\" y=\"{y}\"/></noi:GEO_POLYGON2D></noi:GEOMETRY></noi:ARCH_COLUMN>";
+
+        [Fact]
+        public void ATriangularPolygonColumnBesideTheClickedOneIsRead()
+        {
+            string file = ModelFile();
+            string triangle = "<noi:GEO_POINT_LIST_2D><noi:POINT x=\"2800\" y=\"1800\"/><noi:POINT x=\"3200\" y=\"1800\"/>"
+                + "<noi:POINT x=\"3000\" y=\"2200\"/><noi:POINT x=\"2800\" y=\"1800\"/></noi:GEO_POINT_LIST_2D>";
+            File.WriteAllText(file, File.ReadAllText(file).Replace(Column(3000, 2000, 400), PolygonColumn(triangle, 3000, 1933)));
+
+            var doc = new XmlDocument();
+            doc.LoadXml(Service.Load(file));
+
+            var position = doc.SelectSingleNode("DOCUMENT/CALCULATION_LIST/SOLRITO_CALCULATION");
+            Assert.Equal(new[] { "300", "300", "350" }, new[] { "a", "b", "c" }.Select(n => Value(position, "Geometry/Column/" + n)));
+        }
+
         [Fact]
         public void AFileWithoutModelSectionIsNotLoaded()
         {
