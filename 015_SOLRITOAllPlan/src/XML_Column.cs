@@ -184,8 +184,8 @@ namespace SOLRITO.AllPlan
                 maxY = Math.Max(maxY, Points[i].Y);
                 minY = Math.Min(minY, Points[i].Y);
             }
-            Width = minX - maxX;
-            Height = minY - maxY;
+            Width = maxX - minX;
+            Height = maxY - minY;
 
             // Swaps so the longer side ends up in Width and turns the rotation by a quarter turn
             // to match.

@@ -223,6 +223,20 @@ namespace SOLRITO.AllPlan.Tests
         }
 
         [Fact]
+        public void AClickedPolygonColumnTakesThePositiveSizeOfItsOutline()
+        {
+            string file = ModelFile();
+            File.WriteAllText(file, File.ReadAllText(file).Replace(Column(500, 2000, 300), PolygonColumn(Rectangle(500, 2000, 300, 300), 500, 2000)));
+
+            var doc = new XmlDocument();
+            doc.LoadXml(Service.Load(file));
+
+            // Read like the rectangular column: at the left edge, 500 - 300 / 2 = 350 mm from the face.
+            var position = doc.SelectSingleNode("DOCUMENT/CALCULATION_LIST/SOLRITO_CALCULATION");
+            Assert.Equal(new[] { "300", "300", "350", "True" }, new[] { "a", "b", "c", "isEdL" }.Select(n => Value(position, "Geometry/Column/" + n)));
+        }
+
+        [Fact]
         public void AFileWithoutModelSectionIsNotLoaded()
         {
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
