@@ -327,15 +327,15 @@ namespace SOLRITO.AllPlan
                             this._border = this._border.Remove(1, 1);
 
                         }
-                        else if (Xs >= xk)
+                    }
+                    else if (Xs >= xk)
+                    {
+                        if ((Xs - xk) < _rdRight)
                         {
-                            if ((Xs - xk) < _rdRight)
-                            {
-                                this._rdRight = Math.Round(Xs - xk, 2);
-                            }
-                            this._border = this._border.Insert(3, "X");
-                            this._border = this._border.Remove(4, 1);
+                            this._rdRight = Math.Round(Xs - xk, 2);
                         }
+                        this._border = this._border.Insert(1, "X");
+                        this._border = this._border.Remove(2, 1);
                     }
 
                     if (Ys >= yk)

@@ -237,6 +237,26 @@ namespace SOLRITO.AllPlan.Tests
         }
 
         [Fact]
+        public void ASlantedSlabEdgeToTheUpperRightMakesTheClickedColumnACornerColumn()
+        {
+            // The slab's right edge runs from (6000, 0) to (2000, 4000), 300 mm right of and above
+            // the upper right corner of the 400 mm column at (3000, 2000), which is clicked.
+            string file = ModelFile();
+            string slab = "<noi:GEO_POINT_LIST_2D>" + string.Concat(new[] { (0, 0), (6000, 0), (2000, 4000), (0, 4000), (0, 0) }
+                .Select(p => $"<noi:POINT x=\"{p.Item1}\" y=\"{p.Item2}\"/>")) + "</noi:GEO_POINT_LIST_2D>";
+            File.WriteAllText(file, File.ReadAllText(file).Replace(Rectangle(3000, 2000, 6000, 4000), slab)
+                .Replace("<noi:INSERT_POINT x=\"500\" y=\"2000\" z=\"3000\"/>", "<noi:INSERT_POINT x=\"3000\" y=\"2000\" z=\"3000\"/>"));
+
+            var doc = new XmlDocument();
+            doc.LoadXml(Service.Load(file));
+
+            var position = doc.SelectSingleNode("DOCUMENT/CALCULATION_LIST/SOLRITO_CALCULATION");
+            Assert.Equal("4", Value(position, "Common/UnitCase"));
+            Assert.Equal(new[] { "400", "300", "300", "False", "True", "True", "False" },
+                new[] { "a", "c", "e", "isEdL", "isEdR", "isEdO", "isEdU" }.Select(n => Value(position, "Geometry/Column/" + n)));
+        }
+
+        [Fact]
         public void AFileWithoutModelSectionIsNotLoaded()
         {
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
