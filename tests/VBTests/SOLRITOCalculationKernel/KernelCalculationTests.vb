@@ -11,7 +11,7 @@ Namespace SOLRITOCalculationKernelTests
     ''' </summary>
     Public Class KernelCalculationTests
 
-        Private Shared Function Calculate(make As Func(Of ApplicationServices, CalculationKernelServices, DesignCodeMethodBase), vEd As Double, rho As Double) As DesignCodeMethodBase
+        Private Shared Function Calculate(make As Func(Of ApplicationServices, CalculationKernelServices, DesignCodeMethodBase), vEd As Double, rho As Double, Optional art As EnumDictionary.eHDBArt = EnumDictionary.eHDBArt.HDB2er3er) As DesignCodeMethodBase
             Dim app As New ApplicationServices(SOLRITO.Contracts.ApplicationRuntime.Production)
             app.LoadServices({GetType(ApplicationServices).Assembly})
             Dim kernel As New CalculationKernelServices(app)
@@ -30,7 +30,7 @@ Namespace SOLRITOCalculationKernelTests
                 .roh = rho : .roh_crit = rho
                 .Beton = "C30/37"
                 .WithHDB = True
-                .HDBArt = EnumDictionary.eHDBArt.HDB2er3er
+                .HDBArt = art
                 .Set_select_ds(True, True, True, True, True, True, False, True)
                 .Start()
             End With
@@ -93,6 +93,16 @@ Namespace SOLRITOCalculationKernelTests
             Assert.True(larger.IsOk)
             Assert.True(larger.Is_As_necessary)
             Assert.True(larger.AsC > smaller.AsC)
+        End Sub
+
+        <Fact>
+        Public Sub Din1045_1LanladexRailsWithoutAThirdStudGetTheirLength()
+            ' 4 studs without the third-stud layout: ls = ((4 - 2) 0.75 + 1) d = 2.5 d = 525 mm, as for HDB-F.
+            For Each art In {EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32}
+                Dim c = Calculate(Din, 900000, 1.0, art)
+                Assert.True(c.IsOk)
+                Assert.Equal(525, c.lsExisting, 6)
+            Next
         End Sub
 
         <Fact>
