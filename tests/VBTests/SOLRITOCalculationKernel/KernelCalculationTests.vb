@@ -11,9 +11,11 @@ Namespace SOLRITOCalculationKernelTests
     ''' </summary>
     Public Class KernelCalculationTests
 
-        Private Shared Function Calculate(make As Func(Of ApplicationServices, CalculationKernelServices, DesignCodeMethodBase), vEd As Double, rho As Double, Optional art As EnumDictionary.eHDBArt = EnumDictionary.eHDBArt.HDB2er3er) As DesignCodeMethodBase
+        Private Shared Function Calculate(make As Func(Of ApplicationServices, CalculationKernelServices, DesignCodeMethodBase), vEd As Double, rho As Double, Optional art As EnumDictionary.eHDBArt = EnumDictionary.eHDBArt.HDB2er3er, Optional withRailLayouts As Boolean = False) As DesignCodeMethodBase
             Dim app As New ApplicationServices(SOLRITO.Contracts.ApplicationRuntime.Production)
             app.LoadServices({GetType(ApplicationServices).Assembly})
+            ' The program's stud rail layouts, which some kernels look up while choosing the rails.
+            If withRailLayouts Then app.LoadServices({GetType(SOLRITO.Perimeter.PerimeterService).Assembly, GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly})
             Dim kernel As New CalculationKernelServices(app)
             Dim calculation As DesignCodeMethodBase = make(app, kernel)
 
@@ -102,6 +104,14 @@ Namespace SOLRITOCalculationKernelTests
                 Dim c = Calculate(Din, 900000, 1.0, art)
                 Assert.True(c.IsOk)
                 Assert.Equal(525, c.lsExisting, 6)
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub Hung2006LanladexRailsWithoutAThirdStudGetTheirLength()
+            ' Two studs without the third-stud layout: ls = ((2 - 2) 0.75 + 1) d = d = 210 mm, as for HDB-F.
+            For Each art In {EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32}
+                Assert.Equal(210, Calculate(Function(a, k) New HUNG2006Calculation(a, k), 900000, 1.0, art, True).lsExisting, 6)
             Next
         End Sub
 
