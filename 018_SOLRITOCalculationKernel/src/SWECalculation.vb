@@ -1534,7 +1534,7 @@ Public Class SWECalculation
 
                         End If
 
-                    Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31
+                    Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                         m_lsExisting = ((m_nStud - 2) * 0.75 + 1) * m_d
 
                 End Select
