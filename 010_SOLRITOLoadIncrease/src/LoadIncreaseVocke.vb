@@ -218,9 +218,14 @@ Public MustInherit Class LoadIncreaseVockeBook525Base
 
         If position.Loads.StaticLoad.IsMoment = True Then
             ' Eccentricity is the resultant moment over the shear. For example, Mx = 30 and M_Y =
-            ' 40 give 50 kNm; with V = 500 kN, e = 0.1 m.
+            ' 40 give 50 kNm; with V = 500 kN, e = 0.1 m. With no shear the eccentricity is set to
+            ' zero rather than dividing by zero.
             Me.Moment = Math.Sqrt(Mx ^ 2 + M_Y ^ 2)
-            Me.Eccentricity = Me._moment / Me._shearLoad
+            If Me._shearLoad <> 0 Then
+                Me.Eccentricity = Me._moment / Me._shearLoad
+            Else
+                Me.Eccentricity = 0
+            End If
         Else
             ' The field is written directly, so the value is not written back to the static load
             ' and no "e" notification is raised.

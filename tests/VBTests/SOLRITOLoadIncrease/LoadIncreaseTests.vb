@@ -175,6 +175,18 @@ Namespace SOLRITOLoadIncreaseTests
         End Sub
 
         <Fact>
+        Public Sub VockeWithMomentsAndNoShearYetTakesNoEccentricity()
+            ' Edge column (case 2) under HDB + DIN 1045-1, Mx = 40 and My = 30 kNm, the shear set back to 0:
+            ' e = M / V has no value, so it is 0 and beta = 1, as the other providers take it.
+            Dim app = Services("HDB + DIN 1045-1", New HDBDIN1045_1CalcOption, 2, 400, 210, 40, 30)
+            Assert.IsType(Of LoadIncreaseVocke)(Provider(app))
+            Position(app).Loads.StaticLoad.VEd(Pointload.kN) = 0
+
+            Assert.Equal(0.0, Position(app).Loads.StaticLoad.eOutOfCenter(Linear.m))
+            Assert.Equal(1.0, Provider(app).LoadIncrease, 9)
+        End Sub
+
+        <Fact>
         Public Sub Sia262WithSpreadWithoutALoadKeepsTheFactorOfItsSpans()
             ' Inner column, spans LA = 6 m and LB = LC = LD = 3 m: the areas Aa = 5.4, Ab = Ad = 3.825
             ' and Ac = 2.25 give VEd / VdEx = 15.3 / (2 (Aa + Ab)), whatever the load.
