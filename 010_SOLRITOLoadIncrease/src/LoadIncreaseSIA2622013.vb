@@ -261,8 +261,8 @@ Public Class LoadIncreaseSIA2622013
         Clear()
         Set_b_Values()
 
-        ' ShearEd is stored before the eccentricities divide by _VEd. A VEd of zero gives infinite
-        ' or NaN eccentricities.
+        ' ShearEd is stored before the eccentricities divide by _VEd. With a VEd of zero the
+        ' eccentricities are set to zero rather than dividing by zero.
         ShearEd = Me.position.Loads.StaticLoad.VEd(Pointload.kN)
         _MEdx = Me.position.Loads.StaticLoad.Mx(PointMoment.kNm)
         _MEdy = Me.position.Loads.StaticLoad.M_Y(PointMoment.kNm)
@@ -285,8 +285,13 @@ Public Class LoadIncreaseSIA2622013
             Me.Moment = Math.Sqrt((Math.Pow(_MEdx, 2) + Math.Pow(_MEdy, 2)))
             ' The axes cross: the moment about y gives the x eccentricity. For example, MEdy = 50
             ' kNm and VEd = 500 kN give eux = 0.1 m.
-            Me.EccentricityX = _MEdy / _VEd
-            Me.EccentricityY = _MEdx / _VEd
+            If _VEd <> 0 Then
+                Me.EccentricityX = _MEdy / _VEd
+                Me.EccentricityY = _MEdx / _VEd
+            Else
+                Me.EccentricityX = 0
+                Me.EccentricityY = 0
+            End If
             Me.Eccentricity = Math.Sqrt(Math.Pow(_eux, 2) + Math.Pow(_euy, 2))
             ' The eccentricity is taken relative to the centroid of the critical perimeter, not
             ' the column axis.

@@ -187,6 +187,30 @@ Namespace SOLRITOLoadIncreaseTests
         End Sub
 
         <Fact>
+        Public Sub Sia2622013WithMomentsAndNoShearYetTakesNoEccentricity()
+            ' Inner column under SIA 262:2013, Mx = 40 and My = 30 kNm, the shear set back to 0: no
+            ' eccentricity is written to the load, and with e_u = 0 the factor is 1 / (1 + 0), kept at 0.9.
+            Dim app As New ApplicationServices(ApplicationRuntime.Production)
+            app.LoadServices({GetType(ApplicationServices).Assembly, GetType(SOLRITO.Calculation.CalculationFactory).Assembly, GetType(LoadIncreaseService).Assembly, GetType(SOLRITO.Perimeter.PerimeterService).Assembly,
+                              GetType(SOLRITO.Arrangement.StudrailPositionService).Assembly, GetType(SOLRITO.Options.Services.OptionsService).Assembly, Reflection.Assembly.Load("SOLRITOValidation")})
+            Dim p = Position(app)
+            p.Common.UnitCase = 1
+            p.Geometry.Column.a(Linear.mm) = 400 : p.Geometry.Column.b(Linear.mm) = 400
+            p.Geometry.Slab.dm(Linear.mm) = 210 : p.Geometry.Slab.Concrete = "C30/37"
+            p.Loads.StaticLoad.VEd(Pointload.kN) = 400
+            p.Loads.StaticLoad.IsMoment = True
+            p.Loads.StaticLoad.Mx(PointMoment.kNm) = 40 : p.Loads.StaticLoad.M_Y(PointMoment.kNm) = 30
+            p.Common.DesignCode = "SIA 262:2013"
+            p.Loads.StaticLoad.CalcOptions.GetCalcOption(Of SIA2622013CalcOption)().InnerOptions = SIA2622013CalcOption.InnerPerimeterOptions.Shearheads
+            Assert.IsType(Of LoadIncreaseSIA2622013)(Provider(app))
+            Position(app).Loads.StaticLoad.VEd(Pointload.kN) = 0
+
+            Assert.Equal(0.0, Position(app).Loads.StaticLoad.eOutOfCenter(Linear.m))
+            Assert.Equal(0.0, Position(app).Loads.StaticLoad.eOutOfCenterY(Linear.m))
+            Assert.Equal(0.9, Position(app).Loads.StaticLoad.LoadIncreasePercent, 9)
+        End Sub
+
+        <Fact>
         Public Sub Sia262WithSpreadWithoutALoadKeepsTheFactorOfItsSpans()
             ' Inner column, spans LA = 6 m and LB = LC = LD = 3 m: the areas Aa = 5.4, Ab = Ad = 3.825
             ' and Ac = 2.25 give VEd / VdEx = 15.3 / (2 (Aa + Ab)), whatever the load.
