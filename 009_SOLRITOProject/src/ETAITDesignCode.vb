@@ -73,7 +73,7 @@ Public Class ETAITDesignCode
         Me.Concrete.Add(New Concrete("C25/30", 32000.0))
         Me.Concrete.Add(New Concrete("C28/35", 32000.0))
         Me.Concrete.Add(New Concrete("C30/37", 33600.0))
-        Me.Concrete.Add(New Concrete("C32/40", 32000.0))
+        Me.Concrete.Add(New Concrete("C32/40", 34100.0))
         Me.Concrete.Add(New Concrete("C35/45", 35000.0))
         Me.Concrete.Add(New Concrete("C40/50", 36300.0))
         Me.Concrete.Add(New Concrete("C45/55", 37500.0))
