@@ -839,7 +839,7 @@ Public MustInherit Class DesignCodeMethodBase
                             Else
                                 ls = m_d
                             End If
-                        Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31
+                        Case EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_RISS_31, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32
                             ls = m_d
                         Case Else
                     End Select
