@@ -223,7 +223,7 @@ Public Class vp_Text
     Private _DXFText As String = String.Empty
 
     Private _Angle As Double = 0
-    Private _Matrix As System.Drawing.Drawing2D.Matrix
+    <NonSerialized> Private _Matrix As System.Drawing.Drawing2D.Matrix
     Private _TextRectangle As New RectangleF
 
     Private _Overline As Boolean = False

@@ -70,4 +70,21 @@ Public Class ViewGraphicTests
         Assert.Equal(-2 * System.Math.Sin(System.Math.PI * 80 / 180), picture.Viewport.Min.Y, 3)
     End Sub
 
+    <Fact>
+    Public Sub TextDrawnOnceCanBeCloned()
+        Dim bitmap As New Drawing.Bitmap(200, 100)
+        Dim picture As vp_Picture = NewPicture(bitmap)
+        Dim text As New vp_Text(picture.Viewport)
+        picture.Add(text)
+        text.SetValue(1, 1, "label")
+        picture.Viewport.SetMargin(10, 10)
+        picture.Reset()
+        picture.Viewport.Size(0, 0, 200, 100, True)
+
+        Dim copy As vp_Text = DirectCast(text.Clone(), vp_Text)
+
+        Assert.Equal("label", copy.Text)
+        Assert.Equal(1, copy.InsertPoint.X, 6)
+    End Sub
+
 End Class
