@@ -631,12 +631,13 @@ Public Class vp_TrapezoidalLoad
         Dim halfHeadHeight As Double = maxHeight / 10.0
         ' Ordinates are scaled so that the larger absolute end value reaches maxHeight.
         ' Example: left 2, right -4 and maxHeight 4 give a left height of 2 and a right height
-        ' of -4. If both values are 0, maxValue is 0 and the heights become NaN.
+        ' of -4. If both values are 0, maxValue is 0 and the heights would become NaN.
         Dim maxValue As Double = System.Math.Max(System.Math.Abs(ValueLeft), System.Math.Abs(ValueRight))
         Clear()
 
-        ' A NaN height leaves the object empty after Clear, with no outline, labels or arrows.
-        If Not Double.IsNaN(maxHeight) Then
+        ' A NaN height, or both values 0, leaves the object empty after Clear, with no outline,
+        ' labels or arrows.
+        If Not Double.IsNaN(maxHeight) AndAlso maxValue <> 0 Then
             Add(_Poly)
             Add(_DLTextLeft)
             Add(_DLTextRight)

@@ -71,6 +71,27 @@ Public Class ViewGraphicTests
     End Sub
 
     <Fact>
+    Public Sub TrapezoidalLoadWithBothValuesZeroPutsNoNaNCoordinateIntoTheDrawing()
+        Dim picture As vp_Picture = NewPicture(New Drawing.Bitmap(10, 10))
+        Dim load As New vp_TrapezoidalLoad(picture.Viewport)
+        picture.Add(load)
+        load.SetValue(0, 0, 12, 4, 0, "l", "r", 0, 0)
+
+        Dim points As New List(Of vp_Point)
+        For Each outline As vp_Polygon In load.List.OfType(Of vp_Polygon)
+            For i As Integer = 0 To outline.Count - 1
+                points.Add(outline(i))
+            Next
+        Next
+        For Each ordinate As vp_Line In load.List.OfType(Of vp_Line)
+            points.Add(ordinate.StartPoint)
+            points.Add(ordinate.EndPoint)
+        Next
+        points.AddRange(load.List.OfType(Of vp_Text).Select(Function(t) t.InsertPoint))
+        Assert.DoesNotContain(points, Function(p) Double.IsNaN(p.X) OrElse Double.IsNaN(p.Y))
+    End Sub
+
+    <Fact>
     Public Sub TextDrawnOnceCanBeCloned()
         Dim bitmap As New Drawing.Bitmap(200, 100)
         Dim picture As vp_Picture = NewPicture(bitmap)
