@@ -650,6 +650,7 @@ Public Class vp_TrapezoidalLoad
             distHead = ln / anzHead
 
             ' The outline is built at the origin and then moved to x0, y0.
+            _Poly.Clear()
             _Poly.NewPoint(0, 0)
             _Poly.NewPoint(ln, 0)
             _Poly.NewPoint(ln, maxHeight * ValueRight / maxValue)

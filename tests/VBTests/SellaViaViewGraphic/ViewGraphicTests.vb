@@ -71,6 +71,21 @@ Public Class ViewGraphicTests
     End Sub
 
     <Fact>
+    Public Sub TrapezoidalLoadSetAgainKeepsFourCornersAndLabelsAtTheNewOrdinates()
+        Dim picture As vp_Picture = NewPicture(New Drawing.Bitmap(10, 10))
+        Dim load As New vp_TrapezoidalLoad(picture.Viewport)
+        picture.Add(load)
+        load.SetValue(0, 0, 12, 4, 0, "l", "r", 2, 4)
+        load.SetValue(0, 0, 12, 4, 0, "l", "r", 4, 2)
+
+        Dim outline As vp_Polygon = load.List.OfType(Of vp_Polygon).Single
+        Assert.Equal(4, outline.Count)
+        Dim labels As List(Of vp_Text) = load.List.OfType(Of vp_Text).ToList
+        Assert.Equal(4, labels(0).InsertPoint.Y, 6)
+        Assert.Equal(2, labels(1).InsertPoint.Y, 6)
+    End Sub
+
+    <Fact>
     Public Sub TrapezoidalLoadWithBothValuesZeroPutsNoNaNCoordinateIntoTheDrawing()
         Dim picture As vp_Picture = NewPicture(New Drawing.Bitmap(10, 10))
         Dim load As New vp_TrapezoidalLoad(picture.Viewport)
