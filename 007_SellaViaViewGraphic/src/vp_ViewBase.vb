@@ -406,7 +406,6 @@ Public Class vp_Text
     Public Sub New(ByRef _Viewport As vp_Viewport)
 		MyBase.New()
 		Me.Viewport = _Viewport
-		AddHandler Me.Viewport.FontSize, AddressOf OnFontSize
     End Sub
 
     Public Overloads Sub SetValue(ByVal X As Double, ByVal Y As Double, ByVal Text As String)

@@ -107,6 +107,17 @@ Public Class ViewGraphicTests
     End Sub
 
     <Fact>
+    Public Sub TextBuiltWithTheViewportTakesEachFontSizeStepOnce()
+        Dim picture As vp_Picture = NewPicture(New Drawing.Bitmap(10, 10))
+        Dim text As New vp_Text(picture.Viewport)
+        text.Font = New Drawing.Font("Arial", 8)
+
+        picture.Viewport.SetFontSize(1)
+
+        Assert.Equal(9.0!, text.Font.Size)
+    End Sub
+
+    <Fact>
     Public Sub TextDrawnOnceCanBeCloned()
         Dim bitmap As New Drawing.Bitmap(200, 100)
         Dim picture As vp_Picture = NewPicture(bitmap)
