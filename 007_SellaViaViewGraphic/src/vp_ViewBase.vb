@@ -289,6 +289,12 @@ Public Class vp_Text
             Return MyBase.Viewport
         End Get
         Set(ByVal Value As vp_Viewport)
+            ' The handlers leave the previous viewport first, so setting the viewport again (as
+            ' Add does) keeps one handler of each.
+            If Not Me.Viewport Is Nothing Then
+                RemoveHandler Me.Viewport.FontSize, AddressOf OnFontSize
+                RemoveHandler Me.Viewport.FontChanged, AddressOf OnFontChanged
+            End If
             MyBase.Viewport = Value
             If Not Me.Viewport Is Nothing Then
                 AddHandler Me.Viewport.FontSize, AddressOf OnFontSize

@@ -118,6 +118,19 @@ Public Class ViewGraphicTests
     End Sub
 
     <Fact>
+    Public Sub LineLoadLabelFollowsTheFontSizeAfterTheLoadIsSetAgain()
+        Dim picture As vp_Picture = NewPicture(New Drawing.Bitmap(10, 10))
+        Dim load As New vp_LineLoad(picture.Viewport)
+        picture.Add(load)
+        load.SetValue(0, 0, 12, 4, 0, "q", 2, 1)
+        load.SetValue(0, 0, 12, 4, 0, "q", 3, 1)
+
+        picture.Viewport.SetFontSize(1)
+
+        Assert.Equal(picture.Viewport.CurrentFontSize, load.List.OfType(Of vp_Text).Single.Font.Size)
+    End Sub
+
+    <Fact>
     Public Sub TextDrawnOnceCanBeCloned()
         Dim bitmap As New Drawing.Bitmap(200, 100)
         Dim picture As vp_Picture = NewPicture(bitmap)
