@@ -66,6 +66,7 @@ Public Class MeasureDistance
             _BufferCursor = _Parent.Viewport.Cover.Cursor
             If _MeasureCursor Is Nothing Then _MeasureCursor = New Cursor(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("SellaVia.ViewGraphic.MeasureCursor.cur"))
             _Parent.Viewport.Cover.Cursor = _MeasureCursor
+            _IsMeasuring = True
             OnStarted()
         End If
     End Sub
@@ -288,6 +289,7 @@ Public Class MeasureDistance
             _Parent.Viewport.Cover.Invalidate()
         End If
 
+        _IsMeasuring = False
         OnStoped()
     End Sub
     Protected Sub OnStarted()
