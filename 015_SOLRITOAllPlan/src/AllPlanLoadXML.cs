@@ -809,9 +809,8 @@ namespace SOLRITO.AllPlan
                     }
                 }
 
-                // MaxLineLoad is seeded only from the first point of the first line support, while
-                // later line supports scan all their points. Any other points of the first line
-                // support never take part in the maximum.
+                // MaxLineLoad is seeded from the first point of the first line support, then every
+                // point of every line support, the first one's included, is scanned.
                 foreach (var ptLoad in model.LineLoads)
                 {
                     if (model.LineLoads.IndexOf(ptLoad) == 0)
@@ -821,7 +820,6 @@ namespace SOLRITO.AllPlan
                         else
                             model.MaxLineLoad=0;
                     }
-                    else
                     {
                         foreach (var ptLoad2 in ptLoad.PointLoads)
                         {

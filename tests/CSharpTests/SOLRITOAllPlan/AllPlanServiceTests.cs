@@ -256,6 +256,23 @@ namespace SOLRITO.AllPlan.Tests
                 new[] { "a", "c", "e", "isEdL", "isEdR", "isEdO", "isEdU" }.Select(n => Value(position, "Geometry/Column/" + n)));
         }
 
+        private static Type AllPlanType(string name) => typeof(SOLRITO.AllPlan.Contracts.IAllPlanModel).Assembly.GetType("SOLRITO.AllPlan." + name);
+
+        [Fact]
+        public void EveryPointSupportOfTheFirstLineSupportTakesPartInTheLargestLineLoad()
+        {
+            string file = ModelFile();
+            string line = "<noi:FEM_LINE_SUPPORT><noi:GEOMETRY><noi:GEO_POLYLINE2D><noi:GEO_POINT_LIST_2D><noi:POINT x=\"0\" y=\"0\"/><noi:POINT x=\"2000\" y=\"0\"/>"
+                + "</noi:GEO_POINT_LIST_2D></noi:GEO_POLYLINE2D></noi:GEOMETRY><noi:OWNED_FEM_POINT_SUPPORTS>"
+                + Support(0, 0, 100, -50) + Support(1000, 0, 700, -80) + Support(2000, 0, 90, -60) + "</noi:OWNED_FEM_POINT_SUPPORTS></noi:FEM_LINE_SUPPORT>";
+            File.WriteAllText(file, File.ReadAllText(file).Replace("</noi:OWNED_FEM_SUPPORTS>", line + "</noi:OWNED_FEM_SUPPORTS>"));
+
+            Type loader = AllPlanType("AllPlanLoadXML");
+            var model = (SOLRITO.AllPlan.Contracts.IAllPlanModel)loader.GetMethod("Load").Invoke(Activator.CreateInstance(loader, true), new object[] { file });
+
+            Assert.Equal(700, model.MaxLineLoad);
+        }
+
         [Fact]
         public void AFileWithoutModelSectionIsNotLoaded()
         {
