@@ -92,8 +92,8 @@ namespace SOLRITO.AllPlan
             // Scales by b_eff and divides by 1e6 to give kN/m, as the trailing comment states.
             _maxValue_Max = _maxValue_Max * b_eff / 1000000; //kN/m 
 
-            // index stays -1 when every point lies within b_eff, and then the interpolation below
-            // indexes out of range.
+            // When every point lies within b_eff (a line shorter than b_eff), the last point scanned
+            // takes the place of the point outside, and the value at b_eff is its value.
             int count = 0;
             int index = -1;
             if (first)
@@ -101,7 +101,7 @@ namespace SOLRITO.AllPlan
                 for (int i = 0; i < _pointLoads.Count; i++)
                 {
                     count++;
-                    if (Geo.Distance(_pointLoads[i].Point, _startPoint) > b_eff)
+                    if (Geo.Distance(_pointLoads[i].Point, _startPoint) > b_eff || i == _pointLoads.Count - 1)
                     {
                         index = i;
                         break;
@@ -109,8 +109,8 @@ namespace SOLRITO.AllPlan
                     sum += _pointLoads[i].Max;
                 }
             // Value interpolated at distance b_eff between the last point inside and the first
-            // point outside.
-            double past = Geo.Interpolation(Geo.Distance(_pointLoads[index - 1].Point, _startPoint), _pointLoads[index - 1].Max, Geo.Distance(_pointLoads[index].Point, _startPoint), _pointLoads[index].Max, b_eff);
+            // point outside; when the first point already lies outside, it is its value.
+            double past = Geo.Interpolation(Geo.Distance(_pointLoads[Math.Max(index - 1, 0)].Point, _startPoint), _pointLoads[Math.Max(index - 1, 0)].Max, Geo.Distance(_pointLoads[index].Point, _startPoint), _pointLoads[index].Max, Math.Min(b_eff, Geo.Distance(_pointLoads[index].Point, _startPoint)));
             // Average over the points inside plus the interpolated value; count already includes
             // the outside point, which stands for it.
             _maxValue_Averange = ((sum + past) / count) * b_eff / 1000000; //kN/m 
@@ -122,14 +122,14 @@ namespace SOLRITO.AllPlan
                 for (int i = _pointLoads.Count - 1; i > -1; i--)
                 {
                     count++;
-                    if (Geo.Distance(_pointLoads[i].Point, _endPoint) > b_eff)
+                    if (Geo.Distance(_pointLoads[i].Point, _endPoint) > b_eff || i == 0)
                     {
                         index = i;
                         break;
                     }
                     sum += _pointLoads[i].Max;
                 }
-            double past = Geo.Interpolation(Geo.Distance(_pointLoads[index + 1].Point, _endPoint), _pointLoads[index + 1].Max, Geo.Distance(_pointLoads[index].Point, _endPoint), _pointLoads[index].Max, b_eff);
+            double past = Geo.Interpolation(Geo.Distance(_pointLoads[Math.Min(index + 1, _pointLoads.Count - 1)].Point, _endPoint), _pointLoads[Math.Min(index + 1, _pointLoads.Count - 1)].Max, Geo.Distance(_pointLoads[index].Point, _endPoint), _pointLoads[index].Max, Math.Min(b_eff, Geo.Distance(_pointLoads[index].Point, _endPoint)));
             _maxValue_Averange = ((sum + past) / count) * b_eff / 1000000; //kN/m 
             _maxValue_Triangle = ((_pointLoads[_pointLoads.Count - 1].Max + past) / 2) * b_eff / 1000000; //kN/m 
             }
@@ -187,14 +187,14 @@ namespace SOLRITO.AllPlan
                 for (int i = 0; i < _pointLoads.Count; i++)
                 {
                     count++;
-                    if (Geo.Distance(_pointLoads[i].Point, _startPoint) > b_eff)
+                    if (Geo.Distance(_pointLoads[i].Point, _startPoint) > b_eff || i == _pointLoads.Count - 1)
                     {
                         index = i;
                         break;
                     }
                     sum += _pointLoads[i].Min;
                 }
-                double past = Geo.Interpolation(Geo.Distance(_pointLoads[index - 1].Point, _startPoint), _pointLoads[index - 1].Min, Geo.Distance(_pointLoads[index].Point, _startPoint), _pointLoads[index].Min, b_eff);
+                double past = Geo.Interpolation(Geo.Distance(_pointLoads[Math.Max(index - 1, 0)].Point, _startPoint), _pointLoads[Math.Max(index - 1, 0)].Min, Geo.Distance(_pointLoads[index].Point, _startPoint), _pointLoads[index].Min, Math.Min(b_eff, Geo.Distance(_pointLoads[index].Point, _startPoint)));
                 _minValue_Averange = ((sum + past) / count) * b_eff / 1000000; //kN/m 
                 _minValue_Triangle = ((_pointLoads[0].Min + past) / 2) * b_eff / 1000000; //kN/m 
             }
@@ -203,14 +203,14 @@ namespace SOLRITO.AllPlan
                 for (int i = _pointLoads.Count - 1; i > -1; i--)
                 {
                     count++;
-                    if (Geo.Distance(_pointLoads[i].Point, _endPoint) > b_eff)
+                    if (Geo.Distance(_pointLoads[i].Point, _endPoint) > b_eff || i == 0)
                     {
                         index = i;
                         break;
                     }
                     sum += _pointLoads[i].Min;
                 }
-                double past = Geo.Interpolation(Geo.Distance(_pointLoads[index + 1].Point, _endPoint), _pointLoads[index + 1].Min, Geo.Distance(_pointLoads[index].Point, _endPoint), _pointLoads[index].Min, b_eff);
+                double past = Geo.Interpolation(Geo.Distance(_pointLoads[Math.Min(index + 1, _pointLoads.Count - 1)].Point, _endPoint), _pointLoads[Math.Min(index + 1, _pointLoads.Count - 1)].Min, Geo.Distance(_pointLoads[index].Point, _endPoint), _pointLoads[index].Min, Math.Min(b_eff, Geo.Distance(_pointLoads[index].Point, _endPoint)));
                 _minValue_Averange = ((sum + past) / count) * b_eff / 1000000; //kN/m 
                 _minValue_Triangle = ((_pointLoads[_pointLoads.Count - 1].Min + past) / 2) * b_eff / 1000000; //kN/m 
             }

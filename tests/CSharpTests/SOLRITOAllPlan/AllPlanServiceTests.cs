@@ -274,6 +274,24 @@ namespace SOLRITO.AllPlan.Tests
         }
 
         [Fact]
+        public void ALineSupportShorterThanTheEffectiveWidthGivesTheMeanOfItsPoints()
+        {
+            var load = (SOLRITO.AllPlan.Contracts.IXML_LineLoad)Activator.CreateInstance(AllPlanType("XML_LineLoad"), true);
+            load.EndPoint.X = 1000;
+            foreach (var (x, max) in new[] { (0.0, 100.0), (500.0, 200.0), (1000.0, 300.0) })
+            {
+                object point = Activator.CreateInstance(AllPlanType("XML_PointLoad"), true);
+                point.GetType().GetMethod("AddLoad").Invoke(point, new object[] { max, "1", "e_MAXMAX" });
+                ((SOLRITO.AllPlan.Contracts.IXML_PointLoad)point).Point.X = x;
+                load.PointLoads.Add((SOLRITO.AllPlan.Contracts.IXML_PointLoad)point);
+            }
+
+            // b_eff 2000 mm reaches past the line's end: the mean 200 of its points over 2 m.
+            load.GetType().GetMethod("LoadCalculation").Invoke(load, new object[] { load.StartPoint, 2000.0 });
+            Assert.Equal(new[] { 0.4, 0.4 }, new[] { load.AbsValue_Averange, load.AbsValue_Triangle }.Select(v => Math.Round(v, 9)));
+        }
+
+        [Fact]
         public void AFileWithoutModelSectionIsNotLoaded()
         {
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
