@@ -456,7 +456,11 @@ namespace SOLRITO.AllPlan
                 }
                 else if (_border == "----")
                 {
-                    RotationAngle = alpha;
+                    // The column is turned by alpha - 90 degrees, taken in 0..360 so that later
+                    // alphas stay in 0..360, and in radians, so that this first edge lies at its
+                    // top; Ys is then the edge's distance.
+                    RotationAngle += ((alpha + 270) % 360) * Math.PI / 180;
+                    Ys = Math.Sqrt(Math.Pow(Xs, 2) + Math.Pow(Ys, 2));
                     if ((Ys - yk) < _rbTop)
                     {
                         this._rbTop = Math.Round(Ys - yk, 2);

@@ -292,6 +292,23 @@ namespace SOLRITO.AllPlan.Tests
         }
 
         [Fact]
+        public void TheFirstSlabEdgeOfACircleColumnOffItsAxesBecomesItsTopSide()
+        {
+            var column = (SOLRITO.AllPlan.Contracts.IXML_Column)Activator.CreateInstance(AllPlanType("XML_Column"), true);
+            Type type = column.GetType();
+            type.GetProperty("Typ").SetValue(column, Enum.Parse(type.GetProperty("Typ").PropertyType, "Circle"));
+            type.GetProperty("Radius").SetValue(column, 200.0);
+            type.GetProperty("LimitMargin").SetValue(column, 1000.0);
+
+            // The edge's foot point lies 500 mm from the centre at 45 degrees.
+            type.GetMethod("SetMarginCircle").Invoke(column, new object[] { new SellaVia.Math.PointD(500 / Math.Sqrt(2), 500 / Math.Sqrt(2)) });
+
+            Assert.Equal(7 * Math.PI / 4, (double)type.GetProperty("RotationAngle").GetValue(column), 9);
+            Assert.Equal("--X-", (string)type.GetProperty("Border").GetValue(column));
+            Assert.Equal(300, (double)type.GetProperty("Rb").GetValue(column));
+        }
+
+        [Fact]
         public void AFileWithoutModelSectionIsNotLoaded()
         {
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
