@@ -1913,6 +1913,8 @@ Public Class DIN1045_1Calculation
     Private Sub BondProofCalculation()
         Dim save_du As Double
         Dim ny As Double
+        ' Without a bond proof object there is nothing to prove (as in GetBondProofValues).
+        If m_BondProof Is Nothing Then Return
         ' Same save and restore of m_dui as in vorhRohDIN4149, around the many Get_u calls of the
         ' bond proof.
         save_du = m_dui

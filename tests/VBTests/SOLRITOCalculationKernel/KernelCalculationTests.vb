@@ -11,7 +11,7 @@ Namespace SOLRITOCalculationKernelTests
     ''' </summary>
     Public Class KernelCalculationTests
 
-        Private Shared Function Calculate(make As Func(Of ApplicationServices, CalculationKernelServices, DesignCodeMethodBase), vEd As Double, rho As Double, Optional art As EnumDictionary.eHDBArt = EnumDictionary.eHDBArt.HDB2er3er, Optional withRailLayouts As Boolean = False) As DesignCodeMethodBase
+        Private Shared Function Calculate(make As Func(Of ApplicationServices, CalculationKernelServices, DesignCodeMethodBase), vEd As Double, rho As Double, Optional art As EnumDictionary.eHDBArt = EnumDictionary.eHDBArt.HDB2er3er, Optional withRailLayouts As Boolean = False, Optional configure As Action(Of DesignCodeMethodBase) = Nothing) As DesignCodeMethodBase
             Dim app As New ApplicationServices(SOLRITO.Contracts.ApplicationRuntime.Production)
             app.LoadServices({GetType(ApplicationServices).Assembly})
             ' The program's stud rail layouts, which some kernels look up while choosing the rails.
@@ -34,6 +34,7 @@ Namespace SOLRITOCalculationKernelTests
                 .WithHDB = True
                 .HDBArt = art
                 .Set_select_ds(True, True, True, True, True, True, False, True)
+                If configure IsNot Nothing Then configure(calculation)
                 .Start()
             End With
             Return calculation
@@ -113,6 +114,22 @@ Namespace SOLRITOCalculationKernelTests
             For Each art In {EnumDictionary.eHDBArt.HDB_F, EnumDictionary.eHDBArt.LANLADEX_31, EnumDictionary.eHDBArt.LANLADEX_32}
                 Assert.Equal(210, Calculate(Function(a, k) New HUNG2006Calculation(a, k), 900000, 1.0, art, True).lsExisting, 6)
             Next
+        End Sub
+
+        <Fact>
+        Public Sub PrecastSlabWithoutBondProofIsCalculated()
+            ' A precast slab without stud rails that needs reinforcement (written back, so the
+            ' shear reinforcement is taken without asking) and no bond proof object set: nothing
+            ' is to be proved, so the bond proof is skipped and the design ends normally.
+            Dim precast As Action(Of DesignCodeMethodBase) = Sub(k)
+                                                                  k.SlabTyp = EnumDictionary.eSlabTyp.PrefabricatedSlab
+                                                                  k.WithHDB = False
+                                                                  k.IsDataWritingBack = True
+                                                              End Sub
+            Dim c = Calculate(Din, 900000, 1.0, configure:=precast)
+
+            Assert.True(c.IsOk)
+            Assert.True(c.Is_As_necessary)
         End Sub
 
         <Fact>
