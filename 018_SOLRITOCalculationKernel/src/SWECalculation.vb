@@ -1343,7 +1343,7 @@ Public Class SWECalculation
             Case Is <= 0.4
                 ZetaS = ZetaS_Min + (2 * rs / c - 0.2) / 2
             Case Else
-                ZetaS = ZetaS_Min + 0.1 + (1.5 - ZetaS_Min) * (2 * rs / c - 0.4) / 0.6
+                ZetaS = ZetaS_Min + 0.1 + (1.4 - ZetaS_Min) * (2 * rs / c - 0.4) / 0.6
         End Select
         Me.Reporting.WriteLine(String.Format("{0} = {1}", "zetaS", ZetaS))
 

@@ -82,8 +82,9 @@ Namespace SOLRITOCalculationTests
             Assert.Equal(0.54 * 1.54 * fv1Id * 210 * Math.PI * (bId + 210) / 1000, results.VRdBHB, 6)
             Assert.False(results.IsReinforcementRequired)
 
-            ' 480 kN lies above VRd and below VRd,max: studs are needed.
-            position.Loads.StaticLoad.VEd(Pointload.kN) = 480
+            ' 440 kN under sigma0 = 10 kN/m2 lies above VRd and below VRd,max: studs are needed.
+            position.Loads.StaticLoad.Sigma0(Distributedload.kN_m2) = 10
+            position.Loads.StaticLoad.VEd(Pointload.kN) = 440
             calculation.Start()
 
             results = Assert.IsType(Of SOLRITO.Results.SWECalculationResult)(position.Results)

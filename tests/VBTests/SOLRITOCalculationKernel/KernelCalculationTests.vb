@@ -133,6 +133,19 @@ Namespace SOLRITOCalculationKernelTests
         End Sub
 
         <Fact>
+        Public Sub SweStudFactorZetaSIs1_5WhereTwiceRsEqualsC()
+            Dim swe As Func(Of ApplicationServices, CalculationKernelServices, DesignCodeMethodBase) = Function(a, k) New SWECalculation(a, k)
+            ' rho = 0.5 % (below the SWE maximum); rs does not depend on sigma0.
+            Dim rs = DirectCast(Calculate(swe, 300000, 0.5), SWECalculation).rs
+            ' sigma0 = VEd / (16 rs^2) puts the moment zero points c = sqrt(VEd / sigma0) / 2 = 2 rs apart.
+            Dim c = DirectCast(Calculate(swe, 300000, 0.5, configure:=Sub(k) k.SIGMA_0 = 300000 / (16 * rs ^ 2)), SWECalculation)
+
+            ' At 2 rs / c = 1: alfa = 1, max beta = 1, zeta = 1.6 - d/1000 + 0.15 = 1.54 and
+            ' zetaS = 1.5, so VRd,max / VRd = zetaS ucrit / (zeta u1).
+            Assert.Equal(1.5, c.VRd_max_HDB / c.VRd_BHB * 1.54 * c.U1 / c.ucrit, 6)
+        End Sub
+
+        <Fact>
         Public Sub ReinforcementRatioAboveTheLimitEndsInTheErrorResult()
             ' A load far beyond VRd,max asks for a ratio above max rho: error 100, no exception.
             Dim c = Calculate(Din, 3000000, 1.0)
