@@ -77,7 +77,7 @@ Partial Public Class clsSOLRITO_u
             mSektor(10) = True
 
             Select Case St.Fall
-                Case "fall1", "fall2", "fall3", "fall4"
+                Case "fall1", "fall2", "fall3", "fall4", "fall8", "fall9"
                     mAlfa(1) = 2 * AtanGrad(mSa, mSb)
                     mAlfa(7) = mAlfa(1)
                     mAlfa(4) = 2 * AtanGrad(mSb, mSa)
