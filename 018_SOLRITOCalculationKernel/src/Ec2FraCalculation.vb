@@ -2139,10 +2139,11 @@ Partial Public Class Ec2FraCalculation
 
    ''' <summary>
    ''' Bond proof for precast slabs. With m_WithHDB False it writes m_BondProof.BoundProofType,
-   ''' and the result handling reads that property, so m_BondProof must be set. m_dui is saved on
-   ''' entry and put back at the end because the perimeter calls in between overwrite it.
+   ''' and the result handling reads that property; without m_BondProof nothing is proved. m_dui
+   ''' is saved on entry and put back at the end because the perimeter calls in between overwrite it.
    ''' </summary>
    Protected Sub BondProofCalculation()
+      If m_BondProof Is Nothing Then Return
       Dim dui_save As Double = m_dui
 
       ' For edge and corner positions, the bond proof shear is never taken below 1.1 * m_VEd.
