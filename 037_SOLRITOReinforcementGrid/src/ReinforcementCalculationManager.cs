@@ -159,14 +159,21 @@ namespace SOLRITO.ReinforcementGrid
         }
 
         /// <summary>
-        /// Raised on the thread that called RunWorkerAsync. If DoWork threw, reading e.Result
-        /// throws here as well.
+        /// Raised on the thread that called RunWorkerAsync. If DoWork threw, the error is logged
+        /// with the position data and nothing is published.
         /// </summary>
         private void RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
             // A cancelled run has no result.
             if (e.Cancelled)
             {
+                return;
+            }
+
+            if (e.Error != null)
+            {
+                IDataElementService srv = ApplicationServices.GetInstance().GetService<IDataElementService>();
+                LogWriter.Write(ELogType.Error, e.Error, srv.Root.GetDataXML(_position));
                 return;
             }
 

@@ -168,5 +168,20 @@ namespace SOLRITO.ReinforcementGrid.Tests
             Assert.True(args.Cancel);
             Assert.Equal(55.0, type.GetField("_lowerOffsett", Member).GetValue(manager));
         }
+
+        [Fact]
+        public void RunThatThrewPublishesNothingAndDoesNotThrowOnCompletion()
+        {
+            // A mesh option whose name is in no catalogue makes DoWork throw; the worker hands the
+            // error to RunWorkerCompleted.
+            var manager = new ReinforcementCalculationManager(viewController);
+            bool calculated = false;
+            manager.Calculated += (s, e) => calculated = true;
+            var args = new System.ComponentModel.RunWorkerCompletedEventArgs(null, new NullReferenceException(), false);
+
+            Assert.Null(Record.Exception(() => typeof(ReinforcementCalculationManager).GetMethod("RunWorkerCompleted", Member).Invoke(manager, new object[] { null, args })));
+            Assert.False(calculated);
+            Assert.Null(manager.Results);
+        }
     }
 }
