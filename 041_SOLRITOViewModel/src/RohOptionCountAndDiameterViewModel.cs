@@ -21,6 +21,9 @@ namespace SOLRITO.ViewModel
 
         public RohOptionCountAndDiameterViewModel()
         {
+            // Unsubscribed again when the input option changes.
+            if (MeasurementService != null) MeasurementService.PropertyChanged += AppMeasureUnit_PropertyChanged;
+
             // Without the design code service the diameter list stays empty and designCode stays
             // null.
             designCodeService = ApplicationServices.GetInstance().GetService(typeof(IDesignCodeService)) as IDesignCodeService;
@@ -64,7 +67,10 @@ namespace SOLRITO.ViewModel
                     setDesignCode();
                     fillBarDiameterList();
                     break;
-                case "Slab.ReinforcementInputOptionIndex": detach(); break;
+                case "Slab.ReinforcementInputOptionIndex":
+                    MeasurementService.PropertyChanged -= AppMeasureUnit_PropertyChanged;
+                    detach();
+                    break;
                 case "BarCountAndDiameter.Roh": OnPropertyChanged(nameof(p_Value)); break;
                 case "BarCountAndDiameter.RohX": OnPropertyChanged(nameof(px_Value)); break;
                 case "BarCountAndDiameter.RohY": OnPropertyChanged(nameof(py_Value)); break;

@@ -36,5 +36,28 @@ namespace SOLRITO.ViewModel.Tests
                 viewModel?.ReinforcementProposal.detach();
             }
         }
+
+        [Fact]
+        public void AChangeOfTheSlabLengthUnitShowsTheDiameterListInTheNewUnit()
+        {
+            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
+            var units = ApplicationServices.getSingletonService<IMeasurementService>();
+            var position = new HDBPosition();
+            position.Geometry.Slab.ReinforcementInputOptionIndex = EInputOptionsReinforcement.BarCountAndDiameter;
+            ApplicationServices.getSingletonService<IViewController>().Model = position;
+            var viewModel = new RohOptionCountAndDiameterViewModel();
+            try
+            {
+                units.SlabLinearUnit = Linear.cm;
+                var entry = viewModel.countDiameter_List[0];
+                Assert.Equal(entry.Object.Value(Linear.cm).ToString(units.Format(Linear.cm)), entry.Text);
+            }
+            finally
+            {
+                units.SlabLinearUnit = Linear.mm;
+                viewModel.detach();
+                viewModel.ReinforcementProposal.detach();
+            }
+        }
     }
 }
