@@ -255,6 +255,8 @@ namespace SOLRITO.ViewModel
                                     // Under ETAD the DURA steel shear head arrangement has a steel shear head
                                     // tab instead of a dynamic loads tab.
                                     this.DynamicTabItemVisibility = Position.Arrangement.Art.Equals(EnumDictionary.HDBArt.DURASteelShearHead) ? Visibility.Collapsed : Visibility.Visible;
+                                    if (DynamicTabItemVisibility == Visibility.Collapsed && tabControlSelectedIndex == ETabControlPages.DynamicLoadsInput)
+                                        TabControlSelectedIndex = (int)ETabControlPages.StaticLoadsInput;
                                 }
                                 else
                                 {
@@ -304,6 +306,8 @@ namespace SOLRITO.ViewModel
                                     // Under SIA 262:2013 03, Art7 and Art9 hide the dynamic tab,
                                     // the same arrangements that show the steel shear head tab.
                                     this.DynamicTabItemVisibility = ((!Position.Arrangement.Art.Equals(EnumDictionary.HDBArt.Art7)) && (!Position.Arrangement.Art.Equals(EnumDictionary.HDBArt.Art9))) ? Visibility.Visible : Visibility.Collapsed;
+                                    if (DynamicTabItemVisibility == Visibility.Collapsed && tabControlSelectedIndex == ETabControlPages.DynamicLoadsInput)
+                                        TabControlSelectedIndex = (int)ETabControlPages.StaticLoadsInput;
                                 }
                                 else        //checks for all but SIA 262:2013 03
                                 {
