@@ -427,7 +427,7 @@ namespace SOLRITO.ViewModel
 
         /// <summary>
         /// Focusing an input field switches to the tab that owns it, matched by the property name
-        /// prefix; other names keep the current tab.
+        /// prefix, when the current tab list offers that tab; other names keep the current tab.
         /// </summary>
         public override void OnFocusChanged(ref object sender, string propertyName)
         {
@@ -446,9 +446,8 @@ namespace SOLRITO.ViewModel
                 tabIndex = ETabControlPages.GeometryInput;
             }
 
-            // Writes the field directly instead of the property, so the move happens even if the
-            // target tab is not in the current tab list.
-            if (!tabIndex.Equals(this.tabControlSelectedIndex))
+            // A target tab not in the current tab list (HDB-S, hidden dynamic tab) keeps the current tab.
+            if (!tabIndex.Equals(this.tabControlSelectedIndex) && getCurrentTabIncides().Contains(tabIndex))
             {
                 this.tabControlSelectedIndex = tabIndex;
                 this.SetWorkPlace();
