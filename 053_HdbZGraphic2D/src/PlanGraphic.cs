@@ -75,7 +75,7 @@ namespace HdbZ.Graphic2D
             if (isConstructive)
             {
                 // Constructive elements keep a fixed green colour and get no highlight colour, so
-                // hovering sets ActiveColor to the default Color.
+                // a press on them leaves ActiveColor as it is.
                 HdbZColor = Color.Green;
             }
             else
@@ -256,9 +256,10 @@ namespace HdbZ.Graphic2D
 
         public bool IsMouseOver(MouseEventArgs e)
         {
-            // Only sets the highlight on a hit; release restores the normal colour.
+            // Only sets the highlight on a hit, where highlighting is allowed and a highlight
+            // colour is set; release restores the normal colour.
             bool flag = MouseOver(e);
-            if (flag)
+            if (flag && allowHightlighting && !HightlightColor.IsEmpty)
             {
                 ActiveColor = HightlightColor;
             }

@@ -144,5 +144,20 @@ namespace HdbZ.Graphic2D.Tests
             Assert.Equal(new[] { Color.Cyan }, LineColors(ring2));
             Assert.Equal(new[] { Color.Green }, LineColors(plans[0]));
         }
+
+        [Fact]
+        public void PressOnAConstructiveElementKeepsItsOutlineGreen()
+        {
+            arrangement.Elements[0].Element.ElementType = EElementType.ConstructiveElement;
+            var plans = DrawPlan();
+            var viewport = picture.Viewport;
+            double scale = 1 / (viewport[1] - viewport[0]);
+            var insert = plans[0].Position.InsertPoint;
+            var press = new System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1,
+                (int)System.Math.Round((insert.X / 10 - viewport[0]) * scale), (int)System.Math.Round((viewport.get_Y_phys(0) - insert.Y / 10) * scale), 0);
+
+            Assert.True(plans[0].IsMouseOver(press));
+            Assert.Equal(new[] { Color.Green }, LineColors(plans[0]));
+        }
     }
 }
