@@ -115,9 +115,9 @@ namespace SellaVia.NetGen
 
         public void Clear()
         {
-            // With contour null, Start does nothing, and Save needs a contour to be set again
-            // first.
-            contour = null;
+            // With the contour empty, Start does nothing, and Load fills it again. A new list
+            // leaves the one the caller assigned untouched.
+            contour = new List<PointD>();
             openings.Clear();
             Init();
         }
@@ -929,8 +929,7 @@ namespace SellaVia.NetGen
         }
         public void Load(string fileName)
         {
-            // Load adds to the existing contour list, so a contour set to null by Clear must be
-            // assigned again before loading.
+            // Load empties the existing contour list and adds the file's points to it.
             contour.Clear();
             openings.Clear();
 

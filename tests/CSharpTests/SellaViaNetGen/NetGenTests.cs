@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Threading;
 using SellaVia.Math;
@@ -57,6 +58,21 @@ namespace SellaVia.NetGen.Tests
             INetGen netGen = Mesh(Square(0, 0, 10, 10), Hole(2, 2, 4, 4), Hole(3, 3, 5, 5), Hole(8, -1, 11, 2));
 
             Assert.Equal(100 - 7 - 4, Triangles(netGen).Sum(t => System.Math.Abs(Geo.GetPolygonArea(t))), 6);
+        }
+
+        [Fact]
+        public void LoadAfterClearReadsTheSavedContour()
+        {
+            INetGen netGen = NetGenFactory.GetNewNetGen();
+            netGen.Contour = Square(0, 0, 10, 10);
+            string file = Path.GetTempFileName();
+            netGen.Save(file);
+
+            netGen.Clear();
+            netGen.Load(file);
+            File.Delete(file);
+
+            Assert.Equal(new[] { 0d, 10, 10, 0 }, netGen.Contour.Select(p => p.X));
         }
     }
 }
