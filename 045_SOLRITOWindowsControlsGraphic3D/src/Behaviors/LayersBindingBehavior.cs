@@ -72,8 +72,18 @@ namespace SOLRITO.Windows.Controls.Graphic3D.Behaviors
 
         protected override void OnDetaching()
         {
-            // Detaching clears the viewport's entities, not its layers.
-            this.AssociatedObject.Entities.Clear();
+            // Only the bound layers are removed on detach; entities, and layers added to the
+            // viewport by other code, stay.
+            if (this.Layers != null)
+            {
+                foreach (Layer layer in this.Layers)
+                {
+                    if (layer != null && this.AssociatedObject.Layers.Contains(layer))
+                    {
+                        this.AssociatedObject.Layers.Remove(layer);
+                    }
+                }
+            }
             this.AssociatedObject.RemoveHandler(Controls.View3DViewportLayout.DisposingEvent, new RoutedEventHandler(OnDisposing));
             if (HandleDisposed)
             {
