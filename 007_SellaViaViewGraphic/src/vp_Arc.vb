@@ -221,6 +221,11 @@ Public NotInheritable Class vp_Arc
         Geo.Mirror(mStartAnglePoint, BasisPoint, Angle)
         Geo.Mirror(mMidAnglePoint, BasisPoint, Angle)
         Geo.Mirror(mEndAnglePoint, BasisPoint, Angle)
+        ' A mirror turns the sense of rotation, so start and end change places to keep the arc
+        ' running counter-clockwise over the same points.
+        Dim startPoint As vp_Point = mStartAnglePoint
+        mStartAnglePoint = mEndAnglePoint
+        mEndAnglePoint = startPoint
         SetMinMax()
     End Sub
     Public Overrides Sub Reset()

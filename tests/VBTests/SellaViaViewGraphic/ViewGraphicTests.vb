@@ -147,4 +147,23 @@ Public Class ViewGraphicTests
         Assert.Equal(1, copy.InsertPoint.X, 6)
     End Sub
 
+    <Fact>
+    Public Sub QuarterArcMirroredAboutAHorizontalAxisStaysAQuarterInTheDXF()
+        Dim picture As vp_Picture = NewPicture(New Drawing.Bitmap(10, 10))
+        Dim arc As New vp_Arc(picture.Viewport)
+        picture.Add(arc)
+        arc.SetValue(0, 0, 0, 2, 0, 90)
+        arc.Mirror(New vp_Point(0, 0), 0)
+        picture.Reset()
+
+        Dim dxfFile As String = Path.GetTempFileName()
+        picture.DXF(dxfFile)
+        Dim lines As List(Of String) = File.ReadAllLines(dxfFile).Select(Function(l) l.Trim).ToList
+        File.Delete(dxfFile)
+
+        ' The mirrored arc runs from 270 to 360 degrees, written as -90 to 0.
+        Dim angles As List(Of String) = lines.Skip(lines.IndexOf("ARC") + 13).Take(4).ToList
+        Assert.Equal({"50", "-90.0", "51", "0.0"}, angles)
+    End Sub
+
 End Class
