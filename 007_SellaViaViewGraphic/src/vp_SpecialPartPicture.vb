@@ -71,6 +71,7 @@ Public Class vp_PointLoad
         ' separators.
         If (number1 <> 0.0 And number2 <> 0.0) Then
             _Text_Number = String.Format("{0} / {1}", number1.ToString("N1"), number2.ToString("N1"))
+            _Text_string_Number_Unit = String.Format("{0} = {1} / {2} {3}", text, number1.ToString, number2.ToString, unit)
         Else
             ' If number1 is 0 the second number is shown, even if it is also 0.
             If number1 <> 0.0 Then

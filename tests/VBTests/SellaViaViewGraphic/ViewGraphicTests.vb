@@ -166,4 +166,15 @@ Public Class ViewGraphicTests
         Assert.Equal({"50", "-90.0", "51", "0.0"}, angles)
     End Sub
 
+    <Fact>
+    Public Sub PointLoadWithUnitShowsTextBothNumbersAndUnit()
+        Dim picture As vp_Picture = NewPicture(New Drawing.Bitmap(10, 10))
+        picture.Viewport.TextPortrayal = vp_Viewport.eTextPortrayal.TextAndNumber
+        Dim load As New vp_PointLoad(picture.Viewport)
+        picture.Add(load)
+        load.SetValue("kN", 0, 0, 10, 90, "F", 3, 2)
+
+        Assert.Equal("F = 3 / 2 kN", load.Text.Text)
+    End Sub
+
 End Class
