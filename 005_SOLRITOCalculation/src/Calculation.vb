@@ -61,8 +61,8 @@ Public Class Calculation
                             Me.CalculationStrategyProvider = Me.m_calculationStrategyProviderHDBS
                             Me.CalculationStrategyProvider.Attach()
 
-                            ' The Pririra provider is cleared and detached whenever the HDB-family
-                            ' provider changes.
+                            ' The Pririra provider is cleared and detached when HDB-S or HDB-Z
+                            ' takes over, and attached again when HDB does.
                             If Me.PririraCalculationStrategyProvider IsNot Nothing Then
                                 Me.PririraCalculationStrategyProvider.Clear()
                                 Me.PririraCalculationStrategyProvider.Detach()
@@ -93,9 +93,12 @@ Public Class Calculation
                                 Me.CalculationStrategyProvider = Me.m_calculationStrategyProviderHDB
                                 Me.CalculationStrategyProvider.Attach()
 
+                                ' Back from HDB-S or HDB-Z, where it was detached, the Pririra
+                                ' provider follows the model again, as SetPririraCalculationStrategyProvider
+                                ' attaches it outside VectorBased.
                                 If Me.PririraCalculationStrategyProvider IsNot Nothing Then
                                     Me.PririraCalculationStrategyProvider.Clear()
-                                    Me.PririraCalculationStrategyProvider.Detach()
+                                    Me.PririraCalculationStrategyProvider.Attach()
                                 End If
                             End If
                         End If
