@@ -119,8 +119,8 @@ namespace SOLRITO.Geometry
         private void CalculationService_Cleared(object sender, EventArgs e)
         {
             // This requires the model to be an HDBPosition. HDB-Z element positions take the HDBZ
-            // arrangement path.
-            if (((HDBPosition)(m_viewController?.Model as IPosition)).Arrangement.Art.Equals(EnumDictionary.HDBArt.HDBZ))
+            // arrangement path; without a model the arrangement layer is cleared.
+            if (((HDBPosition)(m_viewController?.Model as IPosition))?.Arrangement.Art.Equals(EnumDictionary.HDBArt.HDBZ) == true)
             {
                 Create3DArrangementHDBZ();
             }
@@ -138,7 +138,7 @@ namespace SOLRITO.Geometry
             CreatePlan();
             Create3D();
 
-            if (((HDBPosition)(m_viewController?.Model as IPosition)).Arrangement.Art.Equals(EnumDictionary.HDBArt.HDBZ))
+            if (((HDBPosition)(m_viewController?.Model as IPosition))?.Arrangement.Art.Equals(EnumDictionary.HDBArt.HDBZ) == true)
             {
                 Create3DArrangementHDBZ();
             }

@@ -31,6 +31,7 @@ namespace SOLRITO.Geometry.Tests
             public event IRequesting.RequestingEventHandler Requesting;
             public void Clear() { }
             public void Start() { }
+            public void Raise() { Cleared?.Invoke(this, EventArgs.Empty); Calculated?.Invoke(this, EventArgs.Empty); }
             public object GetService(Type serviceType) => null;
             public void OnApplicationServiceLoadFinished(IApplicationService sender) { }
             public void Dispose() { }
@@ -120,6 +121,19 @@ namespace SOLRITO.Geometry.Tests
             // the break line's points above it.
             var points = service.Geometry3D.SlabContour.Points;
             Assert.Equal(400, points.Max(p => p.Y), 6);
+        }
+
+        [Fact]
+        public void CalculationEventsWithoutViewControllerLeaveNoArrangement()
+        {
+            var services = new ApplicationServices(ApplicationRuntime.Production);
+            var calculation = new Calculation();
+            services.AddService(calculation);
+            services.AddService(new Grid());
+            services.LoadServices(new[] { typeof(GeometryServiceFactory).Assembly });
+
+            calculation.Raise();
+            Assert.Null(((IServiceProvider)services).GetService<IGeometryService>().Geometry3D.Arrangement);
         }
 
         [Fact]
