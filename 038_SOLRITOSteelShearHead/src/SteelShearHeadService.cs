@@ -303,6 +303,8 @@ namespace SOLRITO.SteelShearHead
             int i;
             ESteelShearHeadType Type = ESteelShearHeadType.Undefiened;
             List<ISSHProperties> Coll = null;
+            CultureInfo Lang = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
 
             for (i = 0; i <= m_XMLDoc.DocumentElement.ChildNodes.Count - 1; i++)
             {
@@ -328,6 +330,8 @@ namespace SOLRITO.SteelShearHead
                     LoadSub_Europilz(m_XMLDoc.DocumentElement.ChildNodes[i], Coll, Type);
                 }
             }
+
+            Thread.CurrentThread.CurrentCulture = Lang;
         }
 
         private void LoadSub_Europilz(XmlNode XMLElement, List<ISSHProperties> Coll, ESteelShearHeadType type)
@@ -610,8 +614,8 @@ namespace SOLRITO.SteelShearHead
         private void Load_Halfenpilz()
         {
             // Values are parsed with the invariant culture so that a decimal point reads the same
-            // on every system locale. The caller's culture is restored afterwards. The Europilz
-            // loader parses with the current thread culture instead.
+            // on every system locale. The caller's culture is restored afterwards. The Europilz and
+            // Durapilz loaders do the same.
             CultureInfo Lang = Thread.CurrentThread.CurrentCulture;
             Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
 

@@ -1,5 +1,8 @@
 using System;
+using System.Globalization;
+using System.IO;
 using System.Linq;
+using System.Threading;
 using ASFrame.Extensions;
 using SellaVia.Measurement;
 using SOLRITO.Contracts;
@@ -87,6 +90,31 @@ namespace SOLRITO.SteelShearHead.Tests
             Assert.Equal(new[] { "DURA 120", "DURA 160" }, Select(HDBArt.DURASteelShearHead, 400));
             position.Geometry.Slab.SlabType = SlabTyp.BottomPlate;
             Assert.Equal(new[] { "DURA 120" }, Select(HDBArt.DURASteelShearHead, 400));
+        }
+
+        [Fact]
+        public void EuropilzUserCopyWithADecimalPointReadsTheSameUnderADecimalCommaCulture()
+        {
+            string dir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SOLRITO", "SteelShearHead");
+            string userCopy = Path.Combine(dir, "DataSSH.xml");
+            string shipped = Path.Combine(Path.GetDirectoryName(typeof(SteelShearHeadServiceFactory).Assembly.Location), "DataSSH.xml");
+            Assert.False(File.Exists(userCopy)); // never overwrite a real user copy
+            CultureInfo lang = Thread.CurrentThread.CurrentCulture;
+            try
+            {
+                Directory.CreateDirectory(dir);
+                File.WriteAllText(userCopy, File.ReadAllText(shipped).Replace("<A>350</A>", "<A>350.5</A>"));
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+                service.Refresh();
+                // de-DE took the point as a thousands separator and read 3505.
+                Assert.Equal(350.5, service.GetSteelShearHead("AN 120").A.get_Value(Linear.mm));
+                Assert.Equal("de-DE", Thread.CurrentThread.CurrentCulture.Name);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = lang;
+                File.Delete(userCopy);
+            }
         }
 
         [Fact]
