@@ -463,6 +463,7 @@ namespace SOLRITO.ViewModel
                 case "IModel":
                     this.OnPropertyChanged("IsHDBS_Value");
                     setDesignCode();
+                    validateActiveTab();
                     break;
 
                 // After switching between HDB and HDB-S the tab list changes entirely, so the
