@@ -393,14 +393,16 @@ namespace SOLRITO.ReinforcementGrid
             // set offset for next layer
             IReinforcementGridElementOptions nextElement = null;
             // Layer height moves on only when the next option is not a single bar row in the same
-            // direction; runs of parallel single bars in a row share one level. IndexOf finds the
-            // first match, so an option added twice is looked up at its first position.
+            // direction on the same side; runs of parallel single bars in a row on one side share
+            // one level. IndexOf finds the first match, so an option added twice is looked up at
+            // its first position.
             if (optionsList.ElementOptions.IndexOf(elementOption) < optionsList.ElementOptions.Count - 1)
             {
                 nextElement = optionsList.ElementOptions[optionsList.ElementOptions.IndexOf(elementOption) + 1];
             }
             if (nextElement != null && (nextElement.GetType() != typeof(ReinforcementSingleStaveOptions) ||
-                (nextElement.GetType() == typeof(ReinforcementSingleStaveOptions) && ((IReinforcementGridSingleStaveOptions)nextElement).Direction != layerSingleStaves.Direction)))
+                (nextElement.GetType() == typeof(ReinforcementSingleStaveOptions) && (((IReinforcementGridSingleStaveOptions)nextElement).Direction != layerSingleStaves.Direction ||
+                !nextElement.ReinforcementElementPosition.Equals(elementOption.ReinforcementElementPosition)))))
             {
                 if (elementOption.ReinforcementElementPosition.Equals(ReinforcementElementPosition.Above))
                 {
