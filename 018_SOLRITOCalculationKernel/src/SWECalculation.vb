@@ -554,6 +554,9 @@ Public Class SWECalculation
                     m_fcc = 47.5
                     _fctk = 2.75
 
+                Case Else
+                    Exit Sub
+
             End Select
         Else
             ' A string without exactly one "/" zeroes both strengths.
@@ -563,8 +566,7 @@ Public Class SWECalculation
         End If
 
         ' The divisor is 1.5·(1 + (class − 1)/10): class 3 gives 1.8, so C30 gives 29/1.8 =
-        ' 16.1. For a listed grade m_fcc is reassigned first, so the division applies once per
-        ' call.
+        ' 16.1. m_fcc is reassigned first, so the division applies once to the table value.
         m_fcc /= 1.5 * (1 + (m_SafetyClass - 1) / 10.0)  ' Tabelle 6.1DE : Bemessungswert der Druckfestigkeit =alpha*fck/(gamma_c*eta)
 
     End Sub

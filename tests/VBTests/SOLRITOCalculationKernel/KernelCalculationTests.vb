@@ -146,6 +146,20 @@ Namespace SOLRITOCalculationKernelTests
         End Sub
 
         <Fact>
+        Public Sub SweUnlistedGradeKeepsTheDesignStrengthWhenTheSafetyClassIsSetAgain()
+            Dim swe As Func(Of ApplicationServices, CalculationKernelServices, DesignCodeMethodBase) = Function(a, k) New SWECalculation(a, k)
+            ' C55/67 is not in the table, so fcc (and with it k, z and fv1,id) stays as it was.
+            Dim once = DirectCast(Calculate(swe, 300000, 0.5, configure:=Sub(k) k.Beton = "C55/67"), SWECalculation)
+            Dim again = DirectCast(Calculate(swe, 300000, 0.5, configure:=Sub(k)
+                                                                               k.Beton = "C55/67"
+                                                                               DirectCast(k, SWECalculation).SafetyClass = 3
+                                                                               DirectCast(k, SWECalculation).SafetyClass = 3
+                                                                           End Sub), SWECalculation)
+
+            Assert.Equal(once.fv1_id, again.fv1_id, 9)
+        End Sub
+
+        <Fact>
         Public Sub ReinforcementRatioAboveTheLimitEndsInTheErrorResult()
             ' A load far beyond VRd,max asks for a ratio above max rho: error 100, no exception.
             Dim c = Calculate(Din, 3000000, 1.0)
