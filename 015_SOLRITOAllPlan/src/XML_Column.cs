@@ -220,12 +220,11 @@ namespace SOLRITO.AllPlan
         }
 
         /// <summary>
-        /// Clears the points list, so Points and Point_In must not be used afterwards without new
-        /// points.
+        /// Replaces the points list by a new empty one, so new points can be added through Points.
         /// </summary>
         public void Clear()
         {
-            _points = null;
+            _points = new List<PointD>();
             _border = "----";
         }
 

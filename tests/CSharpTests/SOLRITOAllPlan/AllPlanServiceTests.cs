@@ -309,6 +309,18 @@ namespace SOLRITO.AllPlan.Tests
         }
 
         [Fact]
+        public void AClearedColumnTakesNewPointsAndFindsItsCentreInside()
+        {
+            var column = (SOLRITO.AllPlan.Contracts.IXML_Column)Activator.CreateInstance(AllPlanType("XML_Column"), true);
+            column.GetType().GetMethod("Clear").Invoke(column, null);
+
+            // A rectangle column 400 x 400 mm around the origin.
+            column.Points.AddRange(new[] { (-200, -200), (200, -200), (200, 200), (-200, 200) }.Select(p => new SellaVia.Math.PointD(p.Item1, p.Item2)));
+
+            Assert.True((bool)column.GetType().GetMethod("Point_In").Invoke(column, new object[] { new SellaVia.Math.PointD(0, 0) }));
+        }
+
+        [Fact]
         public void AFileWithoutModelSectionIsNotLoaded()
         {
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
